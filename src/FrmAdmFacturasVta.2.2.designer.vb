@@ -1,0 +1,4 @@
+Partial Class FrmAdmFacturasVta
+    Inherits System.Windows.Forms.Form
+
+End Class

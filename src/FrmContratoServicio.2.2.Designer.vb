@@ -1,0 +1,4 @@
+Partial Class FrmContratoServicio
+    Inherits System.Windows.Forms.Form
+
+End Class

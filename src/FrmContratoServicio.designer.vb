@@ -1,0 +1,59 @@
+Partial Class FrmContratoServicio
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cmsServicios As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnQuitarServicio As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents cmsContratoEntrega As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnQuitarEntrega As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents spcTodo As System.Windows.Forms.SplitContainer
+    Friend WithEvents nudCant As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnAgregarServicio As System.Windows.Forms.Button
+    Friend WithEvents cbxTipoServicio As System.Windows.Forms.ComboBox
+    Friend WithEvents Label61 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label67 As System.Windows.Forms.Label
+    Friend WithEvents txtImporteServ As System.Windows.Forms.TextBox
+    Friend WithEvents lblCliente As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents dgvServicios As System.Windows.Forms.DataGridView
+    Friend WithEvents pnlEntrega As System.Windows.Forms.Panel
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents cbxTipoPago As System.Windows.Forms.ComboBox
+    Friend WithEvents dtpHorario As System.Windows.Forms.DateTimePicker
+    Friend WithEvents btnModificarClienteSuc As System.Windows.Forms.Button
+    Friend WithEvents btnAgregarEntrega As System.Windows.Forms.Button
+    Friend WithEvents btnAgregarClienteSuc As System.Windows.Forms.Button
+    Friend WithEvents cbxClienteSuc As System.Windows.Forms.ComboBox
+    Friend WithEvents Label73 As System.Windows.Forms.Label
+    Friend WithEvents Label75 As System.Windows.Forms.Label
+    Friend WithEvents clbDias As System.Windows.Forms.CheckedListBox
+    Friend WithEvents Label62 As System.Windows.Forms.Label
+    Friend WithEvents dgvContratoEntrega As System.Windows.Forms.DataGridView
+    Friend WithEvents chkFechaFin As System.Windows.Forms.CheckBox
+    Friend WithEvents txtObservacion As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents dtpFechaFin As System.Windows.Forms.DateTimePicker
+    Friend WithEvents btnCancelar As System.Windows.Forms.Button
+    Friend WithEvents btnGuardar As System.Windows.Forms.Button
+    Friend WithEvents lblTotal As System.Windows.Forms.Label
+    Friend WithEvents txtImporteEntr As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents colEntrDomicilio As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colEntrImporte As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colEntrHorario As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colEntrPago As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents colEntrModalidad As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents tbcContrato As System.Windows.Forms.TabControl
+    Friend WithEvents tabEntrega As System.Windows.Forms.TabPage
+    Friend WithEvents tabProducto As System.Windows.Forms.TabPage
+    Friend WithEvents btnAgregarProd As System.Windows.Forms.Button
+    Friend WithEvents txtObservacionProd As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents btnBuscarProd As System.Windows.Forms.Button
+    Friend WithEvents dgvProductos As System.Windows.Forms.DataGridView
+    Friend WithEvents cmsProductos As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnQuitarProd As System.Windows.Forms.ToolStripMenuItem
+
+End Class

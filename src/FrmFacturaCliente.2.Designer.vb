@@ -1,0 +1,4 @@
+Partial Class FrmFacturaCliente
+    Inherits System.Windows.Forms.Form
+
+End Class

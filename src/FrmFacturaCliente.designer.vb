@@ -1,0 +1,55 @@
+Partial Class FrmFacturaCliente
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents gbxProdPed As GroupBox
+    Friend WithEvents dgvLineas As DataGridView
+    Friend WithEvents btnBuscarProductoStk As Button
+    Friend WithEvents Label13 As Label
+    Friend WithEvents txtCodigoProducto As TextBox
+    Friend WithEvents gbxDatosFactura As GroupBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents cbxTipo As ComboBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents txtNroFact As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents gbxLineas As GroupBox
+    Friend WithEvents ToolStrip2 As ToolStrip
+    Friend WithEvents btnSalir As ToolStripButton
+    Friend WithEvents ToolStripLabel1 As ToolStripLabel
+    Friend WithEvents PrincipalPanel As Panel
+    Friend WithEvents lblTotalFactura As Label
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents cmsLinea As ContextMenuStrip
+    Friend WithEvents btnEliminarLinea As ToolStripMenuItem
+    Friend WithEvents dtpFecha As DateTimePicker
+    Friend WithEvents Label6 As Label
+    Friend WithEvents txtObservacion As TextBox
+    Friend WithEvents gbxPagos As GroupBox
+    Friend WithEvents dgvPago As DataGridView
+    Friend WithEvents lblDiferencia As Label
+    Friend WithEvents lblTotalPago As Label
+    Friend WithEvents cmsPagos As ContextMenuStrip
+    Friend WithEvents btnAgregarPago As ToolStripMenuItem
+    Friend WithEvents btnModificarPago As ToolStripMenuItem
+    Friend WithEvents btnEliminarPago As ToolStripMenuItem
+    Friend WithEvents erpError As ErrorProvider
+    Friend WithEvents btnDescuento As ToolStripMenuItem
+    Friend WithEvents lblPromocion As Label
+    Friend WithEvents lblTitulo As Label
+    Friend WithEvents btnGuardar As ToolStripButton
+    Friend WithEvents btnAgregarDesc As ToolStripMenuItem
+    Friend WithEvents cbxVendedor As ComboBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents btnNuevoLoteFiscal As Button
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents cbxLoteFiscal As ComboBox
+    Friend WithEvents cbxFiscal As ComboBox
+    Friend WithEvents lblFiscal As Label
+    Friend WithEvents lblLoteFiscal As Label
+    Friend WithEvents btnVuelto As ToolStripMenuItem
+    Friend WithEvents lblNroLoteFiscal As Label
+    Friend WithEvents lblFinanciacion As Label
+    Friend WithEvents btnAnularCupon As ToolStripMenuItem
+    Friend WithEvents btnBuscarServicio As Button
+    Friend WithEvents Label2 As Label
+End Class

@@ -1,0 +1,4 @@
+Partial Class FrmFacturaClienteCantidad
+    Inherits System.Windows.Forms.Form
+
+End Class

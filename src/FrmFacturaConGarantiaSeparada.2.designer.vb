@@ -1,0 +1,4 @@
+Partial Class FrmFacturaConGarantiaSeparada
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class FrmFacturaExistencia
+    Inherits System.Windows.Forms.Form
+
+End Class

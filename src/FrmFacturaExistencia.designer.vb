@@ -1,0 +1,51 @@
+Partial Class FrmFacturaExistencia
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStrip2 As System.Windows.Forms.ToolStrip
+    Friend WithEvents lblTotalFactura As System.Windows.Forms.Label
+    Friend WithEvents cmsLinea As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnEliminarLinea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblDiferencia As System.Windows.Forms.Label
+    Friend WithEvents cmsPagos As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnAgregarPago As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnModificarPago As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnEliminarPago As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents erpError As System.Windows.Forms.ErrorProvider
+    Friend WithEvents btnDescuento As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblPromocion As System.Windows.Forms.Label
+    Friend WithEvents btnAgregarDesc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents btnVuelto As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblFinanciacion As System.Windows.Forms.Label
+    Friend WithEvents btnAnularCupon As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnAgregarAnticipo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnModificarImporte As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTipValidar As System.Windows.Forms.ToolTip
+    Friend WithEvents tmrAbrir As System.Windows.Forms.Timer
+    Friend WithEvents btnModificarCantidad As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents btnRecargo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents chkOrdenEntrega As System.Windows.Forms.CheckBox
+    Friend WithEvents btnCheques As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnModificarCliente As System.Windows.Forms.Button
+    Friend WithEvents erpInfo As System.Windows.Forms.ErrorProvider
+    Friend WithEvents btnModificarDescuento As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnVerAgrupacion As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmsObservaciones As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnCopiarPropProductos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents gbxTipoComprobante As System.Windows.Forms.GroupBox
+    Friend WithEvents btnPrefactura As System.Windows.Forms.Button
+    Friend WithEvents btnPresupuesto As System.Windows.Forms.Button
+    Friend WithEvents lblTipoComprobante As System.Windows.Forms.Label
+    Friend WithEvents btnBuscarCliente As System.Windows.Forms.Button
+    Friend WithEvents ttpGlobo As System.Windows.Forms.ToolTip
+    Friend WithEvents erpInfoCliente As System.Windows.Forms.ErrorProvider
+    Friend WithEvents erpFormasPago As System.Windows.Forms.ErrorProvider
+    Friend WithEvents spcArriba As System.Windows.Forms.SplitContainer
+    Friend WithEvents gbxDatosFactura As System.Windows.Forms.GroupBox
+    Friend WithEvents lblConsumidorFinal As System.Windows.Forms.Label
+End Class

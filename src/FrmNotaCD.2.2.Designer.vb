@@ -1,0 +1,4 @@
+Partial Class FrmNotaCD
+    Inherits System.Windows.Forms.Form
+
+End Class

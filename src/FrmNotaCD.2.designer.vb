@@ -1,0 +1,59 @@
+Partial Class FrmNotaCD
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents dgvPago As System.Windows.Forms.DataGridView
+    Friend WithEvents cmsPagos As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnAgregarPago As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnModificarPago As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnEliminarPago As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnVuelto As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cbxVendedor As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents PrincipalPanel As System.Windows.Forms.Panel
+    Friend WithEvents gbxPagos As System.Windows.Forms.GroupBox
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents lblDiferencia As System.Windows.Forms.Label
+    Friend WithEvents lblTotalFactura As System.Windows.Forms.Label
+    Friend WithEvents gbxDatosFactura As System.Windows.Forms.GroupBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtObservacion As System.Windows.Forms.TextBox
+    Friend WithEvents chkObservaciones As System.Windows.Forms.CheckBox
+    Friend WithEvents lblObservPie As System.Windows.Forms.Label
+    Friend WithEvents dtpFecha As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Protected WithEvents cbxTipo As System.Windows.Forms.ComboBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Protected WithEvents txtNroFact As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents cmsLinea As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents btnEliminarLinea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents erpError As System.Windows.Forms.ErrorProvider
+    Friend WithEvents lblTitulo As System.Windows.Forms.Label
+    Friend WithEvents ToolStrip2 As System.Windows.Forms.ToolStrip
+    Protected WithEvents btnGuardar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnSalir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents btnModificarConcepto As System.Windows.Forms.ToolStripMenuItem
+    Protected WithEvents dgvFacturaLineas As System.Windows.Forms.DataGridView
+    Protected WithEvents cbxPtoVta As System.Windows.Forms.ComboBox
+    Friend WithEvents tmrBuscar As System.Windows.Forms.Timer
+    Friend WithEvents formapagoDataGridView As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents ImportePesos As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents importeDataGridView As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents loteDataGridView As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents cuponDataGridView As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Conciliado As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents chkConsumidorFinal As System.Windows.Forms.CheckBox
+    Friend WithEvents lblConsumidorFinal As System.Windows.Forms.Label
+    Protected Friend WithEvents btnServicioFactura As System.Windows.Forms.Button
+    Friend WithEvents btnModificarImporte As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnModificarDescripcion As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents lblNroLoteFiscal As System.Windows.Forms.Label
+    Friend WithEvents btnNuevoLoteFiscal As System.Windows.Forms.Button
+    Friend WithEvents cbxLoteFiscal As System.Windows.Forms.ComboBox
+    Friend WithEvents cbxFiscal As System.Windows.Forms.ComboBox
+    Friend WithEvents lblLoteFiscal As System.Windows.Forms.Label
+    Friend WithEvents lblFiscal As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,5 @@
+Partial Class FrmPedido
+    Inherits System.Windows.Forms.Form
+
+
+End Class

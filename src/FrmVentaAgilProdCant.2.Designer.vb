@@ -1,0 +1,4 @@
+Partial Class FrmVentaAgilProdCant
+    Inherits System.Windows.Forms.Form
+
+End Class
