@@ -1,0 +1,26 @@
+Imports modPermisos
+
+''' <summary>Ventana principal (MDI): su menú abre cada pantalla del módulo que ninguna otra abre.</summary>
+Public Class FrmPrincipal
+    Inherits Form
+
+    Public ReadOnly mnuVentas As New ToolStripMenuItem("Ventas")
+
+    ''' <summary>Las pantallas del menú: título y cómo se crea cada una.</summary>
+    Public Shared ReadOnly Pantallas As New List(Of KeyValuePair(Of String, Func(Of Form))) From {
+    }
+
+    Public Sub New()
+        Text = "Ventas"
+        IsMdiContainer = True
+        WindowState = FormWindowState.Maximized
+        Dim menu As New MenuStrip
+        menu.Items.Add(mnuVentas)
+        For Each p In Pantallas
+            Dim crear = p.Value
+            mnuVentas.DropDownItems.Add(p.Key, Nothing, Sub() ClsPermisos.loadForm(crear(), False))
+        Next
+        MainMenuStrip = menu
+        Controls.Add(menu)
+    End Sub
+End Class
