@@ -1,0 +1,1 @@
+' Fuente vacía: compila un proyecto que todavía no tiene fuentes propias.
