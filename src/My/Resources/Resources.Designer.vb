@@ -222,5 +222,168 @@ Namespace My.Resources
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
+        
+        Friend ReadOnly Property ERROR_GUARDAR() As String
+            Get
+                Return ResourceManager.GetString("ERROR_GUARDAR", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property EXITO_GUARDAR() As String
+            Get
+                Return ResourceManager.GetString("EXITO_GUARDAR", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property CONFIRMACION_GUARDAR() As String
+            Get
+                Return ResourceManager.GetString("CONFIRMACION_GUARDAR", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SIN_RESULTADOS() As String
+            Get
+                Return ResourceManager.GetString("SIN_RESULTADOS", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property ERROR_ARCHIVO_NO_ENCONTRADO() As String
+            Get
+                Return ResourceManager.GetString("ERROR_ARCHIVO_NO_ENCONTRADO", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property info() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("info", resourceCulture)
+                Return CType(obj,System.Drawing.Icon)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property lock() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("lock", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property lock_open() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("lock_open", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property tilde_negra() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("tilde_negra", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property presupuesto_nuevo() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("presupuesto_nuevo", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property presupuesto_total() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("presupuesto_total", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property presupuesto_parcial() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("presupuesto_parcial", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property excel() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("excel", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property ImagenDefecto() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("ImagenDefecto", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property right() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("right", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property proceso() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("proceso", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property gastos() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("gastos", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property disk() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("disk", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property cerrar() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("cerrar", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property carta() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("carta", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property cancel() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("cancel", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property predeterminado() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("predeterminado", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property garantia_verde() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("garantia_verde", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property down() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("down", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace
