@@ -269,7 +269,9 @@ Namespace Telerik.WinControls.UI
             OnListClosed()
         End Sub
 
+        ''' <summary>Once the user has left the control, it shows the selected item's own text.</summary>
         Protected Overridable Sub OnListClosed()
+            If SelectedItem IsNot Nothing AndAlso Not EditBox.Focused Then ShowText(SelectedItem.Text)
         End Sub
 
         ' The list closes once the focus is neither in the text box nor in the list.
