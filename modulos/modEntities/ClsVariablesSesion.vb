@@ -1,23 +1,43 @@
 Imports MySql.Data.MySqlClient
 
-''' <summary>Sesión de trabajo: la conexión, la transacción en curso y la ventana principal.</summary>
+''' <summary>Sesión de trabajo: la conexión, la transacción en curso, la ventana principal y los datos del usuario.</summary>
 Public Class ClsVariablesSesion
     Private Shared _instancia As ClsVariablesSesion
     Private _conn As MySqlConnection
     Private _trn As MySqlTransaction
     Private _mdi As Form
 
-    Public Shared ReadOnly Property Instancia As ClsVariablesSesion
+    Public Shared Property Instancia As ClsVariablesSesion
         Get
             If _instancia Is Nothing Then _instancia = New ClsVariablesSesion
             Return _instancia
         End Get
+        Set(value As ClsVariablesSesion)
+            _instancia = value
+        End Set
     End Property
 
-    ''' <summary>Abre la conexión de la sesión.</summary>
+    Public Property Usuario As usuario
+    Public Property Sucursal As sucursal
+    Public Property Empresa As empresa
+    ''' <summary>La apertura de caja en curso del usuario en la sucursal (vacía si no tiene).</summary>
+    Public Property CajaOperacion As caja_operacion
+    Public Property cfg As cfg_Configuracion
+
+    ''' <summary>Abre la conexión de la sesión y lee el usuario, la sucursal, su empresa y la caja abierta.</summary>
     Public Sub Iniciar(cadenaConexion As String, usuarioId As Integer, sucursalId As Integer)
+        If _conn IsNot Nothing Then _conn.Dispose()
         _conn = New MySqlConnection(cadenaConexion)
         _conn.Open()
+        _trn = Nothing
+        ClsEnumerados.Instancia.Limpiar()
+        Usuario = New usuario
+        Usuario.Fill(usuarioId, _conn)
+        Sucursal = New sucursal
+        Sucursal.Fill(sucursalId, _conn)
+        Empresa = Sucursal.Empresa
+        CajaOperacion = caja_operacion.FillAbierta(usuarioId, sucursalId, _conn)
+        cfg = New cfg_Configuracion
     End Sub
 
     Public Function getConn() As MySqlConnection
@@ -27,6 +47,30 @@ Public Class ClsVariablesSesion
     Public Function getTrn() As MySqlTransaction
         Return _trn
     End Function
+
+    ''' <summary>La transacción en curso si todavía no terminó; si no, Nothing.</summary>
+    Public Function getTrnActiva() As MySqlTransaction
+        If _trn IsNot Nothing AndAlso _trn.Connection Is Nothing Then _trn = Nothing
+        Return _trn
+    End Function
+
+    ''' <summary>Comienza una transacción, salvo que ya haya una en curso (que sigue).</summary>
+    Public Function IniciarTrn() As MySqlTransaction
+        If getTrnActiva() Is Nothing Then _trn = _conn.BeginTransaction
+        Return _trn
+    End Function
+
+    Public ReadOnly Property FechaHoy As Date
+        Get
+            Return Date.Today
+        End Get
+    End Property
+
+    Public ReadOnly Property FechaHora As Date
+        Get
+            Return Date.Now
+        End Get
+    End Property
 
     Public Sub SetMDI(mdi As Form)
         _mdi = mdi

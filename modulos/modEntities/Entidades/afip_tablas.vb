@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class afip_tablas
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class cai
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

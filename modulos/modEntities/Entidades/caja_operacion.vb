@@ -1,0 +1,17 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class caja_operacion
+    Inherits TablaDB.ClsEntidadAbstract
+
+    Public Property caja_id As Integer
+    Public Property usuario_id As Integer
+    Public Property sucursal_id As Integer
+    Public Property apertura As Date
+    Public Property cierre As Date
+
+    ''' <summary>La caja que abrió el usuario en la sucursal y todavía no cerró (vacía si no hay).</summary>
+    Public Shared Function FillAbierta(usuario_id As Integer, sucursal_id As Integer, conn As MySqlConnection) As caja_operacion
+        Return If(FillListWhere(Of caja_operacion)(conn, "usuario_id = @p0 AND sucursal_id = @p1 AND cierre IS NULL ORDER BY apertura DESC", usuario_id, sucursal_id).FirstOrDefault, New caja_operacion)
+    End Function
+
+End Class

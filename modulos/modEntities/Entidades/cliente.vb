@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class cliente
+    Inherits entidad
+
+End Class

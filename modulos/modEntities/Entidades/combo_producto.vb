@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class combo_producto
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class cred_deb
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class ecom_alta
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class entidad_retencion_percepcion
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class fiscal_lote
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class gift_card
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

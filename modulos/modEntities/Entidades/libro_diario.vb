@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class libro_diario
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class pago
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

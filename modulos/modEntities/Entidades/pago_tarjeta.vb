@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class pago_tarjeta
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

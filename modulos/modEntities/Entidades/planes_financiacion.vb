@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class planes_financiacion
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class producto_calculo_historico
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class remito
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class sector
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

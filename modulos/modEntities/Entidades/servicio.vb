@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class servicio
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

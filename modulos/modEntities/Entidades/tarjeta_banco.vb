@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class tarjeta_banco
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

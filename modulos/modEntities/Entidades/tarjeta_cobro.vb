@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class tarjeta_cobro
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class tipo_producto_calculo
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class trabajo_precio
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

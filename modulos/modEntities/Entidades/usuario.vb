@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class usuario
+    Inherits entidad
+
+End Class
