@@ -11,7 +11,7 @@ Public Class FrmConfirmar
 
     Public Sub New(mensaje As String, detalle As String, botones As MessageBoxButtons, botonDefecto As MessageBoxDefaultButton,
                    Optional cierreAutomatico As Boolean = False, Optional noVolverAPreguntar As Boolean = False)
-        Text = "Atención"
+        Text = modRecursos.My.Resources.ATENCION
         FormBorderStyle = FormBorderStyle.FixedDialog
         StartPosition = FormStartPosition.CenterParent
         MaximizeBox = False

@@ -93,7 +93,7 @@ Public Class FrmGrillaConBuscador
     Private Sub Aceptar(sender As Object, e As EventArgs)
         Dim elegidas = dgvDatos.SelectedRows.Cast(Of DataGridViewRow).OrderBy(Function(r) r.Index).Select(Function(r) ObjetoDe(r.DataBoundItem)).ToList
         If Not elegidas.Any AndAlso Not _permiteSinSeleccion Then
-            MessageBox.Show("Debe elegir una fila.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show("Debe elegir una fila.", modRecursos.My.Resources.ATENCION, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End If
         Tag = If(dgvDatos.MultiSelect, CObj(elegidas), elegidas.FirstOrDefault)

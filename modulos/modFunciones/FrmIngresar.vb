@@ -150,7 +150,7 @@ Public Class FrmIngresar
             If Not _permiteVacio AndAlso CStr(dato) = "" Then msg = "Debe ingresar un valor."
         End If
         If msg <> "" Then
-            MessageBox.Show(msg, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(msg, modRecursos.My.Resources.ATENCION, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End If
         If _parametros IsNot Nothing Then

@@ -73,7 +73,7 @@ Public Class FrmIngresarDoble
             msg = "Debe ingresar un valor."
         End If
         If msg <> "" Then
-            MessageBox.Show(msg, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(msg, modRecursos.My.Resources.ATENCION, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End If
         _SelectedValue = If(String.IsNullOrEmpty(cbxLista.ValueMember), cbxLista.SelectedItem, cbxLista.SelectedValue)
