@@ -1,0 +1,3 @@
+''' <summary>ClsAnticipos</summary>
+Public Class ClsAnticipos
+End Class

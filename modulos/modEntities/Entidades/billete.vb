@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class billete
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

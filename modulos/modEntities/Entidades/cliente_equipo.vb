@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class cliente_equipo
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

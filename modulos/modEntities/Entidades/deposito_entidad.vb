@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class deposito_entidad
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class marketing
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

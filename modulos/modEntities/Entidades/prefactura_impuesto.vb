@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class prefactura_impuesto
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class prepago_cuenta
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

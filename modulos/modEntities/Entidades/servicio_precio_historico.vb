@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class servicio_precio_historico
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

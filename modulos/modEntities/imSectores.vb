@@ -1,0 +1,3 @@
+''' <summary>imSectores</summary>
+Public Class imSectores
+End Class

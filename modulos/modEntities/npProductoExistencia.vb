@@ -1,0 +1,3 @@
+''' <summary>npProductoExistencia</summary>
+Public Class npProductoExistencia
+End Class
