@@ -49,7 +49,12 @@ Partial Public Class usuario
 
     ''' <summary>El usuario con ese nombre de usuario y esa contraseña, o Nothing.</summary>
     Public Shared Function FillByUsuarioClave(nombreUsuario As String, clave As String, conn As MySqlConnection) As usuario
-        Dim u As New usuario
-        Return If(u.FillBy(conn, "usuario", nombreUsuario, "clave", clave), u, Nothing)
+        Using cmd = Comando("SELECT id FROM usuario WHERE usuario = @p0 AND clave = @p1", conn, ClsVariablesSesion.Instancia.getTrnActiva, {nombreUsuario, clave})
+            Dim id = cmd.ExecuteScalar
+            If id Is Nothing Then Return Nothing
+            Dim u As New usuario
+            u.Fill(CInt(id), conn)
+            Return u
+        End Using
     End Function
 End Class
