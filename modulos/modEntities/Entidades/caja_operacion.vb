@@ -14,4 +14,20 @@ Partial Public Class caja_operacion
         Return If(FillListWhere(Of caja_operacion)(conn, "usuario_id = @p0 AND sucursal_id = @p1 AND cierre IS NULL ORDER BY apertura DESC", usuario_id, sucursal_id).FirstOrDefault, New caja_operacion)
     End Function
 
+    Public Property Caja As caja
+        Get
+            Return Ref(Of caja)(NameOf(caja_id))
+        End Get
+        Set(value As caja)
+            SetRef(NameOf(caja_id), value)
+        End Set
+    End Property
+    Public Property Usuario As usuario
+        Get
+            Return Ref(Of usuario)(NameOf(usuario_id))
+        End Get
+        Set(value As usuario)
+            SetRef(NameOf(usuario_id), value)
+        End Set
+    End Property
 End Class

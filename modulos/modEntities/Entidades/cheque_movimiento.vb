@@ -3,4 +3,17 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cheque_movimiento
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Cheque As cheque
+        Get
+            Return Ref(Of cheque)(NameOf(cheque_id))
+        End Get
+        Set(value As cheque)
+            SetRef(NameOf(cheque_id), value)
+        End Set
+    End Property
+    Public Property cheque_id As Integer
+    Public Property fechahora As Date
+    Public Property libro_diario_id As Integer
+    Public Property movimiento_estado_id As Integer
+    Public Property sucursal_id As Integer
 End Class

@@ -3,4 +3,83 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cliente
     Inherits entidad
 
+    Public Property ApeyNom As String
+    Public Property AyN As String
+    Public Property AyNCliente As String
+    Public Property Entidad As entidad
+        Get
+            Return Ref(Of entidad)(NameOf(entidad_id))
+        End Get
+        Set(value As entidad)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property apellido As String
+    Public Property baja As Date
+    Public Property baja_cliente As String
+    Public Property cupo As String
+    Public Property domicilio As String
+    Public Property entidad_id As Integer
+    Public Property iva As Decimal
+    Public Property localidad_id As Integer
+    Public Property lstMail As List(Of mail)
+        Get
+            Return RefList(Of mail)("cliente_id")
+        End Get
+        Set(value As List(Of mail))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lstPresupuesto As List(Of presupuesto)
+        Get
+            Return RefList(Of presupuesto)("cliente_id")
+        End Get
+        Set(value As List(Of presupuesto))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_ClienteClienteCat As List(Of cliente_cliente_cat)
+        Get
+            Return RefList(Of cliente_cliente_cat)("cliente_id")
+        End Get
+        Set(value As List(Of cliente_cliente_cat))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Cliente_sucursal As List(Of cliente_sucursal)
+        Get
+            Return RefList(Of cliente_sucursal)("cliente_id")
+        End Get
+        Set(value As List(Of cliente_sucursal))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Contrato As List(Of contrato)
+        Get
+            Return RefList(Of contrato)("cliente_id")
+        End Get
+        Set(value As List(Of contrato))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Relacion As List(Of relacion)
+        Get
+            Return RefList(Of relacion)("cliente_id")
+        End Get
+        Set(value As List(Of relacion))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Telefono As List(Of telefono)
+        Get
+            Return RefList(Of telefono)("cliente_id")
+        End Get
+        Set(value As List(Of telefono))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nombre As String
+    Public Property ocupacion_id As Integer
+    Public Property profesion_id As Integer
+    Public Property sucursal_id As Integer
 End Class

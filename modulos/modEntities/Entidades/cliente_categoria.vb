@@ -3,4 +3,5 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cliente_categoria
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property categoria As String
 End Class

@@ -3,4 +3,10 @@ Imports MySql.Data.MySqlClient
 Partial Public Class comunicacion_linea
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property comunicacion_id As Integer
+    Public Property entidad_id As Integer
+    Public Property motivo_id As Integer
+    Public Property observaciones As String
+    Public Property usuario_id As Integer
+    Public Property valoracion As Decimal
 End Class

@@ -3,4 +3,16 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cred_deb
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Cred_Deb_Linea As String
+    Public Property Factura_linea As factura_linea
+        Get
+            Return Ref(Of factura_linea)(NameOf(factura_linea_id))
+        End Get
+        Set(value As factura_linea)
+            SetRef(NameOf(factura_linea_id), value)
+        End Set
+    End Property
+    Public Property cred_deb_linea_id As Integer
+    Public Property factura_linea_id As Integer
+    Public Property observaciones As String
 End Class

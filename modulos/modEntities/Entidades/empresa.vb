@@ -3,4 +3,9 @@ Imports MySql.Data.MySqlClient
 Partial Public Class empresa
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Sucursales As String
+    Public Property condicion_iva As String
+    Public Property cuit As String
+    Public Property marca As String
+    Public Property razonsocial As String
 End Class

@@ -3,4 +3,39 @@ Imports MySql.Data.MySqlClient
 Partial Public Class entidad
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property cliente_id As Integer
+    Public Property ApeyNom As String
+    Public Property AyN As String
+    Public Property Cliente As cliente
+        Get
+            Return Ref(Of cliente)(NameOf(cliente_id))
+        End Get
+        Set(value As cliente)
+            SetRef(NameOf(cliente_id), value)
+        End Set
+    End Property
+    Public Property cuil As String
+    Public Property cuitOdni As String
+    Public Property domicilio As String
+    Public Property fecha_nacimiento As Date
+    Public Property id_web As String
+    Public Property iva As Decimal
+    Public Property lstEntidadCuenta As List(Of entidad_cuenta)
+        Get
+            Return RefList(Of entidad_cuenta)("entidad_id")
+        End Get
+        Set(value As List(Of entidad_cuenta))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Relacion As List(Of relacion)
+        Get
+            Return RefList(Of relacion)("entidad_id")
+        End Get
+        Set(value As List(Of relacion))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nombre As String
+    Public Property nro_documento As Integer
 End Class

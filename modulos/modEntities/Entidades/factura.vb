@@ -3,4 +3,340 @@ Imports MySql.Data.MySqlClient
 Partial Public Class factura
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property fiscal_lote_linea_id As Integer
+    Public Property devengamiento_proceso_id As Integer
+    Public Property AyNentidad As String
+    Public Property Cliente As cliente
+        Get
+            Return Ref(Of cliente)(NameOf(entidad_id))
+        End Get
+        Set(value As cliente)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property ClienteSucursal As cliente_sucursal
+        Get
+            Return Ref(Of cliente_sucursal)(NameOf(cliente_sucursal_id))
+        End Get
+        Set(value As cliente_sucursal)
+            SetRef(NameOf(cliente_sucursal_id), value)
+        End Set
+    End Property
+    Public Property Comunicacion_linea As comunicacion_linea
+        Get
+            Return Ref(Of comunicacion_linea)(NameOf(comunicacion_linea_id))
+        End Get
+        Set(value As comunicacion_linea)
+            SetRef(NameOf(comunicacion_linea_id), value)
+        End Set
+    End Property
+    Public Property DevengamientoProceso As devengamiento_proceso
+        Get
+            Return Ref(Of devengamiento_proceso)(NameOf(devengamiento_proceso_id))
+        End Get
+        Set(value As devengamiento_proceso)
+            SetRef(NameOf(devengamiento_proceso_id), value)
+        End Set
+    End Property
+    Public Property Entidad As entidad
+        Get
+            Return Ref(Of entidad)(NameOf(entidad_id))
+        End Get
+        Set(value As entidad)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property FacturaGarantia As String
+    Public Property FiscalLoteLinea As fiscal_lote_linea
+        Get
+            Return Ref(Of fiscal_lote_linea)(NameOf(fiscal_lote_linea_id))
+        End Get
+        Set(value As fiscal_lote_linea)
+            SetRef(NameOf(fiscal_lote_linea_id), value)
+        End Set
+    End Property
+    Public Property JsonFactura As String
+    Public Property Prefactura As prefactura
+        Get
+            Return Ref(Of prefactura)(NameOf(prefactura_id))
+        End Get
+        Set(value As prefactura)
+            SetRef(NameOf(prefactura_id), value)
+        End Set
+    End Property
+    Public Property Proceso As proceso
+        Get
+            Return Ref(Of proceso)(NameOf(proceso_id))
+        End Get
+        Set(value As proceso)
+            SetRef(NameOf(proceso_id), value)
+        End Set
+    End Property
+    Public Property ProcesoAnulacion As String
+    Public Property Proveedor As proveedor
+        Get
+            Return Ref(Of proveedor)(NameOf(proveedor_id))
+        End Get
+        Set(value As proveedor)
+            SetRef(NameOf(proveedor_id), value)
+        End Set
+    End Property
+    Public Property ProveedorOrdenBeneficio As String
+    Public Property Pto_vta As pto_vta
+        Get
+            Return Ref(Of pto_vta)(NameOf(pto_vta_id))
+        End Get
+        Set(value As pto_vta)
+            SetRef(NameOf(pto_vta_id), value)
+        End Set
+    End Property
+    Public Property Sucursal As sucursal
+        Get
+            Return Ref(Of sucursal)(NameOf(sucursal_id))
+        End Get
+        Set(value As sucursal)
+            SetRef(NameOf(sucursal_id), value)
+        End Set
+    End Property
+    Public Property Tipo As String
+    Public Property Tipo_factura As String
+    Public Property Usuario As usuario
+        Get
+            Return Ref(Of usuario)(NameOf(usuario_id))
+        End Get
+        Set(value As usuario)
+            SetRef(NameOf(usuario_id), value)
+        End Set
+    End Property
+    Public Property UsuarioNombre As String
+    Public Property adicionales As String
+    Public Property anulado As Integer
+    Public Property cliente_sucursal_id As Integer
+    Public Property comunicacion_linea_id As Integer
+    Public Property conciliado As Boolean
+    Public Property entidad_id As Integer
+    Public Property entrega_local As Boolean
+    Public Property fe_request As String
+    Public Property fe_response As String
+    Public Property fecha As Date
+    Public Property getSourceLineas As String
+    Public Property id_web As String
+    Public Property json As String
+    Public Property lstHojaRutaComprobante As List(Of hoja_ruta_comprobante)
+        Get
+            Return RefList(Of hoja_ruta_comprobante)("factura_id")
+        End Get
+        Set(value As List(Of hoja_ruta_comprobante))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_FacturaExtra As List(Of factura_extra)
+        Get
+            Return RefList(Of factura_extra)("factura_id")
+        End Get
+        Set(value As List(Of factura_extra))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_FacturaImpuesto As List(Of factura_impuesto)
+        Get
+            Return RefList(Of factura_impuesto)("factura_id")
+        End Get
+        Set(value As List(Of factura_impuesto))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_FacturaLinea As List(Of factura_linea)
+        Get
+            Return RefList(Of factura_linea)("factura_id")
+        End Get
+        Set(value As List(Of factura_linea))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Movimiento_cantidad As List(Of movimiento_cantidad)
+        Get
+            Return RefList(Of movimiento_cantidad)("factura_id")
+        End Get
+        Set(value As List(Of movimiento_cantidad))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Pago As List(Of pago)
+        Get
+            Return RefList(Of pago)("factura_id")
+        End Get
+        Set(value As List(Of pago))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_PagoRetencion As List(Of pago_retencion)
+        Get
+            Return RefList(Of pago_retencion)("factura_id")
+        End Get
+        Set(value As List(Of pago_retencion))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Prefactura As List(Of prefactura)
+        Get
+            Return RefList(Of prefactura)("factura_id")
+        End Get
+        Set(value As List(Of prefactura))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_movimiento As List(Of movimiento)
+        Get
+            Return RefList(Of movimiento)("factura_id")
+        End Get
+        Set(value As List(Of movimiento))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property marcado As Boolean
+    Public Property np_id_auxiliar As String
+    Public Property nplstGarantesContratoCtaCte As String
+    Public Property nro_factura As Integer
+    Public Property observacion As String
+    Public Property pagado As Boolean
+    Public Property prefactura_id As Integer
+    Public Property proceso_id As Integer
+    Public Property proveedor_id As Integer
+    Public Property pto_vta_id As Integer
+    Public Property reg_real As Boolean
+    Public Property sucursal_id As Integer
+    Public Property ticket_proforma As String
+    Public Property usuario_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vAdicImprimirObservaciones As Boolean
+        Get
+            Return getAdicional("imprimir_observaciones") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("imprimir_observaciones", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vClienteSucursalAdicc As String
+        Get
+            Return getAdicional("cliente_sucursal_adicc")
+        End Get
+        Set(value As String)
+            setAdicional("cliente_sucursal_adicc", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vCondicionVentaAdic As String
+        Get
+            Return getAdicional("condicion_venta")
+        End Get
+        Set(value As String)
+            setAdicional("condicion_venta", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vElvafenActualizadosAdic As String
+        Get
+            Return getAdicional("elvafen_actualizados")
+        End Get
+        Set(value As String)
+            setAdicional("elvafen_actualizados", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vFCEAnulacionAdic As String
+        Get
+            Return getAdicional("fceanulacion")
+        End Get
+        Set(value As String)
+            setAdicional("fceanulacion", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vFECodigoComprobanteAdic As String
+        Get
+            Return getAdicional("fecodigo_comprobante")
+        End Get
+        Set(value As String)
+            setAdicional("fecodigo_comprobante", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vIdClienteSucAdic As String
+        Get
+            Return getAdicional("id_cliente_suc")
+        End Get
+        Set(value As String)
+            setAdicional("id_cliente_suc", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vIdClienteSucEntregaAdic As String
+        Get
+            Return getAdicional("id_cliente_suc_entrega")
+        End Get
+        Set(value As String)
+            setAdicional("id_cliente_suc_entrega", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vIdFacturaGarantiaAdic As String
+        Get
+            Return getAdicional("id_factura_garantia")
+        End Get
+        Set(value As String)
+            setAdicional("id_factura_garantia", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vIdPagoWebAdic As String
+        Get
+            Return getAdicional("id_pago_web")
+        End Get
+        Set(value As String)
+            setAdicional("id_pago_web", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vIdWebAdic As String
+        Get
+            Return getAdicional("id_web")
+        End Get
+        Set(value As String)
+            setAdicional("id_web", value)
+        End Set
+    End Property
+    Public Const vNombreAdicCaracteristicaPie As String = "caracteristica_pie"
+    Public Const vNombreAdicPie As String = "pie"
+    Public Const vNombreAdicReal As String = "real"
+    Public Const vNombreAdicTipoNota As String = "tipo_nota"
+    <TablaDB.NoColumna>
+    Public Property vPieAdic As String
+        Get
+            Return getAdicional("pie")
+        End Get
+        Set(value As String)
+            setAdicional("pie", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vRealAdic As Boolean
+        Get
+            Return getAdicional("real") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("real", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vTipoComandaAdic As String
+        Get
+            Return getAdicional("tipo_comanda")
+        End Get
+        Set(value As String)
+            setAdicional("tipo_comanda", value)
+        End Set
+    End Property
+    Public Property vencimiento As Date
 End Class

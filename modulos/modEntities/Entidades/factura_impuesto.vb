@@ -3,4 +3,48 @@ Imports MySql.Data.MySqlClient
 Partial Public Class factura_impuesto
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Impuesto As Decimal
+    Public Property ReturnLastNroFacturaImpuesto As Decimal
+    Public Property adicionales As String
+    Public Property factura_id As Integer
+    Public Property importe As Decimal
+    Public Property impuesto_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vAdicImporteFinanciado As Decimal
+        Get
+            Return CDec(Val(getAdicional("importe_financiado")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("importe_financiado", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicPorcentaje As Decimal
+        Get
+            Return CDec(Val(getAdicional("porcentaje")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("porcentaje", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicProvinciaId As Integer
+        Get
+            Return CInt(Val(getAdicional("provincia_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("provincia_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicRubroId As Integer
+        Get
+            Return CInt(Val(getAdicional("rubro_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("rubro_id", value)
+        End Set
+    End Property
+    Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
+    Public Const vNombreAdicPorcInteres As String = "porc_interes"
 End Class

@@ -3,4 +3,339 @@ Imports MySql.Data.MySqlClient
 Partial Public Class factura_linea
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property producto_cantidad_id As Integer
+    Public Property pedido_linea_id As Integer
+    Public Property factura_pendiente_id As Integer
+    Public Property cred_deb_id As Integer
+    Public Property CredDeb As cred_deb
+        Get
+            Return Ref(Of cred_deb)(NameOf(cred_deb_id))
+        End Get
+        Set(value As cred_deb)
+            SetRef(NameOf(cred_deb_id), value)
+        End Set
+    End Property
+    Public Property Deposito As deposito
+        Get
+            Return Ref(Of deposito)(NameOf(deposito_id))
+        End Get
+        Set(value As deposito)
+            SetRef(NameOf(deposito_id), value)
+        End Set
+    End Property
+    Public Property Factura As factura
+        Get
+            Return Ref(Of factura)(NameOf(factura_id))
+        End Get
+        Set(value As factura)
+            SetRef(NameOf(factura_id), value)
+        End Set
+    End Property
+    Public Property FacturaPendiente As factura_pendiente
+        Get
+            Return Ref(Of factura_pendiente)(NameOf(factura_pendiente_id))
+        End Get
+        Set(value As factura_pendiente)
+            SetRef(NameOf(factura_pendiente_id), value)
+        End Set
+    End Property
+    Public Property Gasto_tipo As gasto_tipo
+        Get
+            Return Ref(Of gasto_tipo)(NameOf(gasto_tipo_id))
+        End Get
+        Set(value As gasto_tipo)
+            SetRef(NameOf(gasto_tipo_id), value)
+        End Set
+    End Property
+    Public Property Id_Mig As String
+    Public Property Moneda As moneda
+        Get
+            Return Ref(Of moneda)(NameOf(moneda_id))
+        End Get
+        Set(value As moneda)
+            SetRef(NameOf(moneda_id), value)
+        End Set
+    End Property
+    Public Property Orden As orden
+        Get
+            Return Ref(Of orden)(NameOf(orden_id))
+        End Get
+        Set(value As orden)
+            SetRef(NameOf(orden_id), value)
+        End Set
+    End Property
+    Public Property Orden_entrega_id As Integer
+    Public Property Pedido_linea As pedido_linea
+        Get
+            Return Ref(Of pedido_linea)(NameOf(pedido_linea_id))
+        End Get
+        Set(value As pedido_linea)
+            SetRef(NameOf(pedido_linea_id), value)
+        End Set
+    End Property
+    Public Property PresupuestoLinea As presupuesto_linea
+        Get
+            Return Ref(Of presupuesto_linea)(NameOf(presupuesto_linea_id))
+        End Get
+        Set(value As presupuesto_linea)
+            SetRef(NameOf(presupuesto_linea_id), value)
+        End Set
+    End Property
+    Public Property Producto As producto
+        Get
+            Return Ref(Of producto)(NameOf(producto_id))
+        End Get
+        Set(value As producto)
+            SetRef(NameOf(producto_id), value)
+        End Set
+    End Property
+    Public Property ProductoCantidad As producto_cantidad
+        Get
+            Return Ref(Of producto_cantidad)(NameOf(producto_cantidad_id))
+        End Get
+        Set(value As producto_cantidad)
+            SetRef(NameOf(producto_cantidad_id), value)
+        End Set
+    End Property
+    Public Property Producto_id As Integer
+    Public Property Producto_stk As producto_stk
+        Get
+            Return Ref(Of producto_stk)(NameOf(producto_stk_id))
+        End Get
+        Set(value As producto_stk)
+            SetRef(NameOf(producto_stk_id), value)
+        End Set
+    End Property
+    Public Property Producto_stk_id As Integer
+    Public Property Promocion_linea As promocion_linea
+        Get
+            Return Ref(Of promocion_linea)(NameOf(promocion_linea_id))
+        End Get
+        Set(value As promocion_linea)
+            SetRef(NameOf(promocion_linea_id), value)
+        End Set
+    End Property
+    Public Property Servicio As servicio
+        Get
+            Return Ref(Of servicio)(NameOf(servicio_id))
+        End Get
+        Set(value As servicio)
+            SetRef(NameOf(servicio_id), value)
+        End Set
+    End Property
+    Public Property Servicio_id As Integer
+    Public Property TrabajoPrecio As trabajo_precio
+        Get
+            Return Ref(Of trabajo_precio)(NameOf(trabajo_precio_id))
+        End Get
+        Set(value As trabajo_precio)
+            SetRef(NameOf(trabajo_precio_id), value)
+        End Set
+    End Property
+    Public Property adicionales As String
+    Public Property bonificacion As Decimal
+    Public Property cantidad As Decimal
+    Public Property cod_bar As String
+    Public Property contrato_id As Integer
+    Public Property costo As Decimal
+    Public Property deposito_id As Integer
+    Public Property descripcion As String
+    Public Property entidad_id As Integer
+    Public Property factura_id As Integer
+    Public Property gasto_tipo_id As Integer
+    Public Property interes As Decimal
+    Public Property iva As Decimal
+    Public Property lst_CredDeb As List(Of cred_deb)
+        Get
+            Return RefList(Of cred_deb)("factura_linea_id")
+        End Get
+        Set(value As List(Of cred_deb))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Factura_Linea_Precio As List(Of factura_linea_precio)
+        Get
+            Return RefList(Of factura_linea_precio)("factura_linea_id")
+        End Get
+        Set(value As List(Of factura_linea_precio))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_OrdenEntregaLinea As List(Of orden_entrega_linea)
+        Get
+            Return RefList(Of orden_entrega_linea)("factura_linea_id")
+        End Get
+        Set(value As List(Of orden_entrega_linea))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property moneda_id As Integer
+    Public Property np_id_auxiliar As String
+    Public Property np_id_reserva_linea As String
+    Public Property orden_id As Integer
+    Public Property precio As Decimal
+    Public Property prefactura_linea_id As Integer
+    Public Property presupuesto_linea_id As Integer
+    Public Property promocion_linea_id As Integer
+    Public Property servicio_linea_id As Integer
+    Public Property sucursal_id As Integer
+    Public Property suntuario As Decimal
+    Public Property trabajo_precio_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vAdicGarantiaProductoID As Integer
+        Get
+            Return CInt(Val(getAdicional("garantia_producto_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("garantia_producto_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicImporteFinanciado As Decimal
+        Get
+            Return CDec(Val(getAdicional("importe_financiado")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("importe_financiado", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicImporteOriginal As Decimal
+        Get
+            Return CDec(Val(getAdicional("importe_original")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("importe_original", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicListaPrecioId As Integer
+        Get
+            Return CInt(Val(getAdicional("lista_precio_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("lista_precio_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicNroLote As Integer
+        Get
+            Return CInt(Val(getAdicional("nro_lote")))
+        End Get
+        Set(value As Integer)
+            setAdicional("nro_lote", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicProductoIDPromocion As String
+        Get
+            Return getAdicional("producto_idpromocion")
+        End Get
+        Set(value As String)
+            setAdicional("producto_idpromocion", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicPromocionLineaId As Integer
+        Get
+            Return CInt(Val(getAdicional("promocion_linea_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("promocion_linea_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAdicVencimientoLote As String
+        Get
+            Return getAdicional("vencimiento_lote")
+        End Get
+        Set(value As String)
+            setAdicional("vencimiento_lote", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vExcluirMovStockAdic As Boolean
+        Get
+            Return getAdicional("excluir_mov_stock") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("excluir_mov_stock", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vFacturaAnticipoIdAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("factura_anticipo_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("factura_anticipo_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vLstNombresAdicionales As String
+        Get
+            Return getAdicional("lst_nombres_adicionales")
+        End Get
+        Set(value As String)
+            setAdicional("lst_nombres_adicionales", value)
+        End Set
+    End Property
+    Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
+    Public Const vNombreAdicPorcInteres As String = "porc_interes"
+    Public Const vNombreAdicPorcPromocion As String = "porc_promocion"
+    Public Const vNombreAdicPromocionFactura As String = "promocion_factura"
+    <TablaDB.NoColumna>
+    Public Property vOrdenAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("orden")))
+        End Get
+        Set(value As Integer)
+            setAdicional("orden", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vProductoPromocionAdic As String
+        Get
+            Return getAdicional("producto_promocion")
+        End Get
+        Set(value As String)
+            setAdicional("producto_promocion", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vPromoQuitadaEnNCAdic As String
+        Get
+            Return getAdicional("promo_quitada_en_nc")
+        End Get
+        Set(value As String)
+            setAdicional("promo_quitada_en_nc", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vRemitoDirectoLineaAdic As String
+        Get
+            Return getAdicional("remito_directo_linea")
+        End Get
+        Set(value As String)
+            setAdicional("remito_directo_linea", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vRemitoLineaIdAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("remito_linea_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("remito_linea_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vTipoIvaAdic As String
+        Get
+            Return getAdicional("tipo_iva")
+        End Get
+        Set(value As String)
+            setAdicional("tipo_iva", value)
+        End Set
+    End Property
 End Class

@@ -3,4 +3,43 @@ Imports MySql.Data.MySqlClient
 Partial Public Class libro_diario
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property cheque_movimiento_id As Integer
+    Public Property ChequeMovimiento As cheque_movimiento
+        Get
+            Return Ref(Of cheque_movimiento)(NameOf(cheque_movimiento_id))
+        End Get
+        Set(value As cheque_movimiento)
+            SetRef(NameOf(cheque_movimiento_id), value)
+        End Set
+    End Property
+    Public Property Cuenta As cuenta
+        Get
+            Return Ref(Of cuenta)(NameOf(cuenta_id))
+        End Get
+        Set(value As cuenta)
+            SetRef(NameOf(cuenta_id), value)
+        End Set
+    End Property
+    Public Property Entidad As entidad
+        Get
+            Return Ref(Of entidad)(NameOf(entidad_id))
+        End Get
+        Set(value As entidad)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property Libro_Iva_Linea As Decimal
+    Public Property comprobante As String
+    Public Property conciliado As Boolean
+    Public Property cuenta_id As Integer
+    Public Property cuota As Integer
+    Public Property cuotas As Integer
+    Public Property debe As Decimal
+    Public Property entidad_id As Integer
+    Public Property group_concat_id As Integer
+    Public Property haber As Decimal
+    Public Property moneda_id As Integer
+    Public Property proceso_id As Integer
+    Public Property sucursal_id As Integer
+    Public Property vencimiento As Date
 End Class

@@ -3,4 +3,57 @@ Imports MySql.Data.MySqlClient
 Partial Public Class orden
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Cliente As cliente
+        Get
+            Return Ref(Of cliente)(NameOf(cliente_id))
+        End Get
+        Set(value As cliente)
+            SetRef(NameOf(cliente_id), value)
+        End Set
+    End Property
+    Public Property ClienteSucursal As cliente_sucursal
+        Get
+            Return Ref(Of cliente_sucursal)(NameOf(cliente_sucursal_id))
+        End Get
+        Set(value As cliente_sucursal)
+            SetRef(NameOf(cliente_sucursal_id), value)
+        End Set
+    End Property
+    Public Property Vehiculo As vehiculo
+        Get
+            Return Ref(Of vehiculo)(NameOf(vehiculo_id))
+        End Get
+        Set(value As vehiculo)
+            SetRef(NameOf(vehiculo_id), value)
+        End Set
+    End Property
+    Public Property cliente_id As Integer
+    Public Property cliente_sucursal_id As Integer
+    Public Property lst_OrdenProducto_stk As List(Of orden_producto_stk)
+        Get
+            Return RefList(Of orden_producto_stk)("orden_id")
+        End Get
+        Set(value As List(Of orden_producto_stk))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_OrdenTrabajo As List(Of orden_trabajo)
+        Get
+            Return RefList(Of orden_trabajo)("orden_id")
+        End Get
+        Set(value As List(Of orden_trabajo))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nro_orden As Integer
+    <TablaDB.NoColumna>
+    Public Property vCondicionVentaAdic As String
+        Get
+            Return getAdicional("condicion_venta")
+        End Get
+        Set(value As String)
+            setAdicional("condicion_venta", value)
+        End Set
+    End Property
+    Public Property vehiculo_id As Integer
 End Class

@@ -3,4 +3,122 @@ Imports MySql.Data.MySqlClient
 Partial Public Class prefactura
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Cliente As cliente
+        Get
+            Return Ref(Of cliente)(NameOf(entidad_id))
+        End Get
+        Set(value As cliente)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property Comunicacion_linea As comunicacion_linea
+        Get
+            Return Ref(Of comunicacion_linea)(NameOf(comunicacion_linea_id))
+        End Get
+        Set(value As comunicacion_linea)
+            SetRef(NameOf(comunicacion_linea_id), value)
+        End Set
+    End Property
+    Public Property Entidad As entidad
+        Get
+            Return Ref(Of entidad)(NameOf(entidad_id))
+        End Get
+        Set(value As entidad)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property Factura As factura
+        Get
+            Return Ref(Of factura)(NameOf(factura_id))
+        End Get
+        Set(value As factura)
+            SetRef(NameOf(factura_id), value)
+        End Set
+    End Property
+    Public Property JsonPreFactura As String
+    Public Property Sucursal As sucursal
+        Get
+            Return Ref(Of sucursal)(NameOf(sucursal_id))
+        End Get
+        Set(value As sucursal)
+            SetRef(NameOf(sucursal_id), value)
+        End Set
+    End Property
+    Public Property Usuario As usuario
+        Get
+            Return Ref(Of usuario)(NameOf(usuario_id))
+        End Get
+        Set(value As usuario)
+            SetRef(NameOf(usuario_id), value)
+        End Set
+    End Property
+    Public Property adicionales As String
+    Public Property anulada As Boolean
+    Public Property baja As Date
+    Public Property comunicacion_linea_id As Integer
+    Public Property conciliado As Boolean
+    Public Property entidad_id As Integer
+    Public Property factura_id As Integer
+    Public Property fecha As Date
+    Public Property getSourceLineasPrefactura As String
+    Public Property json As String
+    Public Property lstMovimiento As List(Of movimiento)
+        Get
+            Return RefList(Of movimiento)("prefactura_id")
+        End Get
+        Set(value As List(Of movimiento))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_PreFacturaImpuesto As List(Of prefactura_impuesto)
+        Get
+            Return RefList(Of prefactura_impuesto)("prefactura_id")
+        End Get
+        Set(value As List(Of prefactura_impuesto))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_PrefacturaLinea As List(Of prefactura_linea)
+        Get
+            Return RefList(Of prefactura_linea)("prefactura_id")
+        End Get
+        Set(value As List(Of prefactura_linea))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_PrefacturaPago As List(Of prefactura_pago)
+        Get
+            Return RefList(Of prefactura_pago)("prefactura_id")
+        End Get
+        Set(value As List(Of prefactura_pago))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nplstGarantesContratoCtaCte As String
+    Public Property nro_prefactura As Integer
+    Public Property observaciones As String
+    Public Property pto_vta_id As Integer
+    Public Property sucursal_id As Integer
+    Public Property ticket_proforma As String
+    Public Property tipo_factura As String
+    Public Property usuario_id As Integer
+    Public Property usuario_registra_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vCondicionVentaAdic As String
+        Get
+            Return getAdicional("condicion_venta")
+        End Get
+        Set(value As String)
+            setAdicional("condicion_venta", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vIdClienteSucAdic As String
+        Get
+            Return getAdicional("id_cliente_suc")
+        End Get
+        Set(value As String)
+            setAdicional("id_cliente_suc", value)
+        End Set
+    End Property
 End Class

@@ -3,4 +3,83 @@ Imports MySql.Data.MySqlClient
 Partial Public Class prefactura_linea
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property producto_cantidad_id As Integer
+    Public Property Deposito As deposito
+        Get
+            Return Ref(Of deposito)(NameOf(deposito_id))
+        End Get
+        Set(value As deposito)
+            SetRef(NameOf(deposito_id), value)
+        End Set
+    End Property
+    Public Property Prefactura As prefactura
+        Get
+            Return Ref(Of prefactura)(NameOf(prefactura_id))
+        End Get
+        Set(value As prefactura)
+            SetRef(NameOf(prefactura_id), value)
+        End Set
+    End Property
+    Public Property Producto As producto
+        Get
+            Return Ref(Of producto)(NameOf(producto_id))
+        End Get
+        Set(value As producto)
+            SetRef(NameOf(producto_id), value)
+        End Set
+    End Property
+    Public Property ProductoCantidad As producto_cantidad
+        Get
+            Return Ref(Of producto_cantidad)(NameOf(producto_cantidad_id))
+        End Get
+        Set(value As producto_cantidad)
+            SetRef(NameOf(producto_cantidad_id), value)
+        End Set
+    End Property
+    Public Property Producto_stk As producto_stk
+        Get
+            Return Ref(Of producto_stk)(NameOf(producto_stk_id))
+        End Get
+        Set(value As producto_stk)
+            SetRef(NameOf(producto_stk_id), value)
+        End Set
+    End Property
+    Public Property adicionales As String
+    Public Property bonificacion As Decimal
+    Public Property cantidad As Decimal
+    Public Property cod_bar As String
+    Public Property contrato_id As Integer
+    Public Property deposito_id As Integer
+    Public Property descripcion As String
+    Public Property gasto_tipo_id As Integer
+    Public Property interes As Decimal
+    Public Property iva As Decimal
+    Public Property lst_PreOrdenEntregaLinea As List(Of preorden_entrega_linea)
+        Get
+            Return RefList(Of preorden_entrega_linea)("prefactura_linea_id")
+        End Get
+        Set(value As List(Of preorden_entrega_linea))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property orden_entrega_linea_id As Integer
+    Public Property orden_id As Integer
+    Public Property pendiente As Boolean
+    Public Property precio As Decimal
+    Public Property prefactura_id As Integer
+    Public Property producto_id As Integer
+    Public Property producto_stk_id As Integer
+    Public Property promocion_linea_id As Integer
+    Public Property servicio_id As Integer
+    Public Property suntuario As Decimal
+    Public Property trabajo_precio_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vAdicGarantiaProductoID As Integer
+        Get
+            Return CInt(Val(getAdicional("garantia_producto_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("garantia_producto_id", value)
+        End Set
+    End Property
 End Class

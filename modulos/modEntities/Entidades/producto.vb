@@ -3,4 +3,41 @@ Imports MySql.Data.MySqlClient
 Partial Public Class producto
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property DescMarc As String
+    Public Property MarKa As String
+    Public Property Rubro As rubro
+        Get
+            Return Ref(Of rubro)(NameOf(rubro_id))
+        End Get
+        Set(value As rubro)
+            SetRef(NameOf(rubro_id), value)
+        End Set
+    End Property
+    Public Property StringRubro As String
+    Public Property baja As Date
+    Public Property cod_bar As String
+    Public Property descripcion As String
+    Public Property detalles As String
+    Public Property es_producto_stk As Boolean
+    Public Property listaPrecioId As Integer
+    Public Property lstProductoCalculo As List(Of producto_calculo)
+        Get
+            Return RefList(Of producto_calculo)("producto_id")
+        End Get
+        Set(value As List(Of producto_calculo))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Foto As List(Of foto)
+        Get
+            Return RefList(Of foto)("producto_id")
+        End Get
+        Set(value As List(Of foto))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property magnitud As String
+    Public Property marca As String
+    Public Property marca_id As Integer
+    Public Property rubro_id As Integer
 End Class

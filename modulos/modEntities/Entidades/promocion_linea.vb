@@ -3,4 +3,74 @@ Imports MySql.Data.MySqlClient
 Partial Public Class promocion_linea
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Entidad As entidad
+        Get
+            Return Ref(Of entidad)(NameOf(entidad_id))
+        End Get
+        Set(value As entidad)
+            SetRef(NameOf(entidad_id), value)
+        End Set
+    End Property
+    Public Property aplicable As String
+    Public Property codigo As String
+    Public Property descripcion As String
+    Public Property descuento As Decimal
+    Public Property entidad_id As Integer
+    Public Property inicioPromo As String
+    Public Property lstPromocionLineaCombinable As List(Of promocion_linea_combinable)
+        Get
+            Return RefList(Of promocion_linea_combinable)("promocion_linea_id")
+        End Get
+        Set(value As List(Of promocion_linea_combinable))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property promocion_id As Integer
+    Public Property tipo As String
+    Public Property tope As String
+    <TablaDB.NoColumna>
+    Public Property vCantCadaDecimalAdic As Boolean
+        Get
+            Return getAdicional("cant_cada_decimal") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("cant_cada_decimal", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vLimiteUsoTotalAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("limite_uso_total")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("limite_uso_total", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vLimiteUsoXCliAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("limite_uso_xcli")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("limite_uso_xcli", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vPLCantCadaAdic As String
+        Get
+            Return getAdicional("plcant_cada")
+        End Get
+        Set(value As String)
+            setAdicional("plcant_cada", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vPLCantPromocionAdic As String
+        Get
+            Return getAdicional("plcant_promocion")
+        End Get
+        Set(value As String)
+            setAdicional("plcant_promocion", value)
+        End Set
+    End Property
 End Class

@@ -3,4 +3,15 @@ Imports MySql.Data.MySqlClient
 Partial Public Class remito_linea
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property orden_entrega_retiro_linea_id As Integer
+    Public Property remito_id As Integer
+    Public Property OrdenEntregaRetiroLinea As orden_entrega_retiro_linea
+        Get
+            Return Ref(Of orden_entrega_retiro_linea)(NameOf(orden_entrega_retiro_linea_id))
+        End Get
+        Set(value As orden_entrega_retiro_linea)
+            SetRef(NameOf(orden_entrega_retiro_linea_id), value)
+        End Set
+    End Property
+    Public Property factura_linea_id As Integer
 End Class

@@ -3,4 +3,24 @@ Imports MySql.Data.MySqlClient
 Partial Public Class rubro
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property cuenta_id As Integer
+    Public Property Cuenta As cuenta
+        Get
+            Return Ref(Of cuenta)(NameOf(cuenta_id))
+        End Get
+        Set(value As cuenta)
+            SetRef(NameOf(cuenta_id), value)
+        End Set
+    End Property
+    Public Property DescripcionModif As String
+    Public Property descripcion As String
+    Public Property lstFoto As List(Of foto)
+        Get
+            Return RefList(Of foto)("rubro_id")
+        End Get
+        Set(value As List(Of foto))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property rubro_padre_id As Integer
 End Class

@@ -3,4 +3,65 @@ Imports MySql.Data.MySqlClient
 Partial Public Class servicio
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property Cuenta As cuenta
+        Get
+            Return Ref(Of cuenta)(NameOf(cuenta_id))
+        End Get
+        Set(value As cuenta)
+            SetRef(NameOf(cuenta_id), value)
+        End Set
+    End Property
+    Public Property aplicable As Boolean
+    Public Property cuenta_id As Integer
+    Public Property descripcion As String
+    Public Property detalle As String
+    Public Property importe As Decimal
+    Public Property iva As Decimal
+    Public Property observacion As String
+    Public Property tipo As String
+    <TablaDB.NoColumna>
+    Public Property vCategoriaProvAdic As String
+        Get
+            Return getAdicional("categoria_prov")
+        End Get
+        Set(value As String)
+            setAdicional("categoria_prov", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vCategoriaProvIdAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("categoria_prov_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("categoria_prov_id", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vDiasCarenciaAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("dias_carencia")))
+        End Get
+        Set(value As Integer)
+            setAdicional("dias_carencia", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vListaPrecioAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("lista_precio")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("lista_precio", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vPorcentajeAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("porcentaje")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("porcentaje", value)
+        End Set
+    End Property
 End Class

@@ -14,4 +14,33 @@ Partial Public Class sucursal
         End Set
     End Property
 
+    Public Property Localidad As localidad
+        Get
+            Return Ref(Of localidad)(NameOf(localidad_id))
+        End Get
+        Set(value As localidad)
+            SetRef(NameOf(localidad_id), value)
+        End Set
+    End Property
+    Public Property entidad_id As Integer
+    Public Property localidad_id As Integer
+    Public Property lst_Sector As List(Of sector)
+        Get
+            Return RefList(Of sector)("sucursal_id")
+        End Get
+        Set(value As List(Of sector))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_pto_vta As List(Of pto_vta)
+        Get
+            Return RefList(Of pto_vta)("sucursal_id")
+        End Get
+        Set(value As List(Of pto_vta))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nombre As String
+    Public Property nro As Integer
+    Public Property pic_icon As String
 End Class

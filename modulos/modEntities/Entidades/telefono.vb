@@ -3,4 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class telefono
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property cliente_id As Integer
+    Public Property entidad_id As Integer
 End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class habitacion_servicio
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

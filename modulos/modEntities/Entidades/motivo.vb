@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class motivo
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class recibo_caracteristica
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

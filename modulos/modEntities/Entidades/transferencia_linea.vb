@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class transferencia_linea
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class
