@@ -2,7 +2,8 @@ Imports modEntities
 
 ''' <summary>
 ''' Autorización de una acción por otro usuario: pide su nombre de usuario y su contraseña, y
-''' acepta sólo si son correctos y ese usuario tiene el permiso; quien autorizó queda en Tag.
+''' acepta sólo si son correctos y ese usuario tiene el permiso. La autorización queda en el
+''' registro (log) con el mensaje dado; ese registro, cuyo Usuario es quien autorizó, queda en Tag.
 ''' </summary>
 Public Class FrmAutorizar
     Inherits Form
@@ -53,8 +54,8 @@ Public Class FrmAutorizar
     End Sub
 
     ''' <summary>
-    ''' Comprueba el usuario y la contraseña y que ese usuario tenga el permiso; si es así deja al
-    ''' autorizante en Tag. Si no, devuelve False con el motivo en msg.
+    ''' Comprueba el usuario y la contraseña y que ese usuario tenga el permiso; si es así registra la
+    ''' autorización y la deja en Tag. Si no, devuelve False con el motivo en msg.
     ''' </summary>
     Public Function Autorizar(nombreUsuario As String, clave As String, ByRef msg As String) As Boolean
         Dim autorizante = usuario.FillByUsuarioClave(nombreUsuario, clave, _sesion.getConn)
@@ -66,7 +67,10 @@ Public Class FrmAutorizar
             msg = $"El usuario {nombreUsuario} no tiene el permiso ""{_accion}""."
             Return False
         End If
-        Tag = autorizante
+        Dim lg As New log With {.Log_categoria = _accion, .tabla = "usuario_autorizado", .fechahora = Date.Now, .usuario_id = autorizante.id,
+                                .log = If(String.IsNullOrEmpty(_msjLog), $"Autorizado por {nombreUsuario}", _msjLog)}
+        lg.Insert(_sesion.getConn, _sesion.getTrnActiva)
+        Tag = lg
         Return True
     End Function
 End Class

@@ -46,7 +46,7 @@ Public Class PermisosTests
             Assert.False(frm.Autorizar(NombreUsuario(2), "vendedor", msg))
             Assert.Contains(Accion, msg)
             Assert.True(frm.Autorizar(NombreUsuario(1), "admin", msg))
-            Assert.Equal(1, DirectCast(frm.Tag, usuario).id)
+            Assert.Equal(1, DirectCast(frm.Tag, log).usuario_id)
         End Using
     End Sub
 End Class
