@@ -18,7 +18,7 @@ Public Class FrmPrincipal
         menu.Items.Add(mnuVentas)
         For Each p In Pantallas
             Dim crear = p.Value
-            mnuVentas.DropDownItems.Add(p.Key, Nothing, Sub() ClsPermisos.loadForm(crear(), False))
+            mnuVentas.DropDownItems.Add(p.Key, Nothing, Sub() ClsPermisos.loadForm(crear(), False).Show())
         Next
         MainMenuStrip = menu
         Controls.Add(menu)
