@@ -138,7 +138,9 @@ Public Class ClsProductoCantidad
     End Sub
 
     Private Shared Function DepositoPorDefecto() As Integer
-        Return CInt(parametro.GetValor("Deposito por Defecto", ClsEnumerados.Instancia.lst_DepositoSucursal.First.id.ToString, "Deposito predeterminado de la sucursal", ClsVariablesSesion.Instancia.Sucursal.id))
+        Dim sucursalId = ClsVariablesSesion.Instancia.Sucursal.id
+        Dim primero = deposito.FillListBy(Of deposito)(Nothing, "sucursal_id", sucursalId).FirstOrDefault
+        Return CInt(parametro.GetValor("Deposito por Defecto", If(primero Is Nothing, "0", primero.id.ToString), "Deposito predeterminado de la sucursal", sucursalId))
     End Function
 
     ''' <summary>
