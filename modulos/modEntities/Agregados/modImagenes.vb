@@ -1,0 +1,4 @@
+Partial Public Class foto
+    ''' <summary>El contenido del archivo (imagen o documento).</summary>
+    Public Property foto As Byte()
+End Class
