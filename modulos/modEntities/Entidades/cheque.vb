@@ -4,4 +4,26 @@ Partial Public Class cheque
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property nro_cheque As Integer
+    Public Property banco As String
+    Public Property fecha_emision As Date
+    Public Property importe As Decimal
+    Public Property lstChequeMovimiento As List(Of cheque_movimiento)
+        Get
+            Return RefList(Of cheque_movimiento)("cheque_id")
+        End Get
+        Set(value As List(Of cheque_movimiento))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_TransferenciaLinea As List(Of transferencia_linea)
+        Get
+            Return RefList(Of transferencia_linea)("cheque_id")
+        End Get
+        Set(value As List(Of transferencia_linea))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property pertenece As String
+    Public Property rechazado As String
+    Public Property vencimiento As Date
 End Class

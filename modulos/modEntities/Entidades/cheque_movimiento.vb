@@ -16,4 +16,15 @@ Partial Public Class cheque_movimiento
     Public Property libro_diario_id As Integer
     Public Property movimiento_estado_id As Integer
     Public Property sucursal_id As Integer
+    Public Property LibroDiario As libro_diario
+        Get
+            Return Ref(Of libro_diario)(NameOf(libro_diario_id))
+        End Get
+        Set(value As libro_diario)
+            SetRef(NameOf(libro_diario_id), value)
+        End Set
+    End Property
+    Public Property caja_operacion_id As Integer
+    Public Property pago_id As Integer
+    Public Property pago_prov_id As Integer
 End Class

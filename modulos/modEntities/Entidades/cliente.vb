@@ -82,4 +82,27 @@ Partial Public Class cliente
     Public Property ocupacion_id As Integer
     Public Property profesion_id As Integer
     Public Property sucursal_id As Integer
+    Public Property CanalVentaEntidadSucursalId As Integer
+    Public Property ClienteCatB As String
+    Public Property EstadoFila_cliente As String
+    Public Property cobrador As Boolean
+    Public Property identificador_fiscal_codigo As String
+    Public Property legajo As String
+    Public Property lista_precio_id As Integer
+    Public Property lstEntidadCaracteristica As List(Of entidad_caracteristica)
+        Get
+            Return RefList(Of entidad_caracteristica)("cliente_id")
+        End Get
+        Set(value As List(Of entidad_caracteristica))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_ClienteUsuarioSucursal As List(Of cliente_usuario_sucursal)
+        Get
+            Return RefList(Of cliente_usuario_sucursal)("cliente_id")
+        End Get
+        Set(value As List(Of cliente_usuario_sucursal))
+            SetCache(value)
+        End Set
+    End Property
 End Class

@@ -81,4 +81,13 @@ Partial Public Class comision
     Public Property periodo As Integer
     Public Property porcentaje As Decimal
     Public Property tipo As String
+    Public Property Cuenta As cuenta
+        Get
+            Return Ref(Of cuenta)(NameOf(cuenta_id))
+        End Get
+        Set(value As cuenta)
+            SetRef(NameOf(cuenta_id), value)
+        End Set
+    End Property
+    Public Property cuenta_id As Integer
 End Class

@@ -13,4 +13,12 @@ Partial Public Class comision_lista_precio
     End Property
     Public Property comision_id As Integer
     Public Property lista_precio_id As Integer
+    Public Property Comision As comision
+        Get
+            Return Ref(Of comision)(NameOf(comision_id))
+        End Get
+        Set(value As comision)
+            SetRef(NameOf(comision_id), value)
+        End Set
+    End Property
 End Class

@@ -9,4 +9,12 @@ Partial Public Class comunicacion_linea
     Public Property observaciones As String
     Public Property usuario_id As Integer
     Public Property valoracion As Decimal
+    Public Property Comunicacion As comunicacion
+        Get
+            Return Ref(Of comunicacion)(NameOf(comunicacion_id))
+        End Get
+        Set(value As comunicacion)
+            SetRef(NameOf(comunicacion_id), value)
+        End Set
+    End Property
 End Class

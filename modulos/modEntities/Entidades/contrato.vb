@@ -88,4 +88,12 @@ Partial Public Class contrato
             setAdicional("leyenda_contrato_renovado", value)
         End Set
     End Property
+    Public Property lstContratoExcepcion As List(Of contrato_excepcion)
+        Get
+            Return RefList(Of contrato_excepcion)("contrato_id")
+        End Get
+        Set(value As List(Of contrato_excepcion))
+            SetCache(value)
+        End Set
+    End Property
 End Class

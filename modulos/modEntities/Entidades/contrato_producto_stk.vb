@@ -25,4 +25,13 @@ Partial Public Class contrato_producto_stk
     Public Property observacion As String
     Public Property producto_id As Integer
     Public Property producto_stk_id As Integer
+    Public Property producto_cantidad_id As Integer
+    Public Property ProductoCantidad As producto_cantidad
+        Get
+            Return Ref(Of producto_cantidad)(NameOf(producto_cantidad_id))
+        End Get
+        Set(value As producto_cantidad)
+            SetRef(NameOf(producto_cantidad_id), value)
+        End Set
+    End Property
 End Class

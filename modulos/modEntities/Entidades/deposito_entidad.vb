@@ -5,4 +5,5 @@ Partial Public Class deposito_entidad
 
     Public Property deposito_id As Integer
     Public Property entidad_id As Integer
+    Public Property usuario_id As Integer
 End Class

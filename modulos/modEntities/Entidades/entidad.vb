@@ -38,4 +38,17 @@ Partial Public Class entidad
     End Property
     Public Property nombre As String
     Public Property nro_documento As Integer
+    Public Property localidad_id As Integer
+    Public Property Localidad As localidad
+        Get
+            Return Ref(Of localidad)(NameOf(localidad_id))
+        End Get
+        Set(value As localidad)
+            SetRef(NameOf(localidad_id), value)
+        End Set
+    End Property
+    Public Property apellido As String
+    Public Property baja As Date
+    Public Property condicion_iva_id As Integer
+    Public Property razon_social As String
 End Class

@@ -11,4 +11,12 @@ Partial Public Class equipo
             SetCache(value)
         End Set
     End Property
+    Public Property lstClienteEquipo As List(Of cliente_equipo)
+        Get
+            Return RefList(Of cliente_equipo)("equipo_id")
+        End Get
+        Set(value As List(Of cliente_equipo))
+            SetCache(value)
+        End Set
+    End Property
 End Class

@@ -339,4 +339,15 @@ Partial Public Class factura
         End Set
     End Property
     Public Property vencimiento As Date
+    Public Property ApeyNomV As String
+    Public Property CUITV As String
+    Public Property DireccionV As String
+    Public Property TelefonoV As String
+    Public Property canal_venta_sucursal_entidad_id As Integer
+    Public Property entidad_sucursal_id As Integer
+    Public Property importe_factura As Decimal
+    Public Property importe_iva_liquidado As Decimal
+    Public Property importe_neto_gravado As Decimal
+    Public Property importe_total As Decimal
+    Public Property tipo_comprobante As String
 End Class

@@ -47,4 +47,5 @@ Partial Public Class factura_impuesto
     End Property
     Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
     Public Const vNombreAdicPorcInteres As String = "porc_interes"
+    Public Property nro_comprobante As Integer
 End Class

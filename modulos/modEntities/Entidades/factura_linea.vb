@@ -338,4 +338,36 @@ Partial Public Class factura_linea
             setAdicional("tipo_iva", value)
         End Set
     End Property
+    Public Property reserva_linea_id As Integer
+    Public Property PrefacturaLinea As prefactura_linea
+        Get
+            Return Ref(Of prefactura_linea)(NameOf(prefactura_linea_id))
+        End Get
+        Set(value As prefactura_linea)
+            SetRef(NameOf(prefactura_linea_id), value)
+        End Set
+    End Property
+    Public Property ReservaLinea As reserva_linea
+        Get
+            Return Ref(Of reserva_linea)(NameOf(reserva_linea_id))
+        End Get
+        Set(value As reserva_linea)
+            SetRef(NameOf(reserva_linea_id), value)
+        End Set
+    End Property
+    Public Property combo_id As Integer
+    Public Property lista_precio_id As Integer
+    Public Property ordenEntregaLinea As String
+    Public Property producto_unidad_afectada_id As Integer
+    Public Property remito_id As Integer
+    Public Property unidad_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vAdicPorcPromocion As Decimal
+        Get
+            Return CDec(Val(getAdicional("porc_promocion")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("porc_promocion", value)
+        End Set
+    End Property
 End Class

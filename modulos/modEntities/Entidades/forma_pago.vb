@@ -14,4 +14,24 @@ Partial Public Class forma_pago
     Public Property cuenta_id As Integer
     Public Property nombre As String
     Public Property tipo As String
+    Public Property Moneda As moneda
+        Get
+            Return Ref(Of moneda)(NameOf(moneda_id))
+        End Get
+        Set(value As moneda)
+            SetRef(NameOf(moneda_id), value)
+        End Set
+    End Property
+    Public Property aplicable As String
+    Public Property moneda_id As Integer
+    Public Property operacion_conciliada As String
+    <TablaDB.NoColumna>
+    Public Property vIdWebAdic As String
+        Get
+            Return getAdicional("id_web")
+        End Get
+        Set(value As String)
+            setAdicional("id_web", value)
+        End Set
+    End Property
 End Class

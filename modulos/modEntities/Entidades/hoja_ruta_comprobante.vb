@@ -17,4 +17,21 @@ Partial Public Class hoja_ruta_comprobante
     End Property
     Public Property nota_credito_id As Integer
     Public Property remito_id As Integer
+    Public Property Hoja_ruta As hoja_ruta
+        Get
+            Return Ref(Of hoja_ruta)(NameOf(hoja_ruta_id))
+        End Get
+        Set(value As hoja_ruta)
+            SetRef(NameOf(hoja_ruta_id), value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vOrdenAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("orden")))
+        End Get
+        Set(value As Integer)
+            setAdicional("orden", value)
+        End Set
+    End Property
 End Class

@@ -42,4 +42,14 @@ Partial Public Class libro_diario
     Public Property proceso_id As Integer
     Public Property sucursal_id As Integer
     Public Property vencimiento As Date
+    Public Property Banco_Conciliacion As String
+    Public Property Moneda As moneda
+        Get
+            Return Ref(Of moneda)(NameOf(moneda_id))
+        End Get
+        Set(value As moneda)
+            SetRef(NameOf(moneda_id), value)
+        End Set
+    End Property
+    Public Property movimiento_tipo_id As Integer
 End Class

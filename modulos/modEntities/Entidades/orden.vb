@@ -56,4 +56,22 @@ Partial Public Class orden
         End Set
     End Property
     Public Property vehiculo_id As Integer
+    Public Property facturada As Boolean
+    Public Property lst_FacturaLinea As List(Of factura_linea)
+        Get
+            Return RefList(Of factura_linea)("orden_id")
+        End Get
+        Set(value As List(Of factura_linea))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_OrdenCaracteristica As List(Of orden_caracteristica)
+        Get
+            Return RefList(Of orden_caracteristica)("orden_id")
+        End Get
+        Set(value As List(Of orden_caracteristica))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property sucursal_id As Integer
 End Class

@@ -54,4 +54,13 @@ Partial Public Class orden_entrega_linea
     Public Property producto_id As Integer
     Public Property tipo_entrega As String
     Public Property trabajo_precio_id As Integer
+    Public Property remito_linea_id As Integer
+    Public Property Remito_linea As remito_linea
+        Get
+            Return Ref(Of remito_linea)(NameOf(remito_linea_id))
+        End Get
+        Set(value As remito_linea)
+            SetRef(NameOf(remito_linea_id), value)
+        End Set
+    End Property
 End Class

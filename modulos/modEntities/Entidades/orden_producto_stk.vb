@@ -13,4 +13,16 @@ Partial Public Class orden_producto_stk
         End Set
     End Property
     Public Property presupuesto_linea_id As Integer
+    Public Property PromocionLinea As promocion_linea
+        Get
+            Return Ref(Of promocion_linea)(NameOf(promocion_linea_id))
+        End Get
+        Set(value As promocion_linea)
+            SetRef(NameOf(promocion_linea_id), value)
+        End Set
+    End Property
+    Public Property cantidad As Decimal
+    Public Property producto_stk_id As Integer
+    Public Property promocion_linea_id As Integer
+    Public Property tipo As String
 End Class

@@ -13,4 +13,24 @@ Partial Public Class orden_trabajo
         End Set
     End Property
     Public Property presupuesto_linea_id As Integer
+    Public Property trabajo_precio_id As Integer
+    Public Property Orden As orden
+        Get
+            Return Ref(Of orden)(NameOf(orden_id))
+        End Get
+        Set(value As orden)
+            SetRef(NameOf(orden_id), value)
+        End Set
+    End Property
+    Public Property PromocionLineaCliente As String
+    Public Property Trabajo_precio As trabajo_precio
+        Get
+            Return Ref(Of trabajo_precio)(NameOf(trabajo_precio_id))
+        End Get
+        Set(value As trabajo_precio)
+            SetRef(NameOf(trabajo_precio_id), value)
+        End Set
+    End Property
+    Public Property anulado As Integer
+    Public Property promocion_linea_cliente_id As Integer
 End Class

@@ -95,4 +95,5 @@ Partial Public Class pago
     Public Property proceso_id As Integer
     Public Property recargo As Decimal
     Public Property vuelto As Boolean
+    Public Property moneda_id As Integer
 End Class

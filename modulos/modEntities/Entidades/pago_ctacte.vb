@@ -15,4 +15,5 @@ Partial Public Class pago_ctacte
     Public Property cuotas As Integer
     Public Property pago_id As Integer
     Public Property vencimiento As Date
+    Public Property interes As Decimal
 End Class

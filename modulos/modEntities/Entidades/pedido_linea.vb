@@ -72,4 +72,5 @@ Partial Public Class pedido_linea
             setAdicional("tipo_iva", value)
         End Set
     End Property
+    Public Property factura_linea_id As Integer
 End Class

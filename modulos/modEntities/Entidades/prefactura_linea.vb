@@ -82,4 +82,29 @@ Partial Public Class prefactura_linea
             setAdicional("garantia_producto_id", value)
         End Set
     End Property
+    Public Property Orden As orden
+        Get
+            Return Ref(Of orden)(NameOf(orden_id))
+        End Get
+        Set(value As orden)
+            SetRef(NameOf(orden_id), value)
+        End Set
+    End Property
+    Public Property Servicio As servicio
+        Get
+            Return Ref(Of servicio)(NameOf(servicio_id))
+        End Get
+        Set(value As servicio)
+            SetRef(NameOf(servicio_id), value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vFacturaAnticipoAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("factura_anticipo")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("factura_anticipo", value)
+        End Set
+    End Property
 End Class

@@ -12,4 +12,12 @@ Partial Public Class presupuesto_caracteristica
     Public Property presupuesto_id As Integer
     Public Property usuario_fin_id As Integer
     Public Property usuario_inicio_id As Integer
+    Public Property Caracteristica As caracteristica
+        Get
+            Return Ref(Of caracteristica)(NameOf(caracteristica_id))
+        End Get
+        Set(value As caracteristica)
+            SetRef(NameOf(caracteristica_id), value)
+        End Set
+    End Property
 End Class

@@ -52,4 +52,33 @@ Partial Public Class presupuesto_linea
     Public Property producto_id As Integer
     Public Property promocion_linea_id As Integer
     Public Property trabajo_precio_id As Integer
+    Public Property GroupPromLinId As Integer
+    Public Property Presupuesto As presupuesto
+        Get
+            Return Ref(Of presupuesto)(NameOf(presupuesto_id))
+        End Get
+        Set(value As presupuesto)
+            SetRef(NameOf(presupuesto_id), value)
+        End Set
+    End Property
+    Public Property Servicio As servicio
+        Get
+            Return Ref(Of servicio)(NameOf(servicio_id))
+        End Get
+        Set(value As servicio)
+            SetRef(NameOf(servicio_id), value)
+        End Set
+    End Property
+    Public Property adicionales As String
+    Public Property contrato_id As Integer
+    Public Property servicio_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vOrdenAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("orden")))
+        End Get
+        Set(value As Integer)
+            setAdicional("orden", value)
+        End Set
+    End Property
 End Class

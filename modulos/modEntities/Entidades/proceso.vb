@@ -17,4 +17,45 @@ Partial Public Class proceso
     End Property
     Public Property observacion As String
     Public Property sucursal_id As Integer
+    Public Property CajaOperacion As caja_operacion
+        Get
+            Return Ref(Of caja_operacion)(NameOf(caja_operacion_id))
+        End Get
+        Set(value As caja_operacion)
+            SetRef(NameOf(caja_operacion_id), value)
+        End Set
+    End Property
+    Public Property Proceso As proceso
+        Get
+            Return Ref(Of proceso)(NameOf(proceso_id))
+        End Get
+        Set(value As proceso)
+            SetRef(NameOf(proceso_id), value)
+        End Set
+    End Property
+    Public Property lstBilleteMovimiento As List(Of billete_movimiento)
+        Get
+            Return RefList(Of billete_movimiento)("proceso_id")
+        End Get
+        Set(value As List(Of billete_movimiento))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lstLibroDiario As List(Of libro_diario)
+        Get
+            Return RefList(Of libro_diario)("proceso_id")
+        End Get
+        Set(value As List(Of libro_diario))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lstProceso As List(Of proceso)
+        Get
+            Return RefList(Of proceso)("proceso_id")
+        End Get
+        Set(value As List(Of proceso))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property proceso_id As Integer
 End Class

@@ -40,4 +40,23 @@ Partial Public Class producto
     Public Property marca As String
     Public Property marca_id As Integer
     Public Property rubro_id As Integer
+    Public Property control_lote As Boolean
+    Public Property lst_Movimiento_cantidad As List(Of movimiento_cantidad)
+        Get
+            Return RefList(Of movimiento_cantidad)("producto_id")
+        End Get
+        Set(value As List(Of movimiento_cantidad))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property prod_precio As Decimal
+    <TablaDB.NoColumna>
+    Public Property vTipoIvaAdic As String
+        Get
+            Return getAdicional("tipo_iva")
+        End Get
+        Set(value As String)
+            setAdicional("tipo_iva", value)
+        End Set
+    End Property
 End Class

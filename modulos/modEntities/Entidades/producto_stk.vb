@@ -23,4 +23,29 @@ Partial Public Class producto_stk
     End Property
     Public Property producto_id As Integer
     Public Property vendido As Boolean
+    Public Property rubro_id As Integer
+    Public Property DescMarc As String
+    Public Property Rubro As rubro
+        Get
+            Return Ref(Of rubro)(NameOf(rubro_id))
+        End Get
+        Set(value As rubro)
+            SetRef(NameOf(rubro_id), value)
+        End Set
+    End Property
+    Public Property cod_bar As String
+    Public Property costo As Decimal
+    Public Property es_producto_stk As Boolean
+    Public Property iva As Decimal
+    Public Property lst_Movimiento As List(Of movimiento)
+        Get
+            Return RefList(Of movimiento)("producto_stk_id")
+        End Get
+        Set(value As List(Of movimiento))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property marca_id As Integer
+    Public Property precio As Decimal
+    Public Property serie As String
 End Class

@@ -73,4 +73,48 @@ Partial Public Class promocion_linea
             setAdicional("plcant_promocion", value)
         End Set
     End Property
+    Public Property producto_id As Integer
+    Public Property Producto As producto
+        Get
+            Return Ref(Of producto)(NameOf(producto_id))
+        End Get
+        Set(value As producto)
+            SetRef(NameOf(producto_id), value)
+        End Set
+    End Property
+    Public Property Promocion As promocion
+        Get
+            Return Ref(Of promocion)(NameOf(promocion_id))
+        End Get
+        Set(value As promocion)
+            SetRef(NameOf(promocion_id), value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vAutomaticaAdic As Boolean
+        Get
+            Return getAdicional("automatica") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("automatica", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vPLCantDesdeAdic As Date
+        Get
+            Return If(getAdicional("plcant_desde") = "", Date.MinValue, CDate(getAdicional("plcant_desde")))
+        End Get
+        Set(value As Date)
+            setAdicional("plcant_desde", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vQuitaSeniaNCAdic As Boolean
+        Get
+            Return getAdicional("quita_senia_nc") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("quita_senia_nc", If(value, "1", "0"))
+        End Set
+    End Property
 End Class

@@ -25,4 +25,50 @@ Partial Public Class pto_vta
             setAdicional("comprobante_factura", value)
         End Set
     End Property
+    Public Property descripcion As String
+    <TablaDB.NoColumna>
+    Public Property vComprobanteContratoAdic As String
+        Get
+            Return getAdicional("comprobante_contrato")
+        End Get
+        Set(value As String)
+            setAdicional("comprobante_contrato", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vCopiasDefectoAdic As String
+        Get
+            Return getAdicional("copias_defecto")
+        End Get
+        Set(value As String)
+            setAdicional("copias_defecto", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vEnviaMailAdic As Boolean
+        Get
+            Return getAdicional("envia_mail") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("envia_mail", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vGuardaPDFAdic As Boolean
+        Get
+            Return getAdicional("guarda_pdf") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("guarda_pdf", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vLimiteFiscalAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("limite_fiscal")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("limite_fiscal", value)
+        End Set
+    End Property
 End Class

@@ -40,4 +40,12 @@ Partial Public Class recibo
     Public Property tipo As String
     Public Property tipo_recibo As String
     Public Property usuario_id As Integer
+    Public Property lst_ReciboCaracteristica As List(Of recibo_caracteristica)
+        Get
+            Return RefList(Of recibo_caracteristica)("recibo_id")
+        End Get
+        Set(value As List(Of recibo_caracteristica))
+            SetCache(value)
+        End Set
+    End Property
 End Class

@@ -14,4 +14,15 @@ Partial Public Class remito_linea
         End Set
     End Property
     Public Property factura_linea_id As Integer
+    Public Property producto_id As Integer
+    Public Property Producto As producto
+        Get
+            Return Ref(Of producto)(NameOf(producto_id))
+        End Get
+        Set(value As producto)
+            SetRef(NameOf(producto_id), value)
+        End Set
+    End Property
+    Public Property cantidad As Decimal
+    Public Property precio As Decimal
 End Class

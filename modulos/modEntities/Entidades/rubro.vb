@@ -23,4 +23,23 @@ Partial Public Class rubro
         End Set
     End Property
     Public Property rubro_padre_id As Integer
+    Public Property RubrosPadres As String
+    <TablaDB.NoColumna>
+    Public Property vModificarDescripcionAdic As String
+        Get
+            Return getAdicional("modificar_descripcion")
+        End Get
+        Set(value As String)
+            setAdicional("modificar_descripcion", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vModificarPrecioAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("modificar_precio")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("modificar_precio", value)
+        End Set
+    End Property
 End Class

@@ -12,4 +12,6 @@ Partial Public Class sector
         End Set
     End Property
     Public Property sucursal_id As Integer
+    Public Property nombre As String
+    Public Property tipo As String
 End Class

@@ -64,4 +64,14 @@ Partial Public Class servicio
             setAdicional("porcentaje", value)
         End Set
     End Property
+    Public Property tipo_credeb As String
+    <TablaDB.NoColumna>
+    Public Property vTipoIvaAdic As String
+        Get
+            Return getAdicional("tipo_iva")
+        End Get
+        Set(value As String)
+            setAdicional("tipo_iva", value)
+        End Set
+    End Property
 End Class

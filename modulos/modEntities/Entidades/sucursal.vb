@@ -43,4 +43,12 @@ Partial Public Class sucursal
     Public Property nombre As String
     Public Property nro As Integer
     Public Property pic_icon As String
+    Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
+        Get
+            Return RefList(Of usuario_sucursal)("sucursal_id")
+        End Get
+        Set(value As List(Of usuario_sucursal))
+            SetCache(value)
+        End Set
+    End Property
 End Class

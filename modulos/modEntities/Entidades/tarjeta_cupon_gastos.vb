@@ -5,4 +5,5 @@ Partial Public Class tarjeta_cupon_gastos
 
     Public Property Tarjeta_Percepcion As Decimal
     Public Property tarjeta_percepcion_id As Integer
+    Public Property pago_tarjeta_id As Integer
 End Class

@@ -5,4 +5,17 @@ Partial Public Class trabajo_precio
 
     Public Property moneda_id As Integer
     Public Property precio As Decimal
+    Public Property Cuenta As cuenta
+        Get
+            Return Ref(Of cuenta)(NameOf(cuenta_id))
+        End Get
+        Set(value As cuenta)
+            SetRef(NameOf(cuenta_id), value)
+        End Set
+    End Property
+    Public Property costo As Decimal
+    Public Property cuenta_id As Integer
+    Public Property marca As String
+    Public Property nro_trabajo As Integer
+    Public Property precio_vta As Decimal
 End Class

@@ -25,4 +25,20 @@ Partial Public Class usuario
     Public Property nombre As String
     Public Property superusuario As Boolean
     Public Property usuario As String
+    Public Property lst_DepositoEntidad As List(Of deposito_entidad)
+        Get
+            Return RefList(Of deposito_entidad)("usuario_id")
+        End Get
+        Set(value As List(Of deposito_entidad))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
+        Get
+            Return RefList(Of usuario_sucursal)("usuario_id")
+        End Get
+        Set(value As List(Of usuario_sucursal))
+            SetCache(value)
+        End Set
+    End Property
 End Class

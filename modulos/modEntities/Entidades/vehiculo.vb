@@ -11,4 +11,13 @@ Partial Public Class vehiculo
             SetCache(value)
         End Set
     End Property
+    Public Property activo As Boolean
+    Public Property lstClienteVehiculo As List(Of cliente_vehiculo)
+        Get
+            Return RefList(Of cliente_vehiculo)("vehiculo_id")
+        End Get
+        Set(value As List(Of cliente_vehiculo))
+            SetCache(value)
+        End Set
+    End Property
 End Class

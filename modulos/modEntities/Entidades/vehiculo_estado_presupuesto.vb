@@ -12,4 +12,5 @@ Partial Public Class vehiculo_estado_presupuesto
         End Set
     End Property
     Public Property vehiculo_estado_id As Integer
+    Public Property presupuesto_id As Integer
 End Class

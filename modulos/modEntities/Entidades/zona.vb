@@ -12,4 +12,6 @@ Partial Public Class zona
         End Set
     End Property
     Public Property nombre As String
+    Public Property codigo As String
+    Public Property importe As Decimal
 End Class
