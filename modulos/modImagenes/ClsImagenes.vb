@@ -12,6 +12,13 @@ Public Class ClsImagenes
         End Try
     End Function
 
+    ''' <summary>Los bytes del archivo de la foto (guardados como bytes o como texto en base 64).</summary>
+    Public Shared Function Contenido(f As modEntities.foto) As Byte()
+        Dim v As Object = f.foto
+        If TypeOf v Is String Then Return If(CStr(v) = "", Nothing, Convert.FromBase64String(CStr(v)))
+        Return CType(v, Byte())
+    End Function
+
     Public Shared Function ImagenABytes(img As Image) As Byte()
         Using ms As New IO.MemoryStream
             img.Save(ms, Imaging.ImageFormat.Png)

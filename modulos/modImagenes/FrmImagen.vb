@@ -29,15 +29,16 @@ Public Class FrmImagen
 
     Private Sub lstArchivos_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstArchivos.SelectedIndexChanged
         If lstArchivos.SelectedIndex < 0 Then Return
-        pbxImagen.Image = ClsImagenes.BytesAImagen(_lst(lstArchivos.SelectedIndex).foto)
+        pbxImagen.Image = ClsImagenes.BytesAImagen(ClsImagenes.Contenido(_lst(lstArchivos.SelectedIndex)))
     End Sub
 
     Private Sub btnAbrir_Click(sender As Object, e As EventArgs) Handles btnAbrir.Click
         If lstArchivos.SelectedIndex < 0 Then Return
         Dim f = _lst(lstArchivos.SelectedIndex)
-        If f.foto Is Nothing Then Return
+        Dim bytes = ClsImagenes.Contenido(f)
+        If bytes Is Nothing Then Return
         Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, Nombre(f))
-        IO.File.WriteAllBytes(archivo, f.foto)
+        IO.File.WriteAllBytes(archivo, bytes)
         Try
             Process.Start(archivo)
         Catch ex As Exception

@@ -49,14 +49,14 @@ Public Class FrmImagenes
     End Sub
 
     Private Sub lstArchivos_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lstArchivos.SelectedIndexChanged
-        If lstArchivos.SelectedIndex >= 0 Then pbxImagen.Image = ClsImagenes.BytesAImagen(Visibles()(lstArchivos.SelectedIndex).foto)
+        If lstArchivos.SelectedIndex >= 0 Then pbxImagen.Image = ClsImagenes.BytesAImagen(ClsImagenes.Contenido(Visibles()(lstArchivos.SelectedIndex)))
     End Sub
 
     Private Sub btnAgregar_Click(sender As Object, e As EventArgs) Handles btnAgregar.Click
         Using dlg As New OpenFileDialog With {.Multiselect = True}
             If dlg.ShowDialog <> DialogResult.OK Then Return
             For Each archivo In dlg.FileNames
-                Dim f As New foto With {.EstadoFila = "N", .foto = IO.File.ReadAllBytes(archivo)}
+                Dim f As New foto With {.EstadoFila = "N", .foto = Convert.ToBase64String(IO.File.ReadAllBytes(archivo))}
                 f.setAdicional("NOMBRE", IO.Path.GetFileName(archivo))
                 f.setAdicional("TIPO", _tipo)
                 f.setAdicional("PATH", ClsImagenFoto.PathAUtilizar)

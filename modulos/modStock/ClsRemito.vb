@@ -26,7 +26,7 @@ Public Class ClsRemito
                     .producto_id = l.producto_id, .deposito_id = l.deposito_id, .cantidad = l.cantidad}).ToList
                 ClsProductoCantidad.ActualizarStock("INGRESO", "ANULACION REMITO", False, lst, Remito)
             End If
-            Remito.anulado = True
+            Remito.anulado = 1
             Remito.Update(conn, trn)
             If Not usaTrnSesion Then gettrn.Commit()
         Catch

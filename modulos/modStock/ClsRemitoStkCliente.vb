@@ -14,7 +14,7 @@ Public Class ClsRemitoStkCliente
     Public Sub CargarRemitosCliente(desde As Date, hasta As Date, entidad_id As Integer, sucursal_id As Integer,
                                     soloVigentes As Boolean, soloSinFacturar As Boolean, incluirProveedores As Boolean)
         Dim where = "entidad_id = @p0 AND (@p1 = 0 OR sucursal_id = @p1) AND (@p2 IS NULL OR fecha >= @p2) AND (@p3 IS NULL OR fecha <= @p3)" &
-                    If(soloVigentes, " AND NOT anulado", "") & If(incluirProveedores, "", " AND proveedor_id = 0") & " ORDER BY fecha DESC, id DESC"
+                    If(soloVigentes, " AND anulado = 0", "") & If(incluirProveedores, "", " AND proveedor_id = 0") & " ORDER BY fecha DESC, id DESC"
         Dim lst = remito.FillListWhere(Of remito)(getConn, where, entidad_id, sucursal_id,
                                                   If(desde = Date.MinValue, CObj(DBNull.Value), desde), If(hasta = Date.MinValue, CObj(DBNull.Value), hasta))
         lstRemito = lst.FindAll(Function(r) Not soloSinFacturar OrElse r.vTieneLineasSinFacturar)
@@ -40,7 +40,7 @@ Public Class ClsRemitoStkCliente
         If anularRemitoSinLineas AndAlso Remito IsNot Nothing Then
             Remito.lst_RemitoLinea = Nothing
             If Remito.lst_RemitoLinea.All(Function(l) l.vEstaAnulada) Then
-                Remito.anulado = True
+                Remito.anulado = 1
                 Remito.Update(conn, trn)
             End If
         End If

@@ -16,7 +16,7 @@ Public Class FrmAdmRemitosCliente
         If _cliente Is Nothing OrElse _cliente.id = 0 Then Return MyBase.Cargar()
         Dim cls As New ClsRemitoStkCliente
         cls.CargarRemitosCliente(Nothing, Nothing, _cliente.entidad_id, 0, False, False, False)
-        Return cls.lstRemito.Select(Function(r) New KeyValuePair(Of Object, Object)(r, New With {r.id, r.fecha, .Anulado = r.anulado,
+        Return cls.lstRemito.Select(Function(r) New KeyValuePair(Of Object, Object)(r, New With {r.id, r.fecha, .Anulado = r.anulado <> 0,
             .Lineas = r.lst_RemitoLinea.Count, .SinFacturar = r.vTieneLineasSinFacturar})).ToList
     End Function
 
@@ -29,7 +29,7 @@ Public Class FrmAdmRemitosCliente
     End Sub
 
     Private Sub AnularRemito(r As remito)
-        If r.anulado OrElse MessageBox.Show("¿Anular el remito " & r.id & "?", "Atención", MessageBoxButtons.YesNo) <> DialogResult.Yes Then Return
+        If r.anulado <> 0 OrElse MessageBox.Show("¿Anular el remito " & r.id & "?", "Atención", MessageBoxButtons.YesNo) <> DialogResult.Yes Then Return
         Dim cls As New ClsRemitoStkCliente With {.Remito = r}
         cls.IniciarTrn()
         Try

@@ -1,7 +1,4 @@
 Partial Public Class orden
-    Public Property nro_orden As Integer
-    Public Property cliente_id As Integer
-    Public Property facturada As Boolean
 
     Public Property lst_OrdenLinea As List(Of orden_linea)
         Get
@@ -10,12 +7,6 @@ Partial Public Class orden
         Set(value As List(Of orden_linea))
             SetCache(value)
         End Set
-    End Property
-
-    Public ReadOnly Property lst_OrdenProducto_stk As List(Of orden_producto_stk)
-        Get
-            Return RefList(Of orden_producto_stk)("orden_id")
-        End Get
     End Property
 
     ''' <summary>El estado actual: el de la última línea de estado.</summary>
@@ -38,12 +29,6 @@ Partial Public Class orden_linea
     Public Property sucursal_id As Integer
 End Class
 
-Partial Public Class orden_producto_stk
-    Public Property orden_id As Integer
-End Class
-
 Partial Public Class trabajo_precio
-    Public Property nro_trabajo As Integer
     Public Property descripcion As String
-    Public Property precio As Decimal
 End Class

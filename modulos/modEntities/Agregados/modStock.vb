@@ -40,11 +40,6 @@ Partial Public Class cfg_Configuracion
 End Class
 
 Partial Public Class producto
-    Public Property cod_bar As String
-    Public Property descripcion As String
-    Public Property rubro_id As Integer
-    Public Property marca_id As Integer
-    Public Property es_producto_stk As Boolean
     Public Property precio_vta As Decimal
     Public Property fecha_baja As Date
 
@@ -70,21 +65,9 @@ Partial Public Class producto
 End Class
 
 Partial Public Class producto_cantidad
-    Public Property producto_id As Integer
-    Public Property deposito_id As Integer
-    Public Property cantidad As Decimal
     <TablaDB.NoColumna> Public Property v_factura_linea_id As Integer
     <TablaDB.NoColumna> Public Property v_prefactura_linea_id As Integer
     <TablaDB.NoColumna> Public Property v_CantidadSeleccionada As Decimal
-
-    Public Property Producto As producto
-        Get
-            Return Ref(Of producto)("producto_id")
-        End Get
-        Set(value As producto)
-            SetRef("producto_id", value)
-        End Set
-    End Property
 
     ''' <summary>Suma la cantidad (negativa resta) a la existencia del producto en el depósito, creándola si no existe.</summary>
     Public Shared Sub ActualizarStkCantidad(conn As MySql.Data.MySqlClient.MySqlConnection, trn As MySql.Data.MySqlClient.MySqlTransaction,
@@ -104,13 +87,6 @@ End Class
 Partial Public Class movimiento_cantidad
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property producto_id As Integer
-    Public Property deposito_id As Integer
-    Public Property cantidad As Decimal
-    Public Property fechahora As Date
-    Public Property movimiento_estado_id As Integer
-    Public Property usuario_id As Integer
-    Public Property factura_id As Integer
     Public Property prefactura_id As Integer
     Public Property contrato_id As Integer
 End Class
@@ -132,19 +108,6 @@ Partial Public Class movimiento_estado
 End Class
 
 Partial Public Class producto_stk
-    Public Property producto_id As Integer
-    Public Property cod_bar As String
-    Public Property vendido As Boolean
-    Public Property deposito_id As Integer
-
-    Public Property Producto As producto
-        Get
-            Return Ref(Of producto)("producto_id")
-        End Get
-        Set(value As producto)
-            SetRef("producto_id", value)
-        End Set
-    End Property
 
     Public ReadOnly Property vUltimoDeposito As deposito
         Get
@@ -154,7 +117,6 @@ Partial Public Class producto_stk
 End Class
 
 Partial Public Class deposito
-    Public Property nombre As String
     Public Property sucursal_id As Integer
 End Class
 
@@ -163,16 +125,6 @@ Partial Public Class remito
     Public Property entidad_id As Integer
     Public Property sucursal_id As Integer
     Public Property proveedor_id As Integer
-    Public Property anulado As Boolean
-
-    Public Property lst_RemitoLinea As List(Of remito_linea)
-        Get
-            Return RefList(Of remito_linea)("remito_id")
-        End Get
-        Set(value As List(Of remito_linea))
-            SetCache(value)
-        End Set
-    End Property
 
     Public ReadOnly Property vTieneLineasSinFacturar As Boolean
         Get
@@ -182,11 +134,7 @@ Partial Public Class remito
 End Class
 
 Partial Public Class remito_linea
-    Public Property remito_id As Integer
-    Public Property producto_id As Integer
     Public Property deposito_id As Integer
-    Public Property cantidad As Decimal
-    Public Property factura_linea_id As Integer
     Public Property anulada As Date
 
     Public ReadOnly Property vEstaAnulada As Boolean
@@ -196,63 +144,12 @@ Partial Public Class remito_linea
     End Property
 End Class
 
-Partial Public Class producto_lote
-    Public Property producto_id As Integer
-    Public Property deposito_id As Integer
-    Public Property cantidad As Decimal
-    Public Property nro_lote As String
-    Public Property vencimiento As Date
-End Class
-
-Partial Public Class cliente
-    Public Property entidad_id As Integer
-End Class
-
-Partial Public Class factura
-    Public Property lst_FacturaLinea As List(Of factura_linea)
-        Get
-            Return RefList(Of factura_linea)("factura_id")
-        End Get
-        Set(value As List(Of factura_linea))
-            SetCache(value)
-        End Set
-    End Property
-End Class
-
 Partial Public Class factura_linea
-    Public Property factura_id As Integer
-    Public Property producto_id As Integer
-    Public Property producto_stk_id As Integer
-    Public Property deposito_id As Integer
-    Public Property cantidad As Decimal
     <TablaDB.NoColumna> Public Property v_deposito_id As Integer
     <TablaDB.NoColumna> Public Property v_PendienteStock As Boolean
 End Class
 
-Partial Public Class prefactura
-    Public Property lst_PrefacturaLinea As List(Of prefactura_linea)
-        Get
-            Return RefList(Of prefactura_linea)("prefactura_id")
-        End Get
-        Set(value As List(Of prefactura_linea))
-            SetCache(value)
-        End Set
-    End Property
-End Class
-
-Partial Public Class prefactura_linea
-    Public Property prefactura_id As Integer
-    Public Property producto_id As Integer
-    Public Property deposito_id As Integer
-    Public Property cantidad As Decimal
-End Class
-
 Partial Public Class promocion
-    Public Property descripcion As String
-    Public Property tipo As String
-    Public Property empresa_id As Integer
-    Public Property fecha_inicio As Date
-    Public Property fecha_fin As Date
     Public Property fecha_baja As Date
 
     Public ReadOnly Property vDadaDeBaja As Boolean
@@ -261,67 +158,22 @@ Partial Public Class promocion
         End Get
     End Property
 
-    Public Property lstPromocionLinea As List(Of promocion_linea)
-        Get
-            Return RefList(Of promocion_linea)("promocion_id")
-        End Get
-        Set(value As List(Of promocion_linea))
-            SetCache(value)
-        End Set
-    End Property
-End Class
-
-Partial Public Class promocion_linea
-    Public Property promocion_id As Integer
-    Public Property codigo As String
-    Public Property descripcion As String
-    Public Property tipo As String
-    Public Property descuento As Decimal
-    Public Property aplicable As String
-    Public Property entidad_id As Integer
-    Public Property producto_id As Integer
-
-    Public Property Promocion As promocion
-        Get
-            Return Ref(Of promocion)("promocion_id")
-        End Get
-        Set(value As promocion)
-            SetRef("promocion_id", value)
-        End Set
-    End Property
 End Class
 
 Partial Public Class orden_entrega
-    Public Property entidad_id As Integer
-    Public Property fechahora As Date
-    Public Property cerrada As Boolean
-    Public Property anulada As Date
-
     Public ReadOnly Property vEstaAnulada As Boolean
         Get
-            Return anulada <> Date.MinValue
+            Return anulada
         End Get
-    End Property
-
-    Public Property lstOrdenEntregaLinea As List(Of orden_entrega_linea)
-        Get
-            Return RefList(Of orden_entrega_linea)("orden_entrega_id")
-        End Get
-        Set(value As List(Of orden_entrega_linea))
-            SetCache(value)
-        End Set
     End Property
 End Class
 
 Partial Public Class orden_entrega_linea
-    Public Property orden_entrega_id As Integer
-    Public Property cantidad As Decimal
     Public Property cantidad_entregada As Decimal
-    Public Property anulada As Date
 
     Public ReadOnly Property v_CantidadPendienteEntrega As Decimal
         Get
-            Return If(anulada <> Date.MinValue, 0D, cantidad - cantidad_entregada)
+            Return If(anulada, 0D, cantidad - cantidad_entregada)
         End Get
     End Property
 End Class
