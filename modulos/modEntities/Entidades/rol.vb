@@ -4,4 +4,5 @@ Partial Public Class rol
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property nombre As String
+
 End Class

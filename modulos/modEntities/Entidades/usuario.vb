@@ -14,16 +14,7 @@ Partial Public Class usuario
             SetCache(value)
         End Set
     End Property
-    Public Property lst_UsuarioRol As List(Of usuario_rol)
-        Get
-            Return RefList(Of usuario_rol)("usuario_id")
-        End Get
-        Set(value As List(Of usuario_rol))
-            SetCache(value)
-        End Set
-    End Property
     Public Property nombre As String
-    Public Property superusuario As Boolean
     Public Property usuario As String
     Public Property lst_DepositoEntidad As List(Of deposito_entidad)
         Get
@@ -33,6 +24,9 @@ Partial Public Class usuario
             SetCache(value)
         End Set
     End Property
+    Public Property activo As Boolean = True
+    Public Property superusuario As Boolean
+
     Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
         Get
             Return RefList(Of usuario_sucursal)("usuario_id")
@@ -41,4 +35,22 @@ Partial Public Class usuario
             SetCache(value)
         End Set
     End Property
+
+    Public Property lst_UsuarioRol As List(Of usuario_rol)
+        Get
+            Return RefList(Of usuario_rol)("usuario_id")
+        End Get
+        Set(value As List(Of usuario_rol))
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>Si el usuario puede operar con caja: no hace falta si no se controla la caja; si no, debe tener una abierta.</summary>
+    Public Function CajaValida(Optional mostrarMensaje As Boolean = False) As Boolean
+        If cfg_Configuracion.Param_USA_CONTROL_DE_CAJA <> "1" Then Return True
+        Dim ok = ClsVariablesSesion.Instancia.CajaOperacion IsNot Nothing AndAlso ClsVariablesSesion.Instancia.CajaOperacion.id > 0
+        If Not ok AndAlso mostrarMensaje Then MessageBox.Show("El usuario no tiene una caja abierta.", "Caja", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Return ok
+    End Function
+
 End Class

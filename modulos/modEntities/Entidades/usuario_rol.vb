@@ -3,6 +3,9 @@ Imports MySql.Data.MySqlClient
 Partial Public Class usuario_rol
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property usuario_id As Integer
+    Public Property rol_id As Integer
+
     Public Property Rol As rol
         Get
             Return Ref(Of rol)(NameOf(rol_id))
@@ -11,6 +14,5 @@ Partial Public Class usuario_rol
             SetRef(NameOf(rol_id), value)
         End Set
     End Property
-    Public Property rol_id As Integer
-    Public Property usuario_id As Integer
+
 End Class

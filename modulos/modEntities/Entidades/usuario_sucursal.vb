@@ -5,4 +5,5 @@ Partial Public Class usuario_sucursal
 
     Public Property usuario_id As Integer
     Public Property sucursal_id As Integer
+
 End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class comunicacion_estado
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class impuesto
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class log_categoria
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class propiedad
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class

@@ -1,0 +1,6 @@
+Imports MySql.Data.MySqlClient
+
+Partial Public Class salutacion_plantilla
+    Inherits TablaDB.ClsEntidadAbstract
+
+End Class
