@@ -49,7 +49,7 @@ Public Class ClsProductoCantidad
 
     Public Shared ReadOnly Property UsaProductoCantidadDecimales As Boolean
         Get
-            Return cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES
+            Return cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES = "SI"
         End Get
     End Property
 

@@ -25,20 +25,6 @@ Partial Public Class npProductoExistencia
     End Sub
 End Class
 
-Partial Public Class cfg_Configuracion
-    Public Shared ReadOnly Property Param_USA_VENTA_WEB_SIMPLECOMMERCE As Boolean
-        Get
-            Return parametro.GetValor("USA VENTA WEB SIMPLECOMMERCE", "0", "1=Sincroniza stock y promociones con la tienda web SimpleCommerce.") = "1"
-        End Get
-    End Property
-
-    Public Shared ReadOnly Property Param_PRODUCTO_CANTIDAD_CON_DECIMALES As Boolean
-        Get
-            Return parametro.GetValor("PRODUCTO CANTIDAD CON DECIMALES", "0", "1=Las cantidades de productos admiten decimales.") = "1"
-        End Get
-    End Property
-End Class
-
 Partial Public Class producto
     Public Property precio_vta As Decimal
     Public Property fecha_baja As Date
