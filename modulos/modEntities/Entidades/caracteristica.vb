@@ -13,4 +13,7 @@ Partial Public Class caracteristica
             setAdicional("pedir_observaciones", If(value, "1", "0"))
         End Set
     End Property
+    Public Property activo As Boolean = True
+    Public Property tipo As String
+
 End Class

@@ -3,25 +3,9 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cliente
     Inherits entidad
 
-    Public Property ApeyNom As String
-    Public Property AyN As String
     Public Property AyNCliente As String
-    Public Property Entidad As entidad
-        Get
-            Return Ref(Of entidad)(NameOf(entidad_id))
-        End Get
-        Set(value As entidad)
-            SetRef(NameOf(entidad_id), value)
-        End Set
-    End Property
-    Public Property apellido As String
-    Public Property baja As Date
     Public Property baja_cliente As String
     Public Property cupo As String
-    Public Property domicilio As String
-    Public Property entidad_id As Integer
-    Public Property iva As Decimal
-    Public Property localidad_id As Integer
     Public Property lstMail As List(Of mail)
         Get
             Return RefList(Of mail)("cliente_id")
@@ -78,7 +62,6 @@ Partial Public Class cliente
             SetCache(value)
         End Set
     End Property
-    Public Property nombre As String
     Public Property ocupacion_id As Integer
     Public Property profesion_id As Integer
     Public Property sucursal_id As Integer
@@ -105,4 +88,34 @@ Partial Public Class cliente
             SetCache(value)
         End Set
     End Property
+    ''' <summary>El id de la entidad del cliente (es el mismo id).</summary>
+    <TablaDB.NoColumna>
+    Public Property entidad_id As Integer
+        Get
+            Return id
+        End Get
+        Set(value As Integer)
+            id = value
+        End Set
+    End Property
+
+    ''' <summary>La entidad del cliente: el mismo objeto.</summary>
+    <TablaDB.NoColumna>
+    Public Property Entidad As entidad
+        Get
+            Return Me
+        End Get
+        Set(value As entidad)
+            If value IsNot Nothing Then id = value.id
+        End Set
+    End Property
+
+    Public Function FillBycliente(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
+    Public Function FillByEntidad(entidad_id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(entidad_id, conn)
+    End Function
+
 End Class

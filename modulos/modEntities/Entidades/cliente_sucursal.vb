@@ -41,4 +41,6 @@ Partial Public Class cliente_sucursal
             setAdicional("id_web", value)
         End Set
     End Property
+    Public Property baja As Date
+
 End Class

@@ -13,4 +13,6 @@ Partial Public Class deposito
         End Set
     End Property
     Public Property nombre As String
+    Public Property sucursal_id As Integer
+
 End Class

@@ -8,4 +8,6 @@ Partial Public Class empresa
     Public Property cuit As String
     Public Property marca As String
     Public Property razonsocial As String
+    Public Property nombre As String
+
 End Class

@@ -3,23 +3,12 @@ Imports MySql.Data.MySqlClient
 Partial Public Class entidad
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property cliente_id As Integer
     Public Property ApeyNom As String
-    Public Property AyN As String
-    Public Property Cliente As cliente
-        Get
-            Return Ref(Of cliente)(NameOf(cliente_id))
-        End Get
-        Set(value As cliente)
-            SetRef(NameOf(cliente_id), value)
-        End Set
-    End Property
     Public Property cuil As String
     Public Property cuitOdni As String
     Public Property domicilio As String
     Public Property fecha_nacimiento As Date
     Public Property id_web As String
-    Public Property iva As Decimal
     Public Property lstEntidadCuenta As List(Of entidad_cuenta)
         Get
             Return RefList(Of entidad_cuenta)("entidad_id")
@@ -48,7 +37,27 @@ Partial Public Class entidad
         End Set
     End Property
     Public Property apellido As String
-    Public Property baja As Date
     Public Property condicion_iva_id As Integer
     Public Property razon_social As String
+    Public Property baja As Boolean
+    Public Property iva As String
+
+    ''' <summary>Apellido y nombre.</summary>
+    <TablaDB.NoColumna>
+    Public ReadOnly Property AyN As String
+        Get
+            Return ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>El cliente de la entidad (la misma fila).</summary>
+    Public Property Cliente As cliente
+        Get
+            Return Ref(Of cliente)(NameOf(id))
+        End Get
+        Set(value As cliente)
+            SetCache(value)
+        End Set
+    End Property
+
 End Class

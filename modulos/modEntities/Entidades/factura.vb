@@ -109,7 +109,6 @@ Partial Public Class factura
         End Set
     End Property
     Public Property UsuarioNombre As String
-    Public Property adicionales As String
     Public Property anulado As Integer
     Public Property cliente_sucursal_id As Integer
     Public Property comunicacion_linea_id As Integer
@@ -197,7 +196,7 @@ Partial Public Class factura
     Public Property marcado As Boolean
     Public Property np_id_auxiliar As String
     Public Property nplstGarantesContratoCtaCte As String
-    Public Property nro_factura As Integer
+    Public Property nro_factura As String
     Public Property observacion As String
     Public Property pagado As Boolean
     Public Property prefactura_id As Integer

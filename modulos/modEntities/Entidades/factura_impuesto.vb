@@ -5,7 +5,6 @@ Partial Public Class factura_impuesto
 
     Public Property Impuesto As Decimal
     Public Property ReturnLastNroFacturaImpuesto As Decimal
-    Public Property adicionales As String
     Public Property factura_id As Integer
     Public Property importe As Decimal
     Public Property impuesto_id As Integer

@@ -132,7 +132,6 @@ Partial Public Class factura_linea
             SetRef(NameOf(trabajo_precio_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property bonificacion As Decimal
     Public Property cantidad As Decimal
     Public Property cod_bar As String

@@ -34,4 +34,6 @@ Partial Public Class forma_pago
             setAdicional("id_web", value)
         End Set
     End Property
+    Public Property orden As Integer
+
 End Class

@@ -3,4 +3,8 @@ Imports MySql.Data.MySqlClient
 Partial Public Class moneda
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property nombre As String
+    Public Property simbolo As String
+    Public Property cotizacion As Decimal = 1
+
 End Class

@@ -45,7 +45,6 @@ Partial Public Class pago_tarjeta
         End Set
     End Property
     Public Property Tarjeta_Promocion As String
-    Public Property adicionales As String
     Public Property conciliado As Boolean
     Public Property controlado As String
     Public Property cuotas As Integer

@@ -52,7 +52,6 @@ Partial Public Class prefactura
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property anulada As Boolean
     Public Property baja As Date
     Public Property comunicacion_linea_id As Integer

@@ -44,7 +44,6 @@ Partial Public Class prefactura_linea
             SetRef(NameOf(producto_stk_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property bonificacion As Decimal
     Public Property cantidad As Decimal
     Public Property cod_bar As String

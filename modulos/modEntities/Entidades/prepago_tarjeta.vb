@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class prepago_tarjeta
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property adicionales As String
     Public Property conciliado As Boolean
     Public Property controlado As String
     Public Property cuotas As Integer

@@ -73,7 +73,6 @@ Partial Public Class presupuesto
             SetRef(NameOf(vehiculo_estado_presupuesto_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property cliente_sucursal_id As Integer
     Public Property entidad_id As Integer
     Public Property equipo_id As Integer

@@ -69,7 +69,6 @@ Partial Public Class presupuesto_linea
             SetRef(NameOf(servicio_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property contrato_id As Integer
     Public Property servicio_id As Integer
     <TablaDB.NoColumna>

@@ -71,4 +71,6 @@ Partial Public Class pto_vta
             setAdicional("limite_fiscal", value)
         End Set
     End Property
+    Public Property orden As Integer
+
 End Class

@@ -40,7 +40,6 @@ Partial Public Class sucursal
             SetCache(value)
         End Set
     End Property
-    Public Property nro As Integer
     Public Property pic_icon As String
     Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
         Get
@@ -52,5 +51,7 @@ Partial Public Class sucursal
     End Property
     Public Property nombre As String
     Public Property activo As Boolean = True
+
+    Public Property nro As Integer
 
 End Class

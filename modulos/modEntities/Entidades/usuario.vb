@@ -3,9 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class usuario
     Inherits entidad
 
-    Public Property ApeyNom As String
-    Public Property apellido As String
-    Public Property entidad_id As Integer
     Public Property lst_UsuarioComision As List(Of usuario_comision)
         Get
             Return RefList(Of usuario_comision)("usuario_id")
@@ -14,7 +11,6 @@ Partial Public Class usuario
             SetCache(value)
         End Set
     End Property
-    Public Property nombre As String
     Public Property usuario As String
     Public Property lst_DepositoEntidad As List(Of deposito_entidad)
         Get
@@ -52,5 +48,16 @@ Partial Public Class usuario
         If Not ok AndAlso mostrarMensaje Then MessageBox.Show("El usuario no tiene una caja abierta.", "Caja", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Return ok
     End Function
+
+    ''' <summary>El id de la entidad del usuario (es el mismo id).</summary>
+    <TablaDB.NoColumna>
+    Public Property entidad_id As Integer
+        Get
+            Return id
+        End Get
+        Set(value As Integer)
+            id = value
+        End Set
+    End Property
 
 End Class

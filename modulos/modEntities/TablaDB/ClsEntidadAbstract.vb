@@ -2,7 +2,6 @@ Imports System.Reflection
 Imports System.Runtime.CompilerServices
 Imports MySql.Data.MySqlClient
 Imports MySql.Data.Types
-Imports Newtonsoft.Json
 
 Namespace TablaDB
 
@@ -28,8 +27,8 @@ Namespace TablaDB
         End Class
 
         Public Property id As Integer
-        ''' <summary>Valores adicionales de la fila (clave = valor), guardados como JSON.</summary>
-        Public Property adicional As String = ""
+        ''' <summary>Valores adicionales de la fila: "clave=valor" separados por coma (un valor con varios elementos los separa con |).</summary>
+        Public Property adicionales As String = ""
         <NoColumna>
         Public Property EstadoFila As String = EstadoFilaEnum.Nuevo
 
@@ -77,7 +76,7 @@ Namespace TablaDB
                             ti.Columnas.Add(p)
                         End If
                     Next
-                    If r.Count = 0 Then ti.Columnas.Add(GetType(ClsEntidadAbstract).GetProperty("adicional"))
+                    If r.Count = 0 Then ti.Columnas.Add(GetType(ClsEntidadAbstract).GetProperty("adicionales"))
                     r.Add(ti)
                 Next
                 _tablas(tipo) = r
@@ -376,21 +375,25 @@ Namespace TablaDB
             Return c
         End Function
 
-        Private Function Adicionales() As Dictionary(Of String, String)
-            If String.IsNullOrWhiteSpace(adicional) Then Return New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-            Return New Dictionary(Of String, String)(JsonConvert.DeserializeObject(Of Dictionary(Of String, String))(adicional), StringComparer.OrdinalIgnoreCase)
+        Private Function LeerAdicionales() As Dictionary(Of String, String)
+            Dim d As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            For Each par In If(adicionales, "").Split(","c)
+                Dim i = par.IndexOf("="c)
+                If i > 0 Then d(par.Substring(0, i).Trim) = par.Substring(i + 1)
+            Next
+            Return d
         End Function
 
         Public Sub setAdicional(clave As String, valor As Object)
-            Dim d = Adicionales()
-            d(clave) = If(valor Is Nothing, "", Convert.ToString(valor))
-            adicional = JsonConvert.SerializeObject(d)
+            Dim d = LeerAdicionales()
+            d(clave) = If(valor Is Nothing, "", Convert.ToString(valor, Globalization.CultureInfo.InvariantCulture)).Replace(",", ";")
+            adicionales = String.Join(",", d.Select(Function(kv) kv.Key & "=" & kv.Value))
         End Sub
 
         ''' <summary>El valor adicional de la clave, o "" si no está.</summary>
         Public Function getAdicional(clave As String) As String
             Dim v As String = Nothing
-            Return If(Adicionales.TryGetValue(clave, v), v, "")
+            Return If(LeerAdicionales.TryGetValue(clave, v), v, "")
         End Function
 
         ''' <summary>Si el valor de la clave (valores separados por |) incluye el valor dado.</summary>
