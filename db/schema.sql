@@ -2094,6 +2094,7 @@ CREATE TABLE `pto_vta` (
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `orden` INT NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`sucursal_id`)

@@ -118,4 +118,5 @@ Partial Public Class cliente
         Return Fill(entidad_id, conn)
     End Function
 
+
 End Class

@@ -96,4 +96,8 @@ Partial Public Class contrato
             SetCache(value)
         End Set
     End Property
+    Public Function FillBycontrato(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -12,4 +12,8 @@ Partial Public Class equipo_estado
         End Set
     End Property
     Public Property equipo_id As Integer
+    Public Function FillByequipo_estado(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -349,4 +349,16 @@ Partial Public Class factura
     Public Property importe_neto_gravado As Decimal
     Public Property importe_total As Decimal
     Public Property tipo_comprobante As String
+    Public Function FillByfactura(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
+    ''' <summary>La suma de las líneas y de los impuestos que no están borrados.</summary>
+    Public ReadOnly Property v_TotalFactura As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_Subtotal) +
+                   lst_FacturaImpuesto.Where(Function(i) i.EstadoFila <> "D").Sum(Function(i) i.importe)
+        End Get
+    End Property
+
 End Class

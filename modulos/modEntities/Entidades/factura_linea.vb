@@ -369,4 +369,15 @@ Partial Public Class factura_linea
             setAdicional("porc_promocion", value)
         End Set
     End Property
+    Public Function FillByfactura_linea(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
+    ''' <summary>Cantidad por precio, menos la bonificación.</summary>
+    Public ReadOnly Property v_Subtotal As Decimal
+        Get
+            Return cantidad * precio - bonificacion
+        End Get
+    End Property
+
 End Class

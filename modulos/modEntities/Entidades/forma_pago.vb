@@ -36,4 +36,8 @@ Partial Public Class forma_pago
     End Property
     Public Property orden As Integer
 
+    Public Function FillByforma_pago(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -17,4 +17,8 @@ Partial Public Class foto
             setAdicional("nombre_archivo", value)
         End Set
     End Property
+    Public Function FillByfoto(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -8,4 +8,8 @@ Partial Public Class gift_card
     Public Property fechahora As Date
     Public Property importe_inicial As Decimal
     Public Property saldo As Decimal
+    Public Function FillBygift_card(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -9,4 +9,8 @@ Partial Public Class lote
     Public Property nro_lote As Integer
     Public Property posnet_id As Integer
     Public Property usuario_id As Integer
+    Public Function FillBylote(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -7,4 +7,8 @@ Partial Public Class moneda
     Public Property simbolo As String
     Public Property cotizacion As Decimal = 1
 
+    Public Function FillBymoneda(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -70,4 +70,8 @@ Partial Public Class orden_entrega
             setAdicional("pie", value)
         End Set
     End Property
+    Public Function FillByorden_entrega(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

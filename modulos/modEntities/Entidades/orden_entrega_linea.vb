@@ -63,4 +63,8 @@ Partial Public Class orden_entrega_linea
             SetRef(NameOf(remito_linea_id), value)
         End Set
     End Property
+    Public Function FillByorden_entrega_linea(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -120,4 +120,8 @@ Partial Public Class prefactura
             setAdicional("id_cliente_suc", value)
         End Set
     End Property
+    Public Function FillByprefactura(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -117,4 +117,8 @@ Partial Public Class presupuesto
         End Set
     End Property
     Public Property vehiculo_id As Integer
+    Public Function FillBypresupuesto(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -80,4 +80,8 @@ Partial Public Class presupuesto_linea
             setAdicional("orden", value)
         End Set
     End Property
+    Public Function FillBypresupuesto_linea(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

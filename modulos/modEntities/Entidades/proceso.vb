@@ -58,4 +58,8 @@ Partial Public Class proceso
         End Set
     End Property
     Public Property proceso_id As Integer
+    Public Function FillByproceso(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

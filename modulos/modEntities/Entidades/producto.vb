@@ -59,4 +59,8 @@ Partial Public Class producto
             setAdicional("tipo_iva", value)
         End Set
     End Property
+    Public Function FillByproducto(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -73,4 +73,32 @@ Partial Public Class pto_vta
     End Property
     Public Property orden As Integer
 
+    Public Property fecha_baja As Date
+
+    ''' <summary>El número del punto de venta con cuatro cifras.</summary>
+    Public ReadOnly Property vNro As String
+        Get
+            Return nro.ToString("0000")
+        End Get
+    End Property
+
+    Public ReadOnly Property vEsFiscal As Boolean
+        Get
+            Return fiscal
+        End Get
+    End Property
+
+    ''' <summary>Si el punto de venta autoriza sus comprobantes en el servicio web de factura electrónica.</summary>
+    Public ReadOnly Property v_FEWebService As Boolean
+        Get
+            Return hasAdicional("TIPO_FACTURA", "E")
+        End Get
+    End Property
+
+    Public ReadOnly Property v_Baja As Boolean
+        Get
+            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
+        End Get
+    End Property
+
 End Class

@@ -25,4 +25,8 @@ Partial Public Class remito_linea
     End Property
     Public Property cantidad As Decimal
     Public Property precio As Decimal
+    Public Function FillByremito_linea(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -42,4 +42,8 @@ Partial Public Class rubro
             setAdicional("modificar_precio", value)
         End Set
     End Property
+    Public Function FillByrubro(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -74,4 +74,8 @@ Partial Public Class servicio
             setAdicional("tipo_iva", value)
         End Set
     End Property
+    Public Function FillByservicio(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

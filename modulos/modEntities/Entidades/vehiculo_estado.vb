@@ -12,4 +12,8 @@ Partial Public Class vehiculo_estado
         End Set
     End Property
     Public Property vehiculo_id As Integer
+    Public Function FillByvehiculo_estado(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class
