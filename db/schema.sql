@@ -4,7 +4,6 @@
 -- entidades
 CREATE TABLE `afip_tablas` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `GetListaTiposComprobanteVenta` VARCHAR(255) NULL,
   `codigo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
@@ -558,7 +557,6 @@ CREATE TABLE `cuenta` (
   `acobrar` VARCHAR(255) NULL,
   `ingreso` VARCHAR(255) NULL,
   `descripcion` VARCHAR(255) NULL,
-  `getRoot` VARCHAR(255) NULL,
   `madre_id` INT NOT NULL DEFAULT 0,
   `moneda_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
@@ -618,7 +616,6 @@ CREATE TABLE `ecom_alta` (
 
 CREATE TABLE `empresa` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Sucursales` VARCHAR(255) NULL,
   `condicion_iva` VARCHAR(255) NULL,
   `cuit` VARCHAR(255) NULL,
   `marca` VARCHAR(255) NULL,
@@ -722,7 +719,6 @@ CREATE TABLE `factura` (
   `fe_request` TEXT NULL,
   `fe_response` TEXT NULL,
   `fecha` DATETIME NULL,
-  `getSourceLineas` VARCHAR(255) NULL,
   `id_web` VARCHAR(255) NULL,
   `json` TEXT NULL,
   `marcado` TINYINT(1) NOT NULL DEFAULT 0,
@@ -1608,7 +1604,6 @@ CREATE TABLE `prefactura` (
   `entidad_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
-  `getSourceLineasPrefactura` VARCHAR(255) NULL,
   `json` TEXT NULL,
   `nplstGarantesContratoCtaCte` VARCHAR(255) NULL,
   `nro_prefactura` INT NOT NULL DEFAULT 0,
@@ -2102,7 +2097,6 @@ CREATE TABLE `pto_vta` (
 
 CREATE TABLE `recibo` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `ReturnLastNro` VARCHAR(255) NULL,
   `anulado` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `comunicacion_linea_id` INT NOT NULL DEFAULT 0,

@@ -3,6 +3,5 @@ Imports MySql.Data.MySqlClient
 Partial Public Class afip_tablas
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property GetListaTiposComprobanteVenta As String
     Public Property codigo As String
 End Class

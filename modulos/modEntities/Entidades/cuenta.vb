@@ -6,7 +6,6 @@ Partial Public Class cuenta
     Public Property acobrar As String
     Public Property ingreso As String
     Public Property descripcion As String
-    Public Property getRoot As String
     Public Property madre_id As Integer
     Public Property moneda_id As Integer
 End Class

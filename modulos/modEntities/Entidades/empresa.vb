@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class empresa
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property Sucursales As String
     Public Property condicion_iva As String
     Public Property cuit As String
     Public Property marca As String

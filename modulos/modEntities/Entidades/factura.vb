@@ -118,7 +118,6 @@ Partial Public Class factura
     Public Property fe_request As String
     Public Property fe_response As String
     Public Property fecha As Date
-    Public Property getSourceLineas As String
     Public Property id_web As String
     Public Property json As String
     Public Property lstHojaRutaComprobante As List(Of hoja_ruta_comprobante)

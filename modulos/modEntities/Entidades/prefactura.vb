@@ -59,7 +59,6 @@ Partial Public Class prefactura
     Public Property entidad_id As Integer
     Public Property factura_id As Integer
     Public Property fecha As Date
-    Public Property getSourceLineasPrefactura As String
     Public Property json As String
     Public Property lstMovimiento As List(Of movimiento)
         Get

@@ -11,7 +11,6 @@ Partial Public Class recibo
             SetRef(NameOf(pto_vta_id), value)
         End Set
     End Property
-    Public Property ReturnLastNro As String
     Public Property anulado As Integer
     Public Property cliente_id As Integer
     Public Property comunicacion_linea_id As Integer
