@@ -109,7 +109,6 @@ Partial Public Class factura
         End Set
     End Property
     Public Property UsuarioNombre As String
-    Public Property adicionales As String
     Public Property anulado As Integer
     Public Property cliente_sucursal_id As Integer
     Public Property comunicacion_linea_id As Integer
@@ -119,7 +118,6 @@ Partial Public Class factura
     Public Property fe_request As String
     Public Property fe_response As String
     Public Property fecha As Date
-    Public Property getSourceLineas As String
     Public Property id_web As String
     Public Property json As String
     Public Property lstHojaRutaComprobante As List(Of hoja_ruta_comprobante)
@@ -197,7 +195,7 @@ Partial Public Class factura
     Public Property marcado As Boolean
     Public Property np_id_auxiliar As String
     Public Property nplstGarantesContratoCtaCte As String
-    Public Property nro_factura As Integer
+    Public Property nro_factura As String
     Public Property observacion As String
     Public Property pagado As Boolean
     Public Property prefactura_id As Integer
@@ -350,4 +348,16 @@ Partial Public Class factura
     Public Property importe_neto_gravado As Decimal
     Public Property importe_total As Decimal
     Public Property tipo_comprobante As String
+    Public Function FillByfactura(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
+    ''' <summary>La suma de las líneas y de los impuestos que no están borrados.</summary>
+    Public ReadOnly Property v_TotalFactura As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_Subtotal) +
+                   lst_FacturaImpuesto.Where(Function(i) i.EstadoFila <> "D").Sum(Function(i) i.importe)
+        End Get
+    End Property
+
 End Class

@@ -52,7 +52,6 @@ Partial Public Class prefactura
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property anulada As Boolean
     Public Property baja As Date
     Public Property comunicacion_linea_id As Integer
@@ -60,7 +59,6 @@ Partial Public Class prefactura
     Public Property entidad_id As Integer
     Public Property factura_id As Integer
     Public Property fecha As Date
-    Public Property getSourceLineasPrefactura As String
     Public Property json As String
     Public Property lstMovimiento As List(Of movimiento)
         Get
@@ -121,4 +119,8 @@ Partial Public Class prefactura
             setAdicional("id_cliente_suc", value)
         End Set
     End Property
+    Public Function FillByprefactura(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -69,7 +69,6 @@ Partial Public Class presupuesto_linea
             SetRef(NameOf(servicio_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property contrato_id As Integer
     Public Property servicio_id As Integer
     <TablaDB.NoColumna>
@@ -81,4 +80,8 @@ Partial Public Class presupuesto_linea
             setAdicional("orden", value)
         End Set
     End Property
+    Public Function FillBypresupuesto_linea(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class
