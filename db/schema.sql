@@ -1198,6 +1198,8 @@ CREATE TABLE `movimiento` (
 
 CREATE TABLE `movimiento_cantidad` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `prefactura_id` INT NOT NULL DEFAULT 0,
+  `contrato_id` INT NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `deposito_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
@@ -1207,6 +1209,8 @@ CREATE TABLE `movimiento_cantidad` (
   `usuario_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`prefactura_id`),
+  KEY (`contrato_id`),
   KEY (`deposito_id`),
   KEY (`factura_id`),
   KEY (`movimiento_estado_id`),
@@ -1239,6 +1243,8 @@ CREATE TABLE `movimiento_comprobante` (
 
 CREATE TABLE `movimiento_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1315,6 +1321,7 @@ CREATE TABLE `orden_entrega` (
 
 CREATE TABLE `orden_entrega_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `cantidad_entregada` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `Orden_entrega_id` INT NOT NULL DEFAULT 0,
   `anulada` TINYINT(1) NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -1343,6 +1350,20 @@ CREATE TABLE `orden_entrega_retiro_linea` (
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_entrega_linea_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `orden_id` INT NOT NULL DEFAULT 0,
+  `estado` VARCHAR(255) NULL,
+  `fechahora` DATETIME NULL,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`orden_id`),
+  KEY (`usuario_id`),
+  KEY (`sucursal_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `orden_producto_stk` (
@@ -1554,6 +1575,14 @@ CREATE TABLE `pedido_linea` (
 
 CREATE TABLE `percepcion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `permiso` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1811,6 +1840,7 @@ CREATE TABLE `prepago_vale_linea` (
 
 CREATE TABLE `presupuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
   `vehiculo_estado_presupuesto_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `EquipoEstadoPresupuesto` VARCHAR(255) NULL,
@@ -1904,6 +1934,8 @@ CREATE TABLE `proceso` (
 
 CREATE TABLE `producto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `DescMarc` VARCHAR(255) NULL,
   `MarKa` VARCHAR(255) NULL,
   `StringRubro` VARCHAR(255) NULL,
@@ -2015,6 +2047,7 @@ CREATE TABLE `profesion` (
 
 CREATE TABLE `promocion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha_baja` DATETIME NULL,
   `descripcion` VARCHAR(255) NULL,
   `empresa_id` INT NOT NULL DEFAULT 0,
   `fecha_fin` DATETIME NULL,
@@ -2152,13 +2185,22 @@ CREATE TABLE `relacion` (
 
 CREATE TABLE `remito` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
+  `entidad_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `proveedor_id` INT NOT NULL DEFAULT 0,
   `anulado` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`entidad_id`),
+  KEY (`sucursal_id`),
+  KEY (`proveedor_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `remito_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `deposito_id` INT NOT NULL DEFAULT 0,
+  `anulada` DATETIME NULL,
   `orden_entrega_retiro_linea_id` INT NOT NULL DEFAULT 0,
   `remito_id` INT NOT NULL DEFAULT 0,
   `factura_linea_id` INT NOT NULL DEFAULT 0,
@@ -2167,6 +2209,7 @@ CREATE TABLE `remito_linea` (
   `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`deposito_id`),
   KEY (`orden_entrega_retiro_linea_id`),
   KEY (`remito_id`),
   KEY (`factura_linea_id`),
@@ -2368,6 +2411,7 @@ CREATE TABLE `tipo_producto_calculo` (
 
 CREATE TABLE `trabajo_precio` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
   `moneda_id` INT NOT NULL DEFAULT 0,
   `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `costo` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -2395,10 +2439,21 @@ CREATE TABLE `transferencia_linea` (
 
 CREATE TABLE `usuario` (
   `id` INT NOT NULL,
+  `clave` VARCHAR(255) NULL,
   `usuario` VARCHAR(255) NULL,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `superusuario` TINYINT(1) NOT NULL DEFAULT 0,
   PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `usuario_autorizado` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `permiso_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`usuario_id`),
+  KEY (`permiso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `usuario_comision` (

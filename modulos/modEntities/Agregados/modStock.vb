@@ -103,7 +103,6 @@ Partial Public Class producto_stk
 End Class
 
 Partial Public Class deposito
-    Public Property sucursal_id As Integer
 End Class
 
 Partial Public Class remito
