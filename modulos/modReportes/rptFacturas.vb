@@ -57,6 +57,7 @@ Public Class rptComanda
     Inherits ReporteBase
     Public Sub CargarDatos(f As factura)
         CargarFactura(f, "COMANDA", False)
+        Parametro("Comanda", f.ticket_proforma)
     End Sub
 End Class
 
@@ -160,7 +161,7 @@ Public Class rptOrdenBeneficioV2
 
     ''' <summary>True when the parameter "FORMATO ORDEN BENEFICIO" asks for this layout.</summary>
     Public Shared Function UsarFormato(ordenBeneficio As factura) As Boolean
-        Return parametro.GetValor("FORMATO ORDEN BENEFICIO", "V1", "Formato del reporte de orden de beneficio: V1 o V2.") = "V2"
+        Return modEntities.parametro.GetValor("FORMATO ORDEN BENEFICIO", "V1", "Formato del reporte de orden de beneficio: V1 o V2.") = "V2"
     End Function
 
     Public Sub CargarDatos(ordenBeneficio As factura)
