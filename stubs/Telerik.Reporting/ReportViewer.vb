@@ -84,6 +84,7 @@ Namespace Telerik.ReportViewer.WinForms
             End If
             txtParametros.Lines = parametros.ToArray()
             grilla.DataSource = filas
+            grilla.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
         End Sub
 
         ''' <summary>Asks for a printer and prints the document on it.</summary>
