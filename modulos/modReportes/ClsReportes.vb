@@ -67,7 +67,7 @@ Public Class ClsReportes
             DocumentName = titulo
             Parametro("Debe", lineas.Sum(Function(l) l.debe))
             Parametro("Haber", lineas.Sum(Function(l) l.haber))
-            Filas({"Cuenta", "Comprobante", "Tipo", "Debe", "Haber"}, lineas.Select(Function(l) New Object() {l.cuenta_id, l.comprobante, l.tipo, l.debe, l.haber}))
+            Filas({"Cuenta", "Comprobante", "Vencimiento", "Debe", "Haber"}, lineas.Select(Function(l) New Object() {l.cuenta_id, l.comprobante, l.vencimiento, l.debe, l.haber}))
         End Sub
     End Class
 

@@ -142,8 +142,8 @@ Public Class rptContratoTalririoConfort
         AgregarGarantes(pre.nplstGarantesContratoCtaCte)
     End Sub
 
-    Private Sub AgregarGarantes(garantes As List(Of entidad))
-        For Each g In garantes
+    Private Sub AgregarGarantes(garantes As IEnumerable)
+        For Each g In garantes.OfType(Of entidad)()
             Parametro("Garante", $"{g.ApeyNom} ({g.nro_documento})")
         Next
     End Sub

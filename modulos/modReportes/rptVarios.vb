@@ -48,8 +48,6 @@ Public Class rptSolicitudAltaSocio
         Parametro("Socio", socio.ApeyNom)
         Parametro("CUIL", socio.cuil)
         Parametro("Legajo", socio.legajo)
-        Parametro("Fecha de alta", socio.fecha_alta)
-        Parametro("Mail", socio.v_FirstMail)
     End Sub
 End Class
 
