@@ -1,0 +1,85 @@
+Imports Xunit
+Imports modFiscal
+Imports modFiscal.wsfev1
+
+''' <summary>The ARCA client of modFiscal against the stand-in server (stubs/arca), which the test starts on a free port.</summary>
+Public Class ArcaTests
+    Implements IDisposable
+
+    Private ReadOnly servidor As Process
+    Private ReadOnly datos As String = IO.Path.GetTempFileName
+
+    Public Sub New()
+        Dim dir = AppDomain.CurrentDomain.BaseDirectory
+        Dim exe As String = Nothing
+        While dir IsNot Nothing AndAlso exe Is Nothing
+            Dim c = IO.Path.Combine(dir, "stubs", "arca", "bin", "Debug", "net48", "arca.exe")
+            If IO.File.Exists(c) Then exe = c
+            dir = IO.Path.GetDirectoryName(dir.TrimEnd(IO.Path.DirectorySeparatorChar))
+        End While
+        Assert.True(exe IsNot Nothing, "Falta stubs/arca/bin/Debug/net48/arca.exe: dotnet build stubs/arca/arca.vbproj")
+        IO.File.Delete(datos)
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim puerto = DirectCast(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim mono = Type.GetType("Mono.Runtime") IsNot Nothing
+        servidor = Process.Start(New ProcessStartInfo(If(mono, "mono", exe), $"{If(mono, """" & exe & """ ", "")}{puerto} ""{datos}""") With {.UseShellExecute = False})
+        AFIP_Fe_Param.Url = $"http://127.0.0.1:{puerto}/wsfev1/service.asmx"
+        AFIP_Fe_Param.Cuit = 20123456786
+        Dim fe As New ClsFiscalElectronica
+        For i = 1 To 100
+            If fe.HayConexion Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not servidor.HasExited Then servidor.Kill()
+        IO.File.Delete(datos)
+    End Sub
+
+    Private Shared Function Pedido(nro As Long) As FECAERequest
+        Return New FECAERequest With {.FeCabReq = New FECAECabRequest With {.PtoVta = 3, .CbteTipo = 6},
+            .FeDetReq = {New FECAEDetRequest With {.CbteDesde = nro, .CbteHasta = nro, .CbteFch = Date.Today.ToString("yyyyMMdd"), .ImpTotal = 121, .ImpNeto = 100, .ImpIVA = 21}}}
+    End Function
+
+    <Fact>
+    Public Sub UnSegundoComprobanteRecibeElNumeroSiguiente()
+        Dim fe As New ClsFiscalElectronica
+        Dim ultimo = fe.UltimoAutorizado(3, 6)
+        Assert.Equal(0, ultimo)
+
+        Dim r1 = fe.Solicitar(Pedido(ultimo + 1))
+        Assert.Null(fe.Errmensaje)
+        Dim cae1 = r1.FeDetResp.First.CAE
+        Assert.Equal(14, cae1.Length)
+        Assert.Equal(Date.Today.AddDays(10).ToString("yyyyMMdd"), r1.FeDetResp.First.CAEFchVto)
+
+        Assert.Equal(ultimo + 1, fe.UltimoAutorizado(3, 6))
+        fe.Solicitar(Pedido(ultimo + 2))
+        Assert.Null(fe.Errmensaje)
+        Assert.Equal(ultimo + 2, fe.UltimoAutorizado(3, 6))
+        ' Other types of the same point of sale keep their own numbering.
+        Assert.Equal(0, fe.UltimoAutorizado(3, 1))
+
+        Dim consulta = fe.Consultar(3, 6, ultimo + 1)
+        Assert.Equal(cae1, consulta.CodAutorizacion)
+        Assert.Equal(121D, consulta.ImpTotal)
+    End Sub
+
+    <Fact>
+    Public Sub UnNumeroQueNoEsElSiguienteSeRechaza()
+        Dim fe As New ClsFiscalElectronica
+        fe.Solicitar(Pedido(1))
+        Assert.Null(fe.Errmensaje)
+
+        Dim r = fe.Solicitar(Pedido(3))
+        Assert.Contains("10016", fe.Errmensaje)
+        Assert.Equal("R", r.FeCabResp.Resultado)
+        Assert.Contains("proximo: 2", CType(fe._objFECAEResponse.FeDetResp.First, FEDetResponse).Observaciones.First.Msg)
+        Assert.Equal(1, fe.UltimoAutorizado(3, 6))
+        Assert.Null(fe.Consultar(3, 6, 3))
+        Assert.Contains("602", fe.Errmensaje)
+    End Sub
+End Class
