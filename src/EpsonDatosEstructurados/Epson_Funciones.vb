@@ -8,6 +8,7 @@ Namespace EpsonDatosEstructurados
     ''' TipoDeSalidaImpresa.HojaSuelta and so on.
     ''' </summary>
     Public Structure TipoDeSalidaImpresa
+        Private relleno As Byte
         Const FormularioContinuo As String = "C"
         Const HojaSuelta As String = "S"
     End Structure
@@ -16,6 +17,7 @@ Namespace EpsonDatosEstructurados
     ''' Only one to five copies have named values.
     ''' </summary>
     Public Structure CantidadDeCopias
+        Private relleno As Byte
         Const Una As Integer = 1
         Const Dos As Integer = 2
         Const Tres As Integer = 3
@@ -24,6 +26,7 @@ Namespace EpsonDatosEstructurados
     End Structure
 
     Public Structure FormatoAlmacenarDatos
+        Private relleno As Byte
         Const NoSeRealizaDNFH As String = "C"
         Const SiSeRealizaDNFH As String = "G"
     End Structure
@@ -33,6 +36,7 @@ Namespace EpsonDatosEstructurados
     ''' does not identify its group.
     ''' </summary>
     Public Structure IvaComprador
+        Private relleno As Byte
         Const Inscripto As String = "I"
         Const NoInscripto As String = "R"
         Const NoResponsable As String = "N"
@@ -49,6 +53,7 @@ Namespace EpsonDatosEstructurados
     ''' Each letter here means the same as in IvaComprador.
     ''' </summary>
     Public Structure IvaEmisor
+        Private relleno As Byte
         Const Inscripto As String = "I"
         Const NoInscripto As String = "R"
         Const NoResponsable As String = "N"
@@ -58,22 +63,26 @@ Namespace EpsonDatosEstructurados
     End Structure
 
     Public Structure LineaBienDeUso
+        Private relleno As Byte
         Const Imprime As String = "B"
         Const NoImprimie As String = "N"
     End Structure
 
     Public Structure TipoDeFormulario
+        Private relleno As Byte
         Const Dibuja As String = "P"
         Const PreImpreso As String = "F"
         Const AutoImpreso As String = "A"
     End Structure
 
     Public Structure TipoDeDocumentoFiscal
+        Private relleno As Byte
         Const TicketFactura As String = "T"
         Const NotaCredito As String = "M"
     End Structure
 
     Public Structure LetraDelDocumentoFiscal
+        Private relleno As Byte
         Const LetraA As String = "A"
         Const LetraB As String = "B"
         Const LetraC As String = "C"
@@ -83,12 +92,14 @@ Namespace EpsonDatosEstructurados
     ''' Sizes are kept as text, so compare them as strings.
     ''' </summary>
     Public Structure TamanoDeCaracteres
+        Private relleno As Byte
         Const Diez As String = "10"
         Const Doce As String = "12"
         Const Diecisiete As String = "17"
     End Structure
 
     Public Structure TipoDocumentoComprador
+        Private relleno As Byte
         Const CIUT As String = "CUIT"
         Const CUIL As String = "CUIL"
         Const DNI As String = "DNI"
