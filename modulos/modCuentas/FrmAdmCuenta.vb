@@ -1,0 +1,75 @@
+Imports modEntities
+
+''' <summary>
+''' La cuenta corriente de un cliente: sus comprobantes a cuenta corriente (debe) y sus recibos (haber) con el
+''' saldo acumulado. Se muestra en la pestaña tbpCuenta, que otra pantalla incorpora (Pestaña).
+''' </summary>
+Public Class FrmAdmCuenta
+    Inherits Form
+
+    Public Class Movimiento
+        Public Property Fecha As Date
+        Public Property Comprobante As String
+        Public Property Debe As Decimal
+        Public Property Haber As Decimal
+        Public Property Saldo As Decimal
+    End Class
+
+    Private ReadOnly Cliente As cliente
+    Public WithEvents tbpCuenta As New TabPage With {.Name = "tbpCuenta", .Text = "Cuenta corriente"}
+    Private dgvMovimientos As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .RowHeadersVisible = False,
+                                                     .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill}
+    Private lblSaldo As New Label With {.Dock = DockStyle.Bottom, .AutoSize = False, .Height = 24, .TextAlign = ContentAlignment.MiddleRight}
+    Private WithEvents btnActualizar As New Button With {.Text = "Actualizar", .Dock = DockStyle.Top}
+
+    Public Sub New(ses As ClsVariablesSesion, cli As cliente)
+        Cliente = cli
+        Text = "Cuenta corriente"
+        Size = New Size(700, 420)
+        tbpCuenta.Controls.AddRange({dgvMovimientos, lblSaldo, btnActualizar})
+    End Sub
+
+    ''' <summary>La pestaña con la cuenta, para incorporarla en otra pantalla.</summary>
+    Public ReadOnly Property Pestaña As TabPage
+        Get
+            Return tbpCuenta
+        End Get
+    End Property
+
+    ''' <summary>Lee los movimientos de la cuenta del cliente.</summary>
+    Public Sub Iniciar()
+        Dim lst As New List(Of Movimiento)
+        If Cliente IsNot Nothing AndAlso Cliente.id <> 0 Then
+            For Each f In TablaDB.ClsEntidadAbstract.FillListWhere(Of factura)(Nothing, "entidad_id = @p0 AND anulada = 0", Cliente.id)
+                Dim ctaCte = f.lst_Pago.Where(Function(p) p.Forma_pago.tipo.ToUpper = "CTA CTE").Sum(Function(p) p.importe)
+                If ctaCte = 0 Then Continue For
+                Dim signo = If(f.tipo_factura = "NOTA DE CREDITO", -1, 1)
+                lst.Add(New Movimiento With {.Fecha = f.fecha, .Comprobante = f.tipo_factura & " " & f.nro_factura, .Debe = If(signo > 0, ctaCte, 0), .Haber = If(signo < 0, ctaCte, 0)})
+            Next
+            For Each r In TablaDB.ClsEntidadAbstract.FillListWhere(Of recibo)(Nothing, "cliente_id = @p0 AND anulado = 0", Cliente.id)
+                lst.Add(New Movimiento With {.Fecha = r.fecha, .Comprobante = "RECIBO " & r.nro_recibo, .Haber = r.v_total})
+            Next
+        End If
+        lst = lst.OrderBy(Function(m) m.Fecha).ToList
+        Dim saldo = 0D
+        For Each m In lst
+            saldo += m.Debe - m.Haber
+            m.Saldo = saldo
+        Next
+        dgvMovimientos.DataSource = lst
+        lblSaldo.Text = "Saldo: " & saldo.ToString("N2")
+    End Sub
+
+    Private Sub btnActualizar_Click(sender As Object, e As EventArgs) Handles btnActualizar.Click
+        Iniciar()
+    End Sub
+
+    Private Sub FrmAdmCuenta_Load(sender As Object, e As EventArgs) Handles Me.Load
+        If tbpCuenta.Parent Is Nothing Then
+            Dim tab As New TabControl With {.Dock = DockStyle.Fill}
+            tab.TabPages.Add(tbpCuenta)
+            Controls.Add(tab)
+        End If
+        Iniciar()
+    End Sub
+End Class
