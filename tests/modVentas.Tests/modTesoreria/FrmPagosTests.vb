@@ -1,0 +1,38 @@
+Imports Xunit
+Imports modEntities
+
+Public Class FrmPagosTests
+    Private Shared Function FacturaConPago(faltan As Decimal, ByRef total As Decimal) As factura
+        Dim f As New factura With {.tipo_factura = "VENTA"}
+        f.lst_FacturaLinea.Add(New factura_linea With {.cantidad = 2, .precio = 50, .Factura = f})
+        total = Math.Round(f.v_TotalFactura, 2)
+        f.lst_Pago.Add(New pago With {.importe = total - faltan, .Factura = f})
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub LosPagosDebenCubrirElTotalParaAceptar()
+        BaseDatos.AbrirSesion()
+        Dim total As Decimal
+        Dim f = FacturaConPago(10D, total)
+        Using frm As New modTesoreria.FrmPagos(New List(Of Integer), f, False)
+            Assert.Equal(10D, frm.Faltante)
+            Assert.False(frm.Aceptar())
+            Assert.Null(frm.Tag)
+            frm.Pagos.Add(New pago With {.importe = 10D})
+            Assert.True(frm.Aceptar())
+            Assert.Equal(total, CType(frm.Tag, List(Of pago)).Sum(Function(p) p.importe))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestringidoAAlgunasFormasAceptaPagosParciales()
+        BaseDatos.AbrirSesion()
+        Dim total As Decimal
+        Dim f = FacturaConPago(10D, total)
+        Using frm As New modTesoreria.FrmPagos(New List(Of Integer) From {1}, f, False)
+            Assert.True(frm.Aceptar())
+            Assert.Single(CType(frm.Tag, List(Of pago)))
+        End Using
+    End Sub
+End Class
