@@ -14,7 +14,6 @@ Partial Public Class tarjeta_cupon_gastos
     End Property
     Public Property descripcion As String
     Public Property importe As Decimal
-    Public Property pago_tarjeta_id As Integer
     Public Property porcentaje As Decimal
 End Class
 
@@ -69,31 +68,3 @@ Partial Public Class caja
     Inherits TablaDB.ClsEntidadAbstract
 End Class
 
-Partial Public Class pago_tarjeta
-    Public Property Pago As pago
-        Get
-            Return Ref(Of pago)("pago_id")
-        End Get
-        Set(value As pago)
-            SetRef("pago_id", value)
-        End Set
-    End Property
-    Public Property cupon As Integer
-    Public Property fecha As Date
-    Public Property importe As Decimal
-    Public Property lst_TarjetaCuponGastos As List(Of tarjeta_cupon_gastos)
-        Get
-            Return RefList(Of tarjeta_cupon_gastos)("pago_tarjeta_id")
-        End Get
-        Set(value As List(Of tarjeta_cupon_gastos))
-            SetCache(value)
-        End Set
-    End Property
-    Public Property porcentaje_banco As Decimal
-    Public Property porcentaje_comercio As Decimal
-    Public Property tarjeta_cobro_id As Integer
-End Class
-
-Partial Public Class pago
-    Public Property importe As Decimal
-End Class

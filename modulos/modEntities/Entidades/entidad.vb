@@ -26,7 +26,6 @@ Partial Public Class entidad
         End Set
     End Property
     Public Property nombre As String
-    Public Property nro_documento As Integer
     Public Property localidad_id As Integer
     Public Property Localidad As localidad
         Get
