@@ -108,6 +108,147 @@ Partial Public Class ClsFacturaVta
         End If
     End Sub
 
+#Region "Delicoins Funcionalidad compartida"
+
+    'Si facturaOriginal es nothing, la creo y se la seteo sacada de facturaNC.lst_FacturaLinea.CredDeb.Factura_linea.Factura
+    Public Sub actualizarDelicoinsSimpleCommerce(facturaNC As factura, ByRef strErrores As String,
+                                                  Optional facturaOriginal As factura = Nothing, Optional volverAtras As Boolean = False)
+
+
+        If facturaOriginal Is Nothing Then
+            facturaOriginal = New factura
+            ' First throws if the credit note has no lines. The original invoice is reached
+            ' through the credit link of the first line only.
+            facturaOriginal = facturaNC.lst_FacturaLinea.First.CredDeb.Factura_linea.Factura
+        End If
+
+        actualizarDelicoinsSimpleCommerce(facturaOriginal, facturaNC, strErrores, volverAtras)
+
+        ' strErrores is passed ByRef and only ever added to here. Any error, including one the
+        ' caller brought in, leaves the credit note unmarked, so the update can be tried again.
+        If String.IsNullOrWhiteSpace(strErrores) Then
+            facturaNC.vDelicoinsActualizadosAdic = 1
+            facturaNC.Update(getConn, gettrn)
+        End If
+    End Sub
+
+    Public Sub actualizarDelicoinsSimpleCommerce(facturaOriginal As factura, facturaNC As factura, ByRef strErrores As String, Optional volverAtras As Boolean = False)
+
+        ' Only invoices that came from the web shop have points. For any other invoice nothing is
+        ' sent and strErrores is left untouched.
+        If facturaOriginal.id_web > 0 Then
+
+            Dim delicoinSumados As Decimal? = 0
+            Dim delicoinUsados As Decimal? = 0
+
+            Dim d1 = modWebServices.api_zalritix.getDelicoinsOrderId(facturaOriginal.id_web)
+            delicoinSumados = d1.delicoinsUser.delicoinSumados
+            delicoinUsados = d1.delicoinsUser.delicoinUsados
+
+
+            'Si la factura no tiene importe en reglaNegocio E-commerce, el valor por unidad de importe es 1 delicoin por cada 1 peso
+
+            Dim totalFacturaOriginal As Decimal = If(facturaOriginal.v_TotalFactura <> 0, facturaOriginal.v_TotalFactura, 1)
+
+            ' The nullable check comes first because the service may return no value. Zero points
+            ' means no movement is sent.
+            If delicoinSumados IsNot Nothing AndAlso delicoinSumados <> 0 Then
+                'Delicoins reproducidos en la operacion original(valor que se usa para demas calculos)
+                Dim delicoinsUxImporteEnFacturaOriginal As Decimal
+
+                ' Points per currency unit of the original invoice. For example, 150 points on a
+                ' 3000 invoice gives 0.05, and 0.05 × 3000 gives back 150. So the whole original
+                ' amount is moved, not a share of the credit note.
+                delicoinsUxImporteEnFacturaOriginal = delicoinSumados / totalFacturaOriginal
+
+                Dim importeDeclicoinsOriginales As Decimal
+
+                importeDeclicoinsOriginales = 0
+                If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
+                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
+                Else
+                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
+
+
+                End If
+
+                ' Normally the earned points are taken back (negative). When a failed credit note
+                ' is rolled back (volverAtras), they are given again (positive).
+                Dim d As New ent_zalritix.delicoins With {.userId = d1.delicoinsUser.userId,
+                            .delicoins = If(volverAtras, importeDeclicoinsOriginales, -importeDeclicoinsOriginales)}
+
+                Dim mov As String = ""
+                If volverAtras Then
+                    mov = "NC Fallida"
+                Else
+                    If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
+                        mov = String.Format("POR NC Nro {0}", facturaNC.nro_factura)
+                    Else
+                        mov = String.Format("POR Nro {0}", facturaOriginal.nro_factura)
+                    End If
+                End If
+
+
+                d.descripcion = mov
+
+                d.habilitado = True
+
+                modWebServices.api_zalritix.SendDelicoinUser(d, strErrores)
+            End If
+
+            'Ahora si esta usando los delicoins
+            If delicoinUsados IsNot Nothing AndAlso delicoinUsados <> 0 Then
+                'Delicoins reproducidos en la operacion original(valor que se usa para demas calculos)
+                Dim delicoinsUxImporteEnFacturaOriginal As Decimal
+
+                'Aclaracion no confundir con el factor de conversion convertido a pesos 1Delicoin-n$
+
+                delicoinsUxImporteEnFacturaOriginal = delicoinUsados / totalFacturaOriginal
+
+                Dim importeDeclicoinsOriginales As Decimal
+
+                importeDeclicoinsOriginales = 0
+                If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
+                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
+                Else
+                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
+
+                End If
+
+                ' The signs here are the reverse of earned points. Normally the spent points are
+                ' returned to the user; on rollback they are taken away again.
+                Dim d As New ent_zalritix.delicoins With {.userId = d1.delicoinsUser.userId,
+                            .delicoins = If(volverAtras, -importeDeclicoinsOriginales, importeDeclicoinsOriginales)}
+
+                Dim mov As String = ""
+                If volverAtras Then
+                    mov = "NC Fallida"
+                Else
+                    If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
+                        mov = String.Format("POR NC Nro {0}", facturaNC.nro_factura)
+                    Else
+                        mov = String.Format("POR Nro {0}", facturaOriginal.nro_factura)
+                    End If
+                End If
+
+
+                d.descripcion = mov
+
+                d.habilitado = True
+
+                modWebServices.api_zalritix.SendDelicoinUser(d, strErrores)
+
+
+            End If
+
+        End If
+
+
+    End Sub
+
+
+#End Region
+
     Public Sub ReActivarProductosDadosBaja(ByVal comprobante As String)
         For Each p As producto In lstProdBajaEnNotaCredito
             ' This date marks the product as active again, as the log entry states. The log row is

@@ -219,14 +219,6 @@ Partial Public Class ClsFacturaVta
 
     End Sub
 
-    Class RubroInfo
-        Public Property comision_id As Integer
-        Public Property descripcion As String
-        Public Property objetivo As Decimal
-        Public Property venta As Decimal
-        Public Property rubros As List(Of rubro)
-    End Class
-
     Public Sub FacturasComisionVentasSource(ByRef grilla As DataGridView, lstFact As Object, grillaObj As DataGridView, idSuc As Integer)
 
         Dim lstUsuarios As New List(Of usuario)

@@ -146,7 +146,7 @@ Partial Public Class ClsFacturaVta
                     plOrig.bonificacion = pGLinea.bonificacion
                 End If
                 ' A used deposit is carried only while it is still available.
-                If Not EsSeniaNoDisponible(plOrig, , plOrig.Factura.sucursal_id) Then
+                If Not EsSeniaNoDisponible(plOrig, False, plOrig.Factura.sucursal_id) Then
                     Dim SLin = getLineaSeniaUsada(pflg)
                     If Not SLin Is Nothing AndAlso SLin.id > 0 Then
                         ' The line moves to the invoice and journal entry of the deposit line it
@@ -169,7 +169,7 @@ Partial Public Class ClsFacturaVta
                 If FacturaDeGarantias.tipo_factura = "NOTA DE DEBITO" OrElse (FacturaDeGarantias.tipo_factura = "NOTA DE CREDITO" AndAlso Not FacturaDeGarantias.vEsDevolucion) Then
                     'TODAVIA TIENE QUE IR EL ELSE, YA QUE SI NO RESPETA EL PRECIO MODIFICADO
                     FacturaDeGarantias.lst_FacturaLinea.Add(pGLinea)
-                ElseIf Not EsSeniaNoDisponible(pflg.vFacturaLineaOrigen) Then 'MODIFICADO 2021-08-13
+                ElseIf Not EsSeniaNoDisponible(pflg.vFacturaLineaOrigen, False, 0) Then 'MODIFICADO 2021-08-13
                     FacturaDeGarantias.lst_FacturaLinea.Add(pGLinea)
                 End If
             End If
@@ -437,7 +437,7 @@ Continuar:
                     plOrig.precio = fl.precio
                     plOrig.bonificacion = fl.bonificacion
                 End If
-                If Not EsSeniaNoDisponible(plOrig, , plOrig.Factura.sucursal_id) Then
+                If Not EsSeniaNoDisponible(plOrig, False, plOrig.Factura.sucursal_id) Then
                     Dim SLin = getLineaSeniaUsada(pfl)
                     If Not SLin Is Nothing AndAlso SLin.id > 0 Then
                         fl.v_LibroDiario = SLin.v_LibroDiario
@@ -454,7 +454,7 @@ Continuar:
                 If FacturaDeProductos.tipo_factura = "NOTA DE DEBITO" OrElse (FacturaDeProductos.tipo_factura = "NOTA DE CREDITO" AndAlso Not FacturaDeProductos.vEsDevolucion) Then
                     'TODAVIA TIENE QUE IR EL ELSE, YA QUE SI NO RESPETA EL PRECIO MODIFICADO
                     FacturaDeProductos.lst_FacturaLinea.Add(fl)
-                ElseIf Not EsSeniaNoDisponible(pfl.vFacturaLineaOrigen) Then 'MODIFICADO 2021-08-13
+                ElseIf Not EsSeniaNoDisponible(pfl.vFacturaLineaOrigen, False, 0) Then 'MODIFICADO 2021-08-13
                     FacturaDeProductos.lst_FacturaLinea.Add(fl)
                 End If
             End If

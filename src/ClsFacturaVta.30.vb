@@ -19,19 +19,6 @@ Imports System.Windows.Forms
 
 Partial Public Class ClsFacturaVta
     Inherits ClsMain
-#Region "Relacionales"
-    Public Property Entidad As entidad
-    Public Property Cliente As cliente
-    Public Property Factura As factura
-    Public Property Prefactura As prefactura
-    Public Property Contrato As contrato
-    Public Property Producto As producto
-    Public Property ProductoStk As producto_stk
-    Public ReadOnly Property ServicioSenia As servicio
-    Public Property Presupuesto As presupuesto
-    Public Property Reserva As reserva
-    Public Property lstContratoServicio As List(Of contrato_servicio)
-#End Region
     ''' <summary>
     ''' Factura and Reserva must be set. The branch comes from the session, not from the
     ''' reservation, and the result is always True.

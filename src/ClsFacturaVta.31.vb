@@ -3,12 +3,6 @@ Imports modEntities
 Partial Public Class ClsFacturaVta
     Inherits ClsMain
 
-    Public Property Entidad As entidad
-    Public Property Factura As factura
-    Public Property Prefactura As prefactura
-    Public Property Producto As producto
-    Public Property LstPreFacturas As List(Of prefactura)
-
     ''' <summary>
     ''' With actualizar set, the current draft is only marked as baja and nothing else is written.
     ''' Otherwise a new draft header and all its child rows are inserted from Factura.

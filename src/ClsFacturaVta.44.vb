@@ -118,7 +118,7 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
 
 
     Private Sub ImprimirFormatoComanda(rpt As Telerik.Reporting.Report)
-        If PREVISUALIZAR_IMPRESION_COMANDA = USAR_SI Then
+        If modEntities.parametro.GetValor("PREVISUALIZAR IMPRESION COMANDA", "1", "1=Abre el preview de cómo se imprimirá la comanda; el usuario debe presionar el botón Imprimir. 0=No se previsualiza, se envía directo a imprimir.", ClsEnumerados.Acceso.Solo_Lectura_y_Escritura, "VENTA,REPORTES") = "1" Then
             Dim FrmRep As New FrmConsultaReports
             FrmRep.ReportViewer1.Report = rpt
             FrmRep.MdiParent = ClsVariablesSesion.Instancia.GetMDI()
