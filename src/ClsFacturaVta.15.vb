@@ -308,7 +308,7 @@ Partial Public Class ClsFacturaVta
                     If Not cp.Servicio.vEsTipo("SENIA") OrElse cp.vEsAnticipoUtilizado Then
                         cp.Orden.facturada = True
                         cp.Orden.Update(getConn, gettrn)
-                        Dim sOrden2 As New ClsServicios
+                        Dim sOrden2 As New modServicios.ClsServicios
                         sOrden2.Orden = cp.Orden
                         sOrden2.OrdenLinea.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
                         sOrden2.PersistirLineaOrden("ENTREGADA")
