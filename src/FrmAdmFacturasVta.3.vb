@@ -8,6 +8,16 @@ Imports Telerik.Reporting.Processing
 Partial Public Class FrmAdmFacturasVta
     Inherits System.Windows.Forms.Form
 
+    Dim ClsFV As New ClsFacturaVta
+    Dim ClsEst As New modEstilos.ClsEstilo
+    Dim esHeredada As Boolean = False
+    Dim usaProductoCalculo As Boolean = False
+    Dim usaProductoStock As Boolean = False
+    Dim filtrarPorFechaCreacion As Boolean = False
+    Dim omitirBusquedaAlSeleccionarPestania As Boolean = False
+    Dim colFore As Color, colBack As Color, colSelFore As Color, colSelBack As Color
+    Dim existePlantillaMail As Boolean
+
     Public Sub New()
         existePlantillaMail = ClsEnumerados.Instancia.lstSalutacionPlantillaActiva.Exists(Function(x) x.Salutacion_categoria.vTipoAdic = "FACTURA CLIENTE")
 
