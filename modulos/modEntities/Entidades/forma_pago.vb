@@ -34,4 +34,10 @@ Partial Public Class forma_pago
             setAdicional("id_web", value)
         End Set
     End Property
+    Public Property orden As Integer
+
+    Public Function FillByforma_pago(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class
