@@ -86,7 +86,7 @@ Public Class ClsZalritix
     ''' <summary>La dirección del cliente con el id web de la dirección de la orden; si no existe, se crea en su localidad.</summary>
     Public Shared Function ObtenerCrearClienteSucursal(cli As cliente, dir As address) As cliente_sucursal
         If dir Is Nothing Then Return Nothing
-        Dim loc = localidad.FillListByIdWeb(dir.districtId, ClsVariablesSesion.Instancia.getConn).FirstOrDefault
+        Dim loc = localidad.FillListAll(Of localidad)(ClsVariablesSesion.Instancia.getConn).Find(Function(l) l.vIdWebAdic = dir.districtId)
         If loc Is Nothing Then
             EscribirLinea($"No hay una localidad con id web {dir.districtId} ({dir.districtName}).")
             Return Nothing

@@ -23,7 +23,7 @@ Public Class mp_pago
         Try
             Dim url = mp_pago.Url()
             Dim r = ClsRest.Pedir(Of mercadopago_responseJson)("POST", url & "/orders",
-                        New With {.external_reference = fac.v_PrefijoTipoNro, .total_amount = importe, .title = $"{fac.tipo_factura} {fac.Cliente.ApeyNom}"})
+                        New With {.external_reference = fac.v_PrefijoTipoNro, .total_amount = importe, .title = $"{fac.tipo_factura} {fac.v_PrefijoTipoNro}"})
             Dim espera = CInt(Val(parametro.GetValor("MERCADOPAGO SEGUNDOS ESPERA", "60", "Segundos que se espera el pago de una orden QR de Mercado Pago.", ClsEnumerados.Acceso.Administrador, "WEB")))
             Dim limite = Date.Now.AddSeconds(espera)
             While r.Status = "pending" AndAlso Date.Now < limite

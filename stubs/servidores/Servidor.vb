@@ -162,6 +162,8 @@ Public Module Servidor
                 b("status") = "pending"
                 b("date_created") = DateTime.Now
                 Return Ok(Agregar("mpOrders", "id", b), True)
+            Case "GET mercadopago/orders"
+                Return Ok(New JArray(Lista("mpOrders").OfType(Of JObject).Where(Function(o) q("status") Is Nothing OrElse CStr(o("status")) = q("status"))))
             Case "GET mercadopago/orders/{id}"
                 Dim o = Buscar("mpOrders", "id", id)
                 Return If(o Is Nothing, Falla(404, $"No existe la orden {id}."), Ok(o))
