@@ -29,7 +29,7 @@ Public Class ClsMail
                 msj.IsBodyHtml = cuerpo IsNot Nothing AndAlso cuerpo.TrimStart.StartsWith("<")
                 If adjuntos IsNot Nothing Then
                     For Each a In adjuntos
-                        msj.Attachments.Add(New Attachment(New MemoryStream(a.Value), a.Key))
+                        msj.Attachments.Add(New Attachment(New MemoryStream(a.Value), a.Key, If(a.Key.EndsWith(".pdf", StringComparison.OrdinalIgnoreCase), "application/pdf", "application/octet-stream")))
                     Next
                 End If
                 Using smtp = Cliente()

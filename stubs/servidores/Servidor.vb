@@ -238,6 +238,10 @@ Public Module Servidor
                 Dim expira = DateTime.UtcNow.AddMinutes(30)
                 Lista("tokens").Add(New JObject From {{"token", token}, {"expira", expira}})
                 Return Ok(New JObject From {{"token", token}, {"expira", expira}}, True)
+            Case "POST web/promociones"
+                Dim promo = Buscar("promociones", "productoId", CStr(b("productoId")))
+                If promo IsNot Nothing Then promo.Replace(b) Else Lista("promociones").Add(b)
+                Return Ok(b, True)
             Case "POST web/api/escritorio/promociones/pedido", "POST web/api/escritorio/promociones/factura"
                 Dim tk = Buscar("tokens", "token", If(autorizacion, "").Replace("Bearer ", ""))
                 If tk Is Nothing OrElse CDate(tk("expira")) < DateTime.UtcNow Then Return Falla(401, "Sin autorización.")
