@@ -3,4 +3,120 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cliente
     Inherits entidad
 
+    Public Property AyNCliente As String
+    Public Property baja_cliente As String
+    Public Property cupo As String
+    Public Property lstMail As List(Of mail)
+        Get
+            Return RefList(Of mail)("cliente_id")
+        End Get
+        Set(value As List(Of mail))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lstPresupuesto As List(Of presupuesto)
+        Get
+            Return RefList(Of presupuesto)("cliente_id")
+        End Get
+        Set(value As List(Of presupuesto))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_ClienteClienteCat As List(Of cliente_cliente_cat)
+        Get
+            Return RefList(Of cliente_cliente_cat)("cliente_id")
+        End Get
+        Set(value As List(Of cliente_cliente_cat))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Cliente_sucursal As List(Of cliente_sucursal)
+        Get
+            Return RefList(Of cliente_sucursal)("cliente_id")
+        End Get
+        Set(value As List(Of cliente_sucursal))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Contrato As List(Of contrato)
+        Get
+            Return RefList(Of contrato)("cliente_id")
+        End Get
+        Set(value As List(Of contrato))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Relacion As List(Of relacion)
+        Get
+            Return RefList(Of relacion)("cliente_id")
+        End Get
+        Set(value As List(Of relacion))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Telefono As List(Of telefono)
+        Get
+            Return RefList(Of telefono)("cliente_id")
+        End Get
+        Set(value As List(Of telefono))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property ocupacion_id As Integer
+    Public Property profesion_id As Integer
+    Public Property sucursal_id As Integer
+    Public Property CanalVentaEntidadSucursalId As Integer
+    Public Property ClienteCatB As String
+    Public Property EstadoFila_cliente As String
+    Public Property cobrador As Boolean
+    Public Property identificador_fiscal_codigo As String
+    Public Property legajo As String
+    Public Property lista_precio_id As Integer
+    Public Property lstEntidadCaracteristica As List(Of entidad_caracteristica)
+        Get
+            Return RefList(Of entidad_caracteristica)("cliente_id")
+        End Get
+        Set(value As List(Of entidad_caracteristica))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_ClienteUsuarioSucursal As List(Of cliente_usuario_sucursal)
+        Get
+            Return RefList(Of cliente_usuario_sucursal)("cliente_id")
+        End Get
+        Set(value As List(Of cliente_usuario_sucursal))
+            SetCache(value)
+        End Set
+    End Property
+    ''' <summary>El id de la entidad del cliente (es el mismo id).</summary>
+    <TablaDB.NoColumna>
+    Public Property entidad_id As Integer
+        Get
+            Return id
+        End Get
+        Set(value As Integer)
+            id = value
+        End Set
+    End Property
+
+    ''' <summary>La entidad del cliente: el mismo objeto.</summary>
+    <TablaDB.NoColumna>
+    Public Property Entidad As entidad
+        Get
+            Return Me
+        End Get
+        Set(value As entidad)
+            If value IsNot Nothing Then id = value.id
+        End Set
+    End Property
+
+    Public Function FillBycliente(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
+    Public Function FillByEntidad(entidad_id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(entidad_id, conn)
+    End Function
+
+
 End Class

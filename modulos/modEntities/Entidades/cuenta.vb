@@ -3,4 +3,9 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cuenta
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property acobrar As String
+    Public Property ingreso As String
+    Public Property descripcion As String
+    Public Property madre_id As Integer
+    Public Property moneda_id As Integer
 End Class

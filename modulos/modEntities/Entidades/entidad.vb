@@ -3,4 +3,61 @@ Imports MySql.Data.MySqlClient
 Partial Public Class entidad
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property ApeyNom As String
+    Public Property cuil As String
+    Public Property cuitOdni As String
+    Public Property domicilio As String
+    Public Property fecha_nacimiento As Date
+    Public Property id_web As String
+    Public Property lstEntidadCuenta As List(Of entidad_cuenta)
+        Get
+            Return RefList(Of entidad_cuenta)("entidad_id")
+        End Get
+        Set(value As List(Of entidad_cuenta))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lst_Relacion As List(Of relacion)
+        Get
+            Return RefList(Of relacion)("entidad_id")
+        End Get
+        Set(value As List(Of relacion))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nombre As String
+    Public Property nro_documento As Integer
+    Public Property localidad_id As Integer
+    Public Property Localidad As localidad
+        Get
+            Return Ref(Of localidad)(NameOf(localidad_id))
+        End Get
+        Set(value As localidad)
+            SetRef(NameOf(localidad_id), value)
+        End Set
+    End Property
+    Public Property apellido As String
+    Public Property condicion_iva_id As Integer
+    Public Property razon_social As String
+    Public Property baja As Boolean
+    Public Property iva As String
+
+    ''' <summary>Apellido y nombre.</summary>
+    <TablaDB.NoColumna>
+    Public ReadOnly Property AyN As String
+        Get
+            Return ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>El cliente de la entidad (la misma fila).</summary>
+    Public Property Cliente As cliente
+        Get
+            Return Ref(Of cliente)(NameOf(id))
+        End Get
+        Set(value As cliente)
+            SetCache(value)
+        End Set
+    End Property
+
 End Class

@@ -3,4 +3,26 @@ Imports MySql.Data.MySqlClient
 Partial Public Class orden_producto_stk
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property orden_id As Integer
+    Public Property PresupuestoLinea As presupuesto_linea
+        Get
+            Return Ref(Of presupuesto_linea)(NameOf(presupuesto_linea_id))
+        End Get
+        Set(value As presupuesto_linea)
+            SetRef(NameOf(presupuesto_linea_id), value)
+        End Set
+    End Property
+    Public Property presupuesto_linea_id As Integer
+    Public Property PromocionLinea As promocion_linea
+        Get
+            Return Ref(Of promocion_linea)(NameOf(promocion_linea_id))
+        End Get
+        Set(value As promocion_linea)
+            SetRef(NameOf(promocion_linea_id), value)
+        End Set
+    End Property
+    Public Property cantidad As Decimal
+    Public Property producto_stk_id As Integer
+    Public Property promocion_linea_id As Integer
+    Public Property tipo As String
 End Class

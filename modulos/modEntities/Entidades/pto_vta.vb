@@ -3,4 +3,102 @@ Imports MySql.Data.MySqlClient
 Partial Public Class pto_vta
     Inherits TablaDB.ClsEntidadAbstract
 
+    Public Property PtoVtaFiscal As String
+    Public Property Sucursal As sucursal
+        Get
+            Return Ref(Of sucursal)(NameOf(sucursal_id))
+        End Get
+        Set(value As sucursal)
+            SetRef(NameOf(sucursal_id), value)
+        End Set
+    End Property
+    Public Property conciliado As Boolean
+    Public Property fiscal As Boolean
+    Public Property nro As Integer
+    Public Property sucursal_id As Integer
+    <TablaDB.NoColumna>
+    Public Property vComprobanteFacturaAdic As String
+        Get
+            Return getAdicional("comprobante_factura")
+        End Get
+        Set(value As String)
+            setAdicional("comprobante_factura", value)
+        End Set
+    End Property
+    Public Property descripcion As String
+    <TablaDB.NoColumna>
+    Public Property vComprobanteContratoAdic As String
+        Get
+            Return getAdicional("comprobante_contrato")
+        End Get
+        Set(value As String)
+            setAdicional("comprobante_contrato", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vCopiasDefectoAdic As String
+        Get
+            Return getAdicional("copias_defecto")
+        End Get
+        Set(value As String)
+            setAdicional("copias_defecto", value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vEnviaMailAdic As Boolean
+        Get
+            Return getAdicional("envia_mail") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("envia_mail", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vGuardaPDFAdic As Boolean
+        Get
+            Return getAdicional("guarda_pdf") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("guarda_pdf", If(value, "1", "0"))
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vLimiteFiscalAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("limite_fiscal")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("limite_fiscal", value)
+        End Set
+    End Property
+    Public Property orden As Integer
+
+    Public Property fecha_baja As Date
+
+    ''' <summary>El número del punto de venta con cuatro cifras.</summary>
+    Public ReadOnly Property vNro As String
+        Get
+            Return nro.ToString("0000")
+        End Get
+    End Property
+
+    Public ReadOnly Property vEsFiscal As Boolean
+        Get
+            Return fiscal
+        End Get
+    End Property
+
+    ''' <summary>Si el punto de venta autoriza sus comprobantes en el servicio web de factura electrónica.</summary>
+    Public ReadOnly Property v_FEWebService As Boolean
+        Get
+            Return hasAdicional("TIPO_FACTURA", "E")
+        End Get
+    End Property
+
+    Public ReadOnly Property v_Baja As Boolean
+        Get
+            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
+        End Get
+    End Property
+
 End Class
