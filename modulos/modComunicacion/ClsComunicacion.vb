@@ -10,7 +10,6 @@ Public Class ClsComunicacion
     Public Sub PersistirComunicacion(comunicacionEstadoId As Integer)
         Dim com = Comunicacion_linea.Comunicacion
         If comunicacionEstadoId > 0 Then com.comunicacion_estado_id = comunicacionEstadoId
-        If com.entidad_id = 0 Then com.entidad_id = Comunicacion_linea.entidad_id
         If com.id = 0 Then com.Insert(getConn, gettrn) Else com.Update(getConn, gettrn)
         Comunicacion_linea.comunicacion_id = com.id
         If Comunicacion_linea.id = 0 Then Comunicacion_linea.Insert(getConn, gettrn) Else Comunicacion_linea.Update(getConn, gettrn)

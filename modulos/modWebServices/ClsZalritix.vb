@@ -52,8 +52,8 @@ Public Class ClsZalritix
     ''' <summary>Guarda en la factura el ticket del pago Mobbex de su orden web. Un error sólo se anota.</summary>
     Public Shared Sub ObtenerDatosMobbex(fac As factura)
         Try
-            If fac.vIdWebAdic <= 0 Then Exit Sub
-            Dim ticket = api_zalritix.getOrder(fac.vIdWebAdic).datosAdicionales.jsonMobbex.data.Find(Function(x) x.key = "ticketNo")
+            If Val(fac.vIdWebAdic) <= 0 Then Exit Sub
+            Dim ticket = api_zalritix.getOrder(CInt(Val(fac.vIdWebAdic))).datosAdicionales.jsonMobbex.data.Find(Function(x) x.key = "ticketNo")
             If ticket Is Nothing Then Exit Sub
             fac.setAdicional("mobbex_ticket", ticket.value)
             fac.Update(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)

@@ -6,3 +6,8 @@ Partial Public Class cliente
         Return FillListBy(Of cliente)(conn, "id_web", idWeb)
     End Function
 End Class
+
+Partial Public Class mail
+    ''' <summary>La dirección de mail.</summary>
+    Public Property mail As String
+End Class
