@@ -52,8 +52,8 @@ Public Class ClsZalritix
     ''' <summary>Guarda en la factura el ticket del pago Mobbex de su orden web. Un error sólo se anota.</summary>
     Public Shared Sub ObtenerDatosMobbex(fac As factura)
         Try
-            If fac.vIdWebAdic <= 0 Then Exit Sub
-            Dim ticket = api_zalritix.getOrder(fac.vIdWebAdic).datosAdicionales.jsonMobbex.data.Find(Function(x) x.key = "ticketNo")
+            If Val(fac.vIdWebAdic) <= 0 Then Exit Sub
+            Dim ticket = api_zalritix.getOrder(CInt(Val(fac.vIdWebAdic))).datosAdicionales.jsonMobbex.data.Find(Function(x) x.key = "ticketNo")
             If ticket Is Nothing Then Exit Sub
             fac.setAdicional("mobbex_ticket", ticket.value)
             fac.Update(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
@@ -86,7 +86,7 @@ Public Class ClsZalritix
     ''' <summary>La dirección del cliente con el id web de la dirección de la orden; si no existe, se crea en su localidad.</summary>
     Public Shared Function ObtenerCrearClienteSucursal(cli As cliente, dir As address) As cliente_sucursal
         If dir Is Nothing Then Return Nothing
-        Dim loc = localidad.FillListByIdWeb(dir.districtId, ClsVariablesSesion.Instancia.getConn).FirstOrDefault
+        Dim loc = localidad.FillListAll(Of localidad)(ClsVariablesSesion.Instancia.getConn).Find(Function(l) l.vIdWebAdic = dir.districtId)
         If loc Is Nothing Then
             EscribirLinea($"No hay una localidad con id web {dir.districtId} ({dir.districtName}).")
             Return Nothing
