@@ -94,7 +94,7 @@ Partial Public Class ClsFacturaVta
             ElseIf PagoNew.Forma_pago.tipo.ToUpper = "VALE" Then
                 PagoNew.PagoVale.pago_id = PagoNew.id
                 PagoNew.PagoVale.Insert(getConn, gettrn)
-                For Each pv In PagoNew.PagoVale.lstPagoValeLinea
+                For Each pv As pago_vale_linea In PagoNew.PagoVale.lstPagoValeLinea
                     pv.pago_vale_id = PagoNew.PagoVale.id
                     pv.Insert(getConn, gettrn)
                 Next

@@ -22,7 +22,7 @@ Partial Public Class ClsFacturaVta
     Public Function ModificarNroFactura() As Boolean
 
         Dim n_factura_original As String
-        Dim Fs As Form = loadForm(New FrmIngresar("Indique el Nro de Factura:", "Nro de Factura", Factura.nro_factura, "S", 0, True, True), True)
+        Dim Fs As Form = loadForm(New FrmIngresar("Indique el Nro de Factura:", "Nro de Factura", Factura.nro_factura, "S"c, 0D, True, True), True)
         modEstilos.ClsEstilo.AplicarEstilo(Fs, modEntities.ClsVariablesSesion.Instancia)
 
         If Fs.ShowDialog() = DialogResult.OK Then
@@ -63,7 +63,7 @@ Partial Public Class ClsFacturaVta
                     Factura.nro_factura = nro_factura
                     Factura.pto_vta_id = pto_vta_nuevo.id
                     If MessageBox.Show("Quizás sea necesario cambiar la fecha de la Factura. ¿Desea modificarla?", "Modificar Fecha", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
-                        Dim fs2 As Form = loadForm(New FrmIngresar("Indique la nueva fecha de la Factura:", "Fecha Factura", Factura.fecha, "F", 0, True, True), True)
+                        Dim fs2 As Form = loadForm(New FrmIngresar("Indique la nueva fecha de la Factura:", "Fecha Factura", Factura.fecha, "F"c, 0D, True, True), True)
                         modEstilos.ClsEstilo.AplicarEstilo(fs2, modEntities.ClsVariablesSesion.Instancia)
                         If fs2.ShowDialog() = DialogResult.OK Then
                             Dim nuevaFecha As Date = fs2.Tag
@@ -106,7 +106,7 @@ Partial Public Class ClsFacturaVta
     End Function
 
     Public Function ModificarVencimientoFactura() As Boolean
-        Dim fs As Form = New FrmIngresar("Indique el vencimiento:", "Vencimiento", Factura.vencimiento, "F", 0, True, True)
+        Dim fs As Form = New FrmIngresar("Indique el vencimiento:", "Vencimiento", Factura.vencimiento, "F"c, 0D, True, True)
         modEstilos.ClsEstilo.AplicarEstilo(fs, modEntities.ClsVariablesSesion.Instancia)
         Dim vto_ant = Factura.vencimiento
         If fs.ShowDialog() = DialogResult.OK Then
@@ -143,7 +143,7 @@ Partial Public Class ClsFacturaVta
 
     Public Function ModificarObservacionFactura() As Boolean
 
-        Dim fs As Form = New FrmIngresar("Ingrese una observación:", "Observación", Factura.observacion, "V", 0, True, True)
+        Dim fs As Form = New FrmIngresar("Ingrese una observación:", "Observación", Factura.observacion, "V"c, 0D, True, True)
         modEstilos.ClsEstilo.AplicarEstilo(fs, modEntities.ClsVariablesSesion.Instancia)
         Dim ObservacionVieja As String = Factura.observacion
         If fs.ShowDialog() = DialogResult.OK Then
@@ -387,7 +387,7 @@ Partial Public Class ClsFacturaVta
     Private Function solicitarLoteFiscal(ByRef Fc As modEntities.factura, ByRef PtoVta As modEntities.pto_vta) As Boolean
         Dim Fs As Form
         Dim nomMesesLoteFiscal As String = "MESES ATRAS LOTE FISCAL"
-        Dim valorMesesLoteFiscal As String = modEntities.parametro.GetValor(nomMesesLoteFiscal, "1", "Cantidad de meses hacia atrás con que se puede tomar un lote fiscal para asignarlo a una factura de venta al modificar su Número.", modEntities.ClsEnumerados.Acceso.Público, "VENTA")
+        Dim valorMesesLoteFiscal As String = modEntities.parametro.GetValor(nomMesesLoteFiscal, "1", "Cantidad de meses hacia atrás con que se puede tomar un lote fiscal para asignarlo a una factura de venta al modificar su Número.", modEntities.ClsEnumerados.Acceso.Publico, "VENTA")
 
         ' A non-numeric parameter falls back to 1 month. Positive values are negated for
         ' AddMonths, so "3" becomes -3 and the search covers from three months ago up to today. A

@@ -394,4 +394,9 @@ Partial Public Class ClsFacturaVta
         ctbVta.EntregarChequeContable(cheqMov, Me.Cliente)
     End Sub
 
+    ''' <summary>Lines of the credited invoice that count for its promotions: not deleted and not an advance.</summary>
+    Private Function FacturaNotaCreditoNOEsAnticipo(fl As factura_linea) As Boolean
+        Return fl.EstadoFila <> "D" AndAlso Not fl.vEsAnticipoUtilizado
+    End Function
+
 End Class

@@ -84,7 +84,7 @@ Partial Public Class ClsFacturaVta
         lstEntidadIDs = lstFacturas.Select(Function(f) f.entidad_id).Distinct().ToList()
         lstEntidades = entidad.FillListByEntidadIds(lstEntidadIDs, ClsVariablesSesion.Instancia.getConn)
         lstClientes = cliente.FillListByClienteIds(lstEntidadIDs, ClsVariablesSesion.Instancia.getConn)
-        For Each entidad In lstEntidades
+        For Each entidad As entidad In lstEntidades
             entidad.Cliente = lstClientes.Find(Function(c) c.entidad_id = entidad.id)
         Next
 
@@ -143,7 +143,7 @@ Partial Public Class ClsFacturaVta
             ' without null checks.
             facturaDet.lst_FacturaImpuesto = New List(Of factura_impuesto)
             facturaDet.lst_FacturaExtra = New List(Of factura_extra)
-            For Each facturaLinea In facturaDet.lst_FacturaLinea
+            For Each facturaLinea As factura_linea In facturaDet.lst_FacturaLinea
                 facturaLinea.lst_Factura_Linea_Precio = New List(Of factura_linea_precio)
             Next
         Next
@@ -183,7 +183,7 @@ Partial Public Class ClsFacturaVta
         ' Loads only the latest movements for each stock item on the lines.
         lstMovimiento = movimiento.FillListUltimosByProductoStkIds(lstProductoStkIds, ClsVariablesSesion.Instancia.getConn)
 
-        For Each facturaLinea In lstFacturaLinea
+        For Each facturaLinea As factura_linea In lstFacturaLinea
             facturaLinea.Producto_stk = lstProductoStk.Find(Function(s) s.id = facturaLinea.producto_stk_id)
             facturaLinea.Producto_stk.lst_Movimiento = lstMovimiento.FindAll(Function(m) m.producto_stk_id = facturaLinea.Producto_stk.id)
         Next
@@ -204,12 +204,12 @@ Partial Public Class ClsFacturaVta
 
             Dim query = (From a In lstAuxFacturaEntidadCliente
                          Group Join p In lstPagos On a.a.f.id Equals p.factura_id Into pagosGrp = Group
-                         Select a.a.f.id, a.a.f.entidad_sucursal_id, a.a.f.canal_venta_sucursal_entidad_id, .vFecha = a.a.f.vFecha(tipoFactura),
+                         Select a.a.f.id, a.a.f.entidad_sucursal_id, a.a.f.canal_venta_sucursal_entidad_id, vFecha = a.a.f.vFecha(tipoFactura),
                                 a.a.e.apellido, a.a.e.nombre, a.a.e.razon_social, a.a.f.tipo_factura, a.c.identificador_fiscal_codigo, a.c.cobrador,
-                                .importe_factura = If(cargarImportes, a.a.f.importe_factura, 0),
-                                .importe_neto_gravado = If(cargarImportes, a.a.f.importe_neto_gravado, 0),
-                                .importe_iva_liquidado = If(cargarImportes, a.a.f.importe_iva_liquidado, 0),
-                                .importe_total = If(cargarImportes, a.a.f.importe_total, 0),
+                                importe_factura = If(cargarImportes, a.a.f.importe_factura, 0),
+                                importe_neto_gravado = If(cargarImportes, a.a.f.importe_neto_gravado, 0),
+                                importe_iva_liquidado = If(cargarImportes, a.a.f.importe_iva_liquidado, 0),
+                                importe_total = If(cargarImportes, a.a.f.importe_total, 0),
                                 a.a.f.tipo_comprobante, a.c.CanalVentaEntidadSucursalId, a.a.f.lst_FacturaLinea,
                                 a.a.f.usuario).OrderBy(Function(x) x.vFecha).ToList()
             ' The progress window is closed on both return paths.

@@ -219,6 +219,16 @@ Partial Public Class ClsFacturaVta
 
     End Sub
 
+    ''' <summary>A commission with its categories.</summary>
+    Class bd(Of TComision, TRubros)
+        Public Property Comision As TComision
+        Public Property Rubros As TRubros
+        Public Sub New(comision As TComision, rubros As TRubros)
+            Me.Comision = comision
+            Me.Rubros = rubros
+        End Sub
+    End Class
+
     Public Sub FacturasComisionVentasSource(ByRef grilla As DataGridView, lstFact As Object, grillaObj As DataGridView, idSuc As Integer)
 
         Dim lstUsuarios As New List(Of usuario)

@@ -37,7 +37,7 @@ Partial Public Class ClsFacturaVta
         Dim plusd As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo = "CTA CTE")
         Dim minusd As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo <> "CTA CTE")
 
-        Me.FacturaDeGarantias.EstadoFila = GestionBaseDatos.ERegistro.Creado
+        Me.FacturaDeGarantias.EstadoFila = "N"
         If Prefactura.tipo_factura <> "" Then Me.FacturaDeGarantias.tipo_factura = Prefactura.tipo_factura Else Me.FacturaDeGarantias.tipo_factura = "VENTA"
         Me.FacturaDeGarantias.fecha = Prefactura.fecha
         ' nroFactG must be numeric; CInt throws otherwise.
@@ -80,7 +80,7 @@ Partial Public Class ClsFacturaVta
                 pGLinea.CredDeb.observaciones = pflg.getAdicional("motivo_devolucion")
                 ' When that line can't be returned, the loop ends here. The warranty lines left
                 ' after it are not copied, but the payments below are still built.
-                If Not LineaDisponibleParaDevolucion(pGLinea.CredDeb.Factura_linea, False, , True) Then Exit For
+                If Not LineaDisponibleParaDevolucion(pGLinea.CredDeb.Factura_linea, False, False, True) Then Exit For
 
             End If
             pGLinea.cod_bar = pflg.cod_bar
@@ -297,7 +297,7 @@ Partial Public Class ClsFacturaVta
         ' payments are added.
         FacturaDeGarantias.vencimiento = FacturaDeGarantias.vPrimerPagoCtaCte.vencimiento
 
-        Me.FacturaDeProductos.EstadoFila = GestionBaseDatos.ERegistro.Creado
+        Me.FacturaDeProductos.EstadoFila = "N"
         If Prefactura.tipo_factura <> "" Then Me.FacturaDeProductos.tipo_factura = Prefactura.tipo_factura Else Me.FacturaDeProductos.tipo_factura = "VENTA"
         ' nroFactP must be numeric; CInt throws otherwise.
         Me.FacturaDeProductos.nro_factura = ptoVtaP.vNro & "-" & CerosAIzq(CInt(nroFactP), 8, 0, True)
@@ -333,7 +333,7 @@ Partial Public Class ClsFacturaVta
             If IsNumeric(aux) AndAlso aux > 0 Then
                 fl.CredDeb.factura_linea_id = Val(aux)
                 fl.CredDeb.observaciones = pfl.getAdicional("motivo_devolucion")
-                If Not LineaDisponibleParaDevolucion(fl.CredDeb.Factura_linea, False, , True) Then Exit For
+                If Not LineaDisponibleParaDevolucion(fl.CredDeb.Factura_linea, False, False, True) Then Exit For
             End If
             ' Lines with a deposit or stock item are billed from the reserved deposit in
             ' v_deposito_id and keep their own deposito_id. The parameter is read again for each

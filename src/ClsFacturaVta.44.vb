@@ -174,7 +174,7 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
         Dim nombre As String = String.Format("{0}.pdf", Factura.v_PrefijoTipoNro)
         Dim vFoto As New modEntities.foto
         With vFoto
-            .EstadoFila = ModEstados.pendiente
+            .EstadoFila = "N"
             .setadicional("NOMBRE", nombre)
             .setadicional("PATH", modImagenes.ClsImagenFoto.PathAUtilizar)
             If mensajesPorConsola Then

@@ -35,7 +35,7 @@ Partial Public Class ClsFacturaVta
 
             Dim totalEnPesosFinanciado As Decimal = 0
             Dim totalPorcDescSinIva As Decimal = 0
-            For Each pago In lstPagoCtaCte
+            For Each pago As pago In lstPagoCtaCte
                 totalEnPesosFinanciado += pago.ImportePesos
                 If totalAplicablePorLineaContable <> 0 Then
                     ' Recomputed on each pass from the running sum, so the final value is the

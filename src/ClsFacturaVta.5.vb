@@ -45,7 +45,7 @@ Partial Public Class ClsFacturaVta
                 If Not FacturarConStockNegativo Then
                     ' When negative stock is not allowed, the flag is replaced by whether any
                     ' pending line passes VerificarTipoLineaDePedido.
-                    poseeImpuestoInterno = oPedido.v_lstPedidoLineaPendiente.Exists(AddressOf VerificarTipoLineaDePedido)
+                    poseeImpuestoInterno = oPedido.v_lstPedidoLineaPendiente.Exists(Function(x) VerificarTipoLineaDePedido(x, DepositoId))
                 End If
                 If poseeImpuestoInterno Then
                     'Creo nueva Factura
@@ -116,7 +116,7 @@ Partial Public Class ClsFacturaVta
                     Factura.Insert(getConn, gettrn)
                     lstFactura.Add(Factura)
                     ' Agrego las Lineas
-                    For Each det In oPedido.v_lstPedidoLineaPendiente.FindAll(AddressOf VerificarTipoLineaDePedido).OrderBy(Function(x) x.vOrdenAdic).ThenBy(Function(x) (x.promocion_linea_id > 0 And x.producto_id = 0)).ToList 'Permite que se agreguen primero, los registros de la promo que no posean abiertos
+                    For Each det In oPedido.v_lstPedidoLineaPendiente.FindAll(Function(x) VerificarTipoLineaDePedido(x, DepositoId)).OrderBy(Function(x) x.vOrdenAdic).ThenBy(Function(x) (x.promocion_linea_id > 0 And x.producto_id = 0)).ToList 'Permite que se agreguen primero, los registros de la promo que no posean abiertos
                         If Not FacturarConStockNegativo Then
                             If det.producto_id > 0 Then
                                 If det.cantidad > det.Producto.v_ProductoCantidadSucursalDeposito(DepositoId).cantidad Then
@@ -377,4 +377,9 @@ Partial Public Class ClsFacturaVta
         End Try
 
     End Sub
+    ''' <summary>A pending order line is invoiced when it moves no stock or its product has stock in the deposit.</summary>
+    Private Function VerificarTipoLineaDePedido(pl As pedido_linea, depositoId As Integer) As Boolean
+        Return pl.producto_id = 0 OrElse pl.Producto.v_ProductoCantidadSucursalDeposito(depositoId).cantidad > 0
+    End Function
+
 End Class
