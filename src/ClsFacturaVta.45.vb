@@ -276,4 +276,14 @@ Partial Public Class ClsFacturaVta
 #End Region
 
 
+    ''' <summary>Breaks a text into lines of at most largo characters, so a long description prints on several lines.</summary>
+    Private Function cutString(texto As String, largo As Integer) As String
+        If String.IsNullOrEmpty(texto) OrElse texto.Length <= largo Then Return texto
+        Dim lineas As New List(Of String)
+        For i = 0 To texto.Length - 1 Step largo
+            lineas.Add(texto.Substring(i, Math.Min(largo, texto.Length - i)))
+        Next
+        Return String.Join(vbCrLf, lineas)
+    End Function
+
 End Class

@@ -97,7 +97,7 @@ Partial Public Class ClsFacturaVta
     ''' Modificable hasta que pase el dia de cierre de IVA
     ''' </summary>
     Public Function PeriodoIvaModificable(fecha As Date) As Boolean
-        Dim strIvaDiaCierre = parametro.GetValor("DIA CIERRE IVA VENTA", , , ClsEnumerados.Acceso.SoloAdministrador, "CONTABLE")
+        Dim strIvaDiaCierre = parametro.GetValor("DIA CIERRE IVA VENTA", "", "", ClsEnumerados.Acceso.SoloAdministrador, "CONTABLE")
         Dim diaCierreIva As Integer
         Dim diaIva As Date
         Dim hoy = FechaHoy

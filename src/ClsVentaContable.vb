@@ -547,7 +547,7 @@ Public Class ClsVentaContable
                     ' only the pending instalments of the earlier invoice are reversed. Otherwise,
                     ' new instalment entries are built as for a sale.
                     If Factura.tipo_factura = "NOTA DE CREDITO" Then
-                        ncRevierteCtaCte = "1" = parametro.GetValor("NC REVIERTE CTA CTE", "0", "1= Hace el asiento contable de una NC con la nueva lógica, donde sólo se revierte la parte pendiente de la Cta Cte. 0=Funciona como siempre, creando nuevos registros de Cta Cte que deben vincularse luego con un recibo.", 1, "CONTABLE")
+                        ncRevierteCtaCte = "1" = parametro.GetValor("NC REVIERTE CTA CTE", "0", "1= Hace el asiento contable de una NC con la nueva lógica, donde sólo se revierte la parte pendiente de la Cta Cte. 0=Funciona como siempre, creando nuevos registros de Cta Cte que deben vincularse luego con un recibo.", CType(1, ClsEnumerados.Acceso), "CONTABLE")
 
                         ' The FacturaOrig getter never returns Nothing, so id <> 0 is what shows
                         ' whether an original was passed. Without an original, reversal is
@@ -578,7 +578,7 @@ Public Class ClsVentaContable
                             Dim lstDifNC As List(Of libro_diario) = MarcasAnterior
 
                             ' Ignorar los intereses, si es "IVA Real"
-                            If "1" <> parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", 1, "CONTABLE,VENTA") Then
+                            If "1" <> parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", CType(1, ClsEnumerados.Acceso), "CONTABLE,VENTA") Then
                                 Dim ctasIntFin = ClsEnumerados.Instancia.lst_PlanesFinanciacion.FindAll(Function(x) x.cuenta_interes_id > 0).Select(Function(x) x.cuenta_interes_id).ToList()
                                 lstDifNC = lstDifNC.FindAll(Function(x) Not ctasIntFin.Contains(x.cuenta_id))
                             End If
