@@ -3,9 +3,10 @@ Imports MySql.Data.MySqlClient
 Partial Public Class empresa
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property Sucursales As String
     Public Property condicion_iva As String
     Public Property cuit As String
     Public Property marca As String
     Public Property razonsocial As String
+    Public Property nombre As String
+
 End Class
