@@ -37,7 +37,7 @@ Partial Public Class ClsFacturaVta
         Dim plusd As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo = "CTA CTE")
         Dim minusd As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo <> "CTA CTE")
 
-        Me.FacturaDeGarantias.EstadoFila = GestionBaseDatos.ERegistro.Creado
+        Me.FacturaDeGarantias.EstadoFila = "N"
         If Prefactura.tipo_factura <> "" Then Me.FacturaDeGarantias.tipo_factura = Prefactura.tipo_factura Else Me.FacturaDeGarantias.tipo_factura = "VENTA"
         Me.FacturaDeGarantias.fecha = Prefactura.fecha
         ' nroFactG must be numeric; CInt throws otherwise.
@@ -80,7 +80,7 @@ Partial Public Class ClsFacturaVta
                 pGLinea.CredDeb.observaciones = pflg.getAdicional("motivo_devolucion")
                 ' When that line can't be returned, the loop ends here. The warranty lines left
                 ' after it are not copied, but the payments below are still built.
-                If Not LineaDisponibleParaDevolucion(pGLinea.CredDeb.Factura_linea, False, , True) Then Exit For
+                If Not LineaDisponibleParaDevolucion(pGLinea.CredDeb.Factura_linea, False, False, True) Then Exit For
 
             End If
             pGLinea.cod_bar = pflg.cod_bar
@@ -146,7 +146,7 @@ Partial Public Class ClsFacturaVta
                     plOrig.bonificacion = pGLinea.bonificacion
                 End If
                 ' A used deposit is carried only while it is still available.
-                If Not EsSeniaNoDisponible(plOrig, , plOrig.Factura.sucursal_id) Then
+                If Not EsSeniaNoDisponible(plOrig, False, plOrig.Factura.sucursal_id) Then
                     Dim SLin = getLineaSeniaUsada(pflg)
                     If Not SLin Is Nothing AndAlso SLin.id > 0 Then
                         ' The line moves to the invoice and journal entry of the deposit line it
@@ -169,7 +169,7 @@ Partial Public Class ClsFacturaVta
                 If FacturaDeGarantias.tipo_factura = "NOTA DE DEBITO" OrElse (FacturaDeGarantias.tipo_factura = "NOTA DE CREDITO" AndAlso Not FacturaDeGarantias.vEsDevolucion) Then
                     'TODAVIA TIENE QUE IR EL ELSE, YA QUE SI NO RESPETA EL PRECIO MODIFICADO
                     FacturaDeGarantias.lst_FacturaLinea.Add(pGLinea)
-                ElseIf Not EsSeniaNoDisponible(pflg.vFacturaLineaOrigen) Then 'MODIFICADO 2021-08-13
+                ElseIf Not EsSeniaNoDisponible(pflg.vFacturaLineaOrigen, False, 0) Then 'MODIFICADO 2021-08-13
                     FacturaDeGarantias.lst_FacturaLinea.Add(pGLinea)
                 End If
             End If
@@ -297,7 +297,7 @@ Partial Public Class ClsFacturaVta
         ' payments are added.
         FacturaDeGarantias.vencimiento = FacturaDeGarantias.vPrimerPagoCtaCte.vencimiento
 
-        Me.FacturaDeProductos.EstadoFila = GestionBaseDatos.ERegistro.Creado
+        Me.FacturaDeProductos.EstadoFila = "N"
         If Prefactura.tipo_factura <> "" Then Me.FacturaDeProductos.tipo_factura = Prefactura.tipo_factura Else Me.FacturaDeProductos.tipo_factura = "VENTA"
         ' nroFactP must be numeric; CInt throws otherwise.
         Me.FacturaDeProductos.nro_factura = ptoVtaP.vNro & "-" & CerosAIzq(CInt(nroFactP), 8, 0, True)
@@ -333,7 +333,7 @@ Partial Public Class ClsFacturaVta
             If IsNumeric(aux) AndAlso aux > 0 Then
                 fl.CredDeb.factura_linea_id = Val(aux)
                 fl.CredDeb.observaciones = pfl.getAdicional("motivo_devolucion")
-                If Not LineaDisponibleParaDevolucion(fl.CredDeb.Factura_linea, False, , True) Then Exit For
+                If Not LineaDisponibleParaDevolucion(fl.CredDeb.Factura_linea, False, False, True) Then Exit For
             End If
             ' Lines with a deposit or stock item are billed from the reserved deposit in
             ' v_deposito_id and keep their own deposito_id. The parameter is read again for each
@@ -437,7 +437,7 @@ Continuar:
                     plOrig.precio = fl.precio
                     plOrig.bonificacion = fl.bonificacion
                 End If
-                If Not EsSeniaNoDisponible(plOrig, , plOrig.Factura.sucursal_id) Then
+                If Not EsSeniaNoDisponible(plOrig, False, plOrig.Factura.sucursal_id) Then
                     Dim SLin = getLineaSeniaUsada(pfl)
                     If Not SLin Is Nothing AndAlso SLin.id > 0 Then
                         fl.v_LibroDiario = SLin.v_LibroDiario
@@ -454,7 +454,7 @@ Continuar:
                 If FacturaDeProductos.tipo_factura = "NOTA DE DEBITO" OrElse (FacturaDeProductos.tipo_factura = "NOTA DE CREDITO" AndAlso Not FacturaDeProductos.vEsDevolucion) Then
                     'TODAVIA TIENE QUE IR EL ELSE, YA QUE SI NO RESPETA EL PRECIO MODIFICADO
                     FacturaDeProductos.lst_FacturaLinea.Add(fl)
-                ElseIf Not EsSeniaNoDisponible(pfl.vFacturaLineaOrigen) Then 'MODIFICADO 2021-08-13
+                ElseIf Not EsSeniaNoDisponible(pfl.vFacturaLineaOrigen, False, 0) Then 'MODIFICADO 2021-08-13
                     FacturaDeProductos.lst_FacturaLinea.Add(fl)
                 End If
             End If
