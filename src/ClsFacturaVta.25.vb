@@ -219,12 +219,14 @@ Partial Public Class ClsFacturaVta
 
     End Sub
 
-    Class RubroInfo
-        Public Property comision_id As Integer
-        Public Property descripcion As String
-        Public Property objetivo As Decimal
-        Public Property venta As Decimal
-        Public Property rubros As List(Of rubro)
+    ''' <summary>A commission with its categories.</summary>
+    Class bd(Of TComision, TRubros)
+        Public Property Comision As TComision
+        Public Property Rubros As TRubros
+        Public Sub New(comision As TComision, rubros As TRubros)
+            Me.Comision = comision
+            Me.Rubros = rubros
+        End Sub
     End Class
 
     Public Sub FacturasComisionVentasSource(ByRef grilla As DataGridView, lstFact As Object, grillaObj As DataGridView, idSuc As Integer)
