@@ -298,7 +298,7 @@ Partial Public Class ClsVentaAgilProdCant
 
             With Fac
                 If .tipo_factura = "VENTA" OrElse .vEsDevolucion OrElse .tipo_factura = "PAGO IMPUESTO" Then
-                    res = ModificarPagosVentaONCDevolucion(Fac)
+                    res = ModificarPagosVentaONCDevolucion(Fac, Nothing)
                 Else
                     Dim f As New FrmNotaCD(Fac)
                     f.ShowDialog()

@@ -163,7 +163,7 @@ Partial Public Class FrmNotaCD
                         ' rolls all of it back.
                         Cls.IniciarTrn()
                         Try
-                            PersistirLotesTarjetas()
+                            Cls.PersistirLotesTarjetas()
                             Cls.PersistirFacturaSoloPagos()
 
                             'FISCAL
@@ -278,7 +278,7 @@ Partial Public Class FrmNotaCD
                                     Try
                                         With Cls.Factura
                                             '2. FISCAL
-                                            PersistirLotesTarjetas()
+                                            Cls.PersistirLotesTarjetas()
                                             Cls.PersistirLoteFiscal()
 
                                             'Persistir Comunicacion
