@@ -421,7 +421,7 @@ Public Class ClsNotaCreditoDebito
                     If credDebTipo.cuenta_id > 0 Then
                         ctaHaber = credDebTipo.cuenta_id
                     Else
-                        ctaHaber = CType(linea.Producto_stk, producto).Rubro.Cuenta.ingreso
+                        ctaHaber = linea.Producto_stk.Rubro.Cuenta.ingreso
                     End If
                 End If
                 ' Net amount is the subtotal less VAT, e.g. 121 - 21 = 100. This entry uses the
