@@ -1,0 +1,115 @@
+Imports modEntities
+Imports Xunit
+
+''' <summary>Los trabajos de ClsFacturaVta como los llaman las pantallas: factura, nota de crédito, anulación y prefactura.</summary>
+Public Class ClsFacturaVtaTests
+
+    Private Shared Function Existencia(productoId As Integer) As Decimal
+        Dim pc = TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(Nothing, "producto_id", productoId, "deposito_id", 1).FirstOrDefault
+        Return If(pc Is Nothing, 0D, pc.cantidad)
+    End Function
+
+    ''' <summary>Un producto con 10 unidades en el depósito 1 y un cliente, como los que elige la pantalla de venta.</summary>
+    Private Shared Function NuevaVenta(ByRef prod As producto) As factura
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        prod = New producto With {.descripcion = "PRUEBA VENTA", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 1)
+        Dim cli As New cliente With {.nombre = "CLIENTE PRUEBA", .ApeyNom = "CLIENTE PRUEBA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1,
+                                     .usuario_id = 1, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+        fac.lst_FacturaLinea = New List(Of factura_linea) From {
+            New factura_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D, .iva = 21D, .deposito_id = 1}}
+        fac.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 242D}}
+        Return fac
+    End Function
+
+    Private Shared Function Facturar(fac As factura) As ClsFacturaVta
+        Dim cls As New ClsFacturaVta With {.Factura = fac}
+        cls.IniciarTrn()
+        cls.PersistirFacturaVenta(False)
+        cls.gettrn.Commit()
+        Return cls
+    End Function
+
+    <Fact>
+    Public Sub LaFacturaGuardaLineasPagoStockYAsiento()
+        Dim prod As producto = Nothing
+        Dim fac = Facturar(NuevaVenta(prod)).Factura
+
+        Dim guardada As New factura
+        guardada.FillByfactura(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Single(guardada.lst_FacturaLinea)
+        Assert.Equal(242D, guardada.lst_Pago.Sum(Function(p) p.importe))
+        Assert.Equal(8D, Existencia(prod.id))
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", fac.proceso_id)
+        Assert.NotEmpty(asiento)
+        Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
+    End Sub
+
+    <Fact>
+    Public Sub LaNotaDeCreditoDevuelveLaMercaderiaDeLaFactura()
+        Dim prod As producto = Nothing
+        Dim fac = Facturar(NuevaVenta(prod)).Factura
+
+        Dim cls As New ClsFacturaVta
+        cls.NotaFromFactura("CREDITO", fac, True)
+        cls.IniciarTrn()
+        cls.PersistirNotaCredito()
+        cls.gettrn.Commit()
+
+        Dim notas = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", fac.entidad_id, "tipo_factura", "NOTA DE CREDITO")
+        Assert.Single(notas)
+        Assert.Equal(fac.lst_FacturaLinea.First.id, notas(0).lst_FacturaLinea.First.CredDeb.factura_linea_id)
+        Assert.Equal(10D, Existencia(prod.id))
+    End Sub
+
+    <Fact>
+    Public Sub LaAnulacionMarcaLaFacturaYReponeElStock()
+        Dim prod As producto = Nothing
+        Dim cls = Facturar(NuevaVenta(prod))
+
+        cls.IniciarTrn()
+        cls.AnularFactura(DepositoProdSinOTId:=1, strMotivo:="PRUEBA")
+        cls.gettrn.Commit()
+
+        Dim anulada As New factura
+        anulada.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.True(anulada.anulado > 0)
+        Assert.Equal(10D, Existencia(prod.id))
+    End Sub
+
+    <Fact>
+    Public Sub LaPrefacturaSeConvierteEnFactura()
+        Dim prod As producto = Nothing
+        Dim venta = NuevaVenta(prod)
+        Dim pre As New ClsFacturaVta With {.Factura = venta}
+        With pre.Prefactura
+            .entidad_id = venta.entidad_id
+            .sucursal_id = 1
+            .usuario_id = 1
+            .fecha = ClsMain.FechaHoy
+            .tipo_factura = "VENTA"
+        End With
+        pre.IniciarTrn()
+        pre.PersistirPrefactura()
+        pre.gettrn.Commit()
+
+        Dim cls As New ClsFacturaVta
+        cls.Prefactura.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.True(cls.CargarFacturaFromPrefactura(True))
+        cls.Factura.pto_vta_id = 1
+        cls.IniciarTrn()
+        cls.PersistirFacturaVenta(False)
+        cls.UpdatePrefacturaFacturada()
+        cls.gettrn.Commit()
+
+        Dim prefacturada As New prefactura
+        prefacturada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(cls.Factura.id, prefacturada.factura_id)
+        Assert.Single(cls.Factura.lst_FacturaLinea)
+    End Sub
+End Class
