@@ -44,7 +44,6 @@ Partial Public Class prefactura_linea
             SetRef(NameOf(producto_stk_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property bonificacion As Decimal
     Public Property cantidad As Decimal
     Public Property cod_bar As String
@@ -80,6 +79,31 @@ Partial Public Class prefactura_linea
         End Get
         Set(value As Integer)
             setAdicional("garantia_producto_id", value)
+        End Set
+    End Property
+    Public Property Orden As orden
+        Get
+            Return Ref(Of orden)(NameOf(orden_id))
+        End Get
+        Set(value As orden)
+            SetRef(NameOf(orden_id), value)
+        End Set
+    End Property
+    Public Property Servicio As servicio
+        Get
+            Return Ref(Of servicio)(NameOf(servicio_id))
+        End Get
+        Set(value As servicio)
+            SetRef(NameOf(servicio_id), value)
+        End Set
+    End Property
+    <TablaDB.NoColumna>
+    Public Property vFacturaAnticipoAdic As Decimal
+        Get
+            Return CDec(Val(getAdicional("factura_anticipo")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("factura_anticipo", value)
         End Set
     End Property
 End Class
