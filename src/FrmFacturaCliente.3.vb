@@ -508,6 +508,121 @@ Partial Public Class FrmFacturaCliente
         End If
     End Sub
 
+    Private Sub FrmFacturaCliente_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ClsEstilo.AplicarEstilo(Me, ClsVariablesSesion.Instancia)
+        colorFore = dgvLineas.DefaultCellStyle.ForeColor
+        colorBack = dgvLineas.DefaultCellStyle.BackColor
+        colorSelFore = dgvLineas.DefaultCellStyle.SelectionForeColor
+        colorSelBack = dgvLineas.DefaultCellStyle.SelectionBackColor
+
+        lblTitulo.Text = Globalization.CultureInfo.CurrentCulture.TextInfo.ToTitleCase(Cls.Factura.tipo_factura.ToLower)
+        dtpFecha.Value = ClsMain.FechaHoy
+
+        With cbxVendedor
+            .DisplayMember = "ApeyNom"
+            .ValueMember = "id"
+            .DataSource = ClsEnumerados.Instancia.lst_UsuariosSucursalActivos
+            .SelectedValue = Cls.Factura.usuario_id
+            .Enabled = False
+        End With
+        cbxAjustaAncho(cbxVendedor)
+
+        dgvLineas.AutoGenerateColumns = False
+        dgvPago.AutoGenerateColumns = False
+        bgsPagos.DataSource = Cls.Factura.lst_Pago
+        dgvPago.DataSource = bgsPagos
+
+        CargarTipoYPtoVta()
+        ActualizarLineas()
+
+        ' Sin cliente (la pantalla abierta desde el menú), se lo pide apenas se muestra.
+        If Cls.Factura.entidad_id = 0 Then tmrAbrir.Start()
+    End Sub
+
+    Private Sub CargarTipoYPtoVta()
+        If Cls.Factura.conciliado Then
+            cbxTipo.DataSource = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva,
+                                                          Cls.Factura.Entidad.iva, Cls.Factura.tipo_factura = "VENTA",
+                                                          False, True, True, True)
+        Else
+            cbxTipo.DataSource = Nothing
+            cbxTipo.Items.Clear()
+            cbxTipo.Items.Add("X")
+            cbxTipo.SelectedIndex = 0
+        End If
+
+        With cbxPtoVta
+            .ValueMember = "id"
+            .DisplayMember = "vNro"
+            .DataSource = ClsEnumerados.Instancia.lstPtoVtaSucursal.FindAll(Function(pv) pv.conciliado = Cls.Factura.conciliado)
+            cbxAjustaAncho(cbxPtoVta)
+        End With
+        cbxTipo_SelectedIndexChanged(cbxPtoVta, Nothing)
+    End Sub
+
+    Private Sub tmrAbrir_Tick(sender As Object, e As EventArgs) Handles tmrAbrir.Tick
+        tmrAbrir.Stop()
+        Dim frm As Form = ClsPermisos.loadForm(New modEntidad.DlgCliente, True)
+        If frm.ShowDialog = DialogResult.OK Then
+            Dim cli As cliente = frm.Tag
+            With Cls.Factura
+                .Cliente = cli
+                .Entidad = cli
+                .entidad_id = cli.id
+            End With
+            Text = lblTitulo.Text & " - " & cli.ApeyNom
+            CargarTipoYPtoVta()
+            btnModificarCliente_Validating(btnModificarCliente, Nothing)
+        Else
+            Close()
+        End If
+    End Sub
+
+    Private Sub cbxPtoVta_Validating(sender As Object, e As CancelEventArgs) Handles cbxPtoVta.Validating
+        If cbxPtoVta.SelectedItem Is Nothing Then
+            erpError.SetError(cbxPtoVta, "Debe indicar el Punto de Venta")
+            e.Cancel = True
+        Else
+            erpError.SetError(cbxPtoVta, Nothing)
+        End If
+    End Sub
+
+    Private Sub cbxTipo_Validating(sender As Object, e As CancelEventArgs) Handles cbxTipo.Validating
+        ' Las facturas A necesitan el CUIT válido del cliente.
+        If cbxTipo.Text = "" Then
+            erpError.SetError(cbxTipo, "Debe indicar el tipo de comprobante")
+            e.Cancel = True
+        ElseIf cbxTipo.Text = "A" AndAlso Not FuncUtiles.CuitValido(Cls.Factura.Cliente.cuil) Then
+            erpError.SetError(cbxTipo, "El cliente tiene un CUIT no valido")
+            e.Cancel = True
+        Else
+            erpError.SetError(cbxTipo, Nothing)
+        End If
+    End Sub
+
+    Private Sub dtpFecha_Validating(sender As Object, e As CancelEventArgs) Handles dtpFecha.Validating
+        If dtpFecha.Value.Date > ClsMain.FechaHoy.Date Then
+            erpError.SetError(dtpFecha, "La fecha del comprobante no puede ser superior a hoy")
+            e.Cancel = True
+        Else
+            erpError.SetError(dtpFecha, Nothing)
+        End If
+    End Sub
+
+    Private Sub txtNroFact_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtNroFact.KeyPress
+        ' Sólo dígitos.
+        If Not Char.IsDigit(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar) Then e.Handled = True
+    End Sub
+
+    Private Sub txtNroFact_Validating(sender As Object, e As CancelEventArgs) Handles txtNroFact.Validating
+        ' El número se exige una vez que se intentó guardar: antes se puede dejar el campo libremente.
+        If intentaGuardar AndAlso (Not IsNumeric(txtNroFact.Text) OrElse CLng(txtNroFact.Text) = 0) Then
+            erpError.SetError(txtNroFact, "Indique el número del comprobante")
+            e.Cancel = True
+        Else
+            erpError.SetError(txtNroFact, Nothing)
+        End If
+    End Sub
 #End Region
 
 End Class

@@ -130,6 +130,160 @@ Partial Public Class FrmFacturaCliente
             Cls.FacturaLinea = Nothing
         End If
     End Sub
+    ''' <summary>Vuelve a armar la grilla de líneas desde la factura y recalcula los totales.</summary>
+    Private Sub ActualizarLineas()
+        Cls.ActualizarGrilla(dgvLineas)
+        CalcularTotalPago()
+    End Sub
+
+    Private Sub btnAgregarDesc_Click(sender As Object, e As EventArgs) Handles btnAgregarDesc.Click
+        If dgvLineas.SelectedRows.Count = 1 AndAlso ClsPermisos.EstaAutorizadoPara(ClsVariablesSesion.Instancia.Usuario, "MODIFICAR DESCRIPCION DE LINEA", True) Then
+            Dim frm As New FrmIngresar("Ingrese la nueva descripción:", "Descripción", Cls.FacturaLinea.descripcion, "S"c, 0, True, False)
+            ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
+            If frm.ShowDialog = DialogResult.OK Then
+                ' La descripción va a todas las unidades que agrupa la fila.
+                For Each fl As factura_linea In dgvLineas.CurrentRow.Cells(colLstLineas.Index).Value
+                    fl.descripcion = frm.Tag
+                Next
+                ActualizarLineas()
+            End If
+        End If
+    End Sub
+
+    Private Sub txtCodigoProducto_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtCodigoProducto.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then
+            e.Handled = True
+            btnBuscarProductoStk_Click(sender, e)
+        End If
+    End Sub
+
+    Private Sub btnBuscarProductoStk_Click(sender As Object, e As EventArgs) Handles btnBuscarProductoStk.Click
+        Dim listaPrecioId As Integer = Cls.Factura.Cliente.IdListaPrecioEnSucursal()
+        If listaPrecioId = 0 Then listaPrecioId = cfg_Configuracion.Param_LISTA_PRECIO_DEFECTO.id
+        Dim frm As Form = New modStock.DlgProductoExistencias(npProductoExistencia.GetBlackList(Cls.Factura), True, txtCodigoProducto.Text.Trim, True, Nothing,
+                                                              True, True, False, cfg_Configuracion.Param_PERMITE_VENTA_SIN_STOCK, True,
+                                                              1D, Nothing, False, False, Nothing, listaPrecioId, False, False, "", False)
+        If frm.ShowDialog = DialogResult.OK Then
+            For Each pe As npProductoExistencia In CType(frm.Tag, List(Of npProductoExistencia))
+                Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1,
+                                                  .Producto = pe.Producto, .producto_id = pe.Producto.id,
+                                                  .descripcion = pe.Producto.descripcion, .cod_bar = pe.Producto.cod_bar,
+                                                  .deposito_id = pe.deposito_id, .cantidad = If(pe.cantidad > 0, pe.cantidad, 1)}
+                If pe.ProductoStk IsNot Nothing AndAlso pe.ProductoStk.id > 0 Then
+                    fl.Producto_stk = pe.ProductoStk
+                    fl.producto_stk_id = pe.ProductoStk.id
+                    fl.cantidad = 1
+                End If
+                fl.precio = pe.Producto.ObtenerPrecioVtaCliente(pe.Producto.lstProductoCalculo, Cls.Factura.Cliente)
+                ' Sólo la factura conciliada lleva IVA.
+                If Cls.Factura.conciliado Then fl.iva = pe.Producto.ObtenerIVA(pe.Producto.lstProductoCalculo, True, 0, Date.MinValue, 0, 0)
+                Cls.Factura.lst_FacturaLinea.Add(fl)
+            Next
+            txtCodigoProducto.Text = ""
+            ActualizarLineas()
+        End If
+    End Sub
+
+    Private Sub txtServicio_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtServicio.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then
+            e.Handled = True
+            btnBuscarServicio_Click(sender, e)
+        End If
+    End Sub
+
+    Private Sub btnBuscarServicio_Click(sender As Object, e As EventArgs) Handles btnBuscarServicio.Click
+        Dim texto As String = txtServicio.Text.Trim
+        Dim lstServ As List(Of servicio) = Cls.getServiciosNCND(True).FindAll(Function(s) s.descripcion.Contains(texto))
+        If lstServ.Count = 0 Then
+            MessageBox.Show("No se encontraron conceptos para """ & texto & """.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        Dim frm As New FrmIngresar("Indique el concepto:", "Concepto", lstServ, "id", "descripcion")
+        ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
+        If frm.ShowDialog <> DialogResult.OK Then Exit Sub
+        Dim serv As servicio = lstServ.Find(Function(s) s.id = CInt(frm.Tag))
+        Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
+        ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
+        If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
+        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+                                          .Servicio = serv, .servicio_id = serv.id, .descripcion = serv.descripcion,
+                                          .precio = CDec(frmImporte.Tag), .iva = If(Cls.Factura.conciliado, serv.iva, 0)}
+        Cls.Factura.lst_FacturaLinea.Add(fl)
+        txtServicio.Text = ""
+        ActualizarLineas()
+    End Sub
+
+    Private Sub btnPromocion_Click(sender As Object, e As EventArgs) Handles btnPromocion.Click
+        ' Una sola promoción general por factura.
+        If Cls.Factura.lst_FacturaLinea.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.vEsLineaPromocion) Then
+            MessageBox.Show("La factura ya posee una promoción general.", "Atención")
+            Exit Sub
+        End If
+        Dim frm As Form = ClsPermisos.loadForm(New modStock.DlgPromocion("FACTURA CLIENTE", 0, Cls.Factura.v_TotalFactura, Nothing, True, True, Nothing, Nothing, Cls.Factura.Entidad, Nothing, True, Nothing, Nothing, False), False)
+        frm.MdiParent = Nothing
+        If frm.ShowDialog = DialogResult.OK Then
+            Dim pl As promocion_linea = frm.Tag
+            Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
+            Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+                                                                    .Promocion_linea = pl, .promocion_linea_id = pl.id,
+                                                                    .descripcion = pl.descripcion, .precio = -importe})
+            Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
+            ActualizarLineas()
+        End If
+    End Sub
+
+    Private Sub btnDescuento_Click(sender As Object, e As EventArgs) Handles btnDescuento.Click
+        AgregarPromocionLinea(True)
+    End Sub
+
+    Private Sub btnRecargo_Click(sender As Object, e As EventArgs) Handles btnRecargo.Click
+        AgregarPromocionLinea(False)
+    End Sub
+
+    ''' <summary>
+    ''' Descuento (bonificación positiva) o recargo (negativa) sobre unidades de la fila elegida. En una línea con
+    ''' promoción el mismo botón la quita (cmsLinea_Opening cambia su texto).
+    ''' </summary>
+    Private Sub AgregarPromocionLinea(descuento As Boolean)
+        If dgvLineas.SelectedRows.Count <> 1 OrElse Cls.FacturaLinea Is Nothing Then Exit Sub
+        Dim lineas As List(Of factura_linea) = dgvLineas.CurrentRow.Cells(colLstLineas.Index).Value
+        If Cls.FacturaLinea.promocion_linea_id > 0 Then
+            For Each fl In lineas
+                fl.bonificacion = 0
+                fl.promocion_linea_id = 0
+                fl.Promocion_linea = Nothing
+            Next
+        Else
+            Dim frm As Form = ClsPermisos.loadForm(New modStock.DlgPromocion("FACTURA CLIENTE", Cls.FacturaLinea.vBonificacionUnitaria, Cls.FacturaLinea.precio, Cls.FacturaLinea.Promocion_linea,
+                                                                             descuento, Not descuento, Cls.FacturaLinea.Producto, Cls.FacturaLinea.Servicio, Cls.Factura.Entidad, Nothing, True, Nothing, Nothing, False), False)
+            frm.MdiParent = Nothing
+            If frm.ShowDialog <> DialogResult.OK Then Exit Sub
+            Dim pl As promocion_linea = frm.Tag
+            Dim cant As Integer = ClsFacturaVta.getCantidad(lineas, "Indicar Promoción", "Indique a cuántas unidades de la línea desea indicar " & IIf(descuento, "el descuento", "el recargo"))
+            For i As Integer = 1 To cant
+                With lineas(i - 1)
+                    .Promocion_linea = pl
+                    .promocion_linea_id = pl.id
+                    ' Un porcentaje va sobre el importe de la línea; un importe fijo, por unidad.
+                    .bonificacion = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * .precio * .cantidad / 100, 2), pl.descuento * .cantidad) * If(descuento, 1, -1)
+                End With
+            Next
+        End If
+        ActualizarLineas()
+    End Sub
+
+    Private Sub btnEliminarLinea_Click(sender As Object, e As EventArgs) Handles btnEliminarLinea.Click
+        If dgvLineas.SelectedRows.Count = 0 Then Exit Sub
+        If MessageBox.Show("¿Quita las líneas seleccionadas de la factura?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Exit Sub
+        For Each row As DataGridViewRow In dgvLineas.SelectedRows
+            For Each fl As factura_linea In CType(row.Cells(colLstLineas.Index).Value, List(Of factura_linea))
+                ' Una línea ya guardada queda marcada para borrar; una nueva sale de la lista.
+                If fl.EstadoFila = "N" Then Cls.Factura.lst_FacturaLinea.Remove(fl) Else fl.EstadoFila = "D"
+            Next
+        Next
+        Cls.FacturaLinea = Nothing
+        ActualizarLineas()
+    End Sub
 #End Region
 
 #Region "Pagos"

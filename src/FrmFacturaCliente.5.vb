@@ -215,7 +215,7 @@ Partial Public Class FrmFacturaCliente
                                             'Si es una devolución de una prestación de servicio con orden checkeada lockear la orden
                                             'Determinar si existe alguna linea con orden de servicio
                                             If Me.Cls.Factura.lst_FacturaLinea.Exists(Function(x) x.orden_id > 0 And x.servicio_id = 0) Then
-                                                Dim ordsrv As New ClsServicios
+                                                Dim ordsrv As New modServicios.ClsServicios
                                                 Dim strNDev_id = Me.Cls.Factura.getAdicional("orden_devuelta_id")
                                                 If Not String.IsNullOrWhiteSpace(strNDev_id) Then
                                                     ' Returned order ids are stored as a "|" separated
@@ -223,9 +223,9 @@ Partial Public Class FrmFacturaCliente
                                                     ' rolls the save back.
                                                     Dim ord_devueltas = strNDev_id.Split("|").Select(Function(x) CInt(x.Trim)).ToList
                                                     'Bajar el estado de las ordenes para lockear
-                                                    For Each o In Me.Cls.Factura.lst_FacturaLinea.Where(Function(l) ord_devueltas.Contains(l.orden_id)).GroupBy(Function(l) l.orden_id, Function(orden_id, a) New With {orden_id, .Group = a}).Select(Function(a) a.Group.First.Orden).ToList
+                                                    For Each o In Me.Cls.Factura.lst_FacturaLinea.Where(Function(l) ord_devueltas.Contains(l.orden_id) AndAlso Not l.Orden.vAnulada).GroupBy(Function(l) l.orden_id, Function(orden_id, a) New With {orden_id, .Group = a}).Select(Function(a) a.Group.First.Orden).ToList
                                                         ordsrv.Orden = o
-                                                        ordsrv.VolverEstadoAnterior()
+                                                        ordsrv.VolverEstadoAnterior("SUPERVISADA")
                                                     Next
                                                 End If
 

@@ -101,6 +101,19 @@ Partial Public Class FrmFacturaCliente
         End If
         Return True
     End Function
+    ''' <summary>
+    ''' En una nota de crédito, las líneas cuya orden de entrega todavía no se entregó (sin remito) no vuelven al stock:
+    ''' su entrega se anula al guardar (AnularOrdenesEntregaLineas). Se pide confirmarlo.
+    ''' </summary>
+    Private Function ValidarDevolucionLineasConEntrega() As Boolean
+        Dim pendientes As List(Of factura_linea) = Cls.Factura.lst_FacturaLinea.FindAll(
+            Function(fl) fl.EstadoFila <> "D" AndAlso fl.lst_OrdenEntregaLinea IsNot Nothing AndAlso
+                         fl.lst_OrdenEntregaLinea.Exists(Function(oel) Not oel.anulada AndAlso oel.remito_linea_id = 0))
+        If pendientes.Count = 0 Then Return True
+        Dim msg As String = "Las líneas " & String.Join(", ", pendientes.Select(Function(fl) fl.descripcion).Distinct) &
+                            " tienen entregas pendientes, que se anularán. ¿Desea continuar?"
+        Return MessageBox.Show(msg, "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes
+    End Function
 #End Region
 
 
