@@ -5,7 +5,6 @@ Partial Public Class factura_impuesto
 
     Public Property Impuesto As Decimal
     Public Property ReturnLastNroFacturaImpuesto As Decimal
-    Public Property adicionales As String
     Public Property factura_id As Integer
     Public Property importe As Decimal
     Public Property impuesto_id As Integer
@@ -47,4 +46,5 @@ Partial Public Class factura_impuesto
     End Property
     Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
     Public Const vNombreAdicPorcInteres As String = "porc_interes"
+    Public Property nro_comprobante As Integer
 End Class

@@ -52,7 +52,6 @@ Partial Public Class prefactura
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property anulada As Boolean
     Public Property baja As Date
     Public Property comunicacion_linea_id As Integer
@@ -121,4 +120,8 @@ Partial Public Class prefactura
             setAdicional("id_cliente_suc", value)
         End Set
     End Property
+    Public Function FillByprefactura(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -73,7 +73,6 @@ Partial Public Class presupuesto
             SetRef(NameOf(vehiculo_estado_presupuesto_id), value)
         End Set
     End Property
-    Public Property adicionales As String
     Public Property cliente_sucursal_id As Integer
     Public Property entidad_id As Integer
     Public Property equipo_id As Integer
@@ -118,4 +117,8 @@ Partial Public Class presupuesto
         End Set
     End Property
     Public Property vehiculo_id As Integer
+    Public Function FillBypresupuesto(id As Integer, conn As MySqlConnection) As Boolean
+        Return Fill(id, conn)
+    End Function
+
 End Class

@@ -40,7 +40,18 @@ Partial Public Class sucursal
             SetCache(value)
         End Set
     End Property
-    Public Property nombre As String
-    Public Property nro As Integer
     Public Property pic_icon As String
+    Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
+        Get
+            Return RefList(Of usuario_sucursal)("sucursal_id")
+        End Get
+        Set(value As List(Of usuario_sucursal))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property nombre As String
+    Public Property activo As Boolean = True
+
+    Public Property nro As Integer
+
 End Class
