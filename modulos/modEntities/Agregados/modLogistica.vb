@@ -1,0 +1,3 @@
+Partial Public Class presupuesto
+    Public Property fecha As Date
+End Class
