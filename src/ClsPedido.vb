@@ -853,8 +853,9 @@ Public Class ClsPedido
                     If pl.Producto.magnitud = "PESO" Then _
                         pl.setAdicional("bultos", 0)
                     log = New log
-                    log.Log_categoria = ClsEnumerados.Instancia.lstLogCategoria.Find(Function(x) x.descripcion.Equals("MODIFICACION PEDIDO LINEA POR PRODUCTO"))
-                    log.log_categoria_id = log.Log_categoria.id
+                    Dim categoria = ClsEnumerados.Instancia.lstLogCategoria.Find(Function(x) x.descripcion.Equals("MODIFICACION PEDIDO LINEA POR PRODUCTO"))
+                    log.Log_categoria = categoria.descripcion
+                    log.log_categoria_id = categoria.id
                     log.fechahora = ClsVariablesSesion.Instancia.FechaHora
                     log.Usuario = ClsVariablesSesion.Instancia.Usuario
                     log.usuario_id = ClsVariablesSesion.Instancia.Usuario.id

@@ -736,6 +736,7 @@ Public Class ClsEnumerados
         CONTABLE_VENTA
         CONSULTA
         AVANZADO
+        Primitivo
     End Enum
 
     Public Enum MotivoRefresh
