@@ -3,11 +3,6 @@ Imports MySql.Data.MySqlClient
 ' Miembros que usan ClsFacturaVta y ClsVentaContable.
 
 Partial Public Class ClsMain
-    ''' <summary>El primer día del mes de la fecha dada (sin fecha, del mes de hoy).</summary>
-    Public Function FirstDay(Optional fecha As Date = Nothing) As Date
-        If fecha = Nothing Then fecha = FechaHoy
-        Return New Date(fecha.Year, fecha.Month, 1)
-    End Function
 End Class
 
 Partial Public Class parametro
