@@ -43,7 +43,7 @@ Public Class api_zalritix
 
     ''' <summary>Publica el cupón de la línea como regla de carrito, para los clientes de la promoción que tienen usuario web.</summary>
     Public Shared Sub SendCartRule(linea As promocion_linea, ByRef strError As String)
-        Dim regla As New cartRule With {.code = linea.codigo, .description = linea.Promocion.descripcion, .discount = linea.vDescuentoTipo,
+        Dim regla As New cartRule With {.code = linea.codigo, .description = linea.Promocion.descripcion, .discount = linea.descuento, .type = linea.tipo,
                                         .fromDate = linea.Promocion.fecha_inicio, .toDate = linea.Promocion.fecha_fin}
         regla.users = linea.Promocion.lstPromocionLinea.Where(Function(x) x.codigo = linea.codigo AndAlso x.entidad_id > 0 AndAlso x.Entidad.id_web > 0).Select(Function(x) CInt(x.Entidad.id_web)).Distinct.ToList
         Enviar("/cartrules", regla, strError)

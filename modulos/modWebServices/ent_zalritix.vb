@@ -103,7 +103,8 @@ Namespace ent_zalritix
     Public Class cartRule
         Public Property code As String = ""
         Public Property description As String = ""
-        Public Property discount As String = ""
+        Public Property discount As Decimal
+        Public Property type As String = ""
         Public Property fromDate As Date
         Public Property toDate As Date
         Public Property users As New List(Of Integer)

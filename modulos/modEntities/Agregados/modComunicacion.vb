@@ -29,3 +29,19 @@ Partial Public Class tarea
         End Set
     End Property
 End Class
+
+Partial Public Class salutacion
+    ''' <summary>El tipo de envío de la plantilla (FACTURA CLIENTE, PRESUPUESTO...).</summary>
+    Public Property tipo As String
+
+    ''' <summary>La plantilla del tipo (la primera), o Nothing.</summary>
+    Public Shared Function getPlantilla(tipoPlantilla As String) As salutacion
+        Return FillListBy(Of salutacion)(ClsVariablesSesion.Instancia.getConn, "tipo", tipoPlantilla).FirstOrDefault
+    End Function
+End Class
+
+Partial Public Class salutacion_linea
+    Public Property salutacion_id As Integer
+    Public Property fecha_salutacion As Date
+    Public Property vEnviado As Boolean
+End Class

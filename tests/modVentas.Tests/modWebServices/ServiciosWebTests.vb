@@ -21,6 +21,22 @@ Public Class ServiciosWebTests
         End Using
     End Function
 
+    ''' <summary>Corre la prueba con el parámetro en el valor dado, dentro de una transacción que después se deshace.</summary>
+    Private Shared Sub ConParametro(nombre As String, valor As String, prueba As Action)
+        parametro.GetValor(nombre, "", "")
+        Dim trn = ClsVariablesSesion.Instancia.IniciarTrn
+        Try
+            Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = @n", trn.Connection, trn)
+                cmd.Parameters.AddWithValue("@v", valor)
+                cmd.Parameters.AddWithValue("@n", nombre)
+                cmd.ExecuteNonQuery()
+            End Using
+            prueba()
+        Finally
+            trn.Rollback()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub UnaOrdenDeLaTiendaSeBuscaYQuedaFacturada()
         Dim id = CInt(Cargar("URL API ZALRITIX", "/orders", New With {.CustomerName = "Prueba", .orderStatus = "30", .orderDate = Date.Today, .orderTotal = 1500})("Id"))
@@ -87,11 +103,29 @@ Public Class ServiciosWebTests
 
     <Fact>
     Public Sub UnPDFSubidoAlServicioDeFotosSeVuelveALeer()
-        Dim id = New Random().Next(100000, 999999)
-        ClsFoto.SetWsFoto(New foto With {.id = id, .foto = {1, 2, 3}}, "P")
-        Dim leida As New foto With {.id = id}
-        ClsFoto.GetWsFotoReal(leida)
-        Assert.Equal(New Byte() {1, 2, 3}, leida.fotoReal)
+        ConParametro("USA WEBSERVICE FOTOS", "1",
+                     Sub()
+                         Dim id = New Random().Next(100000, 999999)
+                         ClsFoto.SetWsFoto(New foto With {.id = id, .foto = {1, 2, 3}}, "P")
+                         Dim leida As New foto With {.id = id}
+                         ClsFoto.GetWsFotoReal(leida)
+                         Assert.Equal(New Byte() {1, 2, 3}, leida.fotoReal)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ElComprobanteEncoladoSeInformaAEcom()
+        ConParametro("USA ECOM", "1",
+                     Sub()
+                         Dim fac As New factura With {.id = New Random().Next(100000, 999999), .nro_factura = "0001-00000055"}
+                         fac.lst_FacturaLinea.Add(New factura_linea With {.cantidad = 1, .precio = 800})
+                         Dim conn = ClsVariablesSesion.Instancia.getConn
+                         Assert.Equal("", modEcom.ClsAltaEcom.EncolarDesdeFactura(fac, conn, ClsVariablesSesion.Instancia.getTrn).Motivo)
+                         modEcom.ClsAltaEcom.ProcesarVenta(fac)
+                         Dim alta = ecom_alta.FillListByFactura(fac.id, conn).Single
+                         Assert.Equal("ENVIADA", alta.estado)
+                         Assert.NotEqual("", alta.id_ecom)
+                     End Sub)
     End Sub
 
     <Fact>
