@@ -73,10 +73,10 @@ Public Class ClsZalritix
             mensajes &= $"Cliente existente: {cli.ApeyNom} (id {cli.id})." & vbCrLf
             Return cli
         End If
-        cli = New cliente With {.apellido = u.lastName, .nombre = u.firstName, .nro_documento = u.documentNumber, .id_web = CInt(u.Id)}
+        cli = New cliente With {.apellido = u.lastName, .nombre = u.firstName, .ApeyNom = $"{u.lastName} {u.firstName}".Trim, .nro_documento = u.documentNumber, .id_web = CInt(u.Id)}
         cli.Insert(conn, ClsVariablesSesion.Instancia.getTrnActiva)
         If Not String.IsNullOrWhiteSpace(u.email) Then
-            Dim m As New mail With {.entidad_id = cli.id, .mail = u.email}
+            Dim m As New mail With {.entidad_id = cli.id, .cliente_id = cli.id, .mail = u.email}
             m.Insert(conn, ClsVariablesSesion.Instancia.getTrnActiva)
         End If
         mensajes &= $"Se creó el cliente {cli.ApeyNom} (id {cli.id}) del usuario web {u.Id}." & vbCrLf
