@@ -15,10 +15,24 @@ CREATE TABLE `banco` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `banco_sucursal_cuenta` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
+  `proveedor_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`),
+  KEY (`proveedor_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `billete` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `denominacion` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `moneda_id` INT NOT NULL DEFAULT 0,
+  `nro_serie` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`moneda_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `billete_movimiento` (
@@ -210,6 +224,8 @@ CREATE TABLE `cliente_sucursal` (
   `localidad_id` INT NOT NULL DEFAULT 0,
   `orden_reparto` VARCHAR(255) NULL,
   `baja` DATETIME NULL,
+  `descripcion` VARCHAR(255) NULL,
+  `fecha_alta` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`zona_id`),
@@ -634,13 +650,14 @@ CREATE TABLE `entidad` (
   `fecha_nacimiento` DATETIME NULL,
   `id_web` VARCHAR(255) NULL,
   `nombre` VARCHAR(255) NULL,
-  `nro_documento` INT NOT NULL DEFAULT 0,
   `localidad_id` INT NOT NULL DEFAULT 0,
   `apellido` VARCHAR(255) NULL,
   `condicion_iva_id` INT NOT NULL DEFAULT 0,
   `razon_social` VARCHAR(255) NULL,
   `baja` TINYINT(1) NOT NULL DEFAULT 0,
   `iva` VARCHAR(255) NULL,
+  `fecha_alta` DATETIME NULL,
+  `nro_documento` BIGINT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`localidad_id`),
@@ -900,10 +917,10 @@ CREATE TABLE `factura_pendiente` (
 
 CREATE TABLE `fiscal` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `LotesAbiertos` VARCHAR(255) NULL,
-  `baja` DATETIME NULL,
   `marca` VARCHAR(255) NULL,
   `pto_vta_id` INT NOT NULL DEFAULT 0,
+  `nombre` VARCHAR(255) NULL,
+  `baja` TINYINT(1) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`pto_vta_id`)
@@ -915,6 +932,7 @@ CREATE TABLE `fiscal_lote` (
   `fiscal_id` INT NOT NULL DEFAULT 0,
   `nro_lote` INT NOT NULL DEFAULT 0,
   `usuario_id` INT NOT NULL DEFAULT 0,
+  `fecha_cierre` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`fiscal_id`),
@@ -944,6 +962,16 @@ CREATE TABLE `forma_pago` (
   PRIMARY KEY (`id`),
   KEY (`cuenta_id`),
   KEY (`moneda_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `forma_pago_sucursal` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `forma_pago_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`forma_pago_id`),
+  KEY (`sucursal_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `foto` (
@@ -1072,6 +1100,7 @@ CREATE TABLE `libro_diario` (
   `vencimiento` DATETIME NULL,
   `Banco_Conciliacion` VARCHAR(255) NULL,
   `movimiento_tipo_id` INT NOT NULL DEFAULT 0,
+  `fecha` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cheque_movimiento_id`),
@@ -1198,8 +1227,6 @@ CREATE TABLE `movimiento` (
 
 CREATE TABLE `movimiento_cantidad` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `prefactura_id` INT NOT NULL DEFAULT 0,
-  `contrato_id` INT NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `deposito_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
@@ -1207,15 +1234,17 @@ CREATE TABLE `movimiento_cantidad` (
   `movimiento_estado_id` INT NOT NULL DEFAULT 0,
   `producto_id` INT NOT NULL DEFAULT 0,
   `usuario_id` INT NOT NULL DEFAULT 0,
+  `prefactura_id` INT NOT NULL DEFAULT 0,
+  `contrato_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`prefactura_id`),
-  KEY (`contrato_id`),
   KEY (`deposito_id`),
   KEY (`factura_id`),
   KEY (`movimiento_estado_id`),
   KEY (`producto_id`),
-  KEY (`usuario_id`)
+  KEY (`usuario_id`),
+  KEY (`prefactura_id`),
+  KEY (`contrato_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `movimiento_comprobante` (
@@ -1321,7 +1350,6 @@ CREATE TABLE `orden_entrega` (
 
 CREATE TABLE `orden_entrega_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `cantidad_entregada` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `Orden_entrega_id` INT NOT NULL DEFAULT 0,
   `anulada` TINYINT(1) NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -1334,6 +1362,7 @@ CREATE TABLE `orden_entrega_linea` (
   `tipo_entrega` VARCHAR(255) NULL,
   `trabajo_precio_id` INT NOT NULL DEFAULT 0,
   `remito_linea_id` INT NOT NULL DEFAULT 0,
+  `cantidad_entregada` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`Orden_entrega_id`),
@@ -1364,6 +1393,24 @@ CREATE TABLE `orden_linea` (
   KEY (`orden_id`),
   KEY (`usuario_id`),
   KEY (`sucursal_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_pago` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `proveedor_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `proceso_id` INT NOT NULL DEFAULT 0,
+  `observaciones` TEXT NULL,
+  `anulado` TINYINT(1) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`proveedor_id`),
+  KEY (`sucursal_id`),
+  KEY (`usuario_id`),
+  KEY (`proceso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `orden_producto_stk` (
@@ -1401,17 +1448,9 @@ CREATE TABLE `orden_trabajo` (
 CREATE TABLE `pago` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `recibo_id` INT NOT NULL DEFAULT 0,
-  `pago_vale_id` INT NOT NULL DEFAULT 0,
-  `pago_tarjeta_id` INT NOT NULL DEFAULT 0,
-  `pago_retencion_id` INT NOT NULL DEFAULT 0,
-  `pago_cta_cte_id` INT NOT NULL DEFAULT 0,
-  `cheque_movimiento_id` INT NOT NULL DEFAULT 0,
   `cheque_id` INT NOT NULL DEFAULT 0,
   `ImportePesos` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `NombreFormaPago` VARCHAR(255) NULL,
-  `PagoCuenta` VARCHAR(255) NULL,
-  `PagoDigital` VARCHAR(255) NULL,
-  `PagoGiftCard` VARCHAR(255) NULL,
   `anulado` INT NOT NULL DEFAULT 0,
   `deposito` TINYINT(1) NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
@@ -1424,11 +1463,6 @@ CREATE TABLE `pago` (
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`recibo_id`),
-  KEY (`pago_vale_id`),
-  KEY (`pago_tarjeta_id`),
-  KEY (`pago_retencion_id`),
-  KEY (`pago_cta_cte_id`),
-  KEY (`cheque_movimiento_id`),
   KEY (`cheque_id`),
   KEY (`factura_id`),
   KEY (`forma_pago_id`),
@@ -1448,14 +1482,44 @@ CREATE TABLE `pago_ctacte` (
   KEY (`pago_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `pago_cuenta` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `pago_id` INT NOT NULL DEFAULT 0,
+  `banco_sucursal_cuenta_id` INT NOT NULL DEFAULT 0,
+  `fechahora` DATETIME NULL,
+  `nro_referencia` VARCHAR(255) NULL,
+  `orden_pago_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`pago_id`),
+  KEY (`banco_sucursal_cuenta_id`),
+  KEY (`orden_pago_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `pago_digital` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `pago_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`pago_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `pago_gift_card` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `pago_id` INT NOT NULL DEFAULT 0,
+  `gift_card_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`pago_id`),
+  KEY (`gift_card_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `pago_retencion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `factura_id` INT NOT NULL DEFAULT 0,
-  `Retencion` DECIMAL(18,4) NOT NULL DEFAULT 0,
-  `factura` VARCHAR(255) NULL,
   `fecha` DATETIME NULL,
   `importe_neto` DECIMAL(18,4) NOT NULL DEFAULT 0,
-  `nro_retencion` INT NOT NULL DEFAULT 0,
+  `nro_retencion` VARCHAR(255) NULL,
   `importe_retenido` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `pago_id` INT NOT NULL DEFAULT 0,
   `retencion_id` INT NOT NULL DEFAULT 0,
@@ -1589,10 +1653,10 @@ CREATE TABLE `permiso` (
 
 CREATE TABLE `planes_financiacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `CuentaInteres` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `cuenta_interes_id` INT NOT NULL DEFAULT 0,
   `cuota` INT NOT NULL DEFAULT 0,
   `forma_pago_id` INT NOT NULL DEFAULT 0,
+  `interes` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cuenta_interes_id`),
@@ -1765,7 +1829,7 @@ CREATE TABLE `prepago_cuenta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `banco_sucursal_cuenta_id` INT NOT NULL DEFAULT 0,
   `fechahora` DATETIME NULL,
-  `nro_referencia` INT NOT NULL DEFAULT 0,
+  `nro_referencia` VARCHAR(255) NULL,
   `prefactura_pago_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -1840,7 +1904,6 @@ CREATE TABLE `prepago_vale_linea` (
 
 CREATE TABLE `presupuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `fecha` DATETIME NULL,
   `vehiculo_estado_presupuesto_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `EquipoEstadoPresupuesto` VARCHAR(255) NULL,
@@ -1858,6 +1921,7 @@ CREATE TABLE `presupuesto` (
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `usuario_id` INT NOT NULL DEFAULT 0,
   `vehiculo_id` INT NOT NULL DEFAULT 0,
+  `fecha` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`vehiculo_estado_presupuesto_id`),
@@ -1934,8 +1998,6 @@ CREATE TABLE `proceso` (
 
 CREATE TABLE `producto` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
-  `fecha_baja` DATETIME NULL,
   `DescMarc` VARCHAR(255) NULL,
   `MarKa` VARCHAR(255) NULL,
   `StringRubro` VARCHAR(255) NULL,
@@ -1951,6 +2013,8 @@ CREATE TABLE `producto` (
   `rubro_id` INT NOT NULL DEFAULT 0,
   `control_lote` TINYINT(1) NOT NULL DEFAULT 0,
   `prod_precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`marca_id`),
@@ -2047,7 +2111,6 @@ CREATE TABLE `profesion` (
 
 CREATE TABLE `promocion` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `fecha_baja` DATETIME NULL,
   `descripcion` VARCHAR(255) NULL,
   `empresa_id` INT NOT NULL DEFAULT 0,
   `fecha_fin` DATETIME NULL,
@@ -2055,6 +2118,7 @@ CREATE TABLE `promocion` (
   `marketing_id` INT NOT NULL DEFAULT 0,
   `orden` INT NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`empresa_id`),
@@ -2108,6 +2172,7 @@ CREATE TABLE `proveedor` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `ApellidoProv` VARCHAR(255) NULL,
   `entidad_id` INT NOT NULL DEFAULT 0,
+  `razon_social` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`entidad_id`)
@@ -2115,7 +2180,6 @@ CREATE TABLE `proveedor` (
 
 CREATE TABLE `pto_vta` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `PtoVtaFiscal` VARCHAR(255) NULL,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `fiscal` TINYINT(1) NOT NULL DEFAULT 0,
   `nro` INT NOT NULL DEFAULT 0,
@@ -2142,13 +2206,15 @@ CREATE TABLE `recibo` (
   `tipo` VARCHAR(255) NULL,
   `tipo_recibo` VARCHAR(255) NULL,
   `usuario_id` INT NOT NULL DEFAULT 0,
+  `proceso_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cliente_id`),
   KEY (`comunicacion_linea_id`),
   KEY (`pto_vta_id`),
   KEY (`sucursal_id`),
-  KEY (`usuario_id`)
+  KEY (`usuario_id`),
+  KEY (`proceso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `recibo_caracteristica` (
@@ -2174,9 +2240,8 @@ CREATE TABLE `relacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
-  `Entidad_destino` VARCHAR(255) NULL,
-  `entidad_id_Destino` VARCHAR(255) NULL,
   `relacion` VARCHAR(255) NULL,
+  `entidad_id_Destino` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`entidad_id`),
@@ -2185,11 +2250,11 @@ CREATE TABLE `relacion` (
 
 CREATE TABLE `remito` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `anulado` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `proveedor_id` INT NOT NULL DEFAULT 0,
-  `anulado` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`entidad_id`),
@@ -2199,21 +2264,21 @@ CREATE TABLE `remito` (
 
 CREATE TABLE `remito_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `deposito_id` INT NOT NULL DEFAULT 0,
-  `anulada` DATETIME NULL,
   `orden_entrega_retiro_linea_id` INT NOT NULL DEFAULT 0,
   `remito_id` INT NOT NULL DEFAULT 0,
   `factura_linea_id` INT NOT NULL DEFAULT 0,
   `producto_id` INT NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `deposito_id` INT NOT NULL DEFAULT 0,
+  `anulada` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`deposito_id`),
   KEY (`orden_entrega_retiro_linea_id`),
   KEY (`remito_id`),
   KEY (`factura_linea_id`),
-  KEY (`producto_id`)
+  KEY (`producto_id`),
+  KEY (`deposito_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `reserva` (
@@ -2247,6 +2312,13 @@ CREATE TABLE `reserva_linea` (
   KEY (`deposito_id`),
   KEY (`producto_id`),
   KEY (`servicio_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `retencion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `rol` (
@@ -2348,6 +2420,7 @@ CREATE TABLE `sucursal` (
 
 CREATE TABLE `tarjeta` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2384,13 +2457,39 @@ CREATE TABLE `tarjeta_cobro` (
 
 CREATE TABLE `tarjeta_cupon_gastos` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Tarjeta_Percepcion` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `tarjeta_percepcion_id` INT NOT NULL DEFAULT 0,
   `pago_tarjeta_id` INT NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`tarjeta_percepcion_id`),
   KEY (`pago_tarjeta_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarjeta_percepcion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
+  `fecha` DATETIME NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarjeta_promocion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `tarjeta_cobro_id` INT NOT NULL DEFAULT 0,
+  `desde` DATETIME NULL,
+  `hasta` DATETIME NULL,
+  `porcentaje_tarjeta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje_comercio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje_banco` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `tope_cliente` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`tarjeta_cobro_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `telefono` (
@@ -2411,7 +2510,6 @@ CREATE TABLE `tipo_producto_calculo` (
 
 CREATE TABLE `trabajo_precio` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `descripcion` VARCHAR(255) NULL,
   `moneda_id` INT NOT NULL DEFAULT 0,
   `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `costo` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -2419,6 +2517,7 @@ CREATE TABLE `trabajo_precio` (
   `marca` VARCHAR(255) NULL,
   `nro_trabajo` INT NOT NULL DEFAULT 0,
   `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`moneda_id`),
@@ -2439,10 +2538,10 @@ CREATE TABLE `transferencia_linea` (
 
 CREATE TABLE `usuario` (
   `id` INT NOT NULL,
-  `clave` VARCHAR(255) NULL,
   `usuario` VARCHAR(255) NULL,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `superusuario` TINYINT(1) NOT NULL DEFAULT 0,
+  `clave` VARCHAR(255) NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 

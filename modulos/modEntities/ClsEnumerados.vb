@@ -47,6 +47,16 @@ Public Class ClsEnumerados
         End Get
     End Property
 
+    Public Property lstZona As List(Of zona)
+        Get
+            Return Lista(Of zona)("lstZona", "ORDER BY nombre, id")
+        End Get
+        Set(value As List(Of zona))
+            _listas.Remove("lstZona")
+            If value IsNot Nothing Then _listas("lstZona") = value
+        End Set
+    End Property
+
     Public Property Cuentas As List(Of cuenta)
         Get
             Return Lista(Of cuenta)("Cuentas", "ORDER BY id")

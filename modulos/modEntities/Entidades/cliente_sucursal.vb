@@ -43,4 +43,6 @@ Partial Public Class cliente_sucursal
     End Property
     Public Property baja As Date
 
+    Public Property descripcion As String
+    Public Property fecha_alta As Date
 End Class

@@ -13,4 +13,8 @@ Partial Public Class devengamiento_proceso
             SetRef(NameOf(devengamiento_id), value)
         End Set
     End Property
+    Public Shared Function FillListByDevengamientoIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of devengamiento_proceso)
+        Return FillListBy(Of devengamiento_proceso)(conn, "devengamiento_id", ids)
+    End Function
+
 End Class

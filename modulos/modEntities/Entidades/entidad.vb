@@ -59,4 +59,6 @@ Partial Public Class entidad
         End Set
     End Property
 
+    Public Property fecha_alta As Date
+    Public Property nro_documento As Long
 End Class

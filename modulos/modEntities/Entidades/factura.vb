@@ -360,4 +360,69 @@ Partial Public Class factura
         End Get
     End Property
 
+    ''' <summary>Abreviatura del comprobante según su tipo: Fc (venta), NC, ND, OB (orden de beneficio).</summary>
+    Public ReadOnly Property v_Prefijo As String
+        Get
+            Select Case If(tipo_factura, "").ToUpper
+                Case "NOTA DE CREDITO" : Return "NC"
+                Case "NOTA DE DEBITO" : Return "ND"
+                Case "ORDEN BENEFICIO" : Return "OB"
+                Case Else : Return "Fc"
+            End Select
+        End Get
+    End Property
+
+    ''' <summary>El comprobante como se muestra: abreviatura, letra y número (Fc A 0001-00000012).</summary>
+    Public ReadOnly Property v_PrefijoTipoNro As String
+        Get
+            Return String.Join(" ", {v_Prefijo, tipo, nro_factura}.Where(Function(s) Not String.IsNullOrWhiteSpace(s)))
+        End Get
+    End Property
+
+    ''' <summary>El nombre del comprobante con su letra (FACTURA A, NOTA DE CREDITO B...).</summary>
+    Public ReadOnly Property v_TipoComprobante As String
+        Get
+            Dim nombre = If(String.IsNullOrWhiteSpace(tipo_factura) OrElse tipo_factura.ToUpper = "VENTA", "FACTURA", tipo_factura.ToUpper)
+            Return (nombre & " " & tipo).Trim
+        End Get
+    End Property
+
+    ''' <summary>El IVA que contienen las líneas no borradas.</summary>
+    Public ReadOnly Property v_TotalIva As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_montoIvaPeso)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Las facturas cuyo número es uno de los dados ("0001-00000012", o solo "00000012" en cualquier punto de venta),
+    ''' de la entidad (0: cualquiera) y la letra (vacía: cualquiera). Deja en los adicionales vApeyNomC y vTotalFactura.
+    ''' </summary>
+    Public Shared Function FillListByComprobantes(nros As List(Of String), conn As MySqlConnection, entidad_id As Integer, tipo As String) As List(Of factura)
+        Dim conds As New List(Of String)
+        Dim vals As New List(Of Object) From {entidad_id, If(tipo, "")}
+        For Each n In nros
+            conds.Add(If(n.Contains("-"), "nro_factura = @p" & vals.Count, "nro_factura LIKE CONCAT('%-', @p" & vals.Count & ")"))
+            vals.Add(n)
+        Next
+        If conds.Count = 0 Then Return New List(Of factura)
+        Dim lst = FillListWhere(Of factura)(conn, "(@p0 = 0 OR entidad_id = @p0) AND (@p1 = '' OR tipo = @p1) AND (" & String.Join(" OR ", conds) & ") ORDER BY id", vals.ToArray)
+        For Each f In lst
+            f.setAdicional("vApeyNomC", f.Cliente.ApeyNom)
+            f.setAdicional("vTotalFactura", f.v_TotalFactura)
+        Next
+        Return lst
+    End Function
+
+    Public Shared Function FillListByProcesoIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of factura)
+        Return FillListBy(Of factura)(conn, "proceso_id", ids)
+    End Function
+
+    ''' <summary>La suma de las bonificaciones de las líneas no borradas.</summary>
+    Public ReadOnly Property v_TotalBonificacion As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.bonificacion)
+        End Get
+    End Property
+
 End Class

@@ -380,4 +380,13 @@ Partial Public Class factura_linea
         End Get
     End Property
 
+    ''' <summary>El IVA que contiene el subtotal de la línea (el precio lo incluye).</summary>
+    Public ReadOnly Property v_montoIvaPeso As Decimal
+        Get
+            Return Math.Round(v_Subtotal * iva / (100 + iva), 2)
+        End Get
+    End Property
+
+    <TablaDB.NoColumna> Public Property v_deposito_id As Integer
+    <TablaDB.NoColumna> Public Property v_PendienteStock As Boolean
 End Class

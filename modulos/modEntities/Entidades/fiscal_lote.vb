@@ -7,4 +7,6 @@ Partial Public Class fiscal_lote
     Public Property fiscal_id As Integer
     Public Property nro_lote As Integer
     Public Property usuario_id As Integer
+    Public Property fecha_cierre As Date
+
 End Class

@@ -40,4 +40,14 @@ Partial Public Class forma_pago
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>Las sucursales en que se ofrece la forma de pago (ninguna: todas).</summary>
+    Public Property lst_forma_pago_sucursal As List(Of forma_pago_sucursal)
+        Get
+            Return RefList(Of forma_pago_sucursal)("forma_pago_id")
+        End Get
+        Set(value As List(Of forma_pago_sucursal))
+            SetCache(value)
+        End Set
+    End Property
+
 End Class

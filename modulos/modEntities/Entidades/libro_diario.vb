@@ -52,4 +52,15 @@ Partial Public Class libro_diario
         End Set
     End Property
     Public Property movimiento_tipo_id As Integer
+    ''' <summary>Los asientos del proceso, en su orden.</summary>
+    Public Shared Function FillListByProceso(proceso_id As Integer, conn As MySqlConnection) As List(Of libro_diario)
+        Return FillListBy(Of libro_diario)(conn, "proceso_id", proceso_id)
+    End Function
+
+    Public Property fecha As Date
+
+    Public Shared Function FillListByProcesoIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of libro_diario)
+        Return FillListBy(Of libro_diario)(conn, "proceso_id", ids)
+    End Function
+
 End Class

@@ -1,5 +1,6 @@
 Imports MySql.Data.MySqlClient
 
+''' <summary>Movimiento de stock por cantidad: producto, depósito, cantidad (+ingreso, -egreso), estado y comprobante.</summary>
 Partial Public Class movimiento_cantidad
     Inherits TablaDB.ClsEntidadAbstract
 
@@ -10,4 +11,6 @@ Partial Public Class movimiento_cantidad
     Public Property movimiento_estado_id As Integer
     Public Property producto_id As Integer
     Public Property usuario_id As Integer
+    Public Property prefactura_id As Integer
+    Public Property contrato_id As Integer
 End Class

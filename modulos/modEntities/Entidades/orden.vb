@@ -74,4 +74,20 @@ Partial Public Class orden
         End Set
     End Property
     Public Property sucursal_id As Integer
+    Public Property lst_OrdenLinea As List(Of orden_linea)
+        Get
+            Return RefList(Of orden_linea)("orden_id")
+        End Get
+        Set(value As List(Of orden_linea))
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>El estado actual: el de la última línea de estado.</summary>
+    Public ReadOnly Property v_Estado As String
+        Get
+            Dim ultima = lst_OrdenLinea.OrderBy(Function(l) l.fechahora).ThenBy(Function(l) l.id).LastOrDefault
+            Return If(ultima Is Nothing, "", ultima.estado)
+        End Get
+    End Property
 End Class

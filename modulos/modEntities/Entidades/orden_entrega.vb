@@ -74,4 +74,9 @@ Partial Public Class orden_entrega
         Return Fill(id, conn)
     End Function
 
+    Public ReadOnly Property vEstaAnulada As Boolean
+        Get
+            Return anulada
+        End Get
+    End Property
 End Class

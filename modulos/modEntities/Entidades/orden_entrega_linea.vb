@@ -67,4 +67,11 @@ Partial Public Class orden_entrega_linea
         Return Fill(id, conn)
     End Function
 
+    Public Property cantidad_entregada As Decimal
+
+    Public ReadOnly Property v_CantidadPendienteEntrega As Decimal
+        Get
+            Return If(anulada, 0D, cantidad - cantidad_entregada)
+        End Get
+    End Property
 End Class

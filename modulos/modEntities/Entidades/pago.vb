@@ -4,11 +4,6 @@ Partial Public Class pago
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property recibo_id As Integer
-    Public Property pago_vale_id As Integer
-    Public Property pago_tarjeta_id As Integer
-    Public Property pago_retencion_id As Integer
-    Public Property pago_cta_cte_id As Integer
-    Public Property cheque_movimiento_id As Integer
     Public Property cheque_id As Integer
     Public Property Cheque As cheque
         Get
@@ -20,10 +15,10 @@ Partial Public Class pago
     End Property
     Public Property ChequeMovimiento As cheque_movimiento
         Get
-            Return Ref(Of cheque_movimiento)(NameOf(cheque_movimiento_id))
+            Return RefHijo(Of cheque_movimiento)("pago_id")
         End Get
         Set(value As cheque_movimiento)
-            SetRef(NameOf(cheque_movimiento_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property Factura As factura
@@ -46,37 +41,58 @@ Partial Public Class pago
     Public Property NombreFormaPago As String
     Public Property PagoCtaCte As pago_ctacte
         Get
-            Return Ref(Of pago_ctacte)(NameOf(pago_cta_cte_id))
+            Return RefHijo(Of pago_ctacte)("pago_id")
         End Get
         Set(value As pago_ctacte)
-            SetRef(NameOf(pago_cta_cte_id), value)
+            SetCache(value)
         End Set
     End Property
-    Public Property PagoCuenta As String
-    Public Property PagoDigital As String
-    Public Property PagoGiftCard As String
+    Public Property PagoCuenta As pago_cuenta
+        Get
+            Return RefHijo(Of pago_cuenta)("pago_id")
+        End Get
+        Set(value As pago_cuenta)
+            SetCache(value)
+        End Set
+    End Property
+    Public Property PagoDigital As pago_digital
+        Get
+            Return RefHijo(Of pago_digital)("pago_id")
+        End Get
+        Set(value As pago_digital)
+            SetCache(value)
+        End Set
+    End Property
+    Public Property PagoGiftCard As pago_gift_card
+        Get
+            Return RefHijo(Of pago_gift_card)("pago_id")
+        End Get
+        Set(value As pago_gift_card)
+            SetCache(value)
+        End Set
+    End Property
     Public Property PagoRetencion As pago_retencion
         Get
-            Return Ref(Of pago_retencion)(NameOf(pago_retencion_id))
+            Return RefHijo(Of pago_retencion)("pago_id")
         End Get
         Set(value As pago_retencion)
-            SetRef(NameOf(pago_retencion_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PagoTarjeta As pago_tarjeta
         Get
-            Return Ref(Of pago_tarjeta)(NameOf(pago_tarjeta_id))
+            Return RefHijo(Of pago_tarjeta)("pago_id")
         End Get
         Set(value As pago_tarjeta)
-            SetRef(NameOf(pago_tarjeta_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PagoVale As pago_vale
         Get
-            Return Ref(Of pago_vale)(NameOf(pago_vale_id))
+            Return RefHijo(Of pago_vale)("pago_id")
         End Get
         Set(value As pago_vale)
-            SetRef(NameOf(pago_vale_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property Proceso As proceso
@@ -96,4 +112,45 @@ Partial Public Class pago
     Public Property recargo As Decimal
     Public Property vuelto As Boolean
     Public Property moneda_id As Integer
+    ''' <summary>El importe en pesos, sin recargo.</summary>
+    Public ReadOnly Property vImportePeso As Decimal
+        Get
+            Return Math.Round(importe * If(Moneda.id = 0, 1D, Moneda.cotizacion), 2)
+        End Get
+    End Property
+
+    ''' <summary>El recargo (recargo es un porcentaje del importe) en pesos.</summary>
+    Public ReadOnly Property vRecargoPesos As Decimal
+        Get
+            Return Math.Round(vImportePeso * recargo / 100, 2)
+        End Get
+    End Property
+
+    ''' <summary>El total del pago en pesos: importe más recargo.</summary>
+    Public ReadOnly Property v_total As Decimal
+        Get
+            Return vImportePeso + vRecargoPesos
+        End Get
+    End Property
+
+    Public Property Moneda As moneda
+        Get
+            Return Ref(Of moneda)(NameOf(moneda_id))
+        End Get
+        Set(value As moneda)
+            SetRef(NameOf(moneda_id), value)
+        End Set
+    End Property
+
+    ''' <summary>Los billetes de moneda extranjera del pago: los que entraron o salieron en su proceso, de la moneda de su forma de pago.</summary>
+    Public Property v_lst_Billete As List(Of billete)
+        Get
+            Return Cache(Function() If(proceso_id = 0, New List(Of billete),
+                FillListWhere(Of billete)(Nothing, "moneda_id = @p1 AND id IN (SELECT billete_id FROM billete_movimiento WHERE proceso_id = @p0) ORDER BY id", proceso_id, Forma_pago.moneda_id)))
+        End Get
+        Set(value As List(Of billete))
+            SetCache(value)
+        End Set
+    End Property
+
 End Class

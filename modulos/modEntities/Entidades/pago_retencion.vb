@@ -4,11 +4,25 @@ Partial Public Class pago_retencion
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property factura_id As Integer
-    Public Property Retencion As Decimal
-    Public Property factura As String
+    Public Property Retencion As retencion
+        Get
+            Return Ref(Of retencion)(NameOf(retencion_id))
+        End Get
+        Set(value As retencion)
+            SetRef(NameOf(retencion_id), value)
+        End Set
+    End Property
+    Public Property Factura As factura
+        Get
+            Return Ref(Of factura)(NameOf(factura_id))
+        End Get
+        Set(value As factura)
+            SetRef(NameOf(factura_id), value)
+        End Set
+    End Property
     Public Property fecha As Date
     Public Property importe_neto As Decimal
-    Public Property nro_retencion As Integer
+    Public Property nro_retencion As String
     Public Property Pago As pago
         Get
             Return Ref(Of pago)(NameOf(pago_id))

@@ -123,4 +123,12 @@ Partial Public Class prefactura
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>La suma de las líneas (cantidad por precio, menos la bonificación) y de los impuestos.</summary>
+    Public ReadOnly Property v_Total As Decimal
+        Get
+            Return lst_PrefacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.cantidad * l.precio - l.bonificacion) +
+                   lst_PreFacturaImpuesto.Where(Function(i) i.EstadoFila <> "D").Sum(Function(i) i.importe)
+        End Get
+    End Property
+
 End Class

@@ -5,6 +5,6 @@ Partial Public Class prepago_cuenta
 
     Public Property banco_sucursal_cuenta_id As Integer
     Public Property fechahora As Date
-    Public Property nro_referencia As Integer
+    Public Property nro_referencia As String
     Public Property prefactura_pago_id As Integer
 End Class

@@ -121,4 +121,12 @@ Partial Public Class presupuesto
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>El total: cantidad por precio de cada línea, menos su descuento.</summary>
+    Public ReadOnly Property vPrecioTotal As Decimal
+        Get
+            Return lstPresupuestoLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.cantidad * l.precio - l.descuento)
+        End Get
+    End Property
+
+    Public Property fecha As Date
 End Class

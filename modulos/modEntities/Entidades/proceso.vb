@@ -62,4 +62,8 @@ Partial Public Class proceso
         Return Fill(id, conn)
     End Function
 
+    Public Shared Function FillListByProcesoIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of proceso)
+        Return FillListBy(Of proceso)(conn, "id", ids)
+    End Function
+
 End Class

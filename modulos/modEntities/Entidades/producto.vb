@@ -63,4 +63,26 @@ Partial Public Class producto
         Return Fill(id, conn)
     End Function
 
+    Public Property precio_vta As Decimal
+    Public Property fecha_baja As Date
+
+    Public ReadOnly Property vDadoDeBajo As Boolean
+        Get
+            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Now
+        End Get
+    End Property
+
+    Public ReadOnly Property vPrecioVta As Decimal
+        Get
+            Return precio_vta
+        End Get
+    End Property
+
+    ''' <summary>La existencia del producto en el depósito (nueva, en cero, si no tiene).</summary>
+    Public Function v_ProductoCantidadSucursalDeposito(deposito_id As Integer) As producto_cantidad
+        Dim pc = FillListBy(Of producto_cantidad)(Nothing, "producto_id", id, "deposito_id", deposito_id).FirstOrDefault
+        If pc Is Nothing Then pc = New producto_cantidad With {.producto_id = id, .deposito_id = deposito_id}
+        pc.Producto = Me
+        Return pc
+    End Function
 End Class

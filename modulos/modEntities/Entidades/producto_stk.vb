@@ -48,4 +48,9 @@ Partial Public Class producto_stk
     Public Property marca_id As Integer
     Public Property precio As Decimal
     Public Property serie As String
+    Public ReadOnly Property vUltimoDeposito As deposito
+        Get
+            Return Ref(Of deposito)("deposito_id")
+        End Get
+    End Property
 End Class

@@ -18,4 +18,11 @@ Partial Public Class promocion
     Public Property marketing_id As Integer
     Public Property orden As Integer
     Public Property tipo As String
+    Public Property fecha_baja As Date
+
+    Public ReadOnly Property vDadaDeBaja As Boolean
+        Get
+            Return fecha_baja <> Date.MinValue
+        End Get
+    End Property
 End Class

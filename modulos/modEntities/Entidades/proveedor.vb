@@ -13,4 +13,5 @@ Partial Public Class proveedor
         End Set
     End Property
     Public Property entidad_id As Integer
+    Public Property razon_social As String
 End Class

@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class pto_vta
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property PtoVtaFiscal As String
     Public Property Sucursal As sucursal
         Get
             Return Ref(Of sucursal)(NameOf(sucursal_id))
@@ -98,6 +97,14 @@ Partial Public Class pto_vta
     Public ReadOnly Property v_Baja As Boolean
         Get
             Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
+        End Get
+    End Property
+
+    ''' <summary>El controlador fiscal (no dado de baja) del punto de venta; uno nuevo si no tiene.</summary>
+    Public ReadOnly Property PtoVtaFiscal As modEntities.fiscal
+        Get
+            Return Cache(Function() If(FillListWhere(Of modEntities.fiscal)(Nothing, "pto_vta_id = @p0 AND baja = 0 ORDER BY id", id).FirstOrDefault,
+                                       New modEntities.fiscal With {.pto_vta_id = id}))
         End Get
     End Property
 

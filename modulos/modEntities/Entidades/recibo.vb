@@ -47,4 +47,28 @@ Partial Public Class recibo
             SetCache(value)
         End Set
     End Property
+
+    ''' <summary>El total cobrado: los pagos no borrados, en pesos.</summary>
+    Public ReadOnly Property v_total As Decimal
+        Get
+            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D").Sum(Function(p) p.v_total)
+        End Get
+    End Property
+
+    <TablaDB.NoColumna>
+    Public Property fecha As Date
+        Get
+            Return fechahora
+        End Get
+        Set(value As Date)
+            fechahora = value
+        End Set
+    End Property
+
+    ''' <summary>The process whose journal lines make the receipt's accounting entry.</summary>
+    Public Property proceso_id As Integer
+    Public Shared Function FillListByProcesoIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of recibo)
+        Return FillListBy(Of recibo)(conn, "proceso_id", ids)
+    End Function
+
 End Class

@@ -12,4 +12,14 @@ Partial Public Class remito
             SetCache(value)
         End Set
     End Property
+    Public Property fecha As Date
+    Public Property entidad_id As Integer
+    Public Property sucursal_id As Integer
+    Public Property proveedor_id As Integer
+
+    Public ReadOnly Property vTieneLineasSinFacturar As Boolean
+        Get
+            Return lst_RemitoLinea.Exists(Function(l) Not l.vEstaAnulada AndAlso l.factura_linea_id = 0)
+        End Get
+    End Property
 End Class

@@ -29,4 +29,12 @@ Partial Public Class remito_linea
         Return Fill(id, conn)
     End Function
 
+    Public Property deposito_id As Integer
+    Public Property anulada As Date
+
+    Public ReadOnly Property vEstaAnulada As Boolean
+        Get
+            Return anulada <> Date.MinValue
+        End Get
+    End Property
 End Class

@@ -18,4 +18,5 @@ Partial Public Class trabajo_precio
     Public Property marca As String
     Public Property nro_trabajo As Integer
     Public Property precio_vta As Decimal
+    Public Property descripcion As String
 End Class

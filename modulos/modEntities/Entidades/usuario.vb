@@ -60,4 +60,17 @@ Partial Public Class usuario
         End Set
     End Property
 
+    ''' <summary>Contraseña con la que el usuario autoriza operaciones de otros.</summary>
+    Public Property clave As String
+
+    ''' <summary>El usuario con ese nombre de usuario y esa contraseña, o Nothing.</summary>
+    Public Shared Function FillByUsuarioClave(nombreUsuario As String, clave As String, conn As MySqlConnection) As usuario
+        Using cmd = Comando("SELECT id FROM usuario WHERE usuario = @p0 AND clave = @p1", conn, ClsVariablesSesion.Instancia.getTrnActiva, {nombreUsuario, clave})
+            Dim id = cmd.ExecuteScalar
+            If id Is Nothing Then Return Nothing
+            Dim u As New usuario
+            u.Fill(CInt(id), conn)
+            Return u
+        End Using
+    End Function
 End Class

@@ -332,6 +332,19 @@ Namespace TablaDB
             Return l
         End Function
 
+        ''' <summary>La fila de T cuya columna fkColumna apunta a esta entidad (relación uno a uno), leída una vez; sin ella, una nueva que apunta aquí.</summary>
+        Protected Function RefHijo(Of T As {ClsEntidadAbstract, New})(fkColumna As String, <CallerMemberName> Optional nombre As String = "") As T
+            Dim o As Object = Nothing
+            If _relaciones.TryGetValue(nombre, o) AndAlso o IsNot Nothing Then Return DirectCast(o, T)
+            Dim e = If(id = 0, Nothing, FillListBy(Of T)(ClsVariablesSesion.Instancia.getConn, fkColumna, id).FirstOrDefault)
+            If e Is Nothing Then
+                e = New T
+                GetType(T).GetProperty(fkColumna).SetValue(e, id)
+            End If
+            _relaciones(nombre) = e
+            Return e
+        End Function
+
         ''' <summary>Una lista calculada una vez por la función dada.</summary>
         Protected Function Cache(Of T)(cargar As Func(Of T), <CallerMemberName> Optional nombre As String = "") As T
             Dim o As Object = Nothing

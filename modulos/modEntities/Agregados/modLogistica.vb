@@ -1,3 +1,0 @@
-Partial Public Class presupuesto
-    Public Property fecha As Date
-End Class
