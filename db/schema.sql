@@ -107,6 +107,7 @@ CREATE TABLE `caracteristica` (
   `descripcion` VARCHAR(255) NULL,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
+  `recordatorio` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -154,6 +155,7 @@ CREATE TABLE `cheque_movimiento` (
   `caja_operacion_id` INT NOT NULL DEFAULT 0,
   `pago_id` INT NOT NULL DEFAULT 0,
   `pago_prov_id` INT NOT NULL DEFAULT 0,
+  `factura_linea_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cheque_id`),
@@ -162,7 +164,8 @@ CREATE TABLE `cheque_movimiento` (
   KEY (`sucursal_id`),
   KEY (`caja_operacion_id`),
   KEY (`pago_id`),
-  KEY (`pago_prov_id`)
+  KEY (`pago_prov_id`),
+  KEY (`factura_linea_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `cliente` (
@@ -1101,6 +1104,7 @@ CREATE TABLE `libro_diario` (
   `Banco_Conciliacion` VARCHAR(255) NULL,
   `movimiento_tipo_id` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
+  `reg_real` TINYINT(1) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cheque_movimiento_id`),
@@ -1989,6 +1993,7 @@ CREATE TABLE `proceso` (
   `observacion` TEXT NULL,
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `proceso_id` INT NOT NULL DEFAULT 0,
+  `categoria` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`caja_operacion_id`),
@@ -2230,10 +2235,13 @@ CREATE TABLE `recibo_linea` (
   `recibo_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `moneda_id` INT NOT NULL DEFAULT 0,
+  `factura_id` INT NOT NULL DEFAULT 0,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`recibo_id`),
-  KEY (`moneda_id`)
+  KEY (`moneda_id`),
+  KEY (`factura_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `relacion` (

@@ -16,4 +16,7 @@ Partial Public Class caracteristica
     Public Property activo As Boolean = True
     Public Property tipo As String
 
+    ''' <summary>Para el tipo de comanda: cuántas copias se imprimen.</summary>
+    Public Property recordatorio As Integer
+
 End Class

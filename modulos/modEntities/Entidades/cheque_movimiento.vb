@@ -27,4 +27,6 @@ Partial Public Class cheque_movimiento
     Public Property caja_operacion_id As Integer
     Public Property pago_id As Integer
     Public Property pago_prov_id As Integer
+    Public Property factura_linea_id As Integer
+
 End Class

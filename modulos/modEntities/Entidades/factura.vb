@@ -387,10 +387,10 @@ Partial Public Class factura
         End Get
     End Property
 
-    ''' <summary>El IVA que contienen las líneas no borradas.</summary>
+    ''' <summary>El IVA que contienen las líneas no borradas, neto de bonificaciones.</summary>
     Public ReadOnly Property v_TotalIva As Decimal
         Get
-            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_montoIvaPeso)
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_montoIvaPeso - l.v_iva_bonificacion)
         End Get
     End Property
 
@@ -424,5 +424,354 @@ Partial Public Class factura
             Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.bonificacion)
         End Get
     End Property
+
+    ''' <summary>Si el comprobante es una prefactura (letra X, sin valor fiscal).</summary>
+    Public ReadOnly Property v_isPreFactura As Boolean
+        Get
+            Return If(tipo, "").ToUpper = "X"
+        End Get
+    End Property
+
+    ''' <summary>Si el comprobante es real (adicional "real").</summary>
+    Public ReadOnly Property v_real As Boolean
+        Get
+            Return vRealAdic
+        End Get
+    End Property
+
+    ''' <summary>La última prefactura hecha de esta factura, o Nothing.</summary>
+    Public ReadOnly Property vUltimaPrefactura As prefactura
+        Get
+            Return lst_Prefactura.OrderBy(Function(p) p.id).LastOrDefault
+        End Get
+    End Property
+
+    ''' <summary>El número con que el comprobante figura en los asientos.</summary>
+    Public ReadOnly Property vNroComprobanteContable As String
+        Get
+            Return nro_factura
+        End Get
+    End Property
+
+    ''' <summary>El número del comprobante (punto de venta y número).</summary>
+    Public ReadOnly Property vNroComprobante As String
+        Get
+            Return nro_factura
+        End Get
+    End Property
+
+    ''' <summary>El nombre del cliente (o de la entidad) del comprobante.</summary>
+    Public ReadOnly Property vEntidadApeYNom As String
+        Get
+            Return If(String.IsNullOrWhiteSpace(AyNentidad), Entidad.ApeyNom, AyNentidad)
+        End Get
+    End Property
+
+    ''' <summary>Si es una nota de crédito por devolución de productos (adicional tipo_nota DEVOLUCION).</summary>
+    Public ReadOnly Property vEsDevolucion As Boolean
+        Get
+            Return getAdicional(vNombreAdicTipoNota).ToUpper = "DEVOLUCION"
+        End Get
+    End Property
+
+    ''' <summary>Si el comprobante se hizo a consumidor final (adicional).</summary>
+    <TablaDB.NoColumna>
+    Public Property vConsumidorFinal As Boolean
+        Get
+            Return getAdicional("consumidor_final") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("consumidor_final", If(value, "1", "0"))
+        End Set
+    End Property
+
+    ''' <summary>El sector de destino del pedido (adicional).</summary>
+    <TablaDB.NoColumna>
+    Public Property vSectorDestino As String
+        Get
+            Return getAdicional("sector_destino")
+        End Get
+        Set(value As String)
+            setAdicional("sector_destino", value)
+        End Set
+    End Property
+
+    ''' <summary>El medio de pago que eligió el cliente de la tienda web (adicional).</summary>
+    <TablaDB.NoColumna>
+    Public Property vMedioPagoWeb As String
+        Get
+            Return getAdicional("medio_pago_web")
+        End Get
+        Set(value As String)
+            setAdicional("medio_pago_web", value)
+        End Set
+    End Property
+
+    ''' <summary>La aclaración de la firma del cliente (adicional).</summary>
+    <TablaDB.NoColumna>
+    Public Property vAclaracion As String
+        Get
+            Return getAdicional("aclaracion")
+        End Get
+        Set(value As String)
+            setAdicional("aclaracion", value)
+        End Set
+    End Property
+
+    ''' <summary>La firma del cliente, tomada para imprimirla con el comprobante.</summary>
+    <TablaDB.NoColumna>
+    Public Property vFirma As Image
+
+    ''' <summary>El CAE de la autorización electrónica (adicional).</summary>
+    <TablaDB.NoColumna>
+    Public Property v_CAE As String
+        Get
+            Return getAdicional("cae")
+        End Get
+        Set(value As String)
+            setAdicional("cae", value)
+        End Set
+    End Property
+
+    ''' <summary>La característica del tipo de comanda del comprobante (la de tipo TIPO COMANDA con ese nombre); nueva si no tiene.</summary>
+    Public ReadOnly Property vCaracteristicaTipoComanda As caracteristica
+        Get
+            Dim t = vTipoComandaAdic
+            If String.IsNullOrWhiteSpace(t) Then Return New caracteristica
+            Return If(FillListWhere(Of caracteristica)(Nothing, "tipo = 'TIPO COMANDA' AND descripcion = @p0 ORDER BY id", t).FirstOrDefault, New caracteristica)
+        End Get
+    End Property
+
+    ''' <summary>La suma de los pagos en pesos.</summary>
+    Public ReadOnly Property vTotalPagos As Decimal
+        Get
+            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D").Sum(Function(p) p.v_total)
+        End Get
+    End Property
+
+    ''' <summary>Los recargos (intereses) de los pagos en pesos.</summary>
+    Public ReadOnly Property vTotalInteresesFactura As Decimal
+        Get
+            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D").Sum(Function(p) p.vRecargoPesos)
+        End Get
+    End Property
+
+    ''' <summary>El IVA y el impuesto suntuario de las líneas, y los impuestos del comprobante.</summary>
+    Public ReadOnly Property v_TotalImpuestos As Decimal
+        Get
+            Return v_TotalIva + v_TotalSuntuario + lst_FacturaImpuesto.Where(Function(i) i.EstadoFila <> "D").Sum(Function(i) i.importe)
+        End Get
+    End Property
+
+    ''' <summary>El impuesto suntuario que contienen las líneas.</summary>
+    Public ReadOnly Property v_TotalSuntuario As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_montoSuntuarioPeso)
+        End Get
+    End Property
+
+    ''' <summary>El impuesto suntuario de las líneas, neto de su parte bonificada.</summary>
+    Public ReadOnly Property v_TotalSuntuarioNeto As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_montoSuntuarioPeso - l.v_suntuario_bonificacion)
+        End Get
+    End Property
+
+    ''' <summary>Las notas de crédito hechas sobre las líneas de esta factura.</summary>
+    Public ReadOnly Property vLstNotaCredito As List(Of factura)
+        Get
+            Return Cache(Function() FillListWhere(Of factura)(Nothing, "tipo_factura = 'NOTA DE CREDITO' AND id IN (SELECT fl.factura_id FROM factura_linea fl " &
+                "JOIN cred_deb cd ON cd.id = fl.cred_deb_id JOIN factura_linea o ON o.id = cd.factura_linea_id WHERE o.factura_id = @p0) ORDER BY id", id))
+        End Get
+    End Property
+
+    Public ReadOnly Property v_isHaveNotaCredito As Boolean
+        Get
+            Return id > 0 AndAlso vLstNotaCredito.Any
+        End Get
+    End Property
+
+    ''' <summary>Los números de las notas de crédito de la factura, separados por coma.</summary>
+    Public ReadOnly Property vNroNotaCredito As String
+        Get
+            Return String.Join(", ", vLstNotaCredito.Select(Function(n) n.nro_factura))
+        End Get
+    End Property
+
+    ''' <summary>El total de la factura menos sus notas de crédito.</summary>
+    Public ReadOnly Property vTotalFacturaAFecha As Decimal
+        Get
+            Return v_TotalFactura - vLstNotaCredito.Where(Function(n) n.anulado = 0).Sum(Function(n) n.v_TotalFactura)
+        End Get
+    End Property
+
+    ''' <summary>Los recibos que cobraron esta factura (por sus líneas de recibo).</summary>
+    Public ReadOnly Property vLstRecibo As List(Of recibo)
+        Get
+            Return Cache(Function() FillListWhere(Of recibo)(Nothing, "id IN (SELECT recibo_id FROM recibo_linea WHERE factura_id = @p0) ORDER BY id", id))
+        End Get
+    End Property
+
+    Public ReadOnly Property vTieneReciboAsociado As Boolean
+        Get
+            Return id > 0 AndAlso vLstRecibo.Any
+        End Get
+    End Property
+
+    Public ReadOnly Property vNroReciboStr As String
+        Get
+            Return String.Join(", ", vLstRecibo.Select(Function(r) r.nro_recibo))
+        End Get
+    End Property
+
+    ''' <summary>El primer pago en cuenta corriente, o Nothing.</summary>
+    Public ReadOnly Property vPrimerPagoCtaCte As pago_ctacte
+        Get
+            Dim p = lst_Pago.FirstOrDefault(Function(x) x.EstadoFila <> "D" AndAlso x.Forma_pago.tipo.Trim.ToUpper = "CTA CTE")
+            Return If(p Is Nothing, Nothing, p.PagoCtaCte)
+        End Get
+    End Property
+
+    ''' <summary>El vencimiento del primer pago en cuenta corriente (dd/MM/yyyy), o "" si no tiene.</summary>
+    Public ReadOnly Property vVencimientoCtaCte As String
+        Get
+            Dim p = vPrimerPagoCtaCte
+            Return If(p Is Nothing OrElse p.vencimiento = Date.MinValue, "", p.vencimiento.ToString("dd/MM/yyyy"))
+        End Get
+    End Property
+
+    ''' <summary>El vencimiento de la factura: el de su cuenta corriente, o su fecha.</summary>
+    Public ReadOnly Property vVencimientoFact As Date
+        Get
+            Dim p = vPrimerPagoCtaCte
+            Return If(p Is Nothing OrElse p.vencimiento = Date.MinValue, fecha, p.vencimiento)
+        End Get
+    End Property
+
+    ''' <summary>Las cuotas de cuenta corriente de la factura ya pagadas (asientos de la cuenta del cliente con haber).</summary>
+    Public ReadOnly Property v_CantidadCuotasPagadas As Integer
+        Get
+            If id = 0 Then Return 0
+            Return v_LstLibroDiarioComprobanteEntidad.Where(Function(l) l.cuota > 0 AndAlso l.haber > 0 AndAlso l.proceso_id <> proceso_id).Select(Function(l) l.cuota).Distinct.Count
+        End Get
+    End Property
+
+    ''' <summary>Los asientos del comprobante de la entidad de la factura.</summary>
+    Public ReadOnly Property v_LstLibroDiarioComprobanteEntidad As List(Of libro_diario)
+        Get
+            Return libro_diario.FillListByComprobantes(New List(Of String) From {vNroComprobanteContable}, Nothing, entidad_id)
+        End Get
+    End Property
+
+    ''' <summary>Si alguna línea tiene orden de entrega.</summary>
+    Public ReadOnly Property v_TieneOrdenDeEntrega As Boolean
+        Get
+            Return lst_FacturaLinea.Any(Function(l) l.lst_OrdenEntregaLinea.Any)
+        End Get
+    End Property
+
+    ''' <summary>Si el comprobante está en alguna hoja de ruta.</summary>
+    Public ReadOnly Property vTieneHRC As Boolean
+        Get
+            Return lstHojaRutaComprobante.Any
+        End Get
+    End Property
+
+    ''' <summary>Las hojas de ruta en que esta nota de crédito figura.</summary>
+    Public ReadOnly Property lstHojaRutaComprobanteNC As List(Of hoja_ruta_comprobante)
+        Get
+            Return Cache(Function() FillListBy(Of hoja_ruta_comprobante)(Nothing, "nota_credito_id", id))
+        End Get
+    End Property
+
+    ''' <summary>Si algún pago es con tarjeta.</summary>
+    Public ReadOnly Property v_isHavePagoTarjeta As Boolean
+        Get
+            Return lst_Pago.Any(Function(p) p.EstadoFila <> "D" AndAlso p.Forma_pago.tipo.Trim.ToUpper = "TARJETA")
+        End Get
+    End Property
+
+    ''' <summary>Si todos los pagos con tarjeta tienen plan y cupón.</summary>
+    Public ReadOnly Property v_isHaveCompleteDataPagoTarjeta As Boolean
+        Get
+            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D" AndAlso p.Forma_pago.tipo.Trim.ToUpper = "TARJETA").
+                All(Function(p) p.PagoTarjeta.tarjeta_cobro_id > 0 AndAlso Val(p.PagoTarjeta.cupon) > 0)
+        End Get
+    End Property
+
+    ''' <summary>La siguiente numeración del punto de venta para la letra, el tipo de comprobante y su conciliación.</summary>
+    Public Function ReturnLastNro(sucursal_id As Integer, tipo As String, conciliado As Boolean, pto_vta_id As Integer) As Integer
+        Using cmd = Comando("SELECT COALESCE(MAX(CAST(SUBSTRING_INDEX(nro_factura, '-', -1) AS UNSIGNED)), 0) FROM factura " &
+                            "WHERE pto_vta_id = @p0 AND tipo = @p1 AND tipo_factura = @p2 AND conciliado = @p3 AND id <> @p4",
+                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {pto_vta_id, tipo, If(tipo_factura, ""), conciliado, id})
+            Return CInt(cmd.ExecuteScalar) + 1
+        End Using
+    End Function
+
+    ''' <summary>Si ya hay otro comprobante con el mismo número, letra y tipo en el punto de venta (sin contar el de id dado).</summary>
+    Public Function nroRepetido(Optional excluir_id As Integer = 0) As Boolean
+        Using cmd = Comando("SELECT COUNT(*) FROM factura WHERE nro_factura = @p0 AND tipo = @p1 AND tipo_factura = @p2 AND pto_vta_id = @p3 AND id <> @p4 AND id <> @p5",
+                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {nro_factura, tipo, If(tipo_factura, ""), pto_vta_id, id, excluir_id})
+            Return CInt(cmd.ExecuteScalar) > 0
+        End Using
+    End Function
+
+    Public Function get_nroRepetido(Optional excluir_id As Integer = 0) As Boolean
+        Return nroRepetido(excluir_id)
+    End Function
+
+    ''' <summary>
+    ''' Las letras de comprobante que corresponden: un punto de venta no conciliado emite X; un emisor no inscripto, C;
+    ''' un inscripto, A a un cliente inscripto (o monotributista) y B a los demás (T por impresora fiscal).
+    ''' </summary>
+    Public Shared Function getTipoDeFactura(condicionEmpresa As String, condicionCliente As String, exportacion As Boolean, esImpresoraFiscal As Boolean,
+                                            incluirB As Boolean, conciliado As Boolean, incluirM As Boolean) As List(Of String)
+        Dim emp = If(condicionEmpresa, "").ToUpper
+        Dim cli = If(condicionCliente, "").ToUpper
+        If Not conciliado Then Return New List(Of String) From {"X"}
+        If exportacion Then Return New List(Of String) From {"E"}
+        If Not emp.Contains("INSCRIPTO") Then Return New List(Of String) From {"C"}
+        Dim r As New List(Of String)
+        If cli.Contains("INSCRIPTO") OrElse cli.Contains("MONOTRIBUT") Then
+            r.Add("A")
+            If incluirM Then r.Add("M")
+        ElseIf incluirB Then
+            r.Add("B")
+            If esImpresoraFiscal Then r.Add("T")
+        End If
+        Return r
+    End Function
+
+    Public Shared Function FillListByIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of factura)
+        Return FillListBy(Of factura)(conn, "id", ids)
+    End Function
+
+    Public Shared Function FillListByComunicacion_linea(comunicacion_linea_id As Integer, conn As MySqlConnection) As List(Of factura)
+        Return FillListBy(Of factura)(conn, "comunicacion_linea_id", comunicacion_linea_id)
+    End Function
+
+    ''' <summary>Las facturas hechas con la factura de garantía dada (adicional id_factura_garantia).</summary>
+    Public Shared Function FillListByFacturaGarantia(factura_id As Integer, conn As MySqlConnection) As List(Of factura)
+        Return FillListWhere(Of factura)(conn, "CONCAT(',', adicionales, ',') LIKE CONCAT('%,id_factura_garantia=', @p0, ',%') ORDER BY id", factura_id)
+    End Function
+
+    Public Shared Function FillListbyIdWeb(id_web As String, conn As MySqlConnection) As List(Of factura)
+        Return FillListBy(Of factura)(conn, "id_web", id_web)
+    End Function
+
+    ''' <summary>Las facturas de los puntos de venta entre las fechas, conciliadas o no, del tipo (vacío: todos) y el cliente (0: todos).</summary>
+    Public Shared Function FillListByPtoVenta(pto_vta_ids As List(Of Integer), desde As Date, hasta As Date, conciliado As Boolean, tipo_factura As String, cliente_id As Integer) As List(Of factura)
+        Return FillListWhere(Of factura)(Nothing, "pto_vta_id IN (@p0) AND fecha >= @p1 AND fecha < @p2 AND conciliado = @p3 AND (@p4 = '' OR tipo_factura = @p4) AND (@p5 = 0 OR entidad_id = @p5) ORDER BY pto_vta_id, tipo, nro_factura",
+                                         pto_vta_ids, desde.Date, hasta.Date.AddDays(1), conciliado, If(tipo_factura, ""), cliente_id)
+    End Function
+
+    ''' <summary>Guarda una sola columna de la factura.</summary>
+    Public Sub UpdateCampo(campo As String, valor As Object, conn As MySqlConnection, trn As MySqlTransaction)
+        If Tablas(GetType(factura))(0).Columnas.All(Function(p) Not p.Name.Equals(campo, StringComparison.OrdinalIgnoreCase)) Then Throw New ArgumentException("No es una columna de factura: " & campo)
+        Using cmd = Comando("UPDATE factura SET `" & campo & "` = @p0 WHERE id = @p1", conn, trn, {valor, id})
+            cmd.ExecuteNonQuery()
+        End Using
+        Me.GetType.GetProperty(campo, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).SetValue(Me, Convert.ChangeType(valor, Me.GetType.GetProperty(campo, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).PropertyType))
+    End Sub
 
 End Class

@@ -380,13 +380,266 @@ Partial Public Class factura_linea
         End Get
     End Property
 
-    ''' <summary>El IVA que contiene el subtotal de la línea (el precio lo incluye).</summary>
+    ''' <summary>El IVA que contiene cantidad por precio (el precio lo incluye), antes de la bonificación.</summary>
     Public ReadOnly Property v_montoIvaPeso As Decimal
         Get
-            Return Math.Round(v_Subtotal * iva / (100 + iva), 2)
+            Return Math.Round(v_SubtotalSinBonificacion * iva / (100 + iva + suntuario), 2)
         End Get
     End Property
 
     <TablaDB.NoColumna> Public Property v_deposito_id As Integer
     <TablaDB.NoColumna> Public Property v_PendienteStock As Boolean
+    ''' <summary>El impuesto suntuario que contiene el subtotal (el precio lo incluye junto al IVA).</summary>
+    Public ReadOnly Property v_montoSuntuarioPeso As Decimal
+        Get
+            Return If(suntuario = 0, 0D, Math.Round(v_SubtotalSinBonificacion * suntuario / (100 + iva + suntuario), 2))
+        End Get
+    End Property
+
+    ''' <summary>La parte de impuesto suntuario de la bonificación.</summary>
+    Public ReadOnly Property v_suntuario_bonificacion As Decimal
+        Get
+            Return If(suntuario = 0, 0D, Math.Round(bonificacion * suntuario / (100 + iva + suntuario), 2))
+        End Get
+    End Property
+
+    ''' <summary>La parte de IVA de la bonificación.</summary>
+    Public ReadOnly Property v_iva_bonificacion As Decimal
+        Get
+            Return Math.Round(bonificacion * iva / (100 + iva + suntuario), 2)
+        End Get
+    End Property
+
+    ''' <summary>El precio unitario sin IVA ni impuesto suntuario.</summary>
+    Public ReadOnly Property v_PrecioSinIva As Decimal
+        Get
+            Return Math.Round(precio * 100 / (100 + iva + suntuario), 4)
+        End Get
+    End Property
+
+    ''' <summary>La bonificación sin IVA ni impuesto suntuario.</summary>
+    Public ReadOnly Property v_BonificacionSinIva As Decimal
+        Get
+            Return Math.Round(bonificacion * 100 / (100 + iva + suntuario), 4)
+        End Get
+    End Property
+
+    ''' <summary>Cantidad por precio, sin restar la bonificación.</summary>
+    Public ReadOnly Property v_SubtotalSinBonificacion As Decimal
+        Get
+            Return cantidad * precio
+        End Get
+    End Property
+
+    ''' <summary>El movimiento de cheque de la línea (su cheque), leído una vez; nuevo si no tiene.</summary>
+    Public Property Cheque_Movimiento As cheque_movimiento
+        Get
+            Return RefHijo(Of cheque_movimiento)("factura_linea_id")
+        End Get
+        Set(value As cheque_movimiento)
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>El asiento al que se liga la línea mientras se arma el comprobante.</summary>
+    <TablaDB.NoColumna>
+    Public Property v_LibroDiario As libro_diario
+
+    ''' <summary>Si es la línea de una promoción sobre el comprobante (sin producto).</summary>
+    Public ReadOnly Property vEsLineaPromocion As Boolean
+        Get
+            Return promocion_linea_id > 0 AndAlso Producto_id = 0 AndAlso Producto_stk_id = 0 AndAlso Servicio_id = 0
+        End Get
+    End Property
+
+    ''' <summary>Si es la línea de una promoción que nombra un producto (adicional producto_id_promocion).</summary>
+    Public ReadOnly Property vEsLineaPromocionProducto As Boolean
+        Get
+            Return vEsLineaPromocion AndAlso Not String.IsNullOrWhiteSpace(vAdicProductoIDPromocion)
+        End Get
+    End Property
+
+    ''' <summary>Si la línea aplica un anticipo (seña) ya cobrado en otra factura.</summary>
+    Public ReadOnly Property vEsAnticipoUtilizado As Boolean
+        Get
+            Return vFacturaAnticipoIdAdic > 0
+        End Get
+    End Property
+
+    ''' <summary>Si la línea es un cambio de producto (adicional cambio).</summary>
+    <TablaDB.NoColumna>
+    Public Property vEsCambio As Boolean
+        Get
+            Return getAdicional("cambio") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("cambio", If(value, "1", "0"))
+        End Set
+    End Property
+
+    Public ReadOnly Property vNoBorrada As Boolean
+        Get
+            Return EstadoFila <> "D"
+        End Get
+    End Property
+
+    ''' <summary>El producto de la línea: el suyo o el de su unidad de stock.</summary>
+    Public ReadOnly Property vProducto As producto
+        Get
+            Return If(Producto_id > 0 OrElse Producto_stk_id = 0, Producto, Producto_stk.Producto)
+        End Get
+    End Property
+
+    ''' <summary>El nombre del servicio de la línea.</summary>
+    Public ReadOnly Property vServicio As String
+        Get
+            Return If(Servicio_id > 0, Servicio.descripcion, descripcion)
+        End Get
+    End Property
+
+    ''' <summary>Para una línea de nota: la línea de la factura de origen (por su crédito/débito); nueva si no tiene.</summary>
+    Public ReadOnly Property vFacturaLinea As factura_linea
+        Get
+            Return If(cred_deb_id > 0, CredDeb.Factura_linea, New factura_linea)
+        End Get
+    End Property
+
+    ''' <summary>Si la línea (de una factura) ya fue devuelta con una nota de crédito.</summary>
+    Public ReadOnly Property vFueDevuelta As Boolean
+        Get
+            Return id > 0 AndAlso lst_CredDeb.Any
+        End Get
+    End Property
+
+    ''' <summary>La cantidad que queda sin devolver en notas de crédito.</summary>
+    Public ReadOnly Property v_CantidadRemanente As Decimal
+        Get
+            If id = 0 Then Return cantidad
+            Using cmd = Comando("SELECT COALESCE(SUM(fl.cantidad), 0) FROM factura_linea fl JOIN cred_deb cd ON cd.id = fl.cred_deb_id JOIN factura f ON f.id = fl.factura_id " &
+                                "WHERE cd.factura_linea_id = @p0 AND f.tipo_factura = 'NOTA DE CREDITO' AND f.anulado = 0", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {id})
+                Return cantidad - CDec(cmd.ExecuteScalar)
+            End Using
+        End Get
+    End Property
+
+    ''' <summary>La descripción del producto, servicio o trabajo de la línea, sin agregados.</summary>
+    Public ReadOnly Property vDescripcionOriginal As String
+        Get
+            If Producto_id > 0 OrElse Producto_stk_id > 0 Then Return vProducto.descripcion
+            If Servicio_id > 0 Then Return Servicio.descripcion
+            If trabajo_precio_id > 0 Then Return TrabajoPrecio.descripcion
+            Return descripcion
+        End Get
+    End Property
+
+    ''' <summary>La descripción guardada antes de agregarle el detalle de una promoción.</summary>
+    <TablaDB.NoColumna>
+    Public Property vDescripcionResguardo As String = ""
+
+    ''' <summary>La sucursal que originó la venta cuando no es la del comprobante (adicional).</summary>
+    <TablaDB.NoColumna>
+    Public Property vSucursalOrigenId As Integer
+        Get
+            Return CInt(Val(getAdicional("sucursal_origen_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("sucursal_origen_id", value)
+        End Set
+    End Property
+
+    <TablaDB.NoColumna>
+    Public Property v_orden_entrega_linea_id As Integer
+
+    ''' <summary>El vencimiento del lote del producto (adicional).</summary>
+    Public ReadOnly Property vVencimientoLote As Date
+        Get
+            Dim d As Date
+            Return If(Date.TryParse(vAdicVencimientoLote, d), d, Date.MinValue)
+        End Get
+    End Property
+
+    ''' <summary>Si el producto de la línea tiene una orden de entrega.</summary>
+    Public ReadOnly Property vProductoTieneOrdenAsociada As Boolean
+        Get
+            Return lst_OrdenEntregaLinea.Any OrElse orden_id > 0
+        End Get
+    End Property
+
+    ''' <summary>Si la línea vino de una prefactura.</summary>
+    Public ReadOnly Property vProductoTienePrefacturaAsociada As Boolean
+        Get
+            Return prefactura_linea_id > 0
+        End Get
+    End Property
+
+    Public ReadOnly Property vBonificacionUnitaria As Decimal
+        Get
+            Return If(cantidad = 0, 0D, bonificacion / cantidad)
+        End Get
+    End Property
+
+    ''' <summary>El interés de la línea en pesos (interes es el importe de la línea).</summary>
+    Public ReadOnly Property vInteresPeso As Decimal
+        Get
+            Return interes
+        End Get
+    End Property
+
+    Public ReadOnly Property vInteresUnitario As Decimal
+        Get
+            Return If(cantidad = 0, 0D, interes / cantidad)
+        End Get
+    End Property
+
+    ''' <summary>El IVA que contiene el interés.</summary>
+    Public ReadOnly Property vMontoIvaInteresPeso As Decimal
+        Get
+            Return Math.Round(interes * iva / (100 + iva), 2)
+        End Get
+    End Property
+
+    ''' <summary>El subtotal sin interés.</summary>
+    Public ReadOnly Property v_SubtotalReal As Decimal
+        Get
+            Return v_Subtotal - interes
+        End Get
+    End Property
+
+    ''' <summary>El importe de la línea de promoción.</summary>
+    Public ReadOnly Property vTotalPromo As Decimal
+        Get
+            Return v_Subtotal
+        End Get
+    End Property
+
+    ''' <summary>El descuento de la promoción de la línea (adicional promocion_factura, "id_de_promocion_linea:importe|...").</summary>
+    Public Function vAdicPromocionFactura(promocion_linea_id As Integer) As Decimal
+        For Each par In getAdicional(vNombreAdicPromocionFactura).Split("|"c)
+            Dim p = par.Split(":"c)
+            If p.Length = 2 AndAlso CInt(Val(p(0))) = promocion_linea_id Then Return CDec(Val(p(1)))
+        Next
+        Return 0
+    End Function
+
+    Public Function get_vAdicPromocionFactura(promocion_linea_id As Integer) As Decimal
+        Return vAdicPromocionFactura(promocion_linea_id)
+    End Function
+
+    ''' <summary>El porcentaje de promoción guardado en un adicional (texto con punto decimal), como texto para guardar de nuevo.</summary>
+    Public Shared Function PorcPromocionDeAdicional(valor As Decimal) As String
+        Return valor.ToString(Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    Public Shared Function FillListByFactura(factura_id As Integer, conn As MySqlConnection) As List(Of factura_linea)
+        Return FillListBy(Of factura_linea)(conn, "factura_id", factura_id)
+    End Function
+
+    Public Shared Function FillListByFacturaIDS(ids As List(Of Integer), conn As MySqlConnection) As List(Of factura_linea)
+        Return FillListBy(Of factura_linea)(conn, "factura_id", ids)
+    End Function
+
+    Public Shared Function FillListByPresupuestoLineaIDS(ids As List(Of Integer)) As List(Of factura_linea)
+        Return FillListBy(Of factura_linea)(Nothing, "presupuesto_linea_id", ids)
+    End Function
+
 End Class

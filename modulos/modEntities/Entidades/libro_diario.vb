@@ -63,4 +63,42 @@ Partial Public Class libro_diario
         Return FillListBy(Of libro_diario)(conn, "proceso_id", ids)
     End Function
 
+    ''' <summary>Los asientos de los comprobantes dados, de la entidad (0: todas), la cuenta (0: todas) y las sucursales (Nothing: todas).</summary>
+    Public Shared Function FillListByComprobantes(comprobantes As List(Of String), conn As MySqlConnection, entidad_id As Integer,
+                                                  Optional cuenta_id As Integer = 0, Optional lstSucursalId As List(Of Integer) = Nothing) As List(Of libro_diario)
+        If comprobantes Is Nothing OrElse comprobantes.Count = 0 Then Return New List(Of libro_diario)
+        Return FillListWhere(Of libro_diario)(conn, "comprobante IN (@p0) AND (@p1 = 0 OR entidad_id = @p1) AND (@p2 = 0 OR cuenta_id = @p2) AND (@p3 = 0 OR sucursal_id IN (@p4)) ORDER BY id",
+                                              comprobantes, entidad_id, cuenta_id, If(lstSucursalId Is Nothing, 0, 1), If(lstSucursalId, New List(Of Integer)))
+    End Function
+
+    ''' <summary>Si el asiento es del registro real (el de la factura que lo generó).</summary>
+    Public Property reg_real As Boolean
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>Un asiento de la sucursal de la sesión.</summary>
+    Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer, entidad_id As Integer,
+                   moneda_id As Integer, real As Boolean, comprobante As String, Optional cuota As Integer = 0, Optional cuotas As Integer = 0)
+        Me.New(cuenta_id, debe, haber, conciliado, fecha, proceso_id, entidad_id, moneda_id, ClsVariablesSesion.Instancia.Sucursal.id, real, comprobante, cuota, cuotas)
+    End Sub
+
+    ''' <summary>Un asiento: cuenta, debe, haber, conciliado, fecha, proceso, entidad, moneda, sucursal, registro real, comprobante y cuota.</summary>
+    Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer, entidad_id As Integer,
+                   moneda_id As Integer, sucursal_id As Integer, real As Boolean, comprobante As String, Optional cuota As Integer = 0, Optional cuotas As Integer = 0)
+        Me.cuenta_id = cuenta_id
+        Me.debe = debe
+        Me.haber = haber
+        Me.conciliado = conciliado
+        Me.fecha = fecha
+        Me.proceso_id = proceso_id
+        Me.entidad_id = entidad_id
+        Me.moneda_id = moneda_id
+        Me.sucursal_id = sucursal_id
+        Me.reg_real = real
+        Me.comprobante = If(comprobante, "")
+        Me.cuota = cuota
+        Me.cuotas = cuotas
+    End Sub
+
 End Class

@@ -66,4 +66,26 @@ Partial Public Class proceso
         Return FillListBy(Of proceso)(conn, "id", ids)
     End Function
 
+    ''' <summary>La categoría del proceso (FACTURA VENTA, NOTA DE CREDITO VENTA, ANULACION ...).</summary>
+    Public Property categoria As String
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>Un proceso de la categoría para el comprobante, con su fecha de operación, hecho ahora en la sucursal de la sesión.</summary>
+    Public Sub New(categoria As String, comprobante As String, Optional fecha_operacion As Date = Nothing, Optional observacion As String = "")
+        Me.categoria = If(categoria, "")
+        Me.comprobante = If(comprobante, "")
+        Me.fecha_operacion = If(fecha_operacion = Date.MinValue, ClsVariablesSesion.Instancia.FechaHoy, fecha_operacion)
+        Me.observacion = If(observacion, "")
+        Me.fechahora = ClsVariablesSesion.Instancia.FechaHora
+        Me.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
+    End Sub
+
+    Public ReadOnly Property v_CategoriaNombre As String
+        Get
+            Return categoria
+        End Get
+    End Property
+
 End Class

@@ -14,4 +14,11 @@ Partial Public Class recibo_linea
     End Property
     Public Property descripcion As String
     Public Property moneda_id As Integer
+    Public Property factura_id As Integer
+    Public Property importe As Decimal
+
+    Public Shared Function FillListByFactura(factura_id As Integer, conn As MySqlConnection) As List(Of recibo_linea)
+        Return FillListBy(Of recibo_linea)(conn, "factura_id", factura_id)
+    End Function
+
 End Class
