@@ -1,29 +1,6 @@
 Imports MySql.Data.MySqlClient
 
-Partial Public Class pedido
-    ''' <summary>Número que se muestra del pedido: su comprobante, o su id si no tiene.</summary>
-    Public ReadOnly Property nro As String
-        Get
-            Return CStr(If(nro_comprobante > 0, nro_comprobante, id))
-        End Get
-    End Property
-    Public Property lst_Pedido_linea As List(Of pedido_linea)
-        Get
-            Return RefList(Of pedido_linea)(NameOf(pedido_linea.pedido_id))
-        End Get
-        Set(value As List(Of pedido_linea))
-            SetCache(value)
-        End Set
-    End Property
-End Class
-
 Partial Public Class presupuesto
-    ''' <summary>Total del presupuesto: la suma de sus líneas.</summary>
-    Public ReadOnly Property vPrecioTotal As Decimal
-        Get
-            Return lstPresupuestoLinea.Sum(Function(l) l.vTotalLinea)
-        End Get
-    End Property
 End Class
 
 Partial Public Class presupuesto_linea
@@ -329,25 +306,7 @@ Partial Public Class log_categoria
 End Class
 
 Partial Public Class log
-    Public Sub New()
-    End Sub
 
-    ''' <summary>Un registro de la categoría (que se crea si no existe) para la fila clave de la tabla, del usuario y la hora de la sesión.</summary>
-    Public Sub New(categoria As String, tabla As String, clave As Integer, texto As String)
-        Dim cat = ClsEnumerados.Instancia.lstLogCategoria.Find(Function(c) c.descripcion = categoria)
-        If cat Is Nothing Then
-            cat = New log_categoria With {.descripcion = categoria}
-            cat.Insert(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
-            ClsEnumerados.Instancia.lstLogCategoria.Add(cat)
-        End If
-        Log_categoria = cat.descripcion
-        log_categoria_id = cat.id
-        Me.tabla = tabla
-        Me.clave = CStr(clave)
-        log = texto
-        fechahora = ClsVariablesSesion.Instancia.FechaHora
-        usuario_id = ClsVariablesSesion.Instancia.Usuario.id
-    End Sub
 End Class
 
 Partial Public Class percepcion

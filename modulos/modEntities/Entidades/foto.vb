@@ -3,8 +3,8 @@ Imports MySql.Data.MySqlClient
 Partial Public Class foto
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property foto As String
-    Public Property fotoReal As String
+    Public Property foto As Byte()
+    Public Property fotoReal As Byte()
     Public Property presupuesto_id As Integer
     Public Property producto_id As Integer
     Public Property rubro_id As Integer

@@ -53,7 +53,7 @@ Namespace TablaDB
 
         Private Shared Function EsSimple(t As Type) As Boolean
             Dim u = If(Nullable.GetUnderlyingType(t), t)
-            Return u.IsPrimitive OrElse u.IsEnum OrElse u Is GetType(String) OrElse u Is GetType(Decimal) OrElse u Is GetType(Date)
+            Return u.IsPrimitive OrElse u.IsEnum OrElse u Is GetType(String) OrElse u Is GetType(Decimal) OrElse u Is GetType(Date) OrElse u Is GetType(Byte())
         End Function
 
         ''' <summary>Las tablas de la entidad, de la base a la derivada.</summary>
