@@ -141,4 +141,28 @@ Partial Public Class cliente
         End Using
     End Function
 
+    ''' <summary>El saldo en cuenta corriente del cliente.</summary>
+    Public Function SaldoCtaCte() As Decimal
+        Return Saldo()
+    End Function
+
+    ''' <summary>Si el cliente opera con la forma de pago del tipo (adicional opera_con; sin él, con todas).</summary>
+    Public Function get_OperaCon(tipo As String) As Boolean
+        Return String.IsNullOrWhiteSpace(getAdicional("opera_con")) OrElse hasAdicional("opera_con", tipo)
+    End Function
+
+    ''' <summary>La lista de precios del cliente.</summary>
+    Public Function IdListaPrecioEnSucursal() As Integer
+        Return lista_precio_id
+    End Function
+
+    ''' <summary>Vuelve a leer el cliente y olvida sus listas.</summary>
+    Public Sub Refresh()
+        If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
+    End Sub
+
+    Public Shared Function FillListByClienteIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of cliente)
+        Return FillListWhere(Of cliente)(conn, "id IN (@p0) ORDER BY id", ids)
+    End Function
+
 End Class

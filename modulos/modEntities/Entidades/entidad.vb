@@ -61,4 +61,51 @@ Partial Public Class entidad
 
     Public Property fecha_alta As Date
     Public Property nro_documento As Long
+    Public Property lstMailEntidad As List(Of mail)
+        Get
+            Return RefList(Of mail)("entidad_id")
+        End Get
+        Set(value As List(Of mail))
+            SetCache(value)
+        End Set
+    End Property
+    Public Property lstTelefonoEntidad As List(Of telefono)
+        Get
+            Return RefList(Of telefono)("entidad_id")
+        End Get
+        Set(value As List(Of telefono))
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>El primer correo de la entidad, o "".</summary>
+    Public ReadOnly Property v_FirstMail As String
+        Get
+            Return If(lstMailEntidad.Select(Function(m) m.mail).FirstOrDefault(Function(m) Not String.IsNullOrWhiteSpace(m)), "")
+        End Get
+    End Property
+
+    ''' <summary>Los teléfonos de la entidad, uno por renglón.</summary>
+    Public ReadOnly Property v_telefonos As String
+        Get
+            Return String.Join(vbCrLf, lstTelefonoEntidad.Select(Function(t) t.numero))
+        End Get
+    End Property
+
+    ''' <summary>Los teléfonos de la entidad en una línea.</summary>
+    Public ReadOnly Property v_telefonosLinea As String
+        Get
+            Return String.Join(" / ", lstTelefonoEntidad.Select(Function(t) t.numero))
+        End Get
+    End Property
+
+    ''' <summary>El CUIT o DNI sin guiones, puntos ni espacios.</summary>
+    Public Function LimpiarCuitODni(valor As String) As String
+        Return New String(If(valor, "").Where(Function(c) Char.IsDigit(c)).ToArray)
+    End Function
+
+    Public Shared Function FillListByEntidadIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of entidad)
+        Return FillListBy(Of entidad)(conn, "id", ids)
+    End Function
+
 End Class

@@ -5,4 +5,6 @@ Partial Public Class mail
 
     Public Property cliente_id As Integer
     Public Property entidad_id As Integer
+    Public Property mail As String
+
 End Class

@@ -153,4 +153,49 @@ Partial Public Class pago
         End Set
     End Property
 
+    Private ReadOnly Property CuotasCtaCte As Integer
+        Get
+            Return Math.Max(1, PagoCtaCte.cuotas)
+        End Get
+    End Property
+
+    ''' <summary>El importe de cada cuota de cuenta corriente, con su recargo, en pesos.</summary>
+    Public ReadOnly Property v_importe_cuota As Decimal
+        Get
+            Return Math.Round(v_total / CuotasCtaCte, 2, MidpointRounding.AwayFromZero)
+        End Get
+    End Property
+
+    ''' <summary>La primera cuota de cuenta corriente (lleva el resto del redondeo), en pesos.</summary>
+    Public Function PrimerCuota() As Decimal
+        Return pago_ctacte.PrimerCuota(v_total, CuotasCtaCte, Moneda)
+    End Function
+
+    Public ReadOnly Property v_importeCuotaSinInteres As Decimal
+        Get
+            Return Math.Round(vImportePeso / CuotasCtaCte, 2, MidpointRounding.AwayFromZero)
+        End Get
+    End Property
+
+    Public ReadOnly Property vRecargoCuota As Decimal
+        Get
+            Return Math.Round(vRecargoPesos / CuotasCtaCte, 2, MidpointRounding.AwayFromZero)
+        End Get
+    End Property
+
+    ''' <summary>El nombre de la forma de pago.</summary>
+    Public ReadOnly Property vFormaPago As String
+        Get
+            Return Forma_pago.nombre
+        End Get
+    End Property
+
+    Public Shared Function FillListByFactura(factura_id As Integer, conn As MySqlConnection) As List(Of pago)
+        Return FillListBy(Of pago)(conn, "factura_id", factura_id)
+    End Function
+
+    Public Shared Function FillListByFacturaIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of pago)
+        Return FillListBy(Of pago)(conn, "factura_id", ids)
+    End Function
+
 End Class

@@ -16,4 +16,10 @@ Partial Public Class pago_ctacte
     Public Property pago_id As Integer
     Public Property vencimiento As Date
     Public Property interes As Decimal
+    ''' <summary>La primera de las cuotas iguales del importe: lleva el resto del redondeo.</summary>
+    Public Shared Function PrimerCuota(importe As Decimal, cuotas As Integer, moneda As moneda) As Decimal
+        If cuotas <= 1 Then Return importe
+        Return importe - Math.Round(importe / cuotas, 2, MidpointRounding.AwayFromZero) * (cuotas - 1)
+    End Function
+
 End Class

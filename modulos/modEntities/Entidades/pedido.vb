@@ -41,4 +41,36 @@ Partial Public Class pedido
         End Set
     End Property
 
+    Public ReadOnly Property vTotalPedido As Decimal
+        Get
+            Return lst_Pedido_linea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.cantidad * l.precio - l.bonificacion)
+        End Get
+    End Property
+
+    Public ReadOnly Property v_ClienteAyn As String
+        Get
+            Return ClienteSucursal.Cliente.ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>Si alguna línea del pedido ya se facturó.</summary>
+    Public ReadOnly Property v_TieneFacturas As Boolean
+        Get
+            Return lst_Pedido_linea.Any(Function(l) l.factura_linea_id > 0)
+        End Get
+    End Property
+
+    ''' <summary>Las líneas que faltan facturar.</summary>
+    Public ReadOnly Property v_lstPedidoLineaPendiente As List(Of pedido_linea)
+        Get
+            Return lst_Pedido_linea.FindAll(Function(l) l.factura_linea_id = 0 AndAlso l.EstadoFila <> "D")
+        End Get
+    End Property
+
+    ''' <summary>Los pedidos con líneas sin facturar, de la sucursal (0: todas) y el cliente (0: todos).</summary>
+    Public Shared Function FillListNoFacturados(conn As MySqlConnection, sucursal_id As Integer, cliente_sucursal_id As Integer) As List(Of pedido)
+        Return FillListWhere(Of pedido)(conn, "(@p0 = 0 OR sucursal_id = @p0) AND (@p1 = 0 OR cliente_sucursal_id = @p1) AND id IN (SELECT pedido_id FROM pedido_linea WHERE factura_linea_id = 0) ORDER BY nro_comprobante, id",
+                                        sucursal_id, cliente_sucursal_id)
+    End Function
+
 End Class

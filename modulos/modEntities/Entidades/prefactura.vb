@@ -131,4 +131,44 @@ Partial Public Class prefactura
         End Get
     End Property
 
+    Public ReadOnly Property v_estaAnulada As Boolean
+        Get
+            Return anulada OrElse baja <> Date.MinValue
+        End Get
+    End Property
+
+    Public ReadOnly Property v_ClienteAyN As String
+        Get
+            Return Cliente.ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>Si es una prefactura de devolución (nota de crédito con adicional tipo_nota DEVOLUCION).</summary>
+    Public ReadOnly Property vEsDevolucion As Boolean
+        Get
+            Return tipo_factura = "NOTA DE CREDITO" AndAlso getAdicional("tipo_nota").ToUpper = "DEVOLUCION"
+        End Get
+    End Property
+
+    ''' <summary>El número siguiente de prefactura de la sucursal.</summary>
+    Public Function ReturnLastNro() As Integer
+        Using cmd = Comando("SELECT COALESCE(MAX(nro_prefactura), 0) FROM prefactura WHERE sucursal_id = @p0 AND id <> @p1",
+                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {ClsVariablesSesion.Instancia.Sucursal.id, id})
+            Return CInt(cmd.ExecuteScalar) + 1
+        End Using
+    End Function
+
+    ''' <summary>Si otra prefactura de la sucursal ya tiene el número.</summary>
+    Public Function NroRepetido() As Boolean
+        Using cmd = Comando("SELECT COUNT(*) FROM prefactura WHERE sucursal_id = @p0 AND nro_prefactura = @p1 AND id <> @p2",
+                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {sucursal_id, nro_prefactura, id})
+            Return CInt(cmd.ExecuteScalar) > 0
+        End Using
+    End Function
+
+    ''' <summary>Vuelve a leer la prefactura y olvida sus listas.</summary>
+    Public Sub Refresh()
+        If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
+    End Sub
+
 End Class

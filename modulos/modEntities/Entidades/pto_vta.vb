@@ -108,4 +108,36 @@ Partial Public Class pto_vta
         End Get
     End Property
 
+    ''' <summary>Si el punto de venta imprime en un controlador fiscal (fiscal y sin factura electrónica).</summary>
+    Public ReadOnly Property vEsImpresoraFiscal As Boolean
+        Get
+            Return fiscal AndAlso Not v_FEWebService
+        End Get
+    End Property
+
+    ''' <summary>Si los comprobantes del punto de venta imprimen las observaciones (adicional).</summary>
+    Public ReadOnly Property vObservaciones As Boolean
+        Get
+            Return getAdicional("imprimir_observaciones") = "1"
+        End Get
+    End Property
+
+    ''' <summary>La descripción y el número del punto de venta.</summary>
+    Public ReadOnly Property vDescripcionNro As String
+        Get
+            Return descripcion & " (" & vNro & ")"
+        End Get
+    End Property
+
+    ''' <summary>El reporte con que el punto de venta imprime sus facturas (adicional TIPO_REPORTE; FACTURA si no tiene).</summary>
+    Public Function getTipoReporteFactura() As String
+        Dim t = getAdicional("TIPO_REPORTE")
+        Return If(String.IsNullOrWhiteSpace(t), "FACTURA", t.ToUpper)
+    End Function
+
+    ''' <summary>Si el tipo de reporte es de comanda (se imprime en la comandera).</summary>
+    Public Shared Function EsTipoComanda(tipoReporte As String) As Boolean
+        Return If(tipoReporte, "").ToUpper.Contains("COMANDA")
+    End Function
+
 End Class

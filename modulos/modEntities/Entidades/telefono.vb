@@ -5,4 +5,6 @@ Partial Public Class telefono
 
     Public Property cliente_id As Integer
     Public Property entidad_id As Integer
+    Public Property numero As String
+
 End Class
