@@ -56,7 +56,7 @@ Public Class FrmImagenes
         Using dlg As New OpenFileDialog With {.Multiselect = True}
             If dlg.ShowDialog <> DialogResult.OK Then Return
             For Each archivo In dlg.FileNames
-                Dim f As New foto With {.EstadoFila = "N", .foto = Convert.ToBase64String(IO.File.ReadAllBytes(archivo))}
+                Dim f As New foto With {.EstadoFila = "N", .foto = IO.File.ReadAllBytes(archivo)}
                 f.setAdicional("NOMBRE", IO.Path.GetFileName(archivo))
                 f.setAdicional("TIPO", _tipo)
                 f.setAdicional("PATH", ClsImagenFoto.PathAUtilizar)

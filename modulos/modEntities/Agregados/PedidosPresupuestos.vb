@@ -26,31 +26,9 @@ Partial Public Class ClsMain
 End Class
 
 Partial Public Class pedido
-    Public ReadOnly Property vTotalPedido As Decimal
-        Get
-            Return lst_Pedido_linea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_SubTotal)
-        End Get
-    End Property
 
-    ''' <summary>Si alguna línea del pedido ya está en una factura.</summary>
-    Public ReadOnly Property v_TieneFacturas As Boolean
-        Get
-            Return lst_Pedido_linea.Exists(Function(l) l.factura_linea_id > 0)
-        End Get
-    End Property
 
-    Public ReadOnly Property v_ClienteAyn As String
-        Get
-            Return ClienteSucursal.vClienteAyN
-        End Get
-    End Property
 
-    ''' <summary>Los pedidos con alguna línea sin facturar, de la sucursal y de la sucursal del cliente dadas (0: todas).</summary>
-    Public Shared Function FillListNoFacturados(conn As MySqlConnection, sucursal_id As Integer, cliente_sucursal_id As Integer) As List(Of pedido)
-        Return FillListWhere(Of pedido)(conn, "(@p0 = 0 OR sucursal_id = @p0) AND (@p1 = 0 OR cliente_sucursal_id = @p1) AND " &
-                                        "EXISTS (SELECT 1 FROM pedido_linea l WHERE l.pedido_id = pedido.id AND l.factura_linea_id = 0) ORDER BY fechahora, id",
-                                        sucursal_id, cliente_sucursal_id)
-    End Function
 
     ''' <summary>Los pedidos entre las fechas, de la sucursal, del vendedor y del cliente dados (0: todos), en los estados PENDIENTE y/o FACTURADO.</summary>
     Public Shared Function FillListByFiltrer(desde As Date, hasta As Date, sucursal_id As Integer, vendedor_id As Integer, cliente_id As Integer, lstEstados As List(Of String)) As List(Of pedido)
@@ -227,9 +205,6 @@ Partial Public Class cliente
 End Class
 
 Partial Public Class entidad
-    Public Shared Function FillListByEntidadIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of entidad)
-        Return FillListBy(Of entidad)(conn, "id", ids)
-    End Function
 End Class
 
 Partial Public Class rubro
@@ -344,18 +319,7 @@ Partial Public Class sucursal
 End Class
 
 Partial Public Class pto_vta
-    Public ReadOnly Property vDescripcionNro As String
-        Get
-            Return nro.ToString("0000") & " - " & descripcion
-        End Get
-    End Property
 
-    ''' <summary>Si en las facturas del punto de venta se imprimen las observaciones.</summary>
-    Public ReadOnly Property vObservaciones As Boolean
-        Get
-            Return hasAdicional("imprimir_observaciones", "1")
-        End Get
-    End Property
 End Class
 
 Partial Public Class deposito
@@ -367,9 +331,4 @@ Partial Public Class deposito
 End Class
 
 Partial Public Class prefactura
-    Public ReadOnly Property v_estaAnulada As Boolean
-        Get
-            Return anulada
-        End Get
-    End Property
 End Class

@@ -8,18 +8,9 @@ Partial Public Class cliente
 End Class
 
 Partial Public Class mail
-    ''' <summary>La dirección de mail.</summary>
-    Public Property mail As String
 End Class
 
 Partial Public Class entidad
-    ''' <summary>La primera dirección de mail de la entidad ("" si no tiene).</summary>
-    Public ReadOnly Property v_FirstMail As String
-        Get
-            Dim l = FillListBy(Of mail)(ClsVariablesSesion.Instancia.getConn, "entidad_id", id)
-            Return If(l.Any, l.First.mail, "")
-        End Get
-    End Property
 End Class
 
 Partial Public Class localidad
