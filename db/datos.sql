@@ -70,3 +70,22 @@ INSERT INTO permiso (nombre, descripcion) VALUES
   ('RENOVAR CONTRATO', 'Creado dinamicamente, agregar descripcion'),
   ('REPORTE ASIENTO CONTABLE', 'Habilita a ver el asiento contable de una operación.');
 INSERT INTO usuario_autorizado (usuario_id, permiso_id) SELECT 1, id FROM permiso;
+
+-- Direcciones de los servicios de afuera: los reemplazos de stubs/ en esta máquina; los mails van a una carpeta.
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+('URL API ZALRITIX', 'http://127.0.0.1:8095/zalritix', 'Dirección de la API de la tienda web (órdenes, usuarios, delicoins y cupones).', 0, 2, 'WEB'),
+('URL MERCADOPAGO', 'http://127.0.0.1:8095/mercadopago', 'Dirección de la API de órdenes QR de Mercado Pago.', 0, 2, 'WEB'),
+('URL PAYPERTIC', 'http://127.0.0.1:8095/paypertic', 'Dirección de la API de PayPertic (PagoTIC).', 0, 2, 'WEB'),
+('URL TIENDA DE PUNTOS', 'http://127.0.0.1:8095/tiendapuntos', 'Dirección de la API de la tienda de puntos.', 0, 2, 'WEB'),
+('URL WEBSERVICE FOTOS', 'http://127.0.0.1:8095/fotos', 'Dirección del servicio web de fotos.', 0, 2, 'WEB'),
+('URL ERP WEB', 'http://127.0.0.1:8095/web', 'Dirección de la web ERP que calcula las promociones.', 0, 2, 'WEB'),
+('CLAVE HANDOFF WEB', 'clave-handoff-local', 'Clave compartida con la web ERP para firmar el pase de la sesión.', 0, 2, 'WEB'),
+('URL ECOM', 'http://127.0.0.1:8095/ecom', 'Dirección del servicio de altas de ECOM.', 0, 2, 'ECOM'),
+('URL SMS', 'http://127.0.0.1:8095/sms', 'Dirección de la pasarela de mensajes.', 0, 2, 'WEB'),
+('URL WHATSAPP', 'http://127.0.0.1:8095/whatsapp', 'Dirección de la pasarela de mensajes.', 0, 2, 'WEB'),
+('MAIL CARPETA RECOGIDA', '/tmp/modventas/mails', 'Carpeta donde se dejan los mails como archivos .eml en lugar de enviarlos a un servidor SMTP. Vacío = se usa el servidor SMTP.', 0, 2, 'MAIL'),
+('MAIL REMITENTE', 'ventas@modventas.local', 'Dirección de mail desde la que se envían los mails.', 0, 2, 'MAIL'),
+('MAIL ADMINISTRADOR', 'administrador@modventas.local', 'Mail del administrador que recibe los errores de la facturación web.', 0, 2, 'WEB');
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+('AFIP URL WSFE', 'http://127.0.0.1:8089/wsfev1/service.asmx', 'Dirección del servicio de factura electrónica de ARCA (wsfev1)', 0, 0, ''),
+('ModeloImpresoraFiscal', '2', '', 1, 0, ''), ('TipoPuerto', '0', '', 1, 0, ''), ('Baudios', '9600', '', 1, 0, ''), ('NroPuerto', '3', '', 1, 0, '');

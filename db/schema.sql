@@ -629,8 +629,14 @@ CREATE TABLE `devengamiento_proceso` (
 
 CREATE TABLE `ecom_alta` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `factura_id` INT NOT NULL DEFAULT 0,
+  `estado` VARCHAR(255) NULL,
+  `comprobante` VARCHAR(255) NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `id_ecom` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`factura_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `empresa` (
@@ -979,8 +985,8 @@ CREATE TABLE `forma_pago_sucursal` (
 
 CREATE TABLE `foto` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `foto` VARCHAR(255) NULL,
-  `fotoReal` VARCHAR(255) NULL,
+  `foto` LONGBLOB NULL,
+  `fotoReal` LONGBLOB NULL,
   `presupuesto_id` INT NOT NULL DEFAULT 0,
   `producto_id` INT NOT NULL DEFAULT 0,
   `rubro_id` INT NOT NULL DEFAULT 0,
@@ -1063,6 +1069,7 @@ CREATE TABLE `hoja_ruta_comprobante` (
 
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1125,6 +1132,7 @@ CREATE TABLE `lista_precio` (
 
 CREATE TABLE `localidad` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `vIdWebAdic` INT NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
@@ -1153,6 +1161,7 @@ CREATE TABLE `log_acceso` (
 
 CREATE TABLE `log_categoria` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1644,8 +1653,12 @@ CREATE TABLE `pedido_linea` (
 
 CREATE TABLE `percepcion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `rubro_id` INT NOT NULL DEFAULT 0,
+  `impuesto_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`rubro_id`),
+  KEY (`impuesto_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `permiso` (
@@ -2352,16 +2365,23 @@ CREATE TABLE `rubro` (
 
 CREATE TABLE `salutacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `asunto` VARCHAR(255) NULL,
+  `texto` TEXT NULL,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `salutacion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `salutacion_id` INT NOT NULL DEFAULT 0,
+  `fecha_salutacion` DATETIME NULL,
+  `vEnviado` TINYINT(1) NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`salutacion_id`),
   KEY (`cliente_id`),
   KEY (`factura_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2425,6 +2445,18 @@ CREATE TABLE `sucursal` (
   KEY (`empresa_id`),
   KEY (`entidad_id`),
   KEY (`localidad_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `comunicacion_linea_id` INT NOT NULL DEFAULT 0,
+  `entidad_id` INT NOT NULL DEFAULT 0,
+  `estado` VARCHAR(255) NULL,
+  `descripcion` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`comunicacion_linea_id`),
+  KEY (`entidad_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `tarjeta` (

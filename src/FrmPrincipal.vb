@@ -8,9 +8,6 @@ Public Class FrmPrincipal
 
     ''' <summary>Las pantallas del menú: título y cómo se crea cada una.</summary>
     Public Shared ReadOnly Pantallas As New List(Of KeyValuePair(Of String, Func(Of Form))) From {
-        New KeyValuePair(Of String, Func(Of Form))("Venta ágil", Function() New FrmVentaAgilProdCant),
-        New KeyValuePair(Of String, Func(Of Form))("Factura de cliente", Function() New FrmFacturaCliente(New modEntities.entidad, True)),
-        New KeyValuePair(Of String, Func(Of Form))("Factura de cliente por cantidades", Function() New FrmFacturaClienteCantidad(New modEntities.entidad, "VENTA", True, modEntities.ClsVariablesSesion.Instancia))
     }
 
     Public Sub New()
