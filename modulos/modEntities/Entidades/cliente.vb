@@ -119,4 +119,50 @@ Partial Public Class cliente
     End Function
 
 
+    ''' <summary>Si el cliente está bloqueado para facturar (adicional "bloqueado").</summary>
+    Public Function EstaBloqueado() As Boolean
+        Return getAdicional("bloqueado") = "1"
+    End Function
+
+    ''' <summary>
+    ''' El saldo del cliente en su cuenta (debe menos haber de sus asientos): positivo es deuda, negativo crédito a favor.
+    ''' conciliado filtra los asientos conciliados o no (Nothing: todos); lstSucursalId, las sucursales (Nothing: todas).
+    ''' </summary>
+    Public Function Saldo(Optional hasta As Date = Nothing, Optional conciliado As Boolean? = Nothing, Optional lstSucursalId As List(Of Integer) = Nothing,
+                          Optional desde As Date = Nothing) As Decimal
+        Dim where = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE entidad_id = @p0"
+        If hasta <> Date.MinValue AndAlso hasta <> Date.MaxValue Then where &= " AND fecha <= @p1"
+        If desde <> Date.MinValue Then where &= " AND fecha >= @p2"
+        If conciliado.HasValue Then where &= " AND conciliado = @p3"
+        If lstSucursalId IsNot Nothing Then where &= " AND sucursal_id IN (@p4)"
+        Using cmd = Comando(where, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva,
+                            {id, hasta, desde, conciliado.GetValueOrDefault, If(lstSucursalId, New List(Of Integer))})
+            Return CDec(cmd.ExecuteScalar)
+        End Using
+    End Function
+
+    ''' <summary>El saldo en cuenta corriente del cliente.</summary>
+    Public Function SaldoCtaCte() As Decimal
+        Return Saldo()
+    End Function
+
+    ''' <summary>Si el cliente opera con la forma de pago del tipo (adicional opera_con; sin él, con todas).</summary>
+    Public Function get_OperaCon(tipo As String) As Boolean
+        Return String.IsNullOrWhiteSpace(getAdicional("opera_con")) OrElse hasAdicional("opera_con", tipo)
+    End Function
+
+    ''' <summary>La lista de precios del cliente.</summary>
+    Public Function IdListaPrecioEnSucursal() As Integer
+        Return lista_precio_id
+    End Function
+
+    ''' <summary>Vuelve a leer el cliente y olvida sus listas.</summary>
+    Public Sub Refresh()
+        If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
+    End Sub
+
+    Public Shared Function FillListByClienteIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of cliente)
+        Return FillListWhere(Of cliente)(conn, "id IN (@p0) ORDER BY id", ids)
+    End Function
+
 End Class

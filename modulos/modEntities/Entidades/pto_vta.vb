@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class pto_vta
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property PtoVtaFiscal As String
     Public Property Sucursal As sucursal
         Get
             Return Ref(Of sucursal)(NameOf(sucursal_id))
@@ -100,5 +99,45 @@ Partial Public Class pto_vta
             Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
         End Get
     End Property
+
+    ''' <summary>El controlador fiscal (no dado de baja) del punto de venta; uno nuevo si no tiene.</summary>
+    Public ReadOnly Property PtoVtaFiscal As modEntities.fiscal
+        Get
+            Return Cache(Function() If(FillListWhere(Of modEntities.fiscal)(Nothing, "pto_vta_id = @p0 AND baja = 0 ORDER BY id", id).FirstOrDefault,
+                                       New modEntities.fiscal With {.pto_vta_id = id}))
+        End Get
+    End Property
+
+    ''' <summary>Si el punto de venta imprime en un controlador fiscal (fiscal y sin factura electrónica).</summary>
+    Public ReadOnly Property vEsImpresoraFiscal As Boolean
+        Get
+            Return fiscal AndAlso Not v_FEWebService
+        End Get
+    End Property
+
+    ''' <summary>Si los comprobantes del punto de venta imprimen las observaciones (adicional).</summary>
+    Public ReadOnly Property vObservaciones As Boolean
+        Get
+            Return getAdicional("imprimir_observaciones") = "1"
+        End Get
+    End Property
+
+    ''' <summary>La descripción y el número del punto de venta.</summary>
+    Public ReadOnly Property vDescripcionNro As String
+        Get
+            Return descripcion & " (" & vNro & ")"
+        End Get
+    End Property
+
+    ''' <summary>El reporte con que el punto de venta imprime sus facturas (adicional TIPO_REPORTE; FACTURA si no tiene).</summary>
+    Public Function getTipoReporteFactura() As String
+        Dim t = getAdicional("TIPO_REPORTE")
+        Return If(String.IsNullOrWhiteSpace(t), "FACTURA", t.ToUpper)
+    End Function
+
+    ''' <summary>Si el tipo de reporte es de comanda (se imprime en la comandera).</summary>
+    Public Shared Function EsTipoComanda(tipoReporte As String) As Boolean
+        Return If(tipoReporte, "").ToUpper.Contains("COMANDA")
+    End Function
 
 End Class

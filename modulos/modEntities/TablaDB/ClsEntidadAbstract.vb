@@ -53,7 +53,7 @@ Namespace TablaDB
 
         Private Shared Function EsSimple(t As Type) As Boolean
             Dim u = If(Nullable.GetUnderlyingType(t), t)
-            Return u.IsPrimitive OrElse u.IsEnum OrElse u Is GetType(String) OrElse u Is GetType(Decimal) OrElse u Is GetType(Date)
+            Return u.IsPrimitive OrElse u.IsEnum OrElse u Is GetType(String) OrElse u Is GetType(Decimal) OrElse u Is GetType(Date) OrElse u Is GetType(Byte())
         End Function
 
         ''' <summary>Las tablas de la entidad, de la base a la derivada.</summary>
@@ -330,6 +330,19 @@ Namespace TablaDB
             Dim l = If(id = 0, New List(Of T), FillListBy(Of T)(ClsVariablesSesion.Instancia.getConn, fkColumna, id))
             _relaciones(nombre) = l
             Return l
+        End Function
+
+        ''' <summary>La fila de T cuya columna fkColumna apunta a esta entidad (relación uno a uno), leída una vez; sin ella, una nueva que apunta aquí.</summary>
+        Protected Function RefHijo(Of T As {ClsEntidadAbstract, New})(fkColumna As String, <CallerMemberName> Optional nombre As String = "") As T
+            Dim o As Object = Nothing
+            If _relaciones.TryGetValue(nombre, o) AndAlso o IsNot Nothing Then Return DirectCast(o, T)
+            Dim e = If(id = 0, Nothing, FillListBy(Of T)(ClsVariablesSesion.Instancia.getConn, fkColumna, id).FirstOrDefault)
+            If e Is Nothing Then
+                e = New T
+                GetType(T).GetProperty(fkColumna).SetValue(e, id)
+            End If
+            _relaciones(nombre) = e
+            Return e
         End Function
 
         ''' <summary>Una lista calculada una vez por la función dada.</summary>
