@@ -38,3 +38,135 @@ Partial Public Class ClsGiftCard
         End Get
     End Property
 End Class
+
+Partial Public Class proceso
+    ''' <summary>El tipo de operación del proceso (FACTURA VENTA, ANULACION FACTURA, ...).</summary>
+    Public Property categoria As String
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>Un proceso nuevo de la sucursal y el usuario de la sesión, con la hora actual.</summary>
+    Public Sub New(categoria As String, Optional comprobante As String = "", Optional fecha As Date = Nothing, Optional observacion As String = "")
+        Me.categoria = categoria
+        Me.comprobante = If(comprobante, "")
+        Me.fecha_operacion = If(fecha = Nothing, ClsMain.FechaHoy, fecha)
+        Me.fechahora = ClsMain.FechaHora
+        Me.observacion = If(observacion, "")
+        Me.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
+    End Sub
+
+    Public ReadOnly Property v_CategoriaNombre As String
+        Get
+            Return categoria
+        End Get
+    End Property
+End Class
+
+Partial Public Class log
+    Public Sub New()
+    End Sub
+
+    ''' <summary>Un registro de auditoría del usuario de la sesión sobre una tabla.</summary>
+    Public Sub New(categoria As String, tabla As String, texto As String)
+        Me.Log_categoria = categoria
+        Me.tabla = tabla
+        Me.log = If(texto, "")
+        Me.fechahora = ClsMain.FechaHora
+        Me.usuario_id = ClsVariablesSesion.Instancia.Usuario.id
+    End Sub
+
+    ''' <summary>Como el anterior, con el id de la fila de la tabla como clave.</summary>
+    Public Sub New(categoria As String, tabla As String, id As Integer, texto As String)
+        Me.New(categoria, tabla, texto)
+        Me.clave = CStr(id)
+    End Sub
+End Class
+
+Partial Public Class moneda
+    Public Sub New()
+    End Sub
+
+    ''' <summary>La moneda guardada con ese id.</summary>
+    Public Sub New(id As Integer)
+        FillBymoneda(id, ClsVariablesSesion.Instancia.getConn)
+    End Sub
+
+    ''' <summary>Un importe en esta moneda, pasado a pesos.</summary>
+    Public Function Cotizar(importe As Decimal) As Decimal
+        Return importe * cotizacion
+    End Function
+
+    ''' <summary>Un importe en pesos, pasado a esta moneda.</summary>
+    Public Function CotizarDePeso(importe As Decimal) As Decimal
+        Return If(cotizacion = 0, importe, importe / cotizacion)
+    End Function
+
+    ''' <summary>Un importe en pesos pasado a esta moneda con la cotización que tenía en esa fecha (la guardada es la vigente).</summary>
+    Public Function CotizarDePesoAFecha(importe As Decimal, fecha As Date) As Decimal
+        Return CotizarDePeso(importe)
+    End Function
+
+    ''' <summary>Dos monedas se asientan juntas cuando son la misma.</summary>
+    Public Function TienenMismaBase(otra As moneda) As Boolean
+        Return otra IsNot Nothing AndAlso otra.id = id
+    End Function
+End Class
+
+Partial Public Class libro_diario
+    Public Property fecha As Date
+    Public Property reg_real As Boolean
+
+    Public Sub New()
+    End Sub
+
+    ''' <summary>Un renglón del asiento de un comprobante.</summary>
+    Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer,
+                   entidad_id As Integer, moneda_id As Integer, sucursal_id As Integer, real As Boolean, comprobante As String)
+        Me.New(cuenta_id, debe, haber, conciliado, fecha, proceso_id, entidad_id, moneda_id, real, comprobante)
+        Me.sucursal_id = sucursal_id
+    End Sub
+
+    ''' <summary>Un renglón de cuenta corriente: con su cuota y la cantidad de cuotas.</summary>
+    Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer,
+                   entidad_id As Integer, moneda_id As Integer, real As Boolean, comprobante As String, cuota As Integer, cuotas As Integer)
+        Me.New(cuenta_id, debe, haber, conciliado, fecha, proceso_id, entidad_id, moneda_id, real, comprobante)
+        Me.cuota = cuota
+        Me.cuotas = cuotas
+    End Sub
+
+    ''' <summary>Un renglón del asiento de un comprobante, de la sucursal de la sesión.</summary>
+    Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer,
+                   entidad_id As Integer, moneda_id As Integer, real As Boolean, comprobante As String)
+        Me.cuenta_id = cuenta_id
+        Me.debe = debe
+        Me.haber = haber
+        Me.conciliado = conciliado
+        Me.fecha = fecha
+        Me.proceso_id = proceso_id
+        Me.entidad_id = entidad_id
+        Me.moneda_id = moneda_id
+        Me.reg_real = real
+        Me.comprobante = If(comprobante, "")
+        Me.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
+    End Sub
+
+    ''' <summary>Debe menos haber.</summary>
+    Public ReadOnly Property v_Importe As Decimal
+        Get
+            Return debe - haber
+        End Get
+    End Property
+
+    ''' <summary>Guarda todos los renglones del asiento: los nuevos (id 0) se insertan y los demás se actualizan.</summary>
+    Public Shared Sub AsientoContableTodo(lst As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
+        For Each l In lst
+            If l.id = 0 Then l.Insert(conn, trn) Else l.Update(conn, trn)
+        Next
+    End Sub
+
+    ''' <summary>Guarda los renglones del asiento que tienen importe.</summary>
+    Public Shared Sub AsientoContable(lst As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
+        AsientoContableTodo(lst.FindAll(Function(l) l.debe <> 0 OrElse l.haber <> 0), conn, trn)
+    End Sub
+End Class
