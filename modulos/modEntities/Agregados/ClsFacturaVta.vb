@@ -170,3 +170,121 @@ Partial Public Class libro_diario
         AsientoContableTodo(lst.FindAll(Function(l) l.debe <> 0 OrElse l.haber <> 0), conn, trn)
     End Sub
 End Class
+
+Partial Public Class factura_linea
+    Private _ChequeMovimiento As cheque_movimiento
+    Private _LibroDiario As libro_diario
+    Private _FacturaLinea As factura_linea
+
+    ''' <summary>El movimiento del cheque que la línea (de una nota de débito por cheque rechazado) lleva al guardarse.</summary>
+    Public Property Cheque_Movimiento As cheque_movimiento
+        Get
+            If _ChequeMovimiento Is Nothing Then _ChequeMovimiento = New cheque_movimiento
+            Return _ChequeMovimiento
+        End Get
+        Set(value As cheque_movimiento)
+            _ChequeMovimiento = value
+        End Set
+    End Property
+
+    ''' <summary>El asiento de origen de la línea (la seña que aplica o el pago a proveedor).</summary>
+    Public Property v_LibroDiario As libro_diario
+        Get
+            If _LibroDiario Is Nothing Then _LibroDiario = New libro_diario
+            Return _LibroDiario
+        End Get
+        Set(value As libro_diario)
+            _LibroDiario = value
+        End Set
+    End Property
+
+    ''' <summary>La línea vendida que esta línea de pre-nota de crédito devuelve.</summary>
+    Public Property vFacturaLinea As factura_linea
+        Get
+            If _FacturaLinea Is Nothing Then _FacturaLinea = New factura_linea
+            Return _FacturaLinea
+        End Get
+        Set(value As factura_linea)
+            _FacturaLinea = value
+        End Set
+    End Property
+
+    ''' <summary>La línea que lleva el descuento de una promoción: tiene promoción y no es producto, servicio ni trabajo.</summary>
+    Public ReadOnly Property vEsLineaPromocion As Boolean
+        Get
+            Return promocion_linea_id > 0 AndAlso producto_id = 0 AndAlso producto_stk_id = 0 AndAlso servicio_id = 0 AndAlso trabajo_precio_id = 0
+        End Get
+    End Property
+
+    ''' <summary>La parte de IVA y de impuesto suntuario incluida en un importe final de la línea.</summary>
+    Private Function Parte(importe As Decimal, tasa As Decimal) As Decimal
+        Dim divisor = 100 + iva + suntuario
+        Return If(divisor = 0, 0, importe * tasa / divisor)
+    End Function
+
+    Public ReadOnly Property v_SubtotalSinBonificacion As Decimal
+        Get
+            Return cantidad * precio
+        End Get
+    End Property
+
+    Public ReadOnly Property v_PrecioSinIva As Decimal
+        Get
+            Return Parte(precio, 100)
+        End Get
+    End Property
+
+    Public ReadOnly Property v_BonificacionSinIva As Decimal
+        Get
+            Return Parte(bonificacion, 100)
+        End Get
+    End Property
+
+    Public ReadOnly Property v_iva_bonificacion As Decimal
+        Get
+            Return Parte(bonificacion, iva)
+        End Get
+    End Property
+
+    ''' <summary>El IVA de la línea, en pesos.</summary>
+    Public ReadOnly Property v_montoIvaPeso As Decimal
+        Get
+            Return Parte(Moneda.Cotizar(v_Subtotal), iva)
+        End Get
+    End Property
+
+    ''' <summary>El impuesto suntuario de la línea, en pesos.</summary>
+    Public ReadOnly Property v_montoSuntuarioPeso As Decimal
+        Get
+            Return Parte(Moneda.Cotizar(v_Subtotal), suntuario)
+        End Get
+    End Property
+End Class
+
+Partial Public Class prefactura_linea
+    ''' <summary>La línea de factura que la línea devuelve o aplica (adicional factura_linea_id); vacía si no hay.</summary>
+    Public ReadOnly Property vFacturaLineaOrigen As factura_linea
+        Get
+            Dim fl As New factura_linea
+            Dim id = Val(getAdicional("factura_linea_id"))
+            If id > 0 Then fl.FillByfactura_linea(CInt(id), ClsVariablesSesion.Instancia.getConn)
+            Return fl
+        End Get
+    End Property
+
+    ''' <summary>La línea de la factura a la que se hace la nota de crédito (la misma línea de origen).</summary>
+    Public ReadOnly Property vFacturaLineaDeNota As factura_linea
+        Get
+            Return vFacturaLineaOrigen
+        End Get
+    End Property
+End Class
+
+Partial Public Class factura
+    ''' <summary>La última prefactura facturada en esta factura; Nothing si no vino de una prefactura.</summary>
+    Public ReadOnly Property vUltimaPrefactura As prefactura
+        Get
+            Return lst_Prefactura.OrderByDescending(Function(p) p.id).FirstOrDefault
+        End Get
+    End Property
+End Class
