@@ -288,3 +288,99 @@ Partial Public Class factura
         End Get
     End Property
 End Class
+
+Partial Public Class factura
+    ''' <summary>Tipo de comprobante, letra y número, como "FC B 0001-00000042".</summary>
+    Public ReadOnly Property v_PrefijoTipoNro As String
+        Get
+            Dim prefijo As String
+            Select Case tipo_factura.ToUpper
+                Case "VENTA" : prefijo = "FC"
+                Case "NOTA DE CREDITO" : prefijo = "NC"
+                Case "NOTA DE DEBITO" : prefijo = "ND"
+                Case Else : prefijo = tipo_factura
+            End Select
+            Return String.Format("{0} {1} {2}", prefijo, tipo, nro_factura)
+        End Get
+    End Property
+
+    ''' <summary>El comprobante con que se asientan sus renglones del libro diario.</summary>
+    Public ReadOnly Property vNroComprobanteContable As String
+        Get
+            Return v_PrefijoTipoNro
+        End Get
+    End Property
+
+    Public ReadOnly Property vTotalFacturaAFecha As Decimal
+        Get
+            Return v_TotalFactura
+        End Get
+    End Property
+
+    ''' <summary>Si otro comprobante del mismo tipo, letra y punto de venta ya tiene este número.</summary>
+    Public Function nroRepetido(Optional idPropio As Integer = 0) As Boolean
+        If idPropio = 0 Then idPropio = id
+        Return FillListBy(Of factura)(ClsVariablesSesion.Instancia.getConn, "nro_factura", nro_factura, "tipo", tipo, "tipo_factura", tipo_factura,
+                                      "pto_vta_id", pto_vta_id).Exists(Function(f) f.id <> idPropio)
+    End Function
+
+    Public Function get_nroRepetido(Optional idPropio As Integer = 0) As Boolean
+        Return nroRepetido(idPropio)
+    End Function
+
+    ''' <summary>El número que sigue al último de los comprobantes de este tipo con esa letra, sucursal, conciliación y punto de venta.</summary>
+    Public Function ReturnLastNro(sucursal_id As Integer, tipo As String, conciliado As Boolean, pto_vta_id As Integer) As Integer
+        Dim ultimo = 0
+        For Each f In FillListBy(Of factura)(ClsVariablesSesion.Instancia.getConn, "sucursal_id", sucursal_id, "tipo", tipo, "conciliado", conciliado,
+                                            "pto_vta_id", pto_vta_id, "tipo_factura", tipo_factura)
+            Dim n = Val(If(f.nro_factura, "").Split("-"c).Last)
+            If n > ultimo Then ultimo = CInt(n)
+        Next
+        Return ultimo + 1
+    End Function
+End Class
+
+Partial Public Class pto_vta
+    ''' <summary>Un punto de venta fiscal que imprime en un controlador fiscal (no por web service).</summary>
+    Public ReadOnly Property vEsImpresoraFiscal As Boolean
+        Get
+            Return vEsFiscal AndAlso Not v_FEWebService
+        End Get
+    End Property
+End Class
+
+Partial Public Class producto_stk
+    ''' <summary>La unidad sigue en stock mientras no se vendió.</summary>
+    Public ReadOnly Property isStock As Boolean
+        Get
+            Return Not vendido
+        End Get
+    End Property
+End Class
+
+Partial Public Class movimiento
+    ''' <summary>Corre un segundo la hora del movimiento guardado, para que quede después del anterior de la misma unidad.</summary>
+    Public Sub IncrementarSegundos(conn As MySqlConnection, trn As MySqlTransaction)
+        fechahora = fechahora.AddSeconds(1)
+        Update(conn, trn)
+    End Sub
+End Class
+
+Partial Public Class producto_cantidad
+    <TablaDB.NoColumna> Public Property v_prefactura_linea_nueva As Boolean
+    <TablaDB.NoColumna> Public Property v_orden_linea_id As Integer
+    <TablaDB.NoColumna> Public Property v_orden_linea_nueva As Boolean
+End Class
+
+Partial Public Class impuesto
+    Public Property nombre As String
+    Public Property tipo As String
+    Public Property porcentaje As Decimal
+    Public Property cuenta_id As Integer
+
+    ''' <summary>La cuenta contable del impuesto (IVA, SUNTUARIO...) de ese tipo (DEBITO o CREDITO) y tasa; 0 si no hay.</summary>
+    Public Shared Function getCuentaId(nombre As String, tipo As String, porcentaje As Decimal) As Integer
+        Dim imp = FillListBy(Of impuesto)(ClsVariablesSesion.Instancia.getConn, "nombre", nombre, "tipo", tipo).Find(Function(i) i.porcentaje = porcentaje)
+        Return If(imp Is Nothing, 0, imp.cuenta_id)
+    End Function
+End Class
