@@ -384,3 +384,58 @@ Partial Public Class impuesto
         Return If(imp Is Nothing, 0, imp.cuenta_id)
     End Function
 End Class
+
+Partial Public Class factura
+    ''' <summary>Una nota de crédito es devolución cuando alguna de sus líneas devuelve un producto.</summary>
+    Public ReadOnly Property vEsDevolucion As Boolean
+        Get
+            Return lst_FacturaLinea.Exists(Function(l) l.EstadoFila <> "D" AndAlso (l.producto_id > 0 OrElse l.producto_stk_id > 0))
+        End Get
+    End Property
+
+    ''' <summary>La cuenta corriente del primer pago en CTA CTE; vacía si no hay.</summary>
+    Public ReadOnly Property vPrimerPagoCtaCte As pago_ctacte
+        Get
+            Dim p = lst_Pago.Find(Function(x) x.EstadoFila <> "D" AndAlso x.Forma_pago.tipo.ToUpper = "CTA CTE")
+            Return If(p Is Nothing, New pago_ctacte, p.PagoCtaCte)
+        End Get
+    End Property
+
+    ''' <summary>Deja cargadas las líneas y los pagos de cada factura; con las líneas ya leídas, reparte esas.</summary>
+    Public Shared Function CargarRelaciones(lst As List(Of factura), Optional lineas As List(Of factura_linea) = Nothing, Optional conPagos As Boolean = True) As List(Of factura)
+        For Each f In lst
+            f.lst_FacturaLinea = If(lineas Is Nothing, f.lst_FacturaLinea, lineas.FindAll(Function(l) l.factura_id = f.id))
+            If conPagos Then f.lst_Pago = f.lst_Pago
+        Next
+        Return lst
+    End Function
+End Class
+
+Partial Public Class prefactura
+    ''' <summary>Deja cargadas las líneas y los pagos de cada prefactura; con las líneas ya leídas, reparte esas.</summary>
+    Public Shared Function CargarRelaciones(lst As List(Of prefactura), lineas As List(Of prefactura_linea)) As List(Of prefactura)
+        For Each p In lst
+            p.lst_PrefacturaLinea = If(lineas Is Nothing, p.lst_PrefacturaLinea, lineas.FindAll(Function(l) l.prefactura_id = p.id))
+            p.lst_PrefacturaPago = p.lst_PrefacturaPago
+        Next
+        Return lst
+    End Function
+End Class
+
+Partial Public Class factura_linea
+    ''' <summary>El producto de la línea: el de la unidad serializada si la tiene.</summary>
+    Public ReadOnly Property vProducto As producto
+        Get
+            Return If(producto_stk_id > 0, Producto_stk.Producto, Producto)
+        End Get
+    End Property
+End Class
+
+Partial Public Class pago
+    ''' <summary>El importe con su recargo (porcentaje).</summary>
+    Public ReadOnly Property v_total As Decimal
+        Get
+            Return importe * (1 + recargo / 100)
+        End Get
+    End Property
+End Class
