@@ -439,3 +439,67 @@ Partial Public Class pago
         End Get
     End Property
 End Class
+
+Partial Public Class libro_diario
+    ''' <summary>
+    ''' Saldo (debe menos haber) de una cuenta para una entidad hasta la fecha (sin fecha, todo). Con conciliado, sólo los
+    ''' renglones conciliados o no conciliados; con sucursales, sólo esas; sin ellas, la de la sesión salvo todasLasSucursales.
+    ''' Se suman además los renglones de asientosSinGuardar de esa cuenta y entidad.
+    ''' </summary>
+    Public Shared Function getSaldoAFecha(conn As MySqlConnection, cuenta_id As Integer, fecha As Date, todasLasSucursales As Boolean, entidad_id As Integer,
+                                          conciliado As Boolean?, sucursales As List(Of Integer), asientosSinGuardar As List(Of libro_diario)) As Decimal
+        Dim sql As New Text.StringBuilder("SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE cuenta_id = @cuenta AND entidad_id = @entidad")
+        Using cmd As New MySqlCommand With {.Connection = conn, .Transaction = ClsVariablesSesion.Instancia.getTrnActiva}
+            cmd.Parameters.AddWithValue("@cuenta", cuenta_id)
+            cmd.Parameters.AddWithValue("@entidad", entidad_id)
+            If fecha <> Nothing AndAlso fecha <> Date.MinValue Then
+                sql.Append(" AND fecha <= @fecha")
+                cmd.Parameters.AddWithValue("@fecha", fecha)
+            End If
+            If conciliado.HasValue Then
+                sql.Append(" AND conciliado = @conciliado")
+                cmd.Parameters.AddWithValue("@conciliado", conciliado.Value)
+            End If
+            If sucursales Is Nothing AndAlso Not todasLasSucursales Then sucursales = New List(Of Integer) From {ClsVariablesSesion.Instancia.Sucursal.id}
+            If sucursales IsNot Nothing AndAlso sucursales.Any Then
+                sql.Append(" AND sucursal_id IN (" & String.Join(", ", sucursales.Select(Function(s, i) "@suc" & i)) & ")")
+                For i = 0 To sucursales.Count - 1
+                    cmd.Parameters.AddWithValue("@suc" & i, sucursales(i))
+                Next
+            End If
+            cmd.CommandText = sql.ToString
+            Dim saldo = CDec(cmd.ExecuteScalar)
+            If asientosSinGuardar IsNot Nothing Then
+                saldo += asientosSinGuardar.Where(Function(l) l.id = 0 AndAlso l.cuenta_id = cuenta_id AndAlso l.entidad_id = entidad_id).Sum(Function(l) l.v_Importe)
+            End If
+            Return saldo
+        End Using
+    End Function
+End Class
+
+Partial Public Class factura
+    ''' <summary>
+    ''' Las letras de comprobante que corresponden a la condición de IVA de la empresa y del cliente: A entre responsables
+    ''' inscriptos (o monotributista), B a los demás, C si la empresa no es responsable inscripta; T (ticket) en un punto
+    ''' de venta con impresora fiscal si se pide, y X (no fiscal) si se pide.
+    ''' </summary>
+    Public Shared Function getTipoDeFactura(condicionIvaEmpresa As String, condicionIvaCliente As String, incluyeTicket As Boolean, esImpresoraFiscal As Boolean,
+                                            incluyeFiscales As Boolean, incluyeX As Boolean, Optional soloTicket As Boolean = False) As List(Of String)
+        Dim lst As New List(Of String)
+        Dim empresa = If(condicionIvaEmpresa, "").ToUpper
+        Dim cliente = If(condicionIvaCliente, "").ToUpper
+        If incluyeTicket AndAlso esImpresoraFiscal Then lst.Add("T")
+        If soloTicket AndAlso lst.Any Then Return lst
+        If incluyeFiscales Then
+            If Not empresa.Contains("INSCRIPTO") Then
+                lst.Add("C")
+            ElseIf cliente.Contains("INSCRIPTO") OrElse cliente.Contains("MONOTRIBUTO") Then
+                lst.Add("A")
+            Else
+                lst.Add("B")
+            End If
+        End If
+        If incluyeX Then lst.Add("X")
+        Return lst
+    End Function
+End Class
