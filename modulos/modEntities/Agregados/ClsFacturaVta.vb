@@ -503,3 +503,27 @@ Partial Public Class factura
         Return lst
     End Function
 End Class
+
+Partial Public Class producto
+    Public ReadOnly Property v_CodigoBarra As String
+        Get
+            Return cod_bar
+        End Get
+    End Property
+
+    ''' <summary>Código y descripción, como "7790001 - YERBA 1KG".</summary>
+    Public ReadOnly Property vCodDesc As String
+        Get
+            Return cod_bar & " - " & descripcion
+        End Get
+    End Property
+End Class
+
+Partial Public Class factura_linea
+    ''' <summary>El vencimiento del lote de la línea (adicional), como lo guarda producto_cantidad.</summary>
+    Public ReadOnly Property vVencimientoLote As String
+        Get
+            Return vAdicVencimientoLote
+        End Get
+    End Property
+End Class
