@@ -527,3 +527,50 @@ Partial Public Class factura_linea
         End Get
     End Property
 End Class
+
+Partial Public Class servicio
+    ''' <summary>Código fijo con que el programa reconoce un servicio (por ejemplo la seña, SRVSENIA-CLI).</summary>
+    Public Property codigo As String
+
+    Public ReadOnly Property CuentaContable As cuenta
+        Get
+            Return Cuenta
+        End Get
+    End Property
+
+    ''' <summary>Si el servicio es de ese tipo (SENIA, GARANTIA...).</summary>
+    Public Function vEsTipo(tipoBuscado As String) As Boolean
+        Return String.Equals(If(tipo, "").Trim, tipoBuscado, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Public ReadOnly Property isSenia As Boolean
+        Get
+            Return vEsTipo("SENIA")
+        End Get
+    End Property
+End Class
+
+Partial Public Class factura
+    ''' <summary>Lo pagado: la suma de los pagos vigentes con su recargo.</summary>
+    Public ReadOnly Property vTotalPagos As Decimal
+        Get
+            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D").Sum(Function(p) p.v_total)
+        End Get
+    End Property
+End Class
+
+Partial Public Class pago
+    ''' <summary>El recargo del pago, en su moneda.</summary>
+    Public ReadOnly Property vRecargoCuota As Decimal
+        Get
+            Return v_total - importe
+        End Get
+    End Property
+
+    ''' <summary>El recargo del pago, en pesos.</summary>
+    Public ReadOnly Property vRecargoPesos As Decimal
+        Get
+            Return Forma_pago.Moneda.Cotizar(vRecargoCuota)
+        End Get
+    End Property
+End Class
