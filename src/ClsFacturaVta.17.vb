@@ -181,7 +181,7 @@ siga:
                 Dim bEgresoPorNC As Boolean = False
                 ' For stock-tracked items an egress is first written from the deposit of the last
                 ' movement, so the item leaves there before it re-enters.
-                If linNuevo.Producto_stk.get_isStock Then '-Si usa stock sacamos el stock del pto.venta de la sucursal origen
+                If linNuevo.Producto_stk.isStock Then '-Si usa stock sacamos el stock del pto.venta de la sucursal origen
                     Dim movE As New movimiento
                     movE.fechahora = FechaHora
                     movE.movimiento_estado_id = movimiento_estado.getIdEstado("EGRESO", "EGRESO")

@@ -353,7 +353,7 @@ Partial Public Class ClsFacturaVta
             ' prefactura's stock id is kept as is.
             If pfl.producto_stk_id > 0 Then
                 If Me.FacturaDeProductos.tipo_factura = "VENTA" Then
-                    If fl.Producto_stk.get_isStock(Dep) Then
+                    If fl.Producto_stk.isStock(Dep) Then
                     Else
                         'Antes de considerar el error en el stk hay que resrvarlo en otro depo 
                         fl.Producto_stk = CargarProductoEnStock(pfl.Producto_stk, Dep, (From fl1 In FacturaDeProductos.lst_FacturaLinea Select fl1.Producto_stk).ToList) 'CREAR PSTK EN OTRO DEPO

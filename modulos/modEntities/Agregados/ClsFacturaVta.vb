@@ -350,10 +350,14 @@ Partial Public Class pto_vta
 End Class
 
 Partial Public Class producto_stk
-    ''' <summary>La unidad sigue en stock mientras no se vendió.</summary>
-    Public ReadOnly Property isStock As Boolean
+    ''' <summary>La unidad está en stock si no se vendió y, dado un depósito (o su id), si su último movimiento es en ese depósito.</summary>
+    Public ReadOnly Property isStock(Optional dep As Object = Nothing) As Boolean
         Get
-            Return Not vendido
+            If vendido Then Return False
+            Dim depId = If(TypeOf dep Is deposito, DirectCast(dep, deposito).id, CInt(Val(If(dep, 0))))
+            If depId = 0 Then Return True
+            Dim ultimo = FillListBy(Of movimiento)(ClsVariablesSesion.Instancia.getConn, "producto_stk_id", id).OrderByDescending(Function(m) m.fechahora).FirstOrDefault
+            Return ultimo IsNot Nothing AndAlso ultimo.deposito_id = depId
         End Get
     End Property
 End Class
