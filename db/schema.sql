@@ -1069,9 +1069,14 @@ CREATE TABLE `hoja_ruta_comprobante` (
 
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `tipo` VARCHAR(255) NULL,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
   `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `indicaciones` (
@@ -2405,6 +2410,7 @@ CREATE TABLE `sector` (
 
 CREATE TABLE `servicio` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `codigo` VARCHAR(255) NULL,
   `aplicable` TINYINT(1) NOT NULL DEFAULT 0,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,

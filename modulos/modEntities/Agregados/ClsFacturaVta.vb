@@ -35,85 +35,26 @@ Partial Public Class ClsGiftCard
 End Class
 
 Partial Public Class proceso
-    ''' <summary>El tipo de operación del proceso (FACTURA VENTA, ANULACION FACTURA, ...).</summary>
-    Public Property categoria As String
 
-    Public Sub New()
-    End Sub
 
-    ''' <summary>Un proceso nuevo de la sucursal y el usuario de la sesión, con la hora actual.</summary>
-    Public Sub New(categoria As String, Optional comprobante As String = "", Optional fecha As Date = Nothing, Optional observacion As String = "")
-        Me.categoria = categoria
-        Me.comprobante = If(comprobante, "")
-        Me.fecha_operacion = If(fecha = Nothing, ClsMain.FechaHoy, fecha)
-        Me.fechahora = ClsMain.FechaHora
-        Me.observacion = If(observacion, "")
-        Me.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
-    End Sub
 
-    Public ReadOnly Property v_CategoriaNombre As String
-        Get
-            Return categoria
-        End Get
-    End Property
 End Class
 
 Partial Public Class log
-    Public Sub New()
-    End Sub
 
-    ''' <summary>Un registro de auditoría del usuario de la sesión sobre una tabla.</summary>
-    Public Sub New(categoria As String, tabla As String, texto As String)
-        Me.Log_categoria = categoria
-        Me.tabla = tabla
-        Me.log = If(texto, "")
-        Me.fechahora = ClsMain.FechaHora
-        Me.usuario_id = ClsVariablesSesion.Instancia.Usuario.id
-    End Sub
 
-    ''' <summary>Como el anterior, con el id de la fila de la tabla como clave.</summary>
-    Public Sub New(categoria As String, tabla As String, id As Integer, texto As String)
-        Me.New(categoria, tabla, texto)
-        Me.clave = CStr(id)
-    End Sub
 End Class
 
 Partial Public Class moneda
-    Public Sub New()
-    End Sub
 
-    ''' <summary>La moneda guardada con ese id.</summary>
-    Public Sub New(id As Integer)
-        FillBymoneda(id, ClsVariablesSesion.Instancia.getConn)
-    End Sub
 
-    ''' <summary>Un importe en esta moneda, pasado a pesos.</summary>
-    Public Function Cotizar(importe As Decimal) As Decimal
-        Return importe * cotizacion
-    End Function
 
-    ''' <summary>Un importe en pesos, pasado a esta moneda.</summary>
-    Public Function CotizarDePeso(importe As Decimal) As Decimal
-        Return If(cotizacion = 0, importe, importe / cotizacion)
-    End Function
 
-    ''' <summary>Un importe en pesos pasado a esta moneda con la cotización que tenía en esa fecha (la guardada es la vigente).</summary>
-    Public Function CotizarDePesoAFecha(importe As Decimal, fecha As Date) As Decimal
-        Return CotizarDePeso(importe)
-    End Function
 
-    ''' <summary>Dos monedas se asientan juntas cuando son la misma.</summary>
-    Public Function TienenMismaBase(otra As moneda) As Boolean
-        Return otra IsNot Nothing AndAlso otra.id = id
-    End Function
 End Class
 
 Partial Public Class libro_diario
-    Public Property fecha As Date
-    Public Property reg_real As Boolean
 
-    Public Sub New()
-    End Sub
 
     ''' <summary>Un renglón del asiento de un comprobante.</summary>
     Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer,
@@ -122,13 +63,6 @@ Partial Public Class libro_diario
         Me.sucursal_id = sucursal_id
     End Sub
 
-    ''' <summary>Un renglón de cuenta corriente: con su cuota y la cantidad de cuotas.</summary>
-    Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer,
-                   entidad_id As Integer, moneda_id As Integer, real As Boolean, comprobante As String, cuota As Integer, cuotas As Integer)
-        Me.New(cuenta_id, debe, haber, conciliado, fecha, proceso_id, entidad_id, moneda_id, real, comprobante)
-        Me.cuota = cuota
-        Me.cuotas = cuotas
-    End Sub
 
     ''' <summary>Un renglón del asiento de un comprobante, de la sucursal de la sesión.</summary>
     Public Sub New(cuenta_id As Integer, debe As Decimal, haber As Decimal, conciliado As Boolean, fecha As Date, proceso_id As Integer,
@@ -171,45 +105,9 @@ Partial Public Class factura_linea
     Private _LibroDiario As libro_diario
     Private _FacturaLinea As factura_linea
 
-    ''' <summary>El movimiento del cheque que la línea (de una nota de débito por cheque rechazado) lleva al guardarse.</summary>
-    Public Property Cheque_Movimiento As cheque_movimiento
-        Get
-            If _ChequeMovimiento Is Nothing Then _ChequeMovimiento = New cheque_movimiento
-            Return _ChequeMovimiento
-        End Get
-        Set(value As cheque_movimiento)
-            _ChequeMovimiento = value
-        End Set
-    End Property
 
-    ''' <summary>El asiento de origen de la línea (la seña que aplica o el pago a proveedor).</summary>
-    Public Property v_LibroDiario As libro_diario
-        Get
-            If _LibroDiario Is Nothing Then _LibroDiario = New libro_diario
-            Return _LibroDiario
-        End Get
-        Set(value As libro_diario)
-            _LibroDiario = value
-        End Set
-    End Property
 
-    ''' <summary>La línea vendida que esta línea de pre-nota de crédito devuelve.</summary>
-    Public Property vFacturaLinea As factura_linea
-        Get
-            If _FacturaLinea Is Nothing Then _FacturaLinea = New factura_linea
-            Return _FacturaLinea
-        End Get
-        Set(value As factura_linea)
-            _FacturaLinea = value
-        End Set
-    End Property
 
-    ''' <summary>La línea que lleva el descuento de una promoción: tiene promoción y no es producto, servicio ni trabajo.</summary>
-    Public ReadOnly Property vEsLineaPromocion As Boolean
-        Get
-            Return promocion_linea_id > 0 AndAlso producto_id = 0 AndAlso producto_stk_id = 0 AndAlso servicio_id = 0 AndAlso trabajo_precio_id = 0
-        End Get
-    End Property
 
     ''' <summary>La parte de IVA y de impuesto suntuario incluida en un importe final de la línea.</summary>
     Private Function Parte(importe As Decimal, tasa As Decimal) As Decimal
@@ -217,43 +115,11 @@ Partial Public Class factura_linea
         Return If(divisor = 0, 0, importe * tasa / divisor)
     End Function
 
-    Public ReadOnly Property v_SubtotalSinBonificacion As Decimal
-        Get
-            Return cantidad * precio
-        End Get
-    End Property
 
-    Public ReadOnly Property v_PrecioSinIva As Decimal
-        Get
-            Return Parte(precio, 100)
-        End Get
-    End Property
 
-    Public ReadOnly Property v_BonificacionSinIva As Decimal
-        Get
-            Return Parte(bonificacion, 100)
-        End Get
-    End Property
 
-    Public ReadOnly Property v_iva_bonificacion As Decimal
-        Get
-            Return Parte(bonificacion, iva)
-        End Get
-    End Property
 
-    ''' <summary>El IVA de la línea, en pesos.</summary>
-    Public ReadOnly Property v_montoIvaPeso As Decimal
-        Get
-            Return Parte(Moneda.Cotizar(v_Subtotal), iva)
-        End Get
-    End Property
 
-    ''' <summary>El impuesto suntuario de la línea, en pesos.</summary>
-    Public ReadOnly Property v_montoSuntuarioPeso As Decimal
-        Get
-            Return Parte(Moneda.Cotizar(v_Subtotal), suntuario)
-        End Get
-    End Property
 End Class
 
 Partial Public Class prefactura_linea
@@ -276,72 +142,17 @@ Partial Public Class prefactura_linea
 End Class
 
 Partial Public Class factura
-    ''' <summary>La última prefactura facturada en esta factura; Nothing si no vino de una prefactura.</summary>
-    Public ReadOnly Property vUltimaPrefactura As prefactura
-        Get
-            Return lst_Prefactura.OrderByDescending(Function(p) p.id).FirstOrDefault
-        End Get
-    End Property
 End Class
 
 Partial Public Class factura
-    ''' <summary>Tipo de comprobante, letra y número, como "FC B 0001-00000042".</summary>
-    Public ReadOnly Property v_PrefijoTipoNro As String
-        Get
-            Dim prefijo As String
-            Select Case tipo_factura.ToUpper
-                Case "VENTA" : prefijo = "FC"
-                Case "NOTA DE CREDITO" : prefijo = "NC"
-                Case "NOTA DE DEBITO" : prefijo = "ND"
-                Case Else : prefijo = tipo_factura
-            End Select
-            Return String.Format("{0} {1} {2}", prefijo, tipo, nro_factura)
-        End Get
-    End Property
 
-    ''' <summary>El comprobante con que se asientan sus renglones del libro diario.</summary>
-    Public ReadOnly Property vNroComprobanteContable As String
-        Get
-            Return v_PrefijoTipoNro
-        End Get
-    End Property
 
-    Public ReadOnly Property vTotalFacturaAFecha As Decimal
-        Get
-            Return v_TotalFactura
-        End Get
-    End Property
 
-    ''' <summary>Si otro comprobante del mismo tipo, letra y punto de venta ya tiene este número.</summary>
-    Public Function nroRepetido(Optional idPropio As Integer = 0) As Boolean
-        If idPropio = 0 Then idPropio = id
-        Return FillListBy(Of factura)(ClsVariablesSesion.Instancia.getConn, "nro_factura", nro_factura, "tipo", tipo, "tipo_factura", tipo_factura,
-                                      "pto_vta_id", pto_vta_id).Exists(Function(f) f.id <> idPropio)
-    End Function
 
-    Public Function get_nroRepetido(Optional idPropio As Integer = 0) As Boolean
-        Return nroRepetido(idPropio)
-    End Function
 
-    ''' <summary>El número que sigue al último de los comprobantes de este tipo con esa letra, sucursal, conciliación y punto de venta.</summary>
-    Public Function ReturnLastNro(sucursal_id As Integer, tipo As String, conciliado As Boolean, pto_vta_id As Integer) As Integer
-        Dim ultimo = 0
-        For Each f In FillListBy(Of factura)(ClsVariablesSesion.Instancia.getConn, "sucursal_id", sucursal_id, "tipo", tipo, "conciliado", conciliado,
-                                            "pto_vta_id", pto_vta_id, "tipo_factura", tipo_factura)
-            Dim n = Val(If(f.nro_factura, "").Split("-"c).Last)
-            If n > ultimo Then ultimo = CInt(n)
-        Next
-        Return ultimo + 1
-    End Function
 End Class
 
 Partial Public Class pto_vta
-    ''' <summary>Un punto de venta fiscal que imprime en un controlador fiscal (no por web service).</summary>
-    Public ReadOnly Property vEsImpresoraFiscal As Boolean
-        Get
-            Return vEsFiscal AndAlso Not v_FEWebService
-        End Get
-    End Property
 End Class
 
 Partial Public Class producto_stk
@@ -385,20 +196,7 @@ Partial Public Class impuesto
 End Class
 
 Partial Public Class factura
-    ''' <summary>Una nota de crédito es devolución cuando alguna de sus líneas devuelve un producto.</summary>
-    Public ReadOnly Property vEsDevolucion As Boolean
-        Get
-            Return lst_FacturaLinea.Exists(Function(l) l.EstadoFila <> "D" AndAlso (l.producto_id > 0 OrElse l.producto_stk_id > 0))
-        End Get
-    End Property
 
-    ''' <summary>La cuenta corriente del primer pago en CTA CTE; vacía si no hay.</summary>
-    Public ReadOnly Property vPrimerPagoCtaCte As pago_ctacte
-        Get
-            Dim p = lst_Pago.Find(Function(x) x.EstadoFila <> "D" AndAlso x.Forma_pago.tipo.ToUpper = "CTA CTE")
-            Return If(p Is Nothing, New pago_ctacte, p.PagoCtaCte)
-        End Get
-    End Property
 
     ''' <summary>Deja cargadas las líneas y los pagos de cada factura; con las líneas ya leídas, reparte esas.</summary>
     Public Shared Function CargarRelaciones(lst As List(Of factura), Optional lineas As List(Of factura_linea) = Nothing, Optional conPagos As Boolean = True) As List(Of factura)
@@ -422,21 +220,9 @@ Partial Public Class prefactura
 End Class
 
 Partial Public Class factura_linea
-    ''' <summary>El producto de la línea: el de la unidad serializada si la tiene.</summary>
-    Public ReadOnly Property vProducto As producto
-        Get
-            Return If(producto_stk_id > 0, Producto_stk.Producto, Producto)
-        End Get
-    End Property
 End Class
 
 Partial Public Class pago
-    ''' <summary>El importe con su recargo (porcentaje).</summary>
-    Public ReadOnly Property v_total As Decimal
-        Get
-            Return importe * (1 + recargo / 100)
-        End Get
-    End Property
 End Class
 
 Partial Public Class libro_diario
@@ -477,30 +263,6 @@ Partial Public Class libro_diario
 End Class
 
 Partial Public Class factura
-    ''' <summary>
-    ''' Las letras de comprobante que corresponden a la condición de IVA de la empresa y del cliente: A entre responsables
-    ''' inscriptos (o monotributista), B a los demás, C si la empresa no es responsable inscripta; T (ticket) en un punto
-    ''' de venta con impresora fiscal si se pide, y X (no fiscal) si se pide.
-    ''' </summary>
-    Public Shared Function getTipoDeFactura(condicionIvaEmpresa As String, condicionIvaCliente As String, incluyeTicket As Boolean, esImpresoraFiscal As Boolean,
-                                            incluyeFiscales As Boolean, incluyeX As Boolean, Optional soloTicket As Boolean = False) As List(Of String)
-        Dim lst As New List(Of String)
-        Dim empresa = If(condicionIvaEmpresa, "").ToUpper
-        Dim cliente = If(condicionIvaCliente, "").ToUpper
-        If incluyeTicket AndAlso esImpresoraFiscal Then lst.Add("T")
-        If soloTicket AndAlso lst.Any Then Return lst
-        If incluyeFiscales Then
-            If Not empresa.Contains("INSCRIPTO") Then
-                lst.Add("C")
-            ElseIf cliente.Contains("INSCRIPTO") OrElse cliente.Contains("MONOTRIBUTO") Then
-                lst.Add("A")
-            Else
-                lst.Add("B")
-            End If
-        End If
-        If incluyeX Then lst.Add("X")
-        Return lst
-    End Function
 End Class
 
 Partial Public Class producto
@@ -519,12 +281,6 @@ Partial Public Class producto
 End Class
 
 Partial Public Class factura_linea
-    ''' <summary>El vencimiento del lote de la línea (adicional), como lo guarda producto_cantidad.</summary>
-    Public ReadOnly Property vVencimientoLote As String
-        Get
-            Return vAdicVencimientoLote
-        End Get
-    End Property
 End Class
 
 Partial Public Class servicio
@@ -550,26 +306,8 @@ Partial Public Class servicio
 End Class
 
 Partial Public Class factura
-    ''' <summary>Lo pagado: la suma de los pagos vigentes con su recargo.</summary>
-    Public ReadOnly Property vTotalPagos As Decimal
-        Get
-            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D").Sum(Function(p) p.v_total)
-        End Get
-    End Property
 End Class
 
 Partial Public Class pago
-    ''' <summary>El recargo del pago, en su moneda.</summary>
-    Public ReadOnly Property vRecargoCuota As Decimal
-        Get
-            Return v_total - importe
-        End Get
-    End Property
 
-    ''' <summary>El recargo del pago, en pesos.</summary>
-    Public ReadOnly Property vRecargoPesos As Decimal
-        Get
-            Return Forma_pago.Moneda.Cotizar(vRecargoCuota)
-        End Get
-    End Property
 End Class

@@ -725,7 +725,7 @@ Partial Public Class factura
     ''' un inscripto, A a un cliente inscripto (o monotributista) y B a los demás (T por impresora fiscal).
     ''' </summary>
     Public Shared Function getTipoDeFactura(condicionEmpresa As String, condicionCliente As String, exportacion As Boolean, esImpresoraFiscal As Boolean,
-                                            incluirB As Boolean, conciliado As Boolean, incluirM As Boolean) As List(Of String)
+                                            incluirB As Boolean, conciliado As Boolean, Optional incluirM As Boolean = False) As List(Of String)
         Dim emp = If(condicionEmpresa, "").ToUpper
         Dim cli = If(condicionCliente, "").ToUpper
         If Not conciliado Then Return New List(Of String) From {"X"}
