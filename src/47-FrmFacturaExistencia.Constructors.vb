@@ -35,47 +35,7 @@ Partial Public Class FrmFacturaExistencia
     ' TIPOS DE COMPROBANTES Y FORMULARIOS
 
     ' CARACTERISTICAS PARA SABER SI LAS OPERACIONES DEL CLIENTE SON EN CHEQUE / CTA CTE
-    Dim existeCarOperaCon As Boolean = ClsEnumerados.Instancia.lstCaracteristica.Exists(Function(x) x.tipo = "CLIENTE.OPERA CON")
-    ''' <summary>
-    ''' Option Compare Text already makes this comparison case-insensitive. Trim also ignores
-    ''' surrounding spaces.
-    ''' </summary>
-    Dim existeCarOperaConCheque As Boolean = ClsEnumerados.Instancia.lstCaracteristica.Exists(Function(x) x.tipo = "CLIENTE.OPERA CON" AndAlso x.descripcion.ToUpper.Trim = "CHEQUE TERCERO")
-    Dim existeCarOperaConCtaCte As Boolean = ClsEnumerados.Instancia.lstCaracteristica.Exists(Function(x) x.tipo = "CLIENTE.OPERA CON" AndAlso x.descripcion.ToUpper.Trim = "CTA CTE")
-
-    ' PARA LLAMADO A MODIFICAR
-
-    ' PRECARGAR OPCIONES
-
-    ' MAIL
-    Dim existePlantillaMail = ClsEnumerados.Instancia.lstSalutacionPlantillaActiva.Exists(Function(x) x.Salutacion_categoria.vTipoAdic = "FACTURA CLIENTE")
-
-    ' UTILIDADES
-
-    ' OTROS
-    Dim FormatoVtoFactura As String = modEntities.cfg_Configuracion.Param_FORMATO_FECHA_VTO_FACTURA
-
-    ' Variable para el uso del equipo a la hora de cargar o no las dimensiones de la imagen y el estado del equipo
-    Dim clsPres As New modLogistica.ClsPresupuesto
-    ''' <summary>
-    ''' The stored value is converted to Boolean, so any nonzero value turns photo loading through
-    ''' the web service on.
-    ''' </summary>
-    Protected fotosPorWebService As Boolean = parametro.GetValor("USA WEBSERVICE FOTOS", 0, "Si las fotos se guardan en un webservice en vez de la BD.")
     Protected clsEst As New ClsEstilo()
-
-    ' LAYOUT
-
-    ' PDV
-
-    ' Rubros
-
-    Dim strRubrosDescModif As String = modEntities.parametro.GetValor("RUBROS PRODUCTOS MODIFICABLES", "", "Los productos que pertenezcan a estos rubros (o sus hijos) podrán modificarse su descripción y precio en un presupuesto / factura / pre factura. Separados por comas.", modEntities.ClsEnumerados.Acceso.GlobalEmpresa, "VENTA")
-
-    ''' <summary>
-    ''' This starts with no permission on either deposit until something else grants it.
-    ''' </summary>
-    Dim permisoDeposito As ClsEnumerados.PermisoDeposito = ClsEnumerados.PermisoDeposito.AmbosSinPermiso
 
     ' EVENTOS
 #End Region

@@ -72,7 +72,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
     ''' The event is declared through RefreshNeededEventHandler, so any subscriber must match that
     ''' delegate's signature.
     ''' </summary>
-    Public Event RefreshNeeded As RefreshNeededEventHandler
+    Public Event RefreshNeeded As FrmAdmFacturasVta.RefreshNeededEventHandler
     ''' <summary>
     ''' There are two separate lists, one per invoice, matching the two point-of-sale combos. This
     ''' keeps entries recorded for the product invoice apart from those for the warranty invoice.

@@ -20,7 +20,6 @@ Partial Class FrmFacturaExistencia
     Friend WithEvents spcAgrLineaGrilla As SplitContainer
     Private WithEvents btnReintentarArca As Button
 
-    Protected Friend WithEvents frmImg As New modImagenes.FrmImagenes(True, False, "IMAGEN", True, True, True, True, False, True)
 
     <Obsolete("")>
     Public Sub New()

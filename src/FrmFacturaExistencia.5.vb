@@ -8,48 +8,6 @@ Imports modEstilos
 Partial Public Class FrmFacturaExistencia
 Inherits Form
 
-    Private ClsPE As New modStock.ClsProductoExistencia
-
-    Private estadoArcaActual As modFiscal.EstadoArca = modFiscal.EstadoArca.BORRADOR
-
-    ''' <summary>
-    ''' En algunos casos necesito saber si estoy consultando por primera vez
-    ''' </summary>
-    ''' <remarks></remarks>
-    Private contadorConsultaArca As Int32 = 0
-
-    Private listaPrecioDefectoId As Int32 = 0
-
-    ''' <summary>
-    ''' These flags are computed once per form instance. With Option Compare Text, the "=" on tipo
-    ''' ignores case. The descriptions are also upper-cased and trimmed before comparing.
-    ''' </summary>
-    Private existeCarOperaCon As Boolean = modEntities.ClsEnumerados.Instancia.lstCaracteristica.Exists(Function(x) x.tipo = "CLIENTE.OPERA CON")
-    Private existeCarOperaConCheque As Boolean = modEntities.ClsEnumerados.Instancia.lstCaracteristica.Exists(Function(x) x.tipo = "CLIENTE.OPERA CON" AndAlso x.descripcion.ToUpper.Trim = "CHEQUE TERCERO")
-    Private existeCarOperaConCtaCte As Boolean = modEntities.ClsEnumerados.Instancia.lstCaracteristica.Exists(Function(x) x.tipo = "CLIENTE.OPERA CON" AndAlso x.descripcion.ToUpper.Trim = "CTA CTE")
-
-    ''' <summary>
-    ''' Existe plantilla de mail para facturas de cliente
-    ''' </summary>
-    ''' <remarks></remarks>
-    Private existePlantillaMail = modEntities.ClsEnumerados.Instancia.lstSalutacionPlantillaActiva.Exists(Function(x) x.Salutacion_categoria.vTipoAdic = "FACTURA CLIENTE")
-
-    Private clsPres As New modLogistica.ClsPresupuesto
-
-    Protected fotosPorWebService As Boolean = parametro.GetValor("USA WEBSERVICE FOTOS", 0, "Si las fotos se guardan en un webservice en vez de la BD.")
-
-    'Tarjetas de Puntos
-    Private apiTiendaDePuntos As New modWebServices.api_tienda_de_puntos
-
-    ' === control del layout maximizado (pantallas 4K) ===
-    ' ==================================================================
-
-    ''' <summary>
-    ''' The value is a comma-separated list of rubros, read as read-only in the VENTA group.
-    ''' </summary>
-    Private strRubrosDescModif As String = parametro.GetValor("RUBROS PRODUCTOS MODIFICABLES", "", "Los productos que pertenezcan a estos rubros (o sus hijos) podrán modificarse su descripción y precio en un presupuesto / factura / pre factura. Separados por comas.", modEntities.ClsEnumerados.Acceso.SOLO_LECTURA, "VENTA")
-
-    Protected permisoDeposito As modEntities.ClsEnumerados.PermisoDeposito = modEntities.ClsEnumerados.PermisoDeposito.POR_PRODUCTO
 
     Public Sub New(ByVal factura As factura)
 

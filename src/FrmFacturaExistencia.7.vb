@@ -332,7 +332,7 @@ Partial Public Class FrmFacturaExistencia
                     If generarOrden Then
                         clsServ.ImprimirOrdenEquipo(Me)
                     ElseIf mostrarPrecios Then
-                        clsPres.ImprimirPresupuestoConfigurado(Me)
+                        clsPres.ImprimirPresupuestoConfigurado(Me, False, False)
                     End If
 
                 ElseIf usaVehiculo Then
@@ -388,7 +388,7 @@ Partial Public Class FrmFacturaExistencia
 
                     End If
                 Else
-                    clsPres.ImprimirPresupuestoConfigurado(Me)
+                    clsPres.ImprimirPresupuestoConfigurado(Me, False, False)
                 End If
 
                 frmMje = New modFunciones.FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, clsPres.Presupuesto.nro_presupuesto, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False, False)
