@@ -596,10 +596,10 @@ Partial Public Class FrmFacturaClienteCantidad
 
 #Region "Impuestos y pagos"
     Private Sub btnFacturaImpuesto_Click(sender As Object, e As EventArgs) Handles btnFacturaImpuesto.Click
-        Dim frm As New FrmIngresar("Indique el recargo o bonificación general:", "Impuesto", ClsEnumerados.Instancia.lst_impuesto, "id", "nombre")
+        Dim frm As New FrmIngresar("Indique el recargo o bonificación general:", "Impuesto", ClsEnumerados.Instancia.lst_impuesto, "id", "descripcion")
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         Dim imp As impuesto = ClsEnumerados.Instancia.lst_impuesto.Find(Function(i) i.id = CInt(frm.Tag))
-        Dim frmImporte As New FrmIngresar("Importe de: " & imp.nombre, "Importe", 0, "D"c, 0, True, False)
+        Dim frmImporte As New FrmIngresar("Importe de: " & imp.descripcion, "Importe", 0, "D"c, 0, True, False)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
         Cls.Factura.lst_FacturaImpuesto.Add(New factura_impuesto With {.EstadoFila = "N", .impuesto_id = imp.id, .importe = CDec(frmImporte.Tag)})
         Refrescar()
