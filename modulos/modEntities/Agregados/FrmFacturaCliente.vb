@@ -54,3 +54,12 @@ Partial Public Class ClsAnticipos
         Next
     End Sub
 End Class
+
+Partial Public Class empresa
+    ''' <summary>Las sucursales de la empresa.</summary>
+    Public ReadOnly Property Sucursales As List(Of sucursal)
+        Get
+            Return TablaDB.ClsEntidadAbstract.FillListWhere(Of sucursal)(Nothing, "empresa_id = @p0 ORDER BY id", id)
+        End Get
+    End Property
+End Class
