@@ -135,20 +135,22 @@ Partial Public Class FrmFacturaExistencia
 
     Private Sub btnModificarCliente_Click(sender As Object, e As EventArgs) Handles btnModificarCliente.Click
         If Cls.Factura.entidad_id = 0 Then Exit Sub
-        Dim frm As Form = ClsPermisos.loadForm(New modEntidad.FrmCliente(Cls.Factura.Cliente), False)
-        frm.MdiParent = Nothing
-        If frm.ShowDialog = DialogResult.OK Then
-            Cls.Factura.Cliente.Fill(Cls.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
-            lblDatosCliente.Text = Cls.Factura.Cliente.ApeyNom
+        Dim c As New cliente
+        c.FillBycliente(Cls.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        If ClsPermisos.loadForm(New modEntidad.FrmAsociado(c, ClsVariablesSesion.Instancia), True).ShowDialog() = DialogResult.OK Then
+            Cls.Factura.Cliente = c
+            lblDatosCliente.Text = c.ApeyNom
             btnModificarCliente_Validating(btnModificarCliente, New CancelEventArgs)
         End If
     End Sub
 
-    ''' <summary>Un cliente bloqueado no puede comprar; se avisa en la pantalla.</summary>
+    ''' <summary>Marca en la pantalla el cliente bloqueado o al que le faltan datos obligatorios.</summary>
     Private Sub btnModificarCliente_Validating(sender As Object, e As CancelEventArgs) Handles btnModificarCliente.Validating
-        If Cls.Factura.entidad_id > 0 AndAlso Cls.Factura.Cliente.EstaBloqueado() Then
+        Dim err As String = ""
+        If Cls.Factura.Cliente.id > 0 AndAlso Cls.Factura.Cliente.EstaBloqueado() Then
             erpInfoCliente.SetError(btnModificarCliente, "El cliente está bloqueado.")
-            e.Cancel = True
+        ElseIf Cls.Factura.Cliente.id > 0 AndAlso Not cliente.TieneDatosObligatorios(Cls.Factura.Cliente, err) Then
+            erpInfoCliente.SetError(btnModificarCliente, err)
         Else
             erpInfoCliente.SetError(btnModificarCliente, Nothing)
         End If
@@ -164,8 +166,8 @@ Partial Public Class FrmFacturaExistencia
     End Sub
 
     Private Sub chkConsumidorFinal_Validating(sender As Object, e As CancelEventArgs) Handles chkConsumidorFinal.Validating
-        If chkConsumidorFinal.Checked AndAlso cbxTipo.Text = "A" Then
-            erpError.SetError(chkConsumidorFinal, "Un comprobante A no puede ser a consumidor final")
+        If chkConsumidorFinal.Visible AndAlso Not chkConsumidorFinal.Checked AndAlso Not Cls.Factura.Cliente.CondicionIvaValida(False) Then
+            erpError.SetError(chkConsumidorFinal, "Verifique que el cliente tenga cargado el CUIT o facture a Consumidor Final")
             e.Cancel = True
         Else
             erpError.SetError(chkConsumidorFinal, Nothing)
@@ -422,7 +424,7 @@ Partial Public Class FrmFacturaExistencia
     ''' <summary>Las líneas pendientes de facturar de un remito del cliente.</summary>
     Private Sub btnRemito_Click(sender As Object, e As EventArgs) Handles btnRemito.Click
         Dim lst = TablaDB.ClsEntidadAbstract.FillListBy(Of remito)(ClsVariablesSesion.Instancia.getConn, "entidad_id", Cls.Factura.entidad_id).
-            FindAll(Function(r) Not r.anulado AndAlso remito_linea.FillListByRemito(r.id, ClsVariablesSesion.Instancia.getConn).Exists(Function(x) x.v_CantidadPendienteFacturaLinea > 0))
+            FindAll(Function(r) r.anulado = 0 AndAlso remito_linea.FillListByRemito(r.id, ClsVariablesSesion.Instancia.getConn).Exists(Function(x) x.v_CantidadPendienteFacturaLinea > 0))
         If lst.Count = 0 Then
             MessageBox.Show("El cliente no tiene remitos pendientes de facturar.", "Remitos", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
