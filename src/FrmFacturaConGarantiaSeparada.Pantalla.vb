@@ -37,7 +37,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
 
     Private Sub CargarTipoYPtoVta(cbxTipo As ComboBox, cbxPtoVta As ComboBox)
         If ClsFV.Factura.conciliado Then
-            cbxTipo.DataSource = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva, Prefactura.Entidad.iva, True, False, True, True)
+            cbxTipo.DataSource = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva, Prefactura.Entidad.iva, False, False, True, True, True)
         Else
             cbxTipo.DataSource = New List(Of String) From {"X"}
         End If
@@ -52,8 +52,8 @@ Partial Public Class FrmFacturaConGarantiaSeparada
         Dim pvP = TryCast(cbxPtoVtaFactProd.SelectedItem, pto_vta)
         Dim pvG = TryCast(cbxPtoVtaFactGarantia.SelectedItem, pto_vta)
         If pvP Is Nothing OrElse pvG Is Nothing Then Exit Sub
-        txtNroFactProd.Text = FuncUtiles.CerosAIzq(ClsFV.Factura.ReturnLastNro(ClsVariablesSesion.Instancia.Sucursal.id, cbxTipoFactProd.Text, pvP.conciliado, pvP.id) + 1, 8, "0")
-        Dim nroG As Integer = ClsFV.Factura.ReturnLastNro(ClsVariablesSesion.Instancia.Sucursal.id, cbxTipoFactGarantia.Text, pvG.conciliado, pvG.id) + 1
+        txtNroFactProd.Text = FuncUtiles.CerosAIzq(ClsFV.Factura.ReturnLastNro(ClsVariablesSesion.Instancia.Sucursal.id, cbxTipoFactProd.Text, pvP.conciliado, pvP.id), 8, "0")
+        Dim nroG As Integer = ClsFV.Factura.ReturnLastNro(ClsVariablesSesion.Instancia.Sucursal.id, cbxTipoFactGarantia.Text, pvG.conciliado, pvG.id)
         If pvG.id = pvP.id AndAlso cbxTipoFactGarantia.Text = cbxTipoFactProd.Text Then nroG += 1
         txtNroFactGarantia.Text = FuncUtiles.CerosAIzq(nroG, 8, "0")
         Try

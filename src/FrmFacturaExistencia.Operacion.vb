@@ -181,16 +181,16 @@ Partial Public Class FrmFacturaExistencia
     Private Sub ObtenerUltimoNro()
         Dim pv As pto_vta = TryCast(cbxPtoVta.SelectedItem, pto_vta)
         If pv Is Nothing Then Exit Sub
-        Dim ultimo As Integer
+        Dim siguiente As Integer
         Select Case tipoComprobanteSeleccionado
             Case "PRESUPUESTO"
-                ultimo = presupuesto.ReturnLastNro(pv.vNro)
+                siguiente = Cls.Presupuesto.ReturnLastNro()
             Case "PREFACTURA"
-                ultimo = prefactura.ReturnLastNro(pv.vNro)
+                siguiente = Cls.Prefactura.ReturnLastNro()
             Case Else
-                ultimo = Cls.Factura.ReturnLastNro(Cls.Factura.sucursal_id, cbxTipo.Text, Cls.Factura.conciliado, pv.id)
+                siguiente = Cls.Factura.ReturnLastNro(Cls.Factura.sucursal_id, cbxTipo.Text, Cls.Factura.conciliado, pv.id)
         End Select
-        txtNroFact.Text = FuncUtiles.CerosAIzq(ultimo + 1, 8, "0")
+        txtNroFact.Text = FuncUtiles.CerosAIzq(siguiente, 8, "0")
         txtNroFact.Enabled = False
     End Sub
 
