@@ -28,10 +28,10 @@ Inherits Form
         Me.gbxProdPed.Enabled = False
         Me.gbxLineas.Enabled = False
         Me.chkOrdenEntrega.Enabled = False
-        ' The accept button's Click is moved from the normal save handler to
+        ' The accept button's ButtonClick is moved from the normal save handler to
         ' btnGuardarSoloPagos_Click, so accepting in this mode runs only the payments save.
-        RemoveHandler btnAceptar.Click, AddressOf btnAceptar_ButtonClick
-        AddHandler btnAceptar.Click, AddressOf btnGuardarSoloPagos_Click
+        RemoveHandler btnAceptar.ButtonClick, AddressOf btnAceptar_ButtonClick
+        AddHandler btnAceptar.ButtonClick, AddressOf btnGuardarSoloPagos_Click
     End Sub
 
     Public Sub New(ByVal contrato As contrato, ByVal conciliado As Boolean, ByVal tipoComprobante As String, ByVal permitirCambiarConciliado As Boolean, Optional ByVal incluirGarantia As Boolean = False, Optional ByVal incluirCuota As Boolean = True, Optional ByVal cantCuotasAgregar As Int32 = 0)

@@ -529,7 +529,7 @@ Partial Public Class FrmFacturaExistencia
                             MessageBox.Show("El stock se actualizó en el sistema, pero no se pudo subir al sistema de Venta Web." & vbCrLf & msgError)
                         End If
 
-                        frmMje = New modFunciones.FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, Cls.Factura.nro_factura, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False, False)
+                        frmMje = New modFunciones.FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, Cls.Prefactura.nro_prefactura, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False, False)
                         frmMje.TopMost = True
                         modEstilos.ClsEstilo.AplicarEstilo(frmMje, modEntities.ClsVariablesSesion.Instancia)
 
