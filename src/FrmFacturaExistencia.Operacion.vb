@@ -71,6 +71,7 @@ Partial Public Class FrmFacturaExistencia
         lblPromocion.Visible = False
         lblFinanciacion.Visible = False
         colCantPorBulto.Visible = lstNombrePropiedad IsNot Nothing AndAlso lstNombrePropiedad.Any
+        SeleccionarTipoComprobante(tipoComprobanteSeleccionado)
         ActualizarLineas()
     End Sub
 
@@ -124,8 +125,8 @@ Partial Public Class FrmFacturaExistencia
         If Not lstTiposComprobantesPosibles.Contains(tipo) Then Exit Sub
         tipoComprobanteSeleccionado = tipo
         lblTipoComprobante.Text = tipo
-        btnGenerarOrden.Visible = btnGenerarOrden.Visible AndAlso tipo = "PRESUPUESTO"
-        btnGenerarOrdenAgil.Visible = btnGenerarOrdenAgil.Visible AndAlso tipo = "PRESUPUESTO"
+        btnGenerarOrden.Enabled = tipo = "PRESUPUESTO"
+        btnGenerarOrdenAgil.Enabled = tipo = "PRESUPUESTO"
         dtpVencimiento.Visible = tipo = "PRESUPUESTO" AndAlso cfg_Configuracion.Param_USA_VENCIMIENTO_EN_PRESUPUESTO
         lblVencimiento.Visible = dtpVencimiento.Visible
         If tipo = "PRESUPUESTO" AndAlso cfg_Configuracion.Param_ACTIVA_INDICAR_DIAS_VALIDEZ_PRESUPUESTO Then
@@ -154,9 +155,8 @@ Partial Public Class FrmFacturaExistencia
                 cbxTipo.SelectedIndex = 0
             End If
 
-            Dim etiqueta As String = If(tipoComprobanteSeleccionado = "FACTURA", "FACTURA", tipoComprobanteSeleccionado)
             Dim lst = ClsEnumerados.Instancia.lstPtoVtaSucursal.FindAll(Function(pv) Not pv.v_Baja AndAlso pv.conciliado = (Cls.Factura.conciliado AndAlso tipoComprobanteSeleccionado = "FACTURA"))
-            If lst.Exists(Function(pv) pv.hasAdicional(etiqueta, "1")) Then lst = lst.FindAll(Function(pv) pv.hasAdicional(etiqueta, "1"))
+            If lst.Exists(Function(pv) pv.hasAdicional("COMPROBANTE", tipoComprobanteSeleccionado)) Then lst = lst.FindAll(Function(pv) pv.hasAdicional("COMPROBANTE", tipoComprobanteSeleccionado))
             With cbxPtoVta
                 .ValueMember = "id"
                 .DisplayMember = "vNro"
