@@ -463,6 +463,9 @@ Partial Public Class FrmFacturaExistencia
             Cls.FacturaLinea.cantidad = CDec(frm.Tag)
             Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
             ActualizarLineas()
+            For Each frmU In lstFrmUPresupuesto
+                frmU.ActualizarDatos(Cls.FacturaLinea)
+            Next
         End If
     End Sub
 

@@ -87,9 +87,6 @@ Partial Public Class FrmFacturaExistencia
     Private Sub ActualizarLineas()
         Cls.ActualizarGrilla(dgvLineas)
         CalcularTotales()
-        For Each frm In lstFrmUPresupuesto
-            frm.ActualizarDatos(Cls.FacturaLinea)
-        Next
     End Sub
 
     ''' <summary>Total de líneas, de pagos, promoción, financiación y la diferencia que queda por pagar.</summary>
