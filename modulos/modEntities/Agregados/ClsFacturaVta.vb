@@ -350,10 +350,14 @@ Partial Public Class pto_vta
 End Class
 
 Partial Public Class producto_stk
-    ''' <summary>La unidad sigue en stock mientras no se vendió.</summary>
-    Public ReadOnly Property isStock As Boolean
+    ''' <summary>La unidad está en stock si no se vendió y, dado un depósito (o su id), si su último movimiento es en ese depósito.</summary>
+    Public ReadOnly Property isStock(Optional dep As Object = Nothing) As Boolean
         Get
-            Return Not vendido
+            If vendido Then Return False
+            Dim depId = If(TypeOf dep Is deposito, DirectCast(dep, deposito).id, CInt(Val(If(dep, 0))))
+            If depId = 0 Then Return True
+            Dim ultimo = FillListBy(Of movimiento)(ClsVariablesSesion.Instancia.getConn, "producto_stk_id", id).OrderByDescending(Function(m) m.fechahora).FirstOrDefault
+            Return ultimo IsNot Nothing AndAlso ultimo.deposito_id = depId
         End Get
     End Property
 End Class
@@ -502,4 +506,75 @@ Partial Public Class factura
         If incluyeX Then lst.Add("X")
         Return lst
     End Function
+End Class
+
+Partial Public Class producto
+    Public ReadOnly Property v_CodigoBarra As String
+        Get
+            Return cod_bar
+        End Get
+    End Property
+
+    ''' <summary>Código y descripción, como "7790001 - YERBA 1KG".</summary>
+    Public ReadOnly Property vCodDesc As String
+        Get
+            Return cod_bar & " - " & descripcion
+        End Get
+    End Property
+End Class
+
+Partial Public Class factura_linea
+    ''' <summary>El vencimiento del lote de la línea (adicional), como lo guarda producto_cantidad.</summary>
+    Public ReadOnly Property vVencimientoLote As String
+        Get
+            Return vAdicVencimientoLote
+        End Get
+    End Property
+End Class
+
+Partial Public Class servicio
+    ''' <summary>Código fijo con que el programa reconoce un servicio (por ejemplo la seña, SRVSENIA-CLI).</summary>
+    Public Property codigo As String
+
+    Public ReadOnly Property CuentaContable As cuenta
+        Get
+            Return Cuenta
+        End Get
+    End Property
+
+    ''' <summary>Si el servicio es de ese tipo (SENIA, GARANTIA...).</summary>
+    Public Function vEsTipo(tipoBuscado As String) As Boolean
+        Return String.Equals(If(tipo, "").Trim, tipoBuscado, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    Public ReadOnly Property isSenia As Boolean
+        Get
+            Return vEsTipo("SENIA")
+        End Get
+    End Property
+End Class
+
+Partial Public Class factura
+    ''' <summary>Lo pagado: la suma de los pagos vigentes con su recargo.</summary>
+    Public ReadOnly Property vTotalPagos As Decimal
+        Get
+            Return lst_Pago.Where(Function(p) p.EstadoFila <> "D").Sum(Function(p) p.v_total)
+        End Get
+    End Property
+End Class
+
+Partial Public Class pago
+    ''' <summary>El recargo del pago, en su moneda.</summary>
+    Public ReadOnly Property vRecargoCuota As Decimal
+        Get
+            Return v_total - importe
+        End Get
+    End Property
+
+    ''' <summary>El recargo del pago, en pesos.</summary>
+    Public ReadOnly Property vRecargoPesos As Decimal
+        Get
+            Return Forma_pago.Moneda.Cotizar(vRecargoCuota)
+        End Get
+    End Property
 End Class
