@@ -335,8 +335,12 @@ Partial Public Class FrmFacturaExistencia
             Return False
         End If
         If MessageBox.Show("Falta pagar " & FormatCurrency(dif) & ". ¿Lo deja en cuenta corriente?", "Pagos", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Return False
-        Dim p As New pago With {.EstadoFila = "N", .Factura = Cls.Factura, .importe = dif,
-                                .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.First(Function(fp) fp.tipo = "CTA CTE" AndAlso fp.moneda_id = 1)}
+        Dim fpCtaCte = ClsEnumerados.Instancia.Formas_Pago.FirstOrDefault(Function(fp) fp.tipo = "CTA CTE" AndAlso fp.moneda_id = 1)
+        If fpCtaCte Is Nothing Then
+            MessageBox.Show("Falta pagar " & FormatCurrency(dif) & " y no hay forma de pago de cuenta corriente.", "Pagos", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Return False
+        End If
+        Dim p As New pago With {.EstadoFila = "N", .Factura = Cls.Factura, .importe = dif, .Forma_pago = fpCtaCte}
         p.forma_pago_id = p.Forma_pago.id
         With p.PagoCtaCte
             .cuotas = 1
