@@ -2377,6 +2377,12 @@ CREATE TABLE `salutacion` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `salutacion_categoria` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `salutacion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `salutacion_id` INT NOT NULL DEFAULT 0,
