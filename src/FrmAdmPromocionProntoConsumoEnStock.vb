@@ -212,7 +212,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                 frmProgreso.Show()
 
                 ' Clone products are processed only after the commit and the online update.
-                Call New ClsProducto().ProcesarBajaPromoProductosClones(lstPromociones)
+                Call New modStock.ClsProducto().ProcesarBajaPromoProductosClones(lstPromociones)
 
                 frmProgreso.Close()
             End If

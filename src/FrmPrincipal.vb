@@ -8,6 +8,8 @@ Public Class FrmPrincipal
 
     ''' <summary>Las pantallas del menú: título y cómo se crea cada una.</summary>
     Public Shared ReadOnly Pantallas As New List(Of KeyValuePair(Of String, Func(Of Form))) From {
+        New KeyValuePair(Of String, Func(Of Form))("Promociones con cupón", Function() New FrmPromocionCupon),
+        New KeyValuePair(Of String, Func(Of Form))("Promociones pronto consumo en stock", Function() New FrmAdmPromocionProntoConsumoEnStock)
     }
 
     Public Sub New()

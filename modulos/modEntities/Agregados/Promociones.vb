@@ -8,3 +8,90 @@ Partial Public Class parametro
         Return Nothing
     End Function
 End Class
+
+Partial Public Class producto
+    Public Property padre_producto_id As Integer
+
+    ''' <summary>Un clon es la copia de otro producto (su padre), p. ej. las unidades en promoción por pronto consumo.</summary>
+    Public ReadOnly Property vEsProductoClon As Boolean
+        Get
+            Return padre_producto_id <> 0
+        End Get
+    End Property
+
+    ''' <summary>La cantidad en stock del producto, sumada en todos los depósitos.</summary>
+    Public ReadOnly Property vCantidadEnStock As Decimal
+        Get
+            Using cmd = Comando("SELECT COALESCE(SUM(cantidad), 0) FROM producto_cantidad WHERE producto_id = @p0",
+                                ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {id})
+                Return CDec(cmd.ExecuteScalar)
+            End Using
+        End Get
+    End Property
+End Class
+
+Partial Public Class promocion_linea
+    Public ReadOnly Property vCodBarra As String
+        Get
+            Return If(Producto Is Nothing, "", Producto.cod_bar)
+        End Get
+    End Property
+End Class
+
+Partial Public Class promocion
+    Public Property cuenta_id As Integer
+
+    ''' <summary>Vigente hoy: no dada de baja, ya empezada y sin fin o con fin desde hoy.</summary>
+    Public ReadOnly Property vPromocionActiva As Boolean
+        Get
+            Return Not vDadaDeBaja AndAlso fecha_inicio <= ClsMain.FechaHora AndAlso (fecha_fin = Date.MinValue OrElse fecha_fin >= ClsMain.FechaHoy)
+        End Get
+    End Property
+
+    ''' <summary>Vuelve a leer la promoción de la base (una nueva queda vacía) y descarta sus líneas en memoria.</summary>
+    Public Sub Refresh()
+        If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
+        lstPromocionLinea = Nothing
+    End Sub
+End Class
+
+Partial Public Class promocion_linea
+    Public Property rubro_id As Integer
+    Public Property marca_id As Integer
+
+    ''' <summary>El descuento con su tipo: "10 %" o "$ 10,00".</summary>
+    Public ReadOnly Property vDescuentoTipo As String
+        Get
+            If tipo = "IMPORTE" Then Return "$ " & descuento.ToString("0.00")
+            Return descuento.ToString("0.##") & " %"
+        End Get
+    End Property
+
+    ''' <summary>A qué se aplica la línea: el producto, el rubro, la marca o el cupón (y su cliente).</summary>
+    Public ReadOnly Property vPara As String
+        Get
+            If producto_id > 0 Then Return Producto.descripcion
+            If rubro_id > 0 Then
+                Dim r As New rubro
+                Return If(r.Fill(rubro_id, ClsVariablesSesion.Instancia.getConn), "RUBRO " & r.descripcion, "")
+            End If
+            If marca_id > 0 Then
+                Dim m As New marca
+                Return If(m.Fill(marca_id, ClsVariablesSesion.Instancia.getConn), "MARCA " & m.descripcion, "")
+            End If
+            If entidad_id > 0 Then Return "CUPÓN " & codigo & " " & Entidad.ApeyNom
+            Return "CUPÓN " & codigo
+        End Get
+    End Property
+End Class
+
+Partial Public Class entidad
+    ''' <summary>El usuario de la entidad, activo o no (uno vacío si no tiene).</summary>
+    Public ReadOnly Property vUsuarioTodos As usuario
+        Get
+            Dim u As New usuario
+            If Not u.Fill(id, ClsVariablesSesion.Instancia.getConn) Then u = New usuario
+            Return u
+        End Get
+    End Property
+End Class
