@@ -1,0 +1,64 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>Promociones con cupón desde su pantalla: alta con su código, y el código que ya usa otra promoción vigente se rechaza.</summary>
+Public Class PromocionCuponTests
+    Private Shared Sub Clic(frm As Form, metodo As String)
+        frm.GetType.GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Private Shared Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
+        Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
+    End Function
+
+    Private Shared Sub CargarCupon(frm As Form, codigo As String)
+        Clic(frm, "btnLineaNueva_Click")
+        Control(Of TextBox)(frm, "txtCodigo").Text = codigo
+        Control(Of TextBox)(frm, "txtDescuento").Text = "15"
+        Control(Of ComboBox)(frm, "cbxTipoDescuento").SelectedItem = "PORCENTAJE"
+        Clic(frm, "btnLineaConfirmar_Click")
+    End Sub
+
+    <Fact>
+    Public Sub GuardaLaPromocionConSuCuponYRechazaElCodigoDeOtra()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cta As New cuenta With {.descripcion = "PROMOCIONES VENTAS"}
+        cta.Insert(conn, Nothing)
+        parametro.GetValor("CUENTA PROMOCIONES VENTAS", "", "", ClsEnumerados.Acceso.USUARIO, "VENTAS")
+        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'CUENTA PROMOCIONES VENTAS'", conn)
+            cmd.Parameters.AddWithValue("@v", cta.id.ToString)
+            cmd.ExecuteNonQuery()
+        End Using
+        ClsEnumerados.Instancia.Cuentas = Nothing
+        Dim codigo = "CUP" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+
+        Using frm As New modVentas.FrmPromocionCupon
+            frm.Show()
+            Clic(frm, "btnPromNueva_Click")
+            Control(Of TextBox)(frm, "txtPromDescripción").Text = "PRUEBA " & codigo
+            CargarCupon(frm, codigo)
+            Clic(frm, "btnPromGuardar_Click")
+        End Using
+
+        Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(conn, "descripcion", "PRUEBA " & codigo).Single
+        Assert.Equal(cta.id, prom.cuenta_id)
+        Dim lin = prom.lstPromocionLinea.Single
+        Assert.Equal(codigo, lin.codigo)
+        Assert.Equal(15D, lin.descuento)
+        Assert.Equal("15 %", lin.vDescuentoTipo)
+
+        ' The same code in a second promotion is refused while the first one is in force.
+        Using frm As New modVentas.FrmPromocionCupon
+            frm.Show()
+            Clic(frm, "btnPromNueva_Click")
+            CargarCupon(frm, codigo)
+            Dim msg = Control(Of TextBox)(frm, "txtCodigo")
+            Dim err = DirectCast(frm.GetType.GetProperty("erpError", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), ErrorProvider)
+            Assert.Contains("ya existe en la promoción: PRUEBA " & codigo, err.GetError(msg))
+            Dim cls = frm.GetType.GetField("Cls", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
+            Assert.Empty(DirectCast(cls, modStock.ClsPromocion).Promocion.lstPromocionLinea)
+        End Using
+    End Sub
+End Class
