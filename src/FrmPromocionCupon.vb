@@ -840,6 +840,7 @@ Public Class FrmPromocionCupon
         erpError.SetError(sender, Nothing)
         If (txtPromDescripción.Enabled AndAlso String.IsNullOrWhiteSpace(txtPromDescripción.Text)) Then
             erpError.SetError(sender, "Indique el dato")
+            e.Cancel = True
         End If
     End Sub
 

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports modEntities
 Imports Xunit
 
-''' <summary>Promociones con cupón desde su pantalla: alta con su código, y el código que ya usa otra promoción vigente se rechaza.</summary>
+''' <summary>Promociones con cupón desde su pantalla: alta con su código; sin descripción no se guarda, y el código que ya usa otra promoción vigente se rechaza.</summary>
 Public Class PromocionCuponTests
     Private Shared Sub Clic(frm As Form, metodo As String)
         frm.GetType.GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
@@ -37,8 +37,11 @@ Public Class PromocionCuponTests
         Using frm As New modVentas.FrmPromocionCupon
             frm.Show()
             Clic(frm, "btnPromNueva_Click")
-            Control(Of TextBox)(frm, "txtPromDescripción").Text = "PRUEBA " & codigo
             CargarCupon(frm, codigo)
+            ' Without a description nothing is saved.
+            Clic(frm, "btnPromGuardar_Click")
+            Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of promocion_linea)(conn, "codigo", codigo))
+            Control(Of TextBox)(frm, "txtPromDescripción").Text = "PRUEBA " & codigo
             Clic(frm, "btnPromGuardar_Click")
         End Using
 
