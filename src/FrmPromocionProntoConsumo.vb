@@ -156,7 +156,7 @@ Public Class FrmPromocionProntoConsumo
                 FormularioProgreso = FuncUtiles.FormularioProgreso(barraProgreso, lblProgreso)
                 barraProgreso.Maximum = lstPl.Count
                 FormularioProgreso.Show()
-                Dim clsPro As New ClsProducto
+                Dim clsPro As New modStock.ClsProducto
                 clsPro.ProcesarBajaPromoProductosClones(lstPl)
                 FormularioProgreso.Close()
             End If
