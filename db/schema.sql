@@ -2022,6 +2022,7 @@ CREATE TABLE `proceso` (
 
 CREATE TABLE `producto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `padre_producto_id` INT NOT NULL DEFAULT 0,
   `DescMarc` VARCHAR(255) NULL,
   `MarKa` VARCHAR(255) NULL,
   `StringRubro` VARCHAR(255) NULL,
@@ -2039,9 +2040,9 @@ CREATE TABLE `producto` (
   `prod_precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `fecha_baja` DATETIME NULL,
-  `padre_producto_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`padre_producto_id`),
   KEY (`marca_id`),
   KEY (`rubro_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2136,6 +2137,7 @@ CREATE TABLE `profesion` (
 
 CREATE TABLE `promocion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `empresa_id` INT NOT NULL DEFAULT 0,
   `fecha_fin` DATETIME NULL,
@@ -2144,15 +2146,17 @@ CREATE TABLE `promocion` (
   `orden` INT NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
   `fecha_baja` DATETIME NULL,
-  `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`cuenta_id`),
   KEY (`empresa_id`),
   KEY (`marketing_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `promocion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `rubro_id` INT NOT NULL DEFAULT 0,
+  `marca_id` INT NOT NULL DEFAULT 0,
   `aplicable` VARCHAR(255) NULL,
   `codigo` VARCHAR(255) NULL,
   `descripcion` VARCHAR(255) NULL,
@@ -2163,10 +2167,10 @@ CREATE TABLE `promocion_linea` (
   `tipo` VARCHAR(255) NULL,
   `tope` VARCHAR(255) NULL,
   `producto_id` INT NOT NULL DEFAULT 0,
-  `rubro_id` INT NOT NULL DEFAULT 0,
-  `marca_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`rubro_id`),
+  KEY (`marca_id`),
   KEY (`entidad_id`),
   KEY (`promocion_id`),
   KEY (`producto_id`)
