@@ -678,6 +678,7 @@ CREATE TABLE `equipo` (
 
 CREATE TABLE `equipo_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
   `equipo_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -687,6 +688,7 @@ CREATE TABLE `equipo_estado` (
 CREATE TABLE `equipo_estado_operacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `equipo_estado_id` INT NOT NULL DEFAULT 0,
+  `presupuesto_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`equipo_estado_id`)
@@ -1032,6 +1034,7 @@ CREATE TABLE `hoja_ruta_comprobante` (
 
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1120,6 +1123,7 @@ CREATE TABLE `log_acceso` (
 
 CREATE TABLE `log_categoria` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1554,6 +1558,8 @@ CREATE TABLE `pedido_linea` (
 
 CREATE TABLE `percepcion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `rubro_id` INT NOT NULL DEFAULT 0,
+  `impuesto_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1822,7 +1828,7 @@ CREATE TABLE `presupuesto` (
   `equipo_id` INT NOT NULL DEFAULT 0,
   `fechahora` DATETIME NULL,
   `forma_pago_id` INT NOT NULL DEFAULT 0,
-  `nro_presupuesto` INT NOT NULL DEFAULT 0,
+  `nro_presupuesto` VARCHAR(20) NULL,
   `observaciones` TEXT NULL,
   `prefactura_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
@@ -2057,6 +2063,7 @@ CREATE TABLE `promocion_linea_combinable` (
 
 CREATE TABLE `propiedad` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2441,6 +2448,7 @@ CREATE TABLE `vehiculo` (
 
 CREATE TABLE `vehiculo_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
   `vehiculo_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -2467,3 +2475,12 @@ CREATE TABLE `zona` (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- fin entidades
+
+CREATE TABLE `tramite_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `presupuesto_id` INT NOT NULL DEFAULT 0,
+  `tramite_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`presupuesto_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;

@@ -1213,7 +1213,7 @@ Public Class ClsPresupuesto
 
         If Not carac Is Nothing Then
             Dim pres_car As New presupuesto_caracteristica
-            Dim frm_mail As Form = New FrmIngresar("Mail Enviado: ", "Obs.", "", "V", 0, True, True)
+            Dim frm_mail As Form = New FrmIngresar("Mail Enviado: ", "Obs.", "", "V"c, 0, True, True)
             ClsEstilo.AplicarEstilo(frm_mail, ClsVariablesSesion.Instancia)
 
             Dim ret As DialogResult = frm_mail.ShowDialog

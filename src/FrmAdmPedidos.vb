@@ -57,8 +57,8 @@ Public Class FrmAdmPedidos
         ' A default Date means no range was given. The range then runs from the first day two
         ' months back to the last day of next month.
         If desde = CDate(Nothing) Then
-            desde = Cls.get_FirstDay(modEntities.ClsMain.FechaHoy.AddMonths(-2))
-            hasta = Cls.get_LastDay(modEntities.ClsMain.FechaHoy.AddMonths(1))
+            desde = Cls.FirstDay(modEntities.ClsMain.FechaHoy.AddMonths(-2))
+            hasta = Cls.LastDay(modEntities.ClsMain.FechaHoy.AddMonths(1))
         End If
 
         dtpDesde.Value = desde
@@ -193,7 +193,7 @@ Public Class FrmAdmPedidos
             ErrorProvider1.SetError(cbxRadEstado, Nothing)
         End If
 
-        Dim la_lista As List(Of String) = (From x As Telerik.WinControls.UI.RadCheckedListDataItem In cbxRadEstado.CheckedItems Select x.Value.ToString).ToList
+        Dim la_lista As List(Of String) = (From x As Telerik.WinControls.UI.RadCheckedListDataItem In cbxRadEstado.CheckedItems Select CStr(x.Value)).ToList
 
         ' When an order is given, the filters are not used. The order is only appended to the
         ' current list if its id is not already there.
@@ -289,7 +289,7 @@ Public Class FrmAdmPedidos
     End Sub
 
     Protected Overridable Sub btnModificar_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnModificar.Click
-        Dim frm = New FrmPedido(Cls.Pedido.Clone)
+        Dim frm = New FrmPedido(CType(Cls.Pedido.Clone, pedido))
 
         If frm.ShowDialog() = DialogResult.OK Then
             btnBuscar_Click(Nothing, Nothing, Nothing)

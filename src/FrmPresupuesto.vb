@@ -505,7 +505,7 @@ Public Sub New()
 
     Private Sub AgregarPromocionLinea(ByVal descuento As Boolean)
         If Cls.SePuedeModificarLinea() Then
-            Dim frm As Form = modPermisos.ClsPermisos.loadForm(New DlgPromocion("FACTURA CLIENTE", Cls.PresupuestoLinea.vDescuentoUnitario, Cls.PresupuestoLinea.precio, Cls.PresupuestoLinea.PromocionLinea, descuento, Not descuento, Cls.PresupuestoLinea.Producto, Nothing, Cls.Presupuesto.Cliente.Entidad, Cls.PresupuestoLinea.Producto.MarKa, True, Nothing, Nothing, False), False)
+            Dim frm As Form = modPermisos.ClsPermisos.loadForm(New DlgPromocion("FACTURA CLIENTE", Cls.PresupuestoLinea.vDescuentoUnitario, Cls.PresupuestoLinea.precio, Cls.PresupuestoLinea.PromocionLinea, descuento, Not descuento, Cls.PresupuestoLinea.Producto, Nothing, Cls.Presupuesto.Cliente.Entidad, New marca With {.id = Cls.PresupuestoLinea.Producto.marca_id}, True, Nothing, Nothing, False), False)
             ' Cleared so the form can be shown with ShowDialog, which Windows Forms refuses for an
             ' MDI child.
             frm.MdiParent = Nothing

@@ -21,7 +21,6 @@ Partial Public Class presupuesto
             SetRef(NameOf(equipo_id), value)
         End Set
     End Property
-    Public Property EquipoEstadoPresupuesto As String
     Public Property Forma_pago As forma_pago
         Get
             Return Ref(Of forma_pago)(NameOf(forma_pago_id))
@@ -30,7 +29,6 @@ Partial Public Class presupuesto
             SetRef(NameOf(forma_pago_id), value)
         End Set
     End Property
-    Public Property NroRepetido As Integer
     Public Property Prefactura As prefactura
         Get
             Return Ref(Of prefactura)(NameOf(prefactura_id))
@@ -39,7 +37,6 @@ Partial Public Class presupuesto
             SetRef(NameOf(prefactura_id), value)
         End Set
     End Property
-    Public Property PuntoVenta As String
     Public Property Sucursal As sucursal
         Get
             Return Ref(Of sucursal)(NameOf(sucursal_id))
@@ -48,7 +45,6 @@ Partial Public Class presupuesto
             SetRef(NameOf(sucursal_id), value)
         End Set
     End Property
-    Public Property Tramite_linea As String
     Public Property Usuario As usuario
         Get
             Return Ref(Of usuario)(NameOf(usuario_id))
@@ -102,7 +98,7 @@ Partial Public Class presupuesto
             SetCache(value)
         End Set
     End Property
-    Public Property nro_presupuesto As Integer
+    Public Property nro_presupuesto As String
     Public Property observaciones As String
     Public Property prefactura_id As Integer
     Public Property sucursal_id As Integer

@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 Partial Public Class presupuesto_caracteristica
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property UsuarioInicio As String
     Public Property caracteristica_id As Integer
     Public Property fin As Date
     Public Property inicio As Date

@@ -23,7 +23,6 @@ Partial Public Class rubro
         End Set
     End Property
     Public Property rubro_padre_id As Integer
-    Public Property RubrosPadres As String
     <TablaDB.NoColumna>
     Public Property vModificarDescripcionAdic As String
         Get
