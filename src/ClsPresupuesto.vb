@@ -233,7 +233,7 @@ Public Class ClsPresupuesto
     Public Sub CargarPresupuestos(desde As Date, hasta As Date, Cliente As cliente, Optional Vechiculo As vehiculo = Nothing, Optional SinOT As Boolean? = False, Optional sucursal_id As Integer = Nothing, Optional lstRubros As List(Of rubro) = Nothing, Optional lstCaracteristica As List(Of caracteristica) = Nothing, Optional Equipo As equipo = Nothing, Optional ClienteSucursal As cliente_sucursal = Nothing, Optional sinTramite As Boolean? = Nothing)
 
         Dim vehiculo_id As Integer
-        If Not Vehiculo Is Nothing Then vehiculo_id = Vehiculo.id
+        If Not Vechiculo Is Nothing Then vehiculo_id = Vechiculo.id
 
         Dim equipo_id As Integer = 0
         Dim clienteSucursal_id As Integer = 0
