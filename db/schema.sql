@@ -15,10 +15,24 @@ CREATE TABLE `banco` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `banco_sucursal_cuenta` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
+  `proveedor_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`),
+  KEY (`proveedor_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `billete` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `denominacion` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `moneda_id` INT NOT NULL DEFAULT 0,
+  `nro_serie` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`moneda_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `billete_movimiento` (
@@ -210,6 +224,8 @@ CREATE TABLE `cliente_sucursal` (
   `localidad_id` INT NOT NULL DEFAULT 0,
   `orden_reparto` VARCHAR(255) NULL,
   `baja` DATETIME NULL,
+  `descripcion` VARCHAR(255) NULL,
+  `fecha_alta` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`zona_id`),
@@ -634,13 +650,14 @@ CREATE TABLE `entidad` (
   `fecha_nacimiento` DATETIME NULL,
   `id_web` VARCHAR(255) NULL,
   `nombre` VARCHAR(255) NULL,
-  `nro_documento` INT NOT NULL DEFAULT 0,
   `localidad_id` INT NOT NULL DEFAULT 0,
   `apellido` VARCHAR(255) NULL,
   `condicion_iva_id` INT NOT NULL DEFAULT 0,
   `razon_social` VARCHAR(255) NULL,
   `baja` TINYINT(1) NOT NULL DEFAULT 0,
   `iva` VARCHAR(255) NULL,
+  `fecha_alta` DATETIME NULL,
+  `nro_documento` BIGINT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`localidad_id`),
@@ -902,10 +919,10 @@ CREATE TABLE `factura_pendiente` (
 
 CREATE TABLE `fiscal` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `LotesAbiertos` VARCHAR(255) NULL,
-  `baja` DATETIME NULL,
   `marca` VARCHAR(255) NULL,
   `pto_vta_id` INT NOT NULL DEFAULT 0,
+  `nombre` VARCHAR(255) NULL,
+  `baja` TINYINT(1) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`pto_vta_id`)
@@ -917,6 +934,7 @@ CREATE TABLE `fiscal_lote` (
   `fiscal_id` INT NOT NULL DEFAULT 0,
   `nro_lote` INT NOT NULL DEFAULT 0,
   `usuario_id` INT NOT NULL DEFAULT 0,
+  `fecha_cierre` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`fiscal_id`),
@@ -946,6 +964,16 @@ CREATE TABLE `forma_pago` (
   PRIMARY KEY (`id`),
   KEY (`cuenta_id`),
   KEY (`moneda_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `forma_pago_sucursal` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `forma_pago_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`forma_pago_id`),
+  KEY (`sucursal_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `foto` (
@@ -1075,6 +1103,7 @@ CREATE TABLE `libro_diario` (
   `vencimiento` DATETIME NULL,
   `Banco_Conciliacion` VARCHAR(255) NULL,
   `movimiento_tipo_id` INT NOT NULL DEFAULT 0,
+  `fecha` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cheque_movimiento_id`),
@@ -1209,13 +1238,17 @@ CREATE TABLE `movimiento_cantidad` (
   `movimiento_estado_id` INT NOT NULL DEFAULT 0,
   `producto_id` INT NOT NULL DEFAULT 0,
   `usuario_id` INT NOT NULL DEFAULT 0,
+  `prefactura_id` INT NOT NULL DEFAULT 0,
+  `contrato_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`deposito_id`),
   KEY (`factura_id`),
   KEY (`movimiento_estado_id`),
   KEY (`producto_id`),
-  KEY (`usuario_id`)
+  KEY (`usuario_id`),
+  KEY (`prefactura_id`),
+  KEY (`contrato_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `movimiento_comprobante` (
@@ -1243,6 +1276,8 @@ CREATE TABLE `movimiento_comprobante` (
 
 CREATE TABLE `movimiento_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1331,6 +1366,7 @@ CREATE TABLE `orden_entrega_linea` (
   `tipo_entrega` VARCHAR(255) NULL,
   `trabajo_precio_id` INT NOT NULL DEFAULT 0,
   `remito_linea_id` INT NOT NULL DEFAULT 0,
+  `cantidad_entregada` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`Orden_entrega_id`),
@@ -1347,6 +1383,38 @@ CREATE TABLE `orden_entrega_retiro_linea` (
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_entrega_linea_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `orden_id` INT NOT NULL DEFAULT 0,
+  `estado` VARCHAR(255) NULL,
+  `fechahora` DATETIME NULL,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`orden_id`),
+  KEY (`usuario_id`),
+  KEY (`sucursal_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_pago` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `proveedor_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `proceso_id` INT NOT NULL DEFAULT 0,
+  `observaciones` TEXT NULL,
+  `anulado` TINYINT(1) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`proveedor_id`),
+  KEY (`sucursal_id`),
+  KEY (`usuario_id`),
+  KEY (`proceso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `orden_producto_stk` (
@@ -1384,17 +1452,9 @@ CREATE TABLE `orden_trabajo` (
 CREATE TABLE `pago` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `recibo_id` INT NOT NULL DEFAULT 0,
-  `pago_vale_id` INT NOT NULL DEFAULT 0,
-  `pago_tarjeta_id` INT NOT NULL DEFAULT 0,
-  `pago_retencion_id` INT NOT NULL DEFAULT 0,
-  `pago_cta_cte_id` INT NOT NULL DEFAULT 0,
-  `cheque_movimiento_id` INT NOT NULL DEFAULT 0,
   `cheque_id` INT NOT NULL DEFAULT 0,
   `ImportePesos` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `NombreFormaPago` VARCHAR(255) NULL,
-  `PagoCuenta` VARCHAR(255) NULL,
-  `PagoDigital` VARCHAR(255) NULL,
-  `PagoGiftCard` VARCHAR(255) NULL,
   `anulado` INT NOT NULL DEFAULT 0,
   `deposito` TINYINT(1) NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
@@ -1407,11 +1467,6 @@ CREATE TABLE `pago` (
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`recibo_id`),
-  KEY (`pago_vale_id`),
-  KEY (`pago_tarjeta_id`),
-  KEY (`pago_retencion_id`),
-  KEY (`pago_cta_cte_id`),
-  KEY (`cheque_movimiento_id`),
   KEY (`cheque_id`),
   KEY (`factura_id`),
   KEY (`forma_pago_id`),
@@ -1431,14 +1486,44 @@ CREATE TABLE `pago_ctacte` (
   KEY (`pago_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `pago_cuenta` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `pago_id` INT NOT NULL DEFAULT 0,
+  `banco_sucursal_cuenta_id` INT NOT NULL DEFAULT 0,
+  `fechahora` DATETIME NULL,
+  `nro_referencia` VARCHAR(255) NULL,
+  `orden_pago_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`pago_id`),
+  KEY (`banco_sucursal_cuenta_id`),
+  KEY (`orden_pago_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `pago_digital` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `pago_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`pago_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `pago_gift_card` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `pago_id` INT NOT NULL DEFAULT 0,
+  `gift_card_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`pago_id`),
+  KEY (`gift_card_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `pago_retencion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `factura_id` INT NOT NULL DEFAULT 0,
-  `Retencion` DECIMAL(18,4) NOT NULL DEFAULT 0,
-  `factura` VARCHAR(255) NULL,
   `fecha` DATETIME NULL,
   `importe_neto` DECIMAL(18,4) NOT NULL DEFAULT 0,
-  `nro_retencion` INT NOT NULL DEFAULT 0,
+  `nro_retencion` VARCHAR(255) NULL,
   `importe_retenido` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `pago_id` INT NOT NULL DEFAULT 0,
   `retencion_id` INT NOT NULL DEFAULT 0,
@@ -1564,12 +1649,20 @@ CREATE TABLE `percepcion` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `permiso` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `descripcion` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `planes_financiacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `CuentaInteres` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `cuenta_interes_id` INT NOT NULL DEFAULT 0,
   `cuota` INT NOT NULL DEFAULT 0,
   `forma_pago_id` INT NOT NULL DEFAULT 0,
+  `interes` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cuenta_interes_id`),
@@ -1742,7 +1835,7 @@ CREATE TABLE `prepago_cuenta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `banco_sucursal_cuenta_id` INT NOT NULL DEFAULT 0,
   `fechahora` DATETIME NULL,
-  `nro_referencia` INT NOT NULL DEFAULT 0,
+  `nro_referencia` VARCHAR(255) NULL,
   `prefactura_pago_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -1834,6 +1927,7 @@ CREATE TABLE `presupuesto` (
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `usuario_id` INT NOT NULL DEFAULT 0,
   `vehiculo_id` INT NOT NULL DEFAULT 0,
+  `fecha` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`vehiculo_estado_presupuesto_id`),
@@ -1925,6 +2019,8 @@ CREATE TABLE `producto` (
   `rubro_id` INT NOT NULL DEFAULT 0,
   `control_lote` TINYINT(1) NOT NULL DEFAULT 0,
   `prod_precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`marca_id`),
@@ -2028,6 +2124,7 @@ CREATE TABLE `promocion` (
   `marketing_id` INT NOT NULL DEFAULT 0,
   `orden` INT NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`empresa_id`),
@@ -2082,6 +2179,7 @@ CREATE TABLE `proveedor` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `ApellidoProv` VARCHAR(255) NULL,
   `entidad_id` INT NOT NULL DEFAULT 0,
+  `razon_social` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`entidad_id`)
@@ -2089,7 +2187,6 @@ CREATE TABLE `proveedor` (
 
 CREATE TABLE `pto_vta` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `PtoVtaFiscal` VARCHAR(255) NULL,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `fiscal` TINYINT(1) NOT NULL DEFAULT 0,
   `nro` INT NOT NULL DEFAULT 0,
@@ -2116,13 +2213,15 @@ CREATE TABLE `recibo` (
   `tipo` VARCHAR(255) NULL,
   `tipo_recibo` VARCHAR(255) NULL,
   `usuario_id` INT NOT NULL DEFAULT 0,
+  `proceso_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cliente_id`),
   KEY (`comunicacion_linea_id`),
   KEY (`pto_vta_id`),
   KEY (`sucursal_id`),
-  KEY (`usuario_id`)
+  KEY (`usuario_id`),
+  KEY (`proceso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `recibo_caracteristica` (
@@ -2148,9 +2247,8 @@ CREATE TABLE `relacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
-  `Entidad_destino` VARCHAR(255) NULL,
-  `entidad_id_Destino` VARCHAR(255) NULL,
   `relacion` VARCHAR(255) NULL,
+  `entidad_id_Destino` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`entidad_id`),
@@ -2160,8 +2258,15 @@ CREATE TABLE `relacion` (
 CREATE TABLE `remito` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `anulado` INT NOT NULL DEFAULT 0,
+  `fecha` DATETIME NULL,
+  `entidad_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `proveedor_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`entidad_id`),
+  KEY (`sucursal_id`),
+  KEY (`proveedor_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `remito_linea` (
@@ -2172,12 +2277,15 @@ CREATE TABLE `remito_linea` (
   `producto_id` INT NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `deposito_id` INT NOT NULL DEFAULT 0,
+  `anulada` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_entrega_retiro_linea_id`),
   KEY (`remito_id`),
   KEY (`factura_linea_id`),
-  KEY (`producto_id`)
+  KEY (`producto_id`),
+  KEY (`deposito_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `reserva` (
@@ -2211,6 +2319,13 @@ CREATE TABLE `reserva_linea` (
   KEY (`deposito_id`),
   KEY (`producto_id`),
   KEY (`servicio_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `retencion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `rol` (
@@ -2312,6 +2427,7 @@ CREATE TABLE `sucursal` (
 
 CREATE TABLE `tarjeta` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2348,13 +2464,39 @@ CREATE TABLE `tarjeta_cobro` (
 
 CREATE TABLE `tarjeta_cupon_gastos` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Tarjeta_Percepcion` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `tarjeta_percepcion_id` INT NOT NULL DEFAULT 0,
   `pago_tarjeta_id` INT NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`tarjeta_percepcion_id`),
   KEY (`pago_tarjeta_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarjeta_percepcion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
+  `fecha` DATETIME NULL,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarjeta_promocion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `tarjeta_cobro_id` INT NOT NULL DEFAULT 0,
+  `desde` DATETIME NULL,
+  `hasta` DATETIME NULL,
+  `porcentaje_tarjeta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje_comercio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `porcentaje_banco` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `tope_cliente` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`tarjeta_cobro_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `telefono` (
@@ -2382,6 +2524,7 @@ CREATE TABLE `trabajo_precio` (
   `marca` VARCHAR(255) NULL,
   `nro_trabajo` INT NOT NULL DEFAULT 0,
   `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`moneda_id`),
@@ -2405,7 +2548,18 @@ CREATE TABLE `usuario` (
   `usuario` VARCHAR(255) NULL,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `superusuario` TINYINT(1) NOT NULL DEFAULT 0,
+  `clave` VARCHAR(255) NULL,
   PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `usuario_autorizado` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `permiso_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`usuario_id`),
+  KEY (`permiso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `usuario_comision` (
