@@ -7,23 +7,9 @@ Partial Public Class pedido
             Return CStr(If(nro_comprobante > 0, nro_comprobante, id))
         End Get
     End Property
-    Public Property lst_Pedido_linea As List(Of pedido_linea)
-        Get
-            Return RefList(Of pedido_linea)(NameOf(pedido_linea.pedido_id))
-        End Get
-        Set(value As List(Of pedido_linea))
-            SetCache(value)
-        End Set
-    End Property
 End Class
 
 Partial Public Class presupuesto
-    ''' <summary>Total del presupuesto: la suma de sus líneas.</summary>
-    Public ReadOnly Property vPrecioTotal As Decimal
-        Get
-            Return lstPresupuestoLinea.Sum(Function(l) l.vTotalLinea)
-        End Get
-    End Property
 End Class
 
 Partial Public Class presupuesto_linea

@@ -26,12 +26,6 @@ Partial Public Class pedido
     Public Property sucursal_id As Integer
     Public Property usuario_id As Integer
     Public Property vendedor_id As Integer
-    ''' <summary>El número del pedido.</summary>
-    Public ReadOnly Property nro As Integer
-        Get
-            Return nro_comprobante
-        End Get
-    End Property
     Public Property lst_Pedido_linea As List(Of pedido_linea)
         Get
             Return RefList(Of pedido_linea)("pedido_id")
