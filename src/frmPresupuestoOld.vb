@@ -59,7 +59,7 @@ Public Class frmPresupuestoOld
 
         ClsEstilo.AplicarEstilo(Me, Instancia)
 
-        dtpFecha.Value = FechaHora
+        dtpFecha.Value = ClsMain.FechaHora
 
 
         dgvPresupuestoLinea.AutoGenerateColumns = False
@@ -290,7 +290,7 @@ Public Class frmPresupuestoOld
                 ' "0003-00000125".
                 .nro_presupuesto = Me.lblNroSuc.Text + "-" + lblNro.Text
                 .observaciones = txtObservaciones.Text
-                .fechahora = FechaHoraDB(dtpFecha.Value)
+                .fechahora = dtpFecha.Value.Date.Add(FechaHoraDB.TimeOfDay)
                 .medio = cbxMedios.Text
                 .usuario_id = Instancia.Usuario.id
                 .Usuario = Instancia.Usuario

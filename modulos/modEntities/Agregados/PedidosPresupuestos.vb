@@ -911,3 +911,31 @@ Partial Public Class rubro
         End Get
     End Property
 End Class
+
+Partial Public Class presupuesto
+    ''' <summary>El medio por el que llegó el pedido de presupuesto.</summary>
+    <TablaDB.NoColumna>
+    Public Property medio As String
+        Get
+            Return getAdicional("medio")
+        End Get
+        Set(value As String)
+            setAdicional("medio", value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class producto
+    ''' <summary>El precio de venta para el cliente; los cálculos del producto no lo cambian aquí.</summary>
+    Public Function ObtenerPrecioVtaCliente(lstCalculo As Object, cliente As cliente) As Decimal
+        Return getPrecioVentaParaCLiente(Nothing, cliente)
+    End Function
+End Class
+
+Partial Public Class pago_tarjeta
+    Public ReadOnly Property v_TarjetaNombre As String
+        Get
+            Return If(tarjeta_cobro_id > 0, Tarjeta_Cobro.Tarjeta.nombre, "")
+        End Get
+    End Property
+End Class
