@@ -8,6 +8,10 @@ Public Class FrmPrincipal
 
     ''' <summary>Las pantallas del menú: título y cómo se crea cada una.</summary>
     Public Shared ReadOnly Pantallas As New List(Of KeyValuePair(Of String, Func(Of Form))) From {
+        New KeyValuePair(Of String, Func(Of Form))("Pedidos", Function() New FrmAdmPedidos),
+        New KeyValuePair(Of String, Func(Of Form))("Pedido con alta de cliente", Function() New FrmPedidoDalvoRo(modEntities.ClsVariablesSesion.Instancia)),
+        New KeyValuePair(Of String, Func(Of Form))("Presupuesto", Function() New FrmPresupuesto),
+        New KeyValuePair(Of String, Func(Of Form))("Presupuestos", Function() New FrmAdmPresupuestos)
     }
 
     Public Sub New()
