@@ -545,13 +545,12 @@ Partial Public Class presupuesto
         End Get
     End Property
 
-    ''' <summary>Los presupuestos entre las fechas, filtrados por sucursal, cliente, vehículo, equipo y sucursal del cliente (0: todos); con sinOT, sin órdenes de trabajo.</summary>
+    ''' <summary>Los presupuestos entre las fechas, filtrados por sucursal, cliente, vehículo, equipo y sucursal del cliente (0: todos), rubros de sus productos y, con sinTramite, sin trámite (las órdenes las filtra quien llama).</summary>
     Public Shared Function FillListByFiltros(desde As Date, hasta As Date, sucursal_id As Integer, cliente_id As Integer, vehiculo_id As Integer, sinOT As Boolean?,
                                              lst_rubro_ids As List(Of Integer), lstCaracteristica As Object, equipo_id As Integer, cliente_sucursal_id As Integer, sinTramite As Boolean?) As List(Of presupuesto)
         Dim lst = FillListWhere(Of presupuesto)(Nothing, "fechahora >= @p0 AND fechahora < @p1 AND (@p2 = 0 OR sucursal_id = @p2) AND (@p3 = 0 OR entidad_id = @p3 OR cliente_id = @p3) AND " &
                                                 "(@p4 = 0 OR vehiculo_id = @p4) AND (@p5 = 0 OR equipo_id = @p5) AND (@p6 = 0 OR cliente_sucursal_id = @p6) ORDER BY fechahora, id",
                                                 desde.Date, hasta.Date.AddDays(1), sucursal_id, cliente_id, vehiculo_id, equipo_id, cliente_sucursal_id)
-        If sinOT.GetValueOrDefault Then lst = lst.FindAll(Function(p) p.vOrdenesTrabajoNro = "")
         If lst_rubro_ids IsNot Nothing AndAlso lst_rubro_ids.Any Then lst = lst.FindAll(Function(p) p.lstPresupuestoLinea.Exists(Function(l) lst_rubro_ids.Contains(l.Producto.rubro_id)))
         If sinTramite.GetValueOrDefault Then lst = lst.FindAll(Function(p) p.Tramite_linea.id = 0)
         Return lst
