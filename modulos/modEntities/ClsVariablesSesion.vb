@@ -50,8 +50,15 @@ Public Class ClsVariablesSesion
 
     ''' <summary>La transacción en curso si todavía no terminó; si no, Nothing.</summary>
     Public Function getTrnActiva() As MySqlTransaction
-        If _trn IsNot Nothing AndAlso _trn.Connection Is Nothing Then _trn = Nothing
+        If _trn IsNot Nothing AndAlso (_trn.Connection Is Nothing OrElse Not TransaccionAbierta(_trn)) Then _trn = Nothing
         Return _trn
+    End Function
+
+    ''' <summary>MySqlTransaction no deja su Connection en Nothing al terminar: su estado está en el campo "open".</summary>
+    Private Shared ReadOnly _campoAbierta As Reflection.FieldInfo = GetType(MySqlTransaction).GetField("open", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+    Private Shared Function TransaccionAbierta(trn As MySqlTransaction) As Boolean
+        Return _campoAbierta Is Nothing OrElse CBool(_campoAbierta.GetValue(trn))
     End Function
 
     ''' <summary>Comienza una transacción, salvo que ya haya una en curso (que sigue).</summary>

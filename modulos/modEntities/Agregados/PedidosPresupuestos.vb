@@ -420,7 +420,11 @@ Partial Public Class presupuesto
     ''' <summary>El siguiente número de presupuesto de la sucursal de la sesión (la parte que sigue al guión).</summary>
     Public Function ReturnLastNro() As Integer
         Dim sucId = ClsVariablesSesion.Instancia.Sucursal.id
-        Dim nros = FillListWhere(Of presupuesto)(Nothing, "sucursal_id = @p0", sucId).Select(Function(p) CInt(Val(Mid(p.nro_presupuesto, InStr(p.nro_presupuesto, "-") + 1))))
+        Dim nros = FillListWhere(Of presupuesto)(Nothing, "sucursal_id = @p0", sucId).Select(Function(p)
+                                                                                           Dim n As Integer
+                                                                                           Integer.TryParse(Mid(p.nro_presupuesto, InStr(p.nro_presupuesto, "-") + 1), n)
+                                                                                           Return n
+                                                                                       End Function)
         Return If(nros.Any, nros.Max, 0) + 1
     End Function
 

@@ -23,9 +23,15 @@ Public Class PresupuestosTests
         Return cls
     End Function
 
+    Private Shared ReadOnly _azar As New Random
+
+    Private Shared Function NumeroNuevo() As String
+        Return "0001-" & _azar.Next(10000000, 99999999).ToString
+    End Function
+
     <Fact>
     Public Sub ElPresupuestoGuardadoSeListaConSuTotal()
-        Dim cls = PresupuestoGuardado("0001-" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Dim cls = PresupuestoGuardado(NumeroNuevo())
 
         Dim lista As New ClsPresupuesto
         lista.CargarPresupuestos(ClsMain.FechaHoy, ClsMain.FechaHoy, cls.Presupuesto.Cliente, Nothing, Nothing, 1)
@@ -36,7 +42,7 @@ Public Class PresupuestosTests
 
     <Fact>
     Public Sub UnNumeroYaUsadoSeRenumera()
-        Dim nro = "0001-" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim nro = NumeroNuevo()
         Dim primero = PresupuestoGuardado(nro)
         Dim segundo = PresupuestoGuardado(nro)
 
@@ -50,7 +56,7 @@ Public Class PresupuestosTests
         BaseDatos.AbrirSesion()
         Dim veh As New vehiculo
         veh.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim cls = PresupuestoGuardado("0001-" & Guid.NewGuid.ToString("N").Substring(0, 8), veh)
+        Dim cls = PresupuestoGuardado(NumeroNuevo(), veh)
 
         Dim lista As New ClsPresupuesto
         lista.CargarPresupuestos(ClsMain.FechaHoy, ClsMain.FechaHoy, New cliente, veh, Nothing, 0)
@@ -59,7 +65,7 @@ Public Class PresupuestosTests
 
     <Fact>
     Public Sub EliminarPresupuestoPendienteLoBorraYUnoSinGuardarNoSePuede()
-        Dim cls = PresupuestoGuardado("0001-" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Dim cls = PresupuestoGuardado(NumeroNuevo())
         Dim id = cls.Presupuesto.id
         Dim motivo = ""
 
