@@ -332,7 +332,7 @@ Partial Public Class FrmFacturaExistencia
                     If generarOrden Then
                         clsServ.ImprimirOrdenEquipo(Me)
                     ElseIf mostrarPrecios Then
-                        clsPres.ImprimirPresupuestoConfigurado(Me)
+                        clsPres.ImprimirPresupuestoConfigurado(Me, False, False)
                     End If
 
                 ElseIf usaVehiculo Then
@@ -388,7 +388,7 @@ Partial Public Class FrmFacturaExistencia
 
                     End If
                 Else
-                    clsPres.ImprimirPresupuestoConfigurado(Me)
+                    clsPres.ImprimirPresupuestoConfigurado(Me, False, False)
                 End If
 
                 frmMje = New modFunciones.FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, clsPres.Presupuesto.nro_presupuesto, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False, False)
@@ -529,7 +529,7 @@ Partial Public Class FrmFacturaExistencia
                             MessageBox.Show("El stock se actualizó en el sistema, pero no se pudo subir al sistema de Venta Web." & vbCrLf & msgError)
                         End If
 
-                        frmMje = New modFunciones.FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, Cls.Factura.nro_factura, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False, False)
+                        frmMje = New modFunciones.FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, Cls.Prefactura.nro_prefactura, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False, False)
                         frmMje.TopMost = True
                         modEstilos.ClsEstilo.AplicarEstilo(frmMje, modEntities.ClsVariablesSesion.Instancia)
 

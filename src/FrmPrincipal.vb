@@ -11,7 +11,9 @@ Public Class FrmPrincipal
         New KeyValuePair(Of String, Func(Of Form))("Pedidos", Function() New FrmAdmPedidos),
         New KeyValuePair(Of String, Func(Of Form))("Pedido con alta de cliente", Function() New FrmPedidoDalvoRo(modEntities.ClsVariablesSesion.Instancia)),
         New KeyValuePair(Of String, Func(Of Form))("Presupuesto", Function() New FrmPresupuesto),
-        New KeyValuePair(Of String, Func(Of Form))("Presupuestos", Function() New FrmAdmPresupuestos)
+        New KeyValuePair(Of String, Func(Of Form))("Presupuestos", Function() New FrmAdmPresupuestos),
+        New KeyValuePair(Of String, Func(Of Form))("Factura de cliente", Function() New FrmFacturaCliente(New modEntities.entidad, True)),
+        New KeyValuePair(Of String, Func(Of Form))("Factura de cliente por cantidades", Function() New FrmFacturaClienteCantidad(New modEntities.entidad, "VENTA", True, modEntities.ClsVariablesSesion.Instancia))
     }
 
     Public Sub New()
