@@ -153,13 +153,6 @@ Partial Public Class presupuesto
         End Set
     End Property
 
-    ''' <summary>El número siguiente de presupuesto de la sucursal.</summary>
-    Public Function ReturnLastNro() As Integer
-        Using cmd = Comando("SELECT COALESCE(MAX(nro_presupuesto), 0) FROM presupuesto WHERE sucursal_id = @p0 AND id <> @p1",
-                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {ClsVariablesSesion.Instancia.Sucursal.id, id})
-            Return CInt(cmd.ExecuteScalar) + 1
-        End Using
-    End Function
 
     ''' <summary>Vuelve a leer el presupuesto guardado (con sus listas en blanco para que se recarguen).</summary>
     Public Sub Refresh()

@@ -29,31 +29,9 @@ Partial Public Class ClsMain
 End Class
 
 Partial Public Class pedido
-    Public ReadOnly Property vTotalPedido As Decimal
-        Get
-            Return lst_Pedido_linea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.v_SubTotal)
-        End Get
-    End Property
 
-    ''' <summary>Si alguna línea del pedido ya está en una factura.</summary>
-    Public ReadOnly Property v_TieneFacturas As Boolean
-        Get
-            Return lst_Pedido_linea.Exists(Function(l) l.factura_linea_id > 0)
-        End Get
-    End Property
 
-    Public ReadOnly Property v_ClienteAyn As String
-        Get
-            Return ClienteSucursal.vClienteAyN
-        End Get
-    End Property
 
-    ''' <summary>Los pedidos con alguna línea sin facturar, de la sucursal y de la sucursal del cliente dadas (0: todas).</summary>
-    Public Shared Function FillListNoFacturados(conn As MySqlConnection, sucursal_id As Integer, cliente_sucursal_id As Integer) As List(Of pedido)
-        Return FillListWhere(Of pedido)(conn, "(@p0 = 0 OR sucursal_id = @p0) AND (@p1 = 0 OR cliente_sucursal_id = @p1) AND " &
-                                        "EXISTS (SELECT 1 FROM pedido_linea l WHERE l.pedido_id = pedido.id AND l.factura_linea_id = 0) ORDER BY fechahora, id",
-                                        sucursal_id, cliente_sucursal_id)
-    End Function
 
     ''' <summary>Los pedidos entre las fechas, de la sucursal, del vendedor y del cliente dados (0: todos), en los estados PENDIENTE y/o FACTURADO.</summary>
     Public Shared Function FillListByFiltrer(desde As Date, hasta As Date, sucursal_id As Integer, vendedor_id As Integer, cliente_id As Integer, lstEstados As List(Of String)) As List(Of pedido)
@@ -230,9 +208,6 @@ Partial Public Class cliente
 End Class
 
 Partial Public Class entidad
-    Public Shared Function FillListByEntidadIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of entidad)
-        Return FillListBy(Of entidad)(conn, "id", ids)
-    End Function
 End Class
 
 Partial Public Class rubro
@@ -308,28 +283,6 @@ Partial Public Class log_categoria
     Public Property descripcion As String
 End Class
 
-Partial Public Class log
-    Public Sub New()
-    End Sub
-
-    ''' <summary>Un registro de la categoría (que se crea si no existe) para la fila clave de la tabla, del usuario y la hora de la sesión.</summary>
-    Public Sub New(categoria As String, tabla As String, clave As Integer, texto As String)
-        Dim cat = ClsEnumerados.Instancia.lstLogCategoria.Find(Function(c) c.descripcion = categoria)
-        If cat Is Nothing Then
-            cat = New log_categoria With {.descripcion = categoria}
-            cat.Insert(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
-            ClsEnumerados.Instancia.lstLogCategoria.Add(cat)
-        End If
-        Log_categoria = cat.descripcion
-        log_categoria_id = cat.id
-        Me.tabla = tabla
-        Me.clave = CStr(clave)
-        log = texto
-        fechahora = ClsVariablesSesion.Instancia.FechaHora
-        usuario_id = ClsVariablesSesion.Instancia.Usuario.id
-    End Sub
-End Class
-
 Partial Public Class percepcion
     <TablaDB.NoColumna>
     Public Property iibb As String
@@ -365,18 +318,7 @@ Partial Public Class sucursal
 End Class
 
 Partial Public Class pto_vta
-    Public ReadOnly Property vDescripcionNro As String
-        Get
-            Return nro.ToString("0000") & " - " & descripcion
-        End Get
-    End Property
 
-    ''' <summary>Si en las facturas del punto de venta se imprimen las observaciones.</summary>
-    Public ReadOnly Property vObservaciones As Boolean
-        Get
-            Return hasAdicional("imprimir_observaciones", "1")
-        End Get
-    End Property
 End Class
 
 Partial Public Class deposito
@@ -388,18 +330,6 @@ Partial Public Class deposito
 End Class
 
 Partial Public Class prefactura
-    Public ReadOnly Property v_estaAnulada As Boolean
-        Get
-            Return anulada
-        End Get
-    End Property
-End Class
-
-Partial Public Class log
-    ''' <summary>Un registro de la categoría para la tabla, sin fila.</summary>
-    Public Sub New(categoria As String, tabla As String, texto As String)
-        Me.New(categoria, tabla, 0, texto)
-    End Sub
 End Class
 
 Partial Public Class presupuesto
@@ -696,11 +626,6 @@ Partial Public Class presupuesto_linea
         End Get
     End Property
 
-    Public ReadOnly Property vProducto As producto
-        Get
-            Return Producto
-        End Get
-    End Property
 
     ''' <summary>Las unidades de stock elegidas para la línea (no se guardan).</summary>
     <TablaDB.NoColumna>
@@ -737,40 +662,16 @@ Partial Public Class propiedad
 End Class
 
 Partial Public Class cliente
-    ''' <summary>Si el cliente opera con ese tipo de forma de pago (los que no nombra en "no_opera_con" los acepta).</summary>
-    Public Function get_OperaCon(tipo As String) As Boolean
-        Return Not hasAdicional("no_opera_con", tipo)
-    End Function
 End Class
 
 Partial Public Class vehiculo
-    Public ReadOnly Property vChapaMarcaModelo As String
-        Get
-            Return String.Join(" ", {getAdicional("chapa"), getAdicional("marca"), getAdicional("modelo")}.Where(Function(s) s <> ""))
-        End Get
-    End Property
 
-    Public ReadOnly Property vDatosCargados As Boolean
-        Get
-            Return id > 0 OrElse adicionales <> ""
-        End Get
-    End Property
 End Class
 
 Partial Public Class equipo
-    Public ReadOnly Property vDatosCargados As Boolean
-        Get
-            Return id > 0 OrElse adicionales <> ""
-        End Get
-    End Property
 End Class
 
 Partial Public Class vehiculo_estado
-    Public ReadOnly Property vDatosCargados As Boolean
-        Get
-            Return adicionales <> ""
-        End Get
-    End Property
 
     ''' <summary>El último estado con fecha hasta la dada (o uno nuevo).</summary>
     Public Shared Function getVigenteHasta(lst As List(Of vehiculo_estado), fecha As Date) As vehiculo_estado
@@ -785,6 +686,7 @@ Partial Public Class equipo_estado
             Return adicionales <> ""
         End Get
     End Property
+
 
     ''' <summary>El último estado con fecha hasta la dada (o uno nuevo).</summary>
     Public Shared Function getVigenteHasta(lst As List(Of equipo_estado), fecha As Date) As equipo_estado
@@ -829,18 +731,6 @@ Partial Public Class producto_cantidad
     End Function
 End Class
 
-Partial Public Class factura_linea
-    Public ReadOnly Property vProducto As producto
-        Get
-            Return Producto
-        End Get
-    End Property
-
-    Public Shared Function FillListByPresupuestoLineaIDS(ids As List(Of Integer)) As List(Of factura_linea)
-        If ids.Count = 0 Then Return New List(Of factura_linea)
-        Return FillListBy(Of factura_linea)(Nothing, "presupuesto_linea_id", ids)
-    End Function
-End Class
 
 Partial Public Class producto
     ''' <summary>Los productos cuyo código de barras es el texto o cuya descripción lo contiene (los demás filtros no se usan aquí).</summary>
