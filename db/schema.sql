@@ -704,6 +704,7 @@ CREATE TABLE `equipo` (
 
 CREATE TABLE `equipo_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
   `equipo_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -712,9 +713,11 @@ CREATE TABLE `equipo_estado` (
 
 CREATE TABLE `equipo_estado_operacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `presupuesto_id` INT NOT NULL DEFAULT 0,
   `equipo_estado_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`presupuesto_id`),
   KEY (`equipo_estado_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -1929,16 +1932,12 @@ CREATE TABLE `presupuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `vehiculo_estado_presupuesto_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
-  `EquipoEstadoPresupuesto` VARCHAR(255) NULL,
-  `NroRepetido` INT NOT NULL DEFAULT 0,
-  `PuntoVenta` VARCHAR(255) NULL,
-  `Tramite_linea` VARCHAR(255) NULL,
   `cliente_sucursal_id` INT NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `equipo_id` INT NOT NULL DEFAULT 0,
   `fechahora` DATETIME NULL,
   `forma_pago_id` INT NOT NULL DEFAULT 0,
-  `nro_presupuesto` INT NOT NULL DEFAULT 0,
+  `nro_presupuesto` VARCHAR(255) NULL,
   `observaciones` TEXT NULL,
   `prefactura_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
@@ -1961,7 +1960,6 @@ CREATE TABLE `presupuesto` (
 
 CREATE TABLE `presupuesto_caracteristica` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `UsuarioInicio` VARCHAR(255) NULL,
   `caracteristica_id` INT NOT NULL DEFAULT 0,
   `fin` DATETIME NULL,
   `inicio` DATETIME NULL,
@@ -2186,6 +2184,7 @@ CREATE TABLE `promocion_linea_combinable` (
 
 CREATE TABLE `propiedad` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2369,7 +2368,6 @@ CREATE TABLE `rubro` (
   `DescripcionModif` VARCHAR(255) NULL,
   `descripcion` VARCHAR(255) NULL,
   `rubro_padre_id` INT NOT NULL DEFAULT 0,
-  `RubrosPadres` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cuenta_id`),
@@ -2586,6 +2584,16 @@ CREATE TABLE `trabajo_precio` (
   KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `tramite_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `presupuesto_id` INT NOT NULL DEFAULT 0,
+  `tramite_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`presupuesto_id`),
+  KEY (`tramite_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `transferencia_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `pago_vale_id` INT NOT NULL DEFAULT 0,
@@ -2657,6 +2665,7 @@ CREATE TABLE `vehiculo` (
 
 CREATE TABLE `vehiculo_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
   `vehiculo_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
