@@ -601,12 +601,12 @@ Public Class ClsComision
 
         With Condicion
             If .EstadoFila = "N" Then
-                .Insert(ClsVariablesSesion.Instancia.getConn)
+                .Insert(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
                 ClsEnumerados.Instancia.lstCondicion.Add(Condicion)
             ElseIf .EstadoFila = "U" Then
-                .Update(ClsVariablesSesion.Instancia.getConn)
+                .Update(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
             ElseIf .EstadoFila = "D" Then
-                .Delete(ClsVariablesSesion.Instancia.getConn)
+                .Delete(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
                 ClsEnumerados.Instancia.lstCondicion.Remove(Condicion)
             End If
         End With
@@ -683,7 +683,7 @@ Public Class ClsComision
             For Each cm In lstComisionAdevengar
                 cm.proceso_id = pr.id
                 cm.fecha = FechaHoy
-                cm.Insert(getConn)
+                cm.Insert(getConn, gettrn)
             Next
             DeventamientoComisionContable()
         Catch ex As Exception
@@ -705,10 +705,10 @@ Public Class ClsComision
         Dim CuentaId As Integer = 0
         For Each comdev In lstComisionAdevengar
             CuentaId = comdev.Comision.cuenta_id
-            asi = New libro_diario(CuentaId, 0, comdev.importe, True, FechaHoy, comdev.proceso_id, comdev.usuario_id, 1, True)
+            asi = New libro_diario(CuentaId, 0, comdev.importe, True, FechaHoy, comdev.proceso_id, comdev.usuario_id, 1, True, "", 0, 0)
             lstLibroDiario.Add(asi)
             CuentaId = comdev.Comision.Cuenta.acobrar
-            asi = New libro_diario(CuentaId, comdev.importe, 0, True, FechaHoy, comdev.proceso_id, comdev.usuario_id, 1, True)
+            asi = New libro_diario(CuentaId, comdev.importe, 0, True, FechaHoy, comdev.proceso_id, comdev.usuario_id, 1, True, "", 0, 0)
             lstLibroDiario.Add(asi)
         Next
         ' All lines go in a single call, inside the session transaction.

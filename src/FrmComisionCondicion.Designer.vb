@@ -51,8 +51,8 @@ Partial Class FrmComisionCondicion
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.dgvCondicion = New System.Windows.Forms.DataGridView()
-        Me.txtLimiteSuperior = New Global.modVentas.NumericTextBox()
-        Me.txtLimiteInferior = New Global.modVentas.NumericTextBox()
+        Me.txtLimiteSuperior = New Global.modFunciones.NumericTextBox()
+        Me.txtLimiteInferior = New Global.modFunciones.NumericTextBox()
         Me.ocupacionDataGridView = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.fecha_celebracion = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colDescripcion = New System.Windows.Forms.DataGridViewTextBoxColumn()
@@ -432,8 +432,8 @@ Partial Class FrmComisionCondicion
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents chkSuperior As System.Windows.Forms.CheckBox
     Friend WithEvents Label3 As Label
-    Friend WithEvents txtLimiteSuperior As NumericTextBox
-    Friend WithEvents txtLimiteInferior As NumericTextBox
+    Friend WithEvents txtLimiteSuperior As modFunciones.NumericTextBox
+    Friend WithEvents txtLimiteInferior As modFunciones.NumericTextBox
     Friend WithEvents cbxTipo As ComboBox
     Friend WithEvents Label11 As Label
     Friend WithEvents Label7 As Label

@@ -35,7 +35,7 @@ Partial Class FrmComisionObjetivoVentas
         Me.Panel2 = New System.Windows.Forms.Panel()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.txtObjVenta = New NumericTextBox()
+        Me.txtObjVenta = New modFunciones.NumericTextBox()
         Me.Label7 = New System.Windows.Forms.Label()
         Me.txtNombre = New System.Windows.Forms.TextBox()
         Me.btnEliminar = New System.Windows.Forms.ToolStripButton()
@@ -339,7 +339,7 @@ Partial Class FrmComisionObjetivoVentas
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents txtObjVenta As NumericTextBox
+    Friend WithEvents txtObjVenta As modFunciones.NumericTextBox
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents txtNombre As System.Windows.Forms.TextBox
     Friend WithEvents ocupacionDataGridView As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -44,7 +44,7 @@ Partial Class FrmConfigurarComisionObjetivo
         Me.cbxSucursal = New System.Windows.Forms.ComboBox()
         Me.lblObjetivo = New System.Windows.Forms.Label()
         Me.lblSucursal = New System.Windows.Forms.Label()
-        Me.txtObjetivo = New modEntities.NumericTextBox()
+        Me.txtObjetivo = New modFunciones.NumericTextBox()
         Me.ToolStrip1 = New System.Windows.Forms.ToolStrip()
         Me.btnNuevo = New System.Windows.Forms.ToolStripButton()
         Me.btnEditar = New System.Windows.Forms.ToolStripButton()
@@ -379,7 +379,7 @@ Partial Class FrmConfigurarComisionObjetivo
     Friend WithEvents cbxSucursal As System.Windows.Forms.ComboBox
     Friend WithEvents lblObjetivo As System.Windows.Forms.Label
     Friend WithEvents lblSucursal As System.Windows.Forms.Label
-    Friend WithEvents txtObjetivo As NumericTextBox
+    Friend WithEvents txtObjetivo As modFunciones.NumericTextBox
     Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
     Friend WithEvents btnNuevo As System.Windows.Forms.ToolStripButton
     Friend WithEvents btnEditar As System.Windows.Forms.ToolStripButton

@@ -8,6 +8,10 @@ Public Class FrmPrincipal
 
     ''' <summary>Las pantallas del menú: título y cómo se crea cada una.</summary>
     Public Shared ReadOnly Pantallas As New List(Of KeyValuePair(Of String, Func(Of Form))) From {
+        New KeyValuePair(Of String, Func(Of Form))("Condiciones de comisión", Function() New FrmComisionCondicion(modEntities.ClsVariablesSesion.Instancia)),
+        New KeyValuePair(Of String, Func(Of Form))("Objetivos de ventas", Function() New FrmComisionObjetivoVentas(modEntities.ClsVariablesSesion.Instancia)),
+        New KeyValuePair(Of String, Func(Of Form))("Configurar comisión por objetivo", Function() New FrmConfigurarComisionObjetivo),
+        New KeyValuePair(Of String, Func(Of Form))("Asignación de comisiones", Function() New FrmAsignacionDeComision(modEntities.ClsVariablesSesion.Instancia))
     }
 
     Public Sub New()

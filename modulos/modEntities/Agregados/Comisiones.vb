@@ -1,0 +1,71 @@
+Imports MySql.Data.MySqlClient
+
+' Miembros que usan ClsComision y las pantallas de comisiones.
+
+Partial Public Class usuario_comision
+    ''' <summary>Dada de baja: tiene fecha de baja (la fecha 1900-01-01 la deja activa).</summary>
+    Public ReadOnly Property vBaja As Boolean
+        Get
+            Return fecha_baja > #1/1/1900#
+        End Get
+    End Property
+
+    ''' <summary>Una fila por usuario que tiene comisiones.</summary>
+    Public Shared Function FillListGroupUsuario(conn As MySqlConnection) As List(Of usuario_comision)
+        Return FillListWhere(Of usuario_comision)(conn, "id IN (SELECT MIN(id) FROM usuario_comision GROUP BY usuario_id) ORDER BY usuario_id")
+    End Function
+
+    ''' <summary>Los vínculos del usuario con la comisión.</summary>
+    Public Shared Function FillListByUsuCom(comision_id As Integer, usuario_id As Integer, conn As MySqlConnection) As List(Of usuario_comision)
+        Return FillListBy(Of usuario_comision)(conn, "comision_id", comision_id, "usuario_id", usuario_id)
+    End Function
+End Class
+
+Partial Public Class libro_diario
+    ''' <summary>Guarda los renglones del asiento que tienen importe.</summary>
+    Public Shared Sub AsientoContable(lst As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
+        For Each l In lst.FindAll(Function(x) x.debe <> 0 OrElse x.haber <> 0)
+            If l.id = 0 Then l.Insert(conn, trn) Else l.Update(conn, trn)
+        Next
+    End Sub
+End Class
+
+Partial Public Class usuario_comision
+    Public Property Usuario As usuario
+        Get
+            Return Ref(Of usuario)(NameOf(usuario_id))
+        End Get
+        Set(value As usuario)
+            SetRef(NameOf(usuario_id), value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class comision
+    ''' <summary>Las sucursales de la comisión, separadas por coma.</summary>
+    Public ReadOnly Property vStrSucursal As String
+        Get
+            Return String.Join(", ", lstComisionSucursal.Where(Function(cs) cs.EstadoFila <> "D" AndAlso cs.Sucursal IsNot Nothing).Select(Function(cs) cs.Sucursal.nombre))
+        End Get
+    End Property
+End Class
+
+Partial Public Class empresa
+    ''' <summary>Las sucursales activas de la empresa.</summary>
+    Public ReadOnly Property lstSucursalActivas As List(Of sucursal)
+        Get
+            Return FillListBy(Of sucursal)(ClsVariablesSesion.Instancia.getConn, "empresa_id", id, "activo", True)
+        End Get
+    End Property
+End Class
+
+Partial Public Class usuario_sucursal
+    Public Property Sucursal As sucursal
+        Get
+            Return Ref(Of sucursal)(NameOf(sucursal_id))
+        End Get
+        Set(value As sucursal)
+            SetRef(NameOf(sucursal_id), value)
+        End Set
+    End Property
+End Class
