@@ -278,7 +278,7 @@ CREATE TABLE `comision` (
   `fecha_vigencia` DATETIME NULL,
   `fijo` VARCHAR(255) NULL,
   `nombre` VARCHAR(255) NULL,
-  `periodo` INT NOT NULL DEFAULT 0,
+  `periodo` VARCHAR(255) NULL,
   `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
   `cuenta_id` INT NOT NULL DEFAULT 0,

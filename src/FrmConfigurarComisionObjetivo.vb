@@ -179,7 +179,7 @@ Public Class FrmConfigurarComisionObjetivo
         End Try
     End Sub
 
-    Private Sub tvRubro_AfterCheck(sender As Object, e As TreeViewEventArgs)
+    Private Sub tvRubro_AfterCheck(sender As Object, e As TreeViewEventArgs) Handles tvRubro.AfterCheck
         Dim nodox As TreeNode = e.Node
         Dim Nodo As TreeNode
         If nodox.Nodes.Count > 0 Then

@@ -78,7 +78,7 @@ Partial Public Class comision
         End Set
     End Property
     Public Property nombre As String
-    Public Property periodo As Integer
+    Public Property periodo As String
     Public Property porcentaje As Decimal
     Public Property tipo As String
     Public Property Cuenta As cuenta

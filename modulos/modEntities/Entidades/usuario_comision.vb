@@ -12,6 +12,6 @@ Partial Public Class usuario_comision
         End Set
     End Property
     Public Property comision_id As Integer
-    Public Property fecha_baja As Date
+    Public Property fecha_baja As Date = #1/1/1900#
     Public Property usuario_id As Integer
 End Class

@@ -1,0 +1,126 @@
+Imports modEntities
+Imports Xunit
+
+''' <summary>Los trabajos de las pantallas de comisiones, por ClsComision como ellas la llaman.</summary>
+Public Class ComisionesTests
+
+    Private Shared Function Leer(Of T As {TablaDB.ClsEntidadAbstract, New})(id As Integer) As T
+        Return TablaDB.ClsEntidadAbstract.FillListBy(Of T)(Nothing, "id", id).FirstOrDefault
+    End Function
+
+    <Fact>
+    Public Sub LaCondicionSeCreaModificaYBorra()
+        BaseDatos.AbrirSesion()
+        Dim cls As New ClsComision
+        cls.Condicion = New comision_condicion With {.descripcion = "MAS DE 3 CUOTAS", .tipo = "PORCENTAJE", .limite_inf = 1000D, .cuotas = 3}
+        cls.PersistirCondicion()
+        Dim id = cls.Condicion.id
+        Assert.Equal(1000D, Leer(Of comision_condicion)(id).limite_inf)
+        Assert.Contains(cls.Condicion, ClsEnumerados.Instancia.lstCondicion)
+
+        cls.Condicion.descripcion = "MAS DE 6 CUOTAS"
+        cls.Condicion.EstadoFila = "U"
+        cls.PersistirCondicion()
+        Assert.Equal("MAS DE 6 CUOTAS", Leer(Of comision_condicion)(id).descripcion)
+
+        cls.Condicion.EstadoFila = "D"
+        cls.PersistirCondicion()
+        Assert.Null(Leer(Of comision_condicion)(id))
+        Assert.DoesNotContain(cls.Condicion, ClsEnumerados.Instancia.lstCondicion)
+    End Sub
+
+    ''' <summary>El objetivo de ventas se guarda dentro de la transacción de la pantalla: si ésta vuelve atrás, no queda.</summary>
+    <Fact>
+    Public Sub ElObjetivoDeVentasSeGuardaEnLaTransaccionDeLaPantalla()
+        BaseDatos.AbrirSesion()
+        Dim cls As New ClsComision
+        cls.Condicion = New comision_condicion With {.descripcion = "OBJETIVO MENSUAL", .tipo = "IMPORTE", .objetivo = 50000D}
+        cls.IniciarTrn()
+        cls.PersistirCondicion()
+        cls.gettrn.Rollback()
+        Assert.Null(Leer(Of comision_condicion)(cls.Condicion.id))
+
+        cls.Condicion = New comision_condicion With {.descripcion = "OBJETIVO MENSUAL", .tipo = "IMPORTE", .objetivo = 50000D}
+        cls.IniciarTrn()
+        cls.PersistirCondicion()
+        cls.gettrn.Commit()
+        Assert.Equal(50000D, Leer(Of comision_condicion)(cls.Condicion.id).objetivo)
+    End Sub
+
+    ''' <summary>Configurar una comisión por objetivo: su sucursal y los rubros tildados del árbol; al volver a configurarla quedan sólo los tildados.</summary>
+    <Fact>
+    Public Sub LaComisionGuardaSucursalYLosRubrosTildados()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim padre As New rubro With {.descripcion = "BEBIDAS"}
+        padre.Insert(conn, Nothing)
+        Dim hijo As New rubro With {.descripcion = "GASEOSAS", .rubro_padre_id = padre.id}
+        hijo.Insert(conn, Nothing)
+
+        Dim cls As New ClsComision
+        cls.Comision = New comision With {.nombre = "COBRANZA BEBIDAS", .periodo = "SEMANAL", .tipo = "COBRANZA", .fijo = "1500", .fecha_vigencia = ClsMain.FechaHoy}
+        cls.Comision_sucursal.Sucursal = ClsVariablesSesion.Instancia.Empresa.lstSucursalActivas.First
+        cls.Comision.lstComisionSucursal.Add(cls.Comision_sucursal)
+        Dim tv As New TreeView
+        cls.ArmarArbolRubros(tv, New List(Of rubro) From {padre, hijo})
+        tv.Nodes(0).Nodes(0).Checked = True
+
+        cls.IniciarTrn()
+        cls.PersistirComision()
+        cls.PersistirConfigurarComision(Nothing, tv)
+        cls.gettrn.Commit()
+
+        Dim guardada = Leer(Of comision)(cls.Comision.id)
+        Assert.Equal("SEMANAL", guardada.periodo)
+        Assert.Equal(ClsVariablesSesion.Instancia.Sucursal.nombre, guardada.vStrSucursal)
+        Assert.Equal({hijo.id}, guardada.lstComisionRubro.Select(Function(r) r.rubro_id))
+
+        tv.Nodes(0).Checked = True
+        tv.Nodes(0).Nodes(0).Checked = False
+        cls.Comision = guardada
+        cls.IniciarTrn()
+        cls.PersistirConfigurarComision(Nothing, tv)
+        cls.gettrn.Commit()
+        Assert.Equal({padre.id}, Leer(Of comision)(guardada.id).lstComisionRubro.Select(Function(r) r.rubro_id))
+    End Sub
+
+    ''' <summary>Asignar comisiones a un vendedor: una sola activa por tipo; la dada de baja se reactiva.</summary>
+    <Fact>
+    Public Sub ElVendedorTieneUnaComisionActivaPorTipo()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c1 As New comision With {.nombre = "VENTA 2%", .tipo = "VENTA", .porcentaje = 2D}
+        c1.Insert(conn, Nothing)
+        Dim c2 As New comision With {.nombre = "VENTA 3%", .tipo = "VENTA", .porcentaje = 3D}
+        c2.Insert(conn, Nothing)
+        Dim vendedor As New usuario With {.usuario = "vend" & Guid.NewGuid.ToString("N").Substring(0, 8), .ApeyNom = "VENDEDOR PRUEBA"}
+        vendedor.Insert(conn, Nothing)
+
+        Dim cls As New ClsComision With {.Vendedor = vendedor}
+        Assert.True(cls.AsignarComision(c1))
+        Assert.False(cls.AsignarComision(c2))
+        cls.IniciarTrn()
+        cls.PersisitirUsuarioComision(New List(Of usuario) From {vendedor})
+        cls.gettrn.Commit()
+        Dim vinculos = usuario_comision.FillListByUsuCom(c1.id, vendedor.id, conn)
+        Assert.Single(vinculos)
+        Assert.False(vinculos(0).vBaja)
+
+        cls.bajaUsuarioComision(c1, vendedor)
+        Assert.True(usuario_comision.FillListByUsuCom(c1.id, vendedor.id, conn)(0).vBaja)
+        Dim otro As New ClsComision With {.Vendedor = New usuario}
+        otro.Vendedor.Fill(vendedor.id, conn)
+        Assert.True(otro.AsignarComision(c2))
+    End Sub
+
+    <Fact>
+    Public Sub LasPantallasDeComisionesAbren()
+        BaseDatos.AbrirSesion()
+        For Each f As Form In {New FrmComisionCondicion(ClsVariablesSesion.Instancia), New FrmComisionObjetivoVentas(ClsVariablesSesion.Instancia),
+                               New FrmConfigurarComisionObjetivo, New FrmAsignacionDeComision(ClsVariablesSesion.Instancia)}
+            f.Show()
+            Assert.True(f.Visible)
+            f.Close()
+        Next
+    End Sub
+End Class
