@@ -112,7 +112,7 @@ Public Class FrmComisionObjetivoVentas
             Cls.Condicion = bgsCondicion.Item(bgsCondicion.Position)
 
             txtNombre.Text = Cls.Condicion.descripcion
-            txtObjVenta.Text = String.Format("{0:0.00}", Cls.Condicion.limite_inf)
+            txtObjVenta.Text = String.Format("{0:0.00}", Cls.Condicion.objetivo)
 
         End If
     End Sub

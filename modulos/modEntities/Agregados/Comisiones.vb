@@ -69,3 +69,12 @@ Partial Public Class usuario_sucursal
         End Set
     End Property
 End Class
+
+Partial Public Class comision_condicion
+    ''' <summary>El objetivo de ventas, como lo muestra la grilla de objetivos.</summary>
+    Public ReadOnly Property vObjetivoVentas As Decimal
+        Get
+            Return objetivo
+        End Get
+    End Property
+End Class
