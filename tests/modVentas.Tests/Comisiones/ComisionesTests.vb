@@ -113,6 +113,22 @@ Public Class ComisionesTests
         Assert.True(otro.AsignarComision(c2))
     End Sub
 
+    ''' <summary>Guardar una condición sin nombre: la pantalla marca el campo y no guarda nada.</summary>
+    <Fact>
+    Public Sub LaCondicionSinNombreNoSeGuarda()
+        BaseDatos.AbrirSesion()
+        Using f As New FrmComisionCondicion(ClsVariablesSesion.Instancia)
+            f.Show()
+            Dim control = Function(nombre As String) f.GetType.GetProperty(nombre, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+            Dim antes = ClsEnumerados.Instancia.lstCondicion.Count
+            CType(control("btnNuevo"), ToolStripButton).PerformClick()
+            CType(control("txtNombre"), TextBox).Text = "  "
+            CType(control("btnGuardar"), ToolStripButton).PerformClick()
+            Assert.Equal("Debe ingresar un Nombre", CType(control("ErrorProvider1"), ErrorProvider).GetError(CType(control("txtNombre"), TextBox)))
+            Assert.Equal(antes, ClsEnumerados.Instancia.lstCondicion.Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LasPantallasDeComisionesAbren()
         BaseDatos.AbrirSesion()
