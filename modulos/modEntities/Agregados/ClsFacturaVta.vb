@@ -94,10 +94,6 @@ Partial Public Class libro_diario
         Next
     End Sub
 
-    ''' <summary>Guarda los renglones del asiento que tienen importe.</summary>
-    Public Shared Sub AsientoContable(lst As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
-        AsientoContableTodo(lst.FindAll(Function(l) l.debe <> 0 OrElse l.haber <> 0), conn, trn)
-    End Sub
 End Class
 
 Partial Public Class factura_linea
