@@ -2663,3 +2663,27 @@ CREATE TABLE `zona` (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- fin entidades
+
+-- archivos de rendición bancaria imputados (ClsArchivoProcesado)
+CREATE TABLE `archivo_procesado` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `origen` VARCHAR(20) NOT NULL,
+  `tipo` VARCHAR(10) NOT NULL,
+  `nombre` VARCHAR(255) NOT NULL,
+  `hash` CHAR(64) NOT NULL,
+  `proceso_id` INT NOT NULL,
+  `fecha` DATETIME NOT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`origen`, `hash`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `archivo_procesado_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `archivo_procesado_id` INT NOT NULL,
+  `entidad_id` INT NULL,
+  `confirmado` TINYINT(1) NOT NULL DEFAULT 0,
+  `importe` DECIMAL(18,2) NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
+  `fecha` DATE NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
