@@ -52,7 +52,7 @@ CREATE TABLE `cai` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `fecha` DATETIME NULL,
   `notificar` VARCHAR(255) NULL,
-  `nro` INT NOT NULL DEFAULT 0,
+  `nro` VARCHAR(20) NULL,
   `vencimiento` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)

@@ -48,9 +48,9 @@ Public Class ClsVariablesSesion
         Return _trn
     End Function
 
-    ''' <summary>La transacción en curso si todavía no terminó; si no, Nothing.</summary>
+    ''' <summary>La transacción en curso si todavía no terminó (MySql.Data deja Connection puesta tras Commit/Rollback); si no, Nothing.</summary>
     Public Function getTrnActiva() As MySqlTransaction
-        If _trn IsNot Nothing AndAlso _trn.Connection Is Nothing Then _trn = Nothing
+        If _trn IsNot Nothing AndAlso (_trn.Connection Is Nothing OrElse Not CBool(GetType(MySqlTransaction).GetField("open", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(_trn))) Then _trn = Nothing
         Return _trn
     End Function
 

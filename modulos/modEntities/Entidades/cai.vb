@@ -13,6 +13,6 @@ Partial Public Class cai
         End Set
     End Property
     Public Property notificar As String
-    Public Property nro As Integer
+    Public Property nro As String
     Public Property vencimiento As Date
 End Class
