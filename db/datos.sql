@@ -89,3 +89,9 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
 ('AFIP URL WSFE', 'http://127.0.0.1:8089/wsfev1/service.asmx', 'Dirección del servicio de factura electrónica de ARCA (wsfev1)', 0, 0, ''),
 ('ModeloImpresoraFiscal', '2', '', 1, 0, ''), ('TipoPuerto', '0', '', 1, 0, ''), ('Baudios', '9600', '', 1, 0, ''), ('NroPuerto', '3', '', 1, 0, '');
+
+-- tipos de comprobante de venta de ARCA (afip_tablas.GetListaTiposComprobanteVenta)
+INSERT INTO afip_tablas (codigo, tabla, descripcion) VALUES
+ ('1', 'COMPROBANTE', 'FACTURA A'), ('2', 'COMPROBANTE', 'NOTA DE DEBITO A'), ('3', 'COMPROBANTE', 'NOTA DE CREDITO A'),
+ ('6', 'COMPROBANTE', 'FACTURA B'), ('7', 'COMPROBANTE', 'NOTA DE DEBITO B'), ('8', 'COMPROBANTE', 'NOTA DE CREDITO B'),
+ ('11', 'COMPROBANTE', 'FACTURA C'), ('12', 'COMPROBANTE', 'NOTA DE DEBITO C'), ('13', 'COMPROBANTE', 'NOTA DE CREDITO C');

@@ -5,6 +5,8 @@
 CREATE TABLE `afip_tablas` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `codigo` VARCHAR(255) NULL,
+  `tabla` VARCHAR(50) NULL,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
