@@ -9,7 +9,8 @@ Public Class FrmPrincipal
     ''' <summary>Las pantallas del menú: título y cómo se crea cada una.</summary>
     Public Shared ReadOnly Pantallas As New List(Of KeyValuePair(Of String, Func(Of Form))) From {
         New KeyValuePair(Of String, Func(Of Form))("CAI", Function() New FrmCai),
-        New KeyValuePair(Of String, Func(Of Form))("Consultar comprobantes electrónicos", Function() New FrmFECompConsultar)
+        New KeyValuePair(Of String, Func(Of Form))("Consultar comprobantes electrónicos", Function() New FrmFECompConsultar),
+        New KeyValuePair(Of String, Func(Of Form))("Comprobantes recibidos", Function() New FrmFECompRecibidos)
     }
 
     Public Sub New()
