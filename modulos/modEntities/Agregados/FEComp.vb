@@ -27,20 +27,21 @@ Partial Public Class proveedor
 End Class
 
 Partial Public Class factura
-    ''' <summary>Los comprobantes por número, fechas (sin fecha: todas), entidad, sucursal de la sesión o todas, clientes o proveedores, punto de venta, conciliado ("SI", "NO", "AMBOS") y anulados.</summary>
+    ''' <summary>Los comprobantes por número, fechas (sin fecha: todas), entidad, sucursal de la sesión o todas, clientes (sin proveedor) o proveedores, punto de venta, fiscal ("SI", "NO", "AMBOS", según el punto de venta) y anulados.</summary>
     Public Shared Function FillListByParameters(conn As MySqlConnection, nro_factura As String, desde As Date, hasta As Date, entidad_id As Integer, todasLasSucursales As Boolean, tipoEntidad As String,
-                                                Optional pto_vta_id As Integer = 0, Optional conciliado As String = "AMBOS", Optional incluirAnulados As Boolean = True) As List(Of factura)
+                                                Optional pto_vta_id As Integer = 0, Optional fiscal As String = "AMBOS", Optional incluirAnulados As Boolean = True) As List(Of factura)
         Dim w As New List(Of String) From {"1 = 1"}
         If nro_factura <> "" Then w.Add("nro_factura = @p0")
         If desde > Date.MinValue Then w.Add("fecha >= @p1")
         If hasta > Date.MinValue Then w.Add("fecha < @p2")
         If entidad_id > 0 Then w.Add("entidad_id = @p3")
         If Not todasLasSucursales Then w.Add("sucursal_id = @p4")
-        If tipoEntidad = "PROVEEDOR" Then w.Add("entidad_id IN (SELECT entidad_id FROM proveedor)")
-        If tipoEntidad = "CLIENTE" Then w.Add("entidad_id IN (SELECT entidad_id FROM cliente)")
+        If tipoEntidad = "PROVEEDOR" Then w.Add("proveedor_id <> 0")
+        If tipoEntidad = "CLIENTE" Then w.Add("proveedor_id = 0")
         If pto_vta_id > 0 Then w.Add("pto_vta_id = @p5")
-        If conciliado = "SI" OrElse conciliado = "NO" Then w.Add("conciliado = @p6")
+        If fiscal = "SI" Then w.Add("pto_vta_id IN (SELECT id FROM pto_vta WHERE fiscal <> 0)")
+        If fiscal = "NO" Then w.Add("pto_vta_id NOT IN (SELECT id FROM pto_vta WHERE fiscal <> 0)")
         If Not incluirAnulados Then w.Add("anulado = 0")
-        Return FillListWhere(Of factura)(conn, String.Join(" AND ", w) & " ORDER BY fecha, id", nro_factura, desde, If(hasta > Date.MinValue AndAlso hasta < Date.MaxValue.Date, hasta.Date.AddDays(1), hasta), entidad_id, ClsVariablesSesion.Instancia.Sucursal.id, pto_vta_id, conciliado = "SI")
+        Return FillListWhere(Of factura)(conn, String.Join(" AND ", w) & " ORDER BY fecha, id", nro_factura, desde, If(hasta > Date.MinValue AndAlso hasta < Date.MaxValue.Date, hasta.Date.AddDays(1), hasta), entidad_id, ClsVariablesSesion.Instancia.Sucursal.id, pto_vta_id)
     End Function
 End Class

@@ -17,7 +17,7 @@ Public Class FrmFECompRecibidosTests
         ent.Insert(conn, Nothing)
         Dim prov As New proveedor With {.entidad_id = ent.id}
         prov.Insert(conn, Nothing)
-        Dim fac As New factura With {.nro_factura = "0002-00000015", .fecha = Today, .entidad_id = ent.id, .sucursal_id = 1}
+        Dim fac As New factura With {.nro_factura = "0002-00000015", .fecha = Today, .entidad_id = ent.id, .proveedor_id = prov.id, .sucursal_id = 1}
         fac.Insert(conn, Nothing)
 
         Dim tabla As New DataTable
