@@ -4,6 +4,8 @@
 -- entidades
 CREATE TABLE `afip_tablas` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `tabla` VARCHAR(255) NULL,
+  `descripcion` VARCHAR(255) NULL,
   `codigo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
@@ -52,7 +54,7 @@ CREATE TABLE `cai` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `fecha` DATETIME NULL,
   `notificar` VARCHAR(255) NULL,
-  `nro` INT NOT NULL DEFAULT 0,
+  `nro` VARCHAR(255) NULL,
   `vencimiento` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
@@ -2692,3 +2694,27 @@ CREATE TABLE `zona` (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 -- fin entidades
+
+-- archivos de rendición bancaria imputados (ClsArchivoProcesado)
+CREATE TABLE `archivo_procesado` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `origen` VARCHAR(20) NOT NULL,
+  `tipo` VARCHAR(10) NOT NULL,
+  `nombre` VARCHAR(255) NOT NULL,
+  `hash` CHAR(64) NOT NULL,
+  `proceso_id` INT NOT NULL,
+  `fecha` DATETIME NOT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`origen`, `hash`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `archivo_procesado_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `archivo_procesado_id` INT NOT NULL,
+  `entidad_id` INT NULL,
+  `confirmado` TINYINT(1) NOT NULL DEFAULT 0,
+  `importe` DECIMAL(18,2) NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
+  `fecha` DATE NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;

@@ -13,7 +13,10 @@ Public Class FrmPrincipal
         New KeyValuePair(Of String, Func(Of Form))("Condiciones de comisión", Function() New FrmComisionCondicion(modEntities.ClsVariablesSesion.Instancia)),
         New KeyValuePair(Of String, Func(Of Form))("Objetivos de ventas", Function() New FrmComisionObjetivoVentas(modEntities.ClsVariablesSesion.Instancia)),
         New KeyValuePair(Of String, Func(Of Form))("Configurar comisión por objetivo", Function() New FrmConfigurarComisionObjetivo),
-        New KeyValuePair(Of String, Func(Of Form))("Asignación de comisiones", Function() New FrmAsignacionDeComision(modEntities.ClsVariablesSesion.Instancia))
+        New KeyValuePair(Of String, Func(Of Form))("Asignación de comisiones", Function() New FrmAsignacionDeComision(modEntities.ClsVariablesSesion.Instancia)),
+        New KeyValuePair(Of String, Func(Of Form))("CAI", Function() New FrmCai),
+        New KeyValuePair(Of String, Func(Of Form))("Consultar comprobantes electrónicos", Function() New FrmFECompConsultar),
+        New KeyValuePair(Of String, Func(Of Form))("Comprobantes recibidos", Function() New FrmFECompRecibidos)
     }
 
     Public Sub New()
