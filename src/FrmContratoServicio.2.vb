@@ -220,15 +220,15 @@ Partial Public Class FrmContratoServicio
 
                 dgvEntidad.DataSource = .lstContratoEntidad.FindAll(Function(x) x.EstadoFila <> "D")
 
-                ' The number is stored as "<point of sale id>-<number>". For example, "3-125"
-                ' selects point of sale 3 and puts "125" in the number box. A number without a
-                ' dash leaves both fields as they are.
+                ' The number is stored as "<point of sale number>-<number>". For example, "0003-125"
+                ' selects the point of sale numbered 0003 and puts "125" in the number box. A number
+                ' without a dash leaves both fields as they are.
                 Dim aux = .numero.IndexOf("-")
                 If aux > -1 Then
                     Dim sucFac As String = .numero.Substring(0, aux)
                     Dim nroF As String = .numero.Substring(aux + 1)
                     txtNroComprobante.Text = CerosAIzq(nroF, 8, "0", True)
-                    Dim vta = From ptovta In cbxPtoVta.Items.Cast(Of Object).Select(Function(ptovta) CType(ptovta, pto_vta)) Where ptovta.id = sucFac
+                    Dim vta = From ptovta In cbxPtoVta.Items.Cast(Of Object).Select(Function(ptovta) CType(ptovta, pto_vta)) Where ptovta.vNro = sucFac
                     If vta IsNot Nothing AndAlso vta.Any Then
                         cbxPtoVta.SelectedValue = vta.First.id
                         cbxPtoVta.Enabled = False

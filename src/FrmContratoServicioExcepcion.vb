@@ -38,8 +38,8 @@ Public Class FrmContratoServicioExcepcion
         With Cls.Contrato
             Me.lblCliente.Text = .Cliente.AyN
 
-            Me.dtpFecha.Value = FechaHoy
-            Me.dtpFecha.MinDate = FechaHoy
+            Me.dtpFecha.Value = ClsMain.FechaHoy
+            Me.dtpFecha.MinDate = ClsMain.FechaHoy
             ' This is called directly for the same reason, so the day label and the cut-off label
             ' are set even when today was already the value.
             Call dtpFecha_ValueChanged(Me.dtpFecha, Nothing)
@@ -73,7 +73,7 @@ Public Class FrmContratoServicioExcepcion
         ' settings.
         lblDia.Text = Me.dtpFecha.Value.ToString("dddd", New CultureInfo("es-ES")).ToUpper
         ' The cut-off times are shown only when the chosen date is today.
-        lblLimite.Visible = Me.dtpFecha.Value.Date = FechaHoy
+        lblLimite.Visible = Me.dtpFecha.Value.Date = ClsMain.FechaHoy
     End Sub
 
     Private Sub cbxServicio_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbxServicio.SelectedIndexChanged

@@ -229,7 +229,7 @@ Partial Public Class FrmFacturaExistencia
                     End If
                     If Cls.Factura.vRealAdic Then
                         If cls.Factura.lst_FacturaLinea.Exists(Function(x) x.orden_id > 0 And x.servicio_id = 0) Then
-                            Dim serv As New ClsServicios
+                            Dim serv As New modServicios.ClsServicios
                             Dim ordenesStr = cls.Factura.getAdicional("orden_devuelta_id")
                             If Not String.IsNullOrWhiteSpace(ordenesStr) Then
                                 ' orden_devuelta_id holds ids separated by "|", e.g. "12|40" gives
