@@ -352,7 +352,7 @@ Partial Public Class FrmContratoServicio
         ' Does nothing unless an item was staged by the search with a total quantity of 1.
         If lblDescripcionProd.Tag IsNot Nothing Then
 
-            Dim contrPStk As contrato_producto_stk = Cls.AgregarProductoExistencia(DirectCast(lblDescripcionProd.Tag, npProductoExistencia), txtObservacionProd.Text, txtCodigoProd.Text)
+            Cls.AgregarProductoExistencia(DirectCast(lblDescripcionProd.Tag, npProductoExistencia), txtObservacionProd.Text, txtCodigoProd.Text)
 
             bgsProductos.DataSource = Cls.Contrato.lstContratoProductoStk.FindAll(Function(x) x.EstadoFila <> "D")
             bgsProductos.ResetBindings(False)

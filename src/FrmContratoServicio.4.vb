@@ -224,7 +224,7 @@ Partial Public Class FrmContratoServicio
         Dim Cs As contrato_servicio = dgvServicios.CurrentRow.DataBoundItem
         ' A form that is an MDI child cannot be shown with ShowDialog, so the parent is cleared
         ' first.
-        Dim frm As Form = modPermisos.ClsPermisos.loadForm(New DlgPromocion(Cls.Contrato.Cliente.Entidad, Cs.importe, ClsVariablesSesion.Instancia, ""), True)
+        Dim frm As Form = modPermisos.ClsPermisos.loadForm(New modStock.DlgPromocion(Cls.Contrato.Cliente.Entidad, Cs.importe, ClsVariablesSesion.Instancia, ""), True)
         frm.MdiParent = Nothing
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Cs.Promocion_linea = New promocion_linea
