@@ -246,7 +246,7 @@ Partial Public Class FrmContratoServicio
         If dgvServicios.SelectedRows.Count = 1 Then
             Dim contratoServicio As contrato_servicio = dgvServicios.CurrentRow.DataBoundItem
             Dim frm As Form = modPermisos.ClsPermisos.loadForm(New FrmIngresar("Ingrese la nueva descripción:", "Descripción",
-                                                                      contratoServicio.vServicio, "S", 0, True, True), True)
+                                                                      contratoServicio.vServicio, "S"c, 0D, True, True), True)
             If frm.ShowDialog() = DialogResult.OK Then
                 contratoServicio.descripcion = frm.Tag
                 bgsServicios.ResetBindings(False)

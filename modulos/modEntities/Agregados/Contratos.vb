@@ -112,6 +112,13 @@ Partial Public Class contrato
         End Get
     End Property
 
+    ''' <summary>Las entregas: días, horario y domicilio.</summary>
+    Public ReadOnly Property vEntrega As String
+        Get
+            Return String.Join("; ", lstContratoEntrega.FindAll(Function(x) x.EstadoFila <> "D").Select(Function(x) x.modalidad & " " & Format(x.horario, "HH:mm") & " " & x.ClienteSucursal.direccion))
+        End Get
+    End Property
+
     Public ReadOnly Property vServicios As String
         Get
             Return String.Join(", ", lstContratoServicio.FindAll(Function(x) x.EstadoFila <> "D").Select(Function(x) x.cantidad & " " & x.vServicio))
@@ -132,6 +139,15 @@ Partial Public Class contrato_servicio
         End Get
     End Property
 
+    Public Property Contrato As contrato
+        Get
+            Return Ref(Of contrato)(NameOf(contrato_id))
+        End Get
+        Set(value As contrato)
+            SetCache(value)
+        End Set
+    End Property
+
     Public Shared Function FillListByServicio(servicio_id As Integer, conn As MySqlConnection) As List(Of contrato_servicio)
         Return FillListBy(Of contrato_servicio)(conn, "servicio_id", servicio_id)
     End Function
@@ -140,5 +156,26 @@ Partial Public Class contrato_servicio
     Public Shared Function getCantidad(servicio_id As Integer, conn As MySqlConnection) As Integer
         Return FillListByServicio(servicio_id, conn).Count
     End Function
+
+End Class
+
+Partial Public Class contrato_entrega
+
+    Public Property ClienteSucursal As cliente_sucursal
+        Get
+            Return Ref(Of cliente_sucursal)(NameOf(cliente_sucursal_id))
+        End Get
+        Set(value As cliente_sucursal)
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>Los días de la modalidad ("LUNES,MIERCOLES") como DayOfWeek.</summary>
+    Public ReadOnly Property vModalidadDays As List(Of DayOfWeek)
+        Get
+            Dim dias = ClsEnumerados.Instancia.lstDiasSemana
+            Return (If(modalidad, "")).Split(","c).Select(Function(d) dias.IndexOf(d.Trim.ToUpper)).Where(Function(i) i >= 0).Select(Function(i) CType((i + 1) Mod 7, DayOfWeek)).ToList
+        End Get
+    End Property
 
 End Class
