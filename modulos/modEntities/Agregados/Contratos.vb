@@ -26,6 +26,26 @@ Partial Public Class contrato
         Return lst
     End Function
 
+    Public Shared Function FillListByFilterClienteFecha(conn As MySqlConnection, cliente_id As Integer, desde As Date, hasta As Date) As List(Of contrato)
+        Return FillListWhere(Of contrato)(conn, "cliente_id = @p0 AND fecha_inicio >= @p1 AND fecha_inicio < @p2 ORDER BY id", cliente_id, desde.Date, hasta.Date.AddDays(1))
+    End Function
+
+    ''' <summary>Contratos cuya baja cae entre hoy y dentro de los días dados.</summary>
+    Public Shared Function FillListByProximosAVencer(conn As MySqlConnection, dias As Integer) As List(Of contrato)
+        Dim hoy = Dia(Nothing)
+        Return FillListWhere(Of contrato)(conn, "fecha_baja >= @p0 AND fecha_baja < @p1 ORDER BY fecha_baja", hoy, hoy.AddDays(dias + 1))
+    End Function
+
+    ''' <summary>Contratos cuya baja ya pasó.</summary>
+    Public Shared Function FillListByVencidos(conn As MySqlConnection) As List(Of contrato)
+        Return FillListWhere(Of contrato)(conn, "fecha_baja > @p0 AND fecha_baja < @p1 ORDER BY fecha_baja", Date.MinValue, Dia(Nothing))
+    End Function
+
+    ''' <summary>Contratos vigentes en la fecha dada que incluyen a la persona.</summary>
+    Public Shared Function FillListByFiltersClienteFechaCumpl(conn As MySqlConnection, entidad_id As Integer, fecha As Date) As List(Of contrato)
+        Return FillListWhere(Of contrato)(conn, "id IN (SELECT contrato_id FROM contrato_entidad WHERE entidad_id = @p0) AND fecha_inicio <= @p1 AND (fecha_baja IS NULL OR fecha_baja <= @p2 OR fecha_baja >= @p1) ORDER BY id", entidad_id, fecha, Date.MinValue)
+    End Function
+
     Private Shared Function Dia(fecha As Date) As Date
         Return If(fecha = Date.MinValue, ClsVariablesSesion.Instancia.FechaHoy.Date, fecha.Date)
     End Function
