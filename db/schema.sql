@@ -75,6 +75,7 @@ CREATE TABLE `caja` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
   `sucursal_id` INT NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`sucursal_id`)
@@ -97,9 +98,11 @@ CREATE TABLE `caja_operacion` (
 CREATE TABLE `caja_pto_vta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `caja_id` INT NOT NULL DEFAULT 0,
+  `pto_vta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`caja_id`)
+  KEY (`caja_id`),
+  KEY (`pto_vta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `caracteristica` (
@@ -553,7 +556,6 @@ CREATE TABLE `contrato_servicio` (
 
 CREATE TABLE `cred_deb` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Cred_Deb_Linea` VARCHAR(255) NULL,
   `cred_deb_linea_id` INT NOT NULL DEFAULT 0,
   `factura_linea_id` INT NOT NULL DEFAULT 0,
   `observaciones` TEXT NULL,
@@ -729,7 +731,6 @@ CREATE TABLE `factura` (
   `fiscal_lote_linea_id` INT NOT NULL DEFAULT 0,
   `devengamiento_proceso_id` INT NOT NULL DEFAULT 0,
   `AyNentidad` VARCHAR(255) NULL,
-  `FacturaGarantia` VARCHAR(255) NULL,
   `JsonFactura` TEXT NULL,
   `ProcesoAnulacion` VARCHAR(255) NULL,
   `ProveedorOrdenBeneficio` VARCHAR(255) NULL,
@@ -1717,7 +1718,7 @@ CREATE TABLE `prefactura` (
   `fecha` DATETIME NULL,
   `json` TEXT NULL,
   `nplstGarantesContratoCtaCte` VARCHAR(255) NULL,
-  `nro_prefactura` INT NOT NULL DEFAULT 0,
+  `nro_prefactura` VARCHAR(255) NULL,
   `observaciones` TEXT NULL,
   `pto_vta_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
@@ -2436,7 +2437,7 @@ CREATE TABLE `sucursal` (
   `empresa_id` INT NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `localidad_id` INT NOT NULL DEFAULT 0,
-  `pic_icon` VARCHAR(255) NULL,
+  `pic_icon` LONGBLOB NULL,
   `nombre` VARCHAR(255) NULL,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `nro` INT NOT NULL DEFAULT 0,

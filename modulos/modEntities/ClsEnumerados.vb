@@ -5,11 +5,15 @@ Public Class ClsEnumerados
     Private Shared _instancia As ClsEnumerados
     Private ReadOnly _listas As New Dictionary(Of String, Object)
 
-    Public Shared ReadOnly Property Instancia As ClsEnumerados
+    ''' <summary>La instancia compartida; asignarle Nothing hace que las listas se vuelvan a leer.</summary>
+    Public Shared Property Instancia As ClsEnumerados
         Get
             If _instancia Is Nothing Then _instancia = New ClsEnumerados
             Return _instancia
         End Get
+        Set(value As ClsEnumerados)
+            _instancia = value
+        End Set
     End Property
 
     ''' <summary>Olvida las listas leídas (se vuelven a leer al pedirlas).</summary>

@@ -13,4 +13,17 @@ Partial Public Class caja
     End Property
     Public Property nombre As String
     Public Property sucursal_id As Integer
+    Public Property fecha_baja As Date
+
+    Public ReadOnly Property vDadaDeBaja As Boolean
+        Get
+            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
+        End Get
+    End Property
+
+    ''' <summary>Si las ventas exigen una caja abierta (parámetro USA CONTROL DE CAJA = 1).</summary>
+    Public Shared Function UsaControlDeCaja() As Boolean
+        Return cfg_Configuracion.Param_USA_CONTROL_DE_CAJA = "1"
+    End Function
+
 End Class

@@ -30,4 +30,11 @@ Partial Public Class caja_operacion
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
+    ''' <summary>Si la operación de caja ya se cerró.</summary>
+    Public ReadOnly Property vCerrada As Boolean
+        Get
+            Return cierre <> Date.MinValue
+        End Get
+    End Property
+
 End Class

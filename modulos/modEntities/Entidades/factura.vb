@@ -46,7 +46,21 @@ Partial Public Class factura
             SetRef(NameOf(entidad_id), value)
         End Set
     End Property
-    Public Property FacturaGarantia As String
+    ''' <summary>La factura de garantía asociada (adicional id_factura_garantia); Nothing si no hay.</summary>
+    <TablaDB.NoColumna>
+    Public Property FacturaGarantia As factura
+        Get
+            Return Cache(Function()
+                             If vIdFacturaGarantiaAdic = 0 Then Return Nothing
+                             Dim f As New factura
+                             Return If(f.Fill(vIdFacturaGarantiaAdic, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva), f, Nothing)
+                         End Function)
+        End Get
+        Set(value As factura)
+            SetCache(value)
+            vIdFacturaGarantiaAdic = If(value Is Nothing, 0, value.id)
+        End Set
+    End Property
     Public Property FiscalLoteLinea As fiscal_lote_linea
         Get
             Return Ref(Of fiscal_lote_linea)(NameOf(fiscal_lote_linea_id))
@@ -279,12 +293,13 @@ Partial Public Class factura
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vIdFacturaGarantiaAdic As String
+    Public Property vIdFacturaGarantiaAdic As Integer
         Get
-            Return getAdicional("id_factura_garantia")
+            Return CInt(Val(getAdicional("id_factura_garantia")))
         End Get
-        Set(value As String)
-            setAdicional("id_factura_garantia", value)
+        Set(value As Integer)
+            If value <> vIdFacturaGarantiaAdic Then SetCache(Nothing, NameOf(FacturaGarantia))
+            setAdicional("id_factura_garantia", If(value = 0, "", CStr(value)))
         End Set
     End Property
     <TablaDB.NoColumna>
@@ -773,5 +788,73 @@ Partial Public Class factura
         End Using
         Me.GetType.GetProperty(campo, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).SetValue(Me, Convert.ChangeType(valor, Me.GetType.GetProperty(campo, Reflection.BindingFlags.IgnoreCase Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).PropertyType))
     End Sub
+
+    ''' <summary>
+    ''' Las facturas que cumplen los filtros dados: número (vacío: cualquiera), fechas (Date.MinValue: sin límite; de la factura,
+    ''' o de creación de su proceso si porFechaCreacion), entidad (0: cualquiera), sucursal (si no son todas y es mayor que 0),
+    ''' tipo de entidad (CLIENTE: sin proveedor, PROVEEDOR: de proveedor), fiscal (SI, NO, AMBOS, según el punto de venta),
+    ''' anuladas incluidas o no, operación de caja del proceso (0: cualquiera) y vendedores incluidos o excluidos (Nothing o vacía: sin filtro).
+    ''' Los demás parámetros no filtran.
+    ''' </summary>
+    Public Shared Function FillListByParameters(conn As MySqlConnection, nroFactura As String, desde As Date, hasta As Date, entidad_id As Integer,
+                                                todasLasSucursales As Boolean, Optional tipoEntidad As String = "CLIENTE", Optional pto_vta_id As Integer = 0,
+                                                Optional fiscal As String = "AMBOS", Optional incluirAnuladas As Boolean = True, Optional sucursal_id As Integer = 0,
+                                                Optional p12 As Integer = 0, Optional p13 As Object = Nothing, Optional p14 As Integer = 0, Optional p15 As Integer = 0,
+                                                Optional porFechaCreacion As Boolean = False, Optional p17 As Integer = 0, Optional caja_operacion_id As Integer = 0,
+                                                Optional p19 As Object = Nothing, Optional p20 As Integer = 0, Optional p21 As Boolean = False, Optional p22 As Boolean = False,
+                                                Optional vendedores As List(Of Integer) = Nothing, Optional p24 As Object = Nothing, Optional p25 As Object = Nothing,
+                                                Optional p26 As Object = Nothing, Optional vendedoresExcluidos As List(Of Integer) = Nothing, Optional p28 As Object = Nothing) As List(Of factura)
+        Dim w As New List(Of String) From {"1 = 1"}
+        Dim v As New List(Of Object)
+        Dim fechaCol = If(porFechaCreacion, "(SELECT pr.fechahora FROM proceso pr WHERE pr.id = factura.proceso_id)", "fecha")
+        Dim agregar = Sub(cond As String, valor As Object)
+                          w.Add(cond.Replace("@p", "@p" & v.Count))
+                          v.Add(valor)
+                      End Sub
+        If Not String.IsNullOrEmpty(nroFactura) Then agregar("nro_factura = @p", nroFactura)
+        If desde <> Date.MinValue Then agregar(fechaCol & " >= @p", desde.Date)
+        If hasta <> Date.MinValue Then agregar(fechaCol & " < @p", hasta.Date.AddDays(1))
+        If entidad_id > 0 Then agregar("entidad_id = @p", entidad_id)
+        If Not todasLasSucursales AndAlso sucursal_id > 0 Then agregar("sucursal_id = @p", sucursal_id)
+        If pto_vta_id > 0 Then agregar("pto_vta_id = @p", pto_vta_id)
+        Select Case If(tipoEntidad, "").ToUpper
+            Case "CLIENTE" : w.Add("proveedor_id = 0")
+            Case "PROVEEDOR" : w.Add("proveedor_id <> 0")
+        End Select
+        Select Case If(fiscal, "").ToUpper
+            Case "SI" : w.Add("pto_vta_id IN (SELECT id FROM pto_vta WHERE fiscal <> 0)")
+            Case "NO" : w.Add("pto_vta_id NOT IN (SELECT id FROM pto_vta WHERE fiscal <> 0)")
+        End Select
+        If Not incluirAnuladas Then w.Add("anulado = 0")
+        If caja_operacion_id > 0 Then agregar("proceso_id IN (SELECT id FROM proceso WHERE caja_operacion_id = @p)", caja_operacion_id)
+        If vendedores IsNot Nothing AndAlso vendedores.Count > 0 Then agregar("usuario_id IN (@p)", vendedores)
+        If vendedoresExcluidos IsNot Nothing AndAlso vendedoresExcluidos.Count > 0 Then agregar("usuario_id NOT IN (@p)", vendedoresExcluidos)
+        Return FillListWhere(Of factura)(conn, String.Join(" AND ", w) & " ORDER BY fecha, id", v.ToArray)
+    End Function
+
+    ''' <summary>
+    ''' Deja cargadas en las facturas sus líneas (las dadas, o leídas juntas si cargarLineas y no se dan), con cada línea apuntando a su factura.
+    ''' </summary>
+    Public Shared Function CargarRelaciones(facturas As List(Of factura), Optional lineas As List(Of factura_linea) = Nothing, Optional cargarLineas As Boolean = True) As List(Of factura)
+        If facturas Is Nothing OrElse facturas.Count = 0 Then Return facturas
+        If lineas Is Nothing Then
+            If Not cargarLineas Then Return facturas
+            lineas = factura_linea.FillListByFacturaIDS(facturas.Select(Function(f) f.id).Distinct.ToList, ClsVariablesSesion.Instancia.getConn)
+        End If
+        Dim porFactura = lineas.ToLookup(Function(l) l.factura_id)
+        For Each f In facturas
+            Dim ls = porFactura(f.id).ToList
+            For Each l In ls
+                l.Factura = f
+            Next
+            f.lst_FacturaLinea = ls
+        Next
+        Return facturas
+    End Function
+
+    ''' <summary>Las líneas no borradas, para mostrar en una grilla.</summary>
+    Public Function getSourceLineas() As List(Of factura_linea)
+        Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> TablaDB.ClsEntidadAbstract.EstadoFilaEnum.Borrado).ToList
+    End Function
 
 End Class

@@ -93,7 +93,7 @@ Partial Public Class prefactura
         End Set
     End Property
     Public Property nplstGarantesContratoCtaCte As String
-    Public Property nro_prefactura As Integer
+    Public Property nro_prefactura As String
     Public Property observaciones As String
     Public Property pto_vta_id As Integer
     Public Property sucursal_id As Integer
@@ -152,7 +152,7 @@ Partial Public Class prefactura
 
     ''' <summary>El número siguiente de prefactura de la sucursal.</summary>
     Public Function ReturnLastNro() As Integer
-        Using cmd = Comando("SELECT COALESCE(MAX(nro_prefactura), 0) FROM prefactura WHERE sucursal_id = @p0 AND id <> @p1",
+        Using cmd = Comando("SELECT COALESCE(MAX(CAST(SUBSTRING_INDEX(nro_prefactura, '-', -1) AS UNSIGNED)), 0) FROM prefactura WHERE sucursal_id = @p0 AND id <> @p1",
                             ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {ClsVariablesSesion.Instancia.Sucursal.id, id})
             Return CInt(cmd.ExecuteScalar) + 1
         End Using
@@ -170,5 +170,38 @@ Partial Public Class prefactura
     Public Sub Refresh()
         If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
     End Sub
+
+    ''' <summary>
+    ''' Las prefacturas entre las fechas (Date.MinValue: sin límite), del número (vacío: cualquiera), anuladas o no (Nothing: ambas),
+    ''' del vendedor, la sucursal y el cliente (0: cualquiera). Los demás parámetros no filtran.
+    ''' </summary>
+    Public Shared Function FillListByParameters(desde As Date, hasta As Date, nro As String, anulada As Boolean?, usuario_id As Integer, sucursal_id As Integer,
+                                                entidad_id As Integer, p8 As Object, p9 As Object, p10 As Integer, p11 As Integer, p12 As Integer,
+                                                conn As MySqlConnection) As List(Of prefactura)
+        Return FillListWhere(Of prefactura)(conn, "(@p0 = @p7 OR fecha >= @p0) AND (@p1 = @p7 OR fecha < @p1) AND (@p2 = '' OR nro_prefactura = @p2) AND (@p3 < 0 OR anulada = @p3) " &
+                                            "AND (@p4 = 0 OR usuario_id = @p4) AND (@p5 = 0 OR sucursal_id = @p5) AND (@p6 = 0 OR entidad_id = @p6) ORDER BY fecha, id",
+                                            desde.Date, If(hasta = Date.MinValue, hasta, hasta.Date.AddDays(1)), If(nro, ""), If(anulada.HasValue, If(anulada.Value, 1, 0), -1),
+                                            usuario_id, sucursal_id, entidad_id, Date.MinValue)
+    End Function
+
+    ''' <summary>Deja cargadas en las prefacturas sus líneas (las dadas, o leídas juntas), con cada línea apuntando a su prefactura.</summary>
+    Public Shared Function CargarRelaciones(prefacturas As List(Of prefactura), Optional lineas As List(Of prefactura_linea) = Nothing) As List(Of prefactura)
+        If prefacturas Is Nothing OrElse prefacturas.Count = 0 Then Return prefacturas
+        If lineas Is Nothing Then lineas = FillListBy(Of prefactura_linea)(ClsVariablesSesion.Instancia.getConn, "prefactura_id", prefacturas.Select(Function(p) p.id).Distinct.ToList)
+        Dim porPrefactura = lineas.ToLookup(Function(l) l.prefactura_id)
+        For Each p In prefacturas
+            Dim ls = porPrefactura(p.id).ToList
+            For Each l In ls
+                l.Prefactura = p
+            Next
+            p.lst_PrefacturaLinea = ls
+        Next
+        Return prefacturas
+    End Function
+
+    ''' <summary>Las líneas no borradas, para mostrar en una grilla.</summary>
+    Public Function getSourceLineasPrefactura() As List(Of prefactura_linea)
+        Return lst_PrefacturaLinea.Where(Function(l) l.EstadoFila <> TablaDB.ClsEntidadAbstract.EstadoFilaEnum.Borrado).ToList
+    End Function
 
 End Class

@@ -100,11 +100,11 @@ Partial Public Class promocion_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vPLCantDesdeAdic As Date
+    Public Property vPLCantDesdeAdic As Decimal
         Get
-            Return If(getAdicional("plcant_desde") = "", Date.MinValue, CDate(getAdicional("plcant_desde")))
+            Return CDec(Val(getAdicional("plcant_desde")))
         End Get
-        Set(value As Date)
+        Set(value As Decimal)
             setAdicional("plcant_desde", value)
         End Set
     End Property

@@ -40,7 +40,7 @@ Partial Public Class sucursal
             SetCache(value)
         End Set
     End Property
-    Public Property pic_icon As String
+    Public Property pic_icon As Byte()
     Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
         Get
             Return RefList(Of usuario_sucursal)("sucursal_id")
