@@ -2547,6 +2547,7 @@ CREATE TABLE `telefono` (
 
 CREATE TABLE `tipo_producto_calculo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;

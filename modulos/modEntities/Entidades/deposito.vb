@@ -15,4 +15,18 @@ Partial Public Class deposito
     Public Property nombre As String
     Public Property sucursal_id As Integer
 
+    ''' <summary>El tipo del sector del depósito (VENTA, ...).</summary>
+    Public ReadOnly Property vSectorTipo As String
+        Get
+            Return If(Sector.tipo, "")
+        End Get
+    End Property
+
+    ''' <summary>El código de sistema del depósito: su id como texto.</summary>
+    Public ReadOnly Property v_CodigoSist As String
+        Get
+            Return CStr(id)
+        End Get
+    End Property
+
 End Class

@@ -101,4 +101,55 @@ Partial Public Class libro_diario
         Me.cuotas = cuotas
     End Sub
 
+    ''' <summary>Debe menos haber.</summary>
+    Public ReadOnly Property v_Importe As Decimal
+        Get
+            Return debe - haber
+        End Get
+    End Property
+
+    ''' <summary>Haber menos debe.</summary>
+    Public ReadOnly Property v_ImporteAcreedor As Decimal
+        Get
+            Return haber - debe
+        End Get
+    End Property
+
+    ''' <summary>Debe menos haber, en pesos.</summary>
+    Public ReadOnly Property v_ImportePeso As Decimal
+        Get
+            Return If(moneda_id = 0, v_Importe, Moneda.Cotizar(v_Importe))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' El saldo (debe - haber) de la cuenta para la entidad (0: todas) hasta la fecha (Date.MinValue: sin límite), en la sucursal de la sesión,
+    ''' en las sucursales dadas o en todas; soloConciliados (True) cuenta solo los asientos conciliados.
+    ''' </summary>
+    Public Shared Function getSaldoAFecha(conn As MySqlConnection, cuenta_id As Integer, fecha As Date, todasLasSucursales As Boolean, entidad_id As Integer,
+                                          soloConciliados As Boolean?, sucursales_id As List(Of Integer), moneda_id As Object) As Decimal
+        Dim sucs = If(todasLasSucursales, Nothing, If(sucursales_id IsNot Nothing AndAlso sucursales_id.Count > 0, sucursales_id, New List(Of Integer) From {ClsVariablesSesion.Instancia.Sucursal.id}))
+        Dim sql = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE cuenta_id = @p0 AND (@p1 = 0 OR entidad_id = @p1) AND (@p2 = 0 OR conciliado = 1)" &
+                  If(fecha = Date.MinValue, "", " AND fecha < @p3") & If(sucs Is Nothing, "", " AND sucursal_id IN (@p4)")
+        Using cmd = Comando(sql, conn, ClsVariablesSesion.Instancia.getTrnActiva, {cuenta_id, entidad_id, If(soloConciliados.GetValueOrDefault, 1, 0), fecha.Date.AddDays(1), If(sucs, New List(Of Integer) From {0})})
+            Return CDec(cmd.ExecuteScalar)
+        End Using
+    End Function
+
+    ''' <summary>El crédito a favor de la entidad en la cuenta (haber - debe) hasta la fecha (Nothing: hoy incluido), en las sucursales dadas (Nothing: todas).</summary>
+    Public Shared Function getCreditoAFavorDisponible(conn As MySqlConnection, cuenta_id As Integer, entidad_id As Integer, fecha As Date?, sucursales_id As List(Of Integer)) As Decimal
+        Return -getSaldoAFecha(conn, cuenta_id, If(fecha, Date.MinValue), sucursales_id Is Nothing OrElse sucursales_id.Count = 0, entidad_id, Nothing, sucursales_id, Nothing)
+    End Function
+
+    ''' <summary>Guarda un asiento: las líneas deben balancear (debe = haber); las que no tienen fecha llevan la de hoy.</summary>
+    Public Shared Sub AsientoContable(lineas As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
+        If Math.Round(lineas.Sum(Function(l) l.debe), 2) <> Math.Round(lineas.Sum(Function(l) l.haber), 2) Then
+            Throw New Exception("El asiento contable no balancea: debe " & lineas.Sum(Function(l) l.debe).ToString("0.00") & ", haber " & lineas.Sum(Function(l) l.haber).ToString("0.00") & ".")
+        End If
+        For Each l In lineas
+            If l.fecha = Date.MinValue Then l.fecha = ClsVariablesSesion.Instancia.FechaHoy
+            l.InsertUpdate(conn, trn)
+        Next
+    End Sub
+
 End Class

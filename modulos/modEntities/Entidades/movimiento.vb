@@ -19,4 +19,16 @@ Partial Public Class movimiento
     Public Property producto_stk_id As Integer
     Public Property propio As Boolean
     Public Property usuario_id As Integer
+    ''' <summary>Guardado el movimiento, le suma segundos a su fecha y hora hasta que quede después de los demás de la misma unidad, para que sea el último.</summary>
+    Public Sub IncrementarSegundos(conn As MySqlConnection, trn As MySqlTransaction)
+        Using cmd = Comando("SELECT MAX(fechahora) FROM movimiento WHERE producto_stk_id = @p0 AND id <> @p1", conn, trn, {producto_stk_id, id})
+            Dim o = cmd.ExecuteScalar
+            If o Is Nothing OrElse TypeOf o Is DBNull Then Return
+            Dim maxFecha = CDate(o)
+            If fechahora > maxFecha Then Return
+            fechahora = maxFecha.AddSeconds(1)
+        End Using
+        Update(conn, trn)
+    End Sub
+
 End Class

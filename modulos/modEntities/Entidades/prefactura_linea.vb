@@ -106,4 +106,22 @@ Partial Public Class prefactura_linea
             setAdicional("factura_anticipo", value)
         End Set
     End Property
+    ''' <summary>La línea de factura que la línea de nota acredita o debita (adicional factura_linea_id); una nueva si no tiene.</summary>
+    Public ReadOnly Property vFacturaLineaOrigen As factura_linea
+        Get
+            Return Cache(Function()
+                             Dim fl As New factura_linea
+                             Dim fid = CInt(Val(getAdicional("factura_linea_id")))
+                             If fid > 0 Then fl.Fill(fid, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
+                             Return fl
+                         End Function)
+        End Get
+    End Property
+
+    Public ReadOnly Property vFacturaLineaDeNota As factura_linea
+        Get
+            Return vFacturaLineaOrigen
+        End Get
+    End Property
+
 End Class

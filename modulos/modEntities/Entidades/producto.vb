@@ -85,4 +85,28 @@ Partial Public Class producto
         pc.Producto = Me
         Return pc
     End Function
+    ''' <summary>El IVA del producto según sus cálculos dados (del proveedor dado; 0: el propio).</summary>
+    Public Function ObtenerIVA(lst As List(Of producto_calculo), Optional venta As Boolean = True, Optional proveedor_id As Integer = 0, Optional fecha As Date = Nothing, Optional moneda_id As Integer = 0, Optional lista_precio_id As Integer = 0) As Decimal
+        Return producto_calculo.Obtener(lst, "IVA", proveedor_id)
+    End Function
+
+    Public ReadOnly Property vCodDesc As String
+        Get
+            Return cod_bar & " - " & descripcion
+        End Get
+    End Property
+
+    Public ReadOnly Property v_CodigoBarra As String
+        Get
+            Return cod_bar
+        End Get
+    End Property
+
+    ''' <summary>El costo del producto (cálculo COSTO propio de la empresa de la sesión).</summary>
+    Public ReadOnly Property vCostoBruto As Decimal
+        Get
+            Return producto_calculo.Obtener(lstProductoCalculo.FindAll(Function(x) x.empresa_id = ClsVariablesSesion.Instancia.Empresa.id), "COSTO", 0)
+        End Get
+    End Property
+
 End Class

@@ -17,4 +17,10 @@ Partial Public Class producto_calculo
     End Property
     Public Property empresa_id As Integer
     Public Property proveedor_id As Integer
+    ''' <summary>El importe vigente del cálculo del tipo dado (IVA, SUNTUARIO...) en la lista, del proveedor dado (0: el propio); 0 si no hay.</summary>
+    Public Shared Function Obtener(lst As List(Of producto_calculo), tipo As String, proveedor_id As Integer) As Decimal
+        Dim c = If(lst, New List(Of producto_calculo)).Where(Function(x) x.proveedor_id = proveedor_id AndAlso String.Equals(x.Tipo_Producto_Calculo.tipo, tipo, StringComparison.OrdinalIgnoreCase)).OrderBy(Function(x) x.id).LastOrDefault
+        Return If(c Is Nothing, 0D, c.importe)
+    End Function
+
 End Class

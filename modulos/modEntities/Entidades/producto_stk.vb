@@ -53,4 +53,53 @@ Partial Public Class producto_stk
             Return Ref(Of deposito)("deposito_id")
         End Get
     End Property
+    ''' <summary>Si la unidad está en stock (no vendida) en el depósito dado (Nothing: en cualquiera).</summary>
+    Public Function isStock(Optional deposito As deposito = Nothing) As Boolean
+        Return Not vendido AndAlso deposito_id > 0 AndAlso (deposito Is Nothing OrElse deposito.id = deposito_id)
+    End Function
+
+    Public Function get_isStock(Optional deposito As deposito = Nothing) As Boolean
+        Return isStock(deposito)
+    End Function
+
+    ''' <summary>Los cálculos (IVA, costo...) de su producto.</summary>
+    Public ReadOnly Property lstProductoCalculo As List(Of producto_calculo)
+        Get
+            Return Producto.lstProductoCalculo
+        End Get
+    End Property
+
+    Public Function ObtenerIVA(lst As List(Of producto_calculo), Optional venta As Boolean = True, Optional proveedor_id As Integer = 0, Optional fecha As Date = Nothing, Optional moneda_id As Integer = 0, Optional lista_precio_id As Integer = 0) As Decimal
+        Return producto_calculo.Obtener(lst, "IVA", proveedor_id)
+    End Function
+
+    Public Function ObtenerSUNTUARIO(lst As List(Of producto_calculo), Optional venta As Boolean = True, Optional proveedor_id As Integer = 0, Optional fecha As Date = Nothing, Optional moneda_id As Integer = 0, Optional lista_precio_id As Integer = 0) As Decimal
+        Return producto_calculo.Obtener(lst, "SUNTUARIO", proveedor_id)
+    End Function
+
+    Public ReadOnly Property vCostoBruto As Decimal
+        Get
+            Return If(costo <> 0, costo, Producto.vCostoBruto)
+        End Get
+    End Property
+
+    ''' <summary>El último movimiento de la unidad (por fecha y hora); uno nuevo si no tiene.</summary>
+    Public ReadOnly Property vUltimoMovimiento As movimiento
+        Get
+            Return If(lst_Movimiento.OrderBy(Function(m) m.fechahora).ThenBy(Function(m) m.id).LastOrDefault, New movimiento)
+        End Get
+    End Property
+
+    Public Shared Function FillListByIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of producto_stk)
+        Return FillListBy(Of producto_stk)(conn, "id", ids)
+    End Function
+
+    ''' <summary>Una unidad en stock del producto en el depósito, que no sea ninguna de las excluidas; Nothing si no hay.</summary>
+    Public Shared Function BuscarProductoEnStockDeposito(producto_id As Integer, deposito_id As Integer, excluidos As List(Of Integer)) As producto_stk
+        Dim ex = If(excluidos, New List(Of Integer)).ToList
+        ex.Add(0)
+        Return FillListWhere(Of producto_stk)(ClsVariablesSesion.Instancia.getConn, "producto_id = @p0 AND deposito_id = @p1 AND vendido = 0 AND id NOT IN (@p2) ORDER BY id",
+                                              producto_id, deposito_id, ex).FirstOrDefault
+    End Function
+
 End Class
