@@ -1013,8 +1013,10 @@ CREATE TABLE `gift_card` (
   `fechahora` DATETIME NULL,
   `importe_inicial` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `saldo` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `factura_linea_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`factura_linea_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `habitacion` (
@@ -1071,8 +1073,12 @@ CREATE TABLE `hoja_ruta_comprobante` (
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `nombre` VARCHAR(255) NULL,
+  `tipo` VARCHAR(255) NULL,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `indicaciones` (
@@ -1216,8 +1222,12 @@ CREATE TABLE `moneda` (
 
 CREATE TABLE `motivo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `motivo_padre_id` INT NOT NULL DEFAULT 0,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`motivo_padre_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `movimiento` (

@@ -335,6 +335,12 @@ Partial Public Class cfg_Configuracion
         End Get
     End Property
 
+    Public Shared ReadOnly Property Param_COMBINA_PRODUCTO_STOCK_Y_CANTIDAD As Boolean
+        Get
+            Return EsSi(parametro.GetValor("COMBINA PRODUCTO STOCK Y CANTIDAD", "0", "Usa a la vez productos de stock individual y productos por cantidad."))
+        End Get
+    End Property
+
     Public Shared ReadOnly Property Param_USA_PRODUCTO_CANTIDAD As Boolean
         Get
             Return EsSi(parametro.GetValor("USA PRODUCTO CANTIDAD", "0", "Usa código humano de productos."))

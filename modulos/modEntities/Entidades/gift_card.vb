@@ -12,4 +12,11 @@ Partial Public Class gift_card
         Return Fill(id, conn)
     End Function
 
+    Public Property factura_linea_id As Integer
+
+    ''' <summary>Las gift cards emitidas por la línea de factura.</summary>
+    Public Shared Function FillListByFacturaLinea(factura_linea_id As Integer, conn As MySqlConnection) As List(Of gift_card)
+        Return FillListBy(Of gift_card)(conn, "factura_linea_id", factura_linea_id)
+    End Function
+
 End Class

@@ -33,4 +33,13 @@ Partial Public Class pago_cuenta
         End Set
     End Property
 
+    Public Property Pago As pago
+        Get
+            Return Ref(Of pago)(NameOf(pago_id))
+        End Get
+        Set(value As pago)
+            SetRef(NameOf(pago_id), value)
+        End Set
+    End Property
+
 End Class

@@ -204,4 +204,18 @@ Partial Public Class prefactura
         Return lst_PrefacturaLinea.Where(Function(l) l.EstadoFila <> TablaDB.ClsEntidadAbstract.EstadoFilaEnum.Borrado).ToList
     End Function
 
+    ''' <summary>El número de la prefactura con su prefijo de sucursal ("0001-00000023").</summary>
+    Public ReadOnly Property v_PrefijoNro As String
+        Get
+            If If(nro_prefactura, "").Contains("-") Then Return nro_prefactura
+            Return ClsVariablesSesion.Instancia.Sucursal.nro.ToString("0000") & "-" & Val(nro_prefactura).ToString("00000000")
+        End Get
+    End Property
+
+    ''' <summary>Las prefacturas anuladas o no, del cliente, la sucursal y el vendedor dados (0: cualquiera); soloPendientes deja las que no tienen factura.</summary>
+    Public Shared Function FillList(conn As MySqlConnection, anulada As Boolean, entidad_id As Integer, soloPendientes As Boolean, sucursal_id As Integer, usuario_id As Integer, p7 As Boolean) As List(Of prefactura)
+        Return FillListWhere(Of prefactura)(conn, "anulada = @p0 AND (@p1 = 0 OR entidad_id = @p1) AND (@p2 = 0 OR factura_id = 0) AND (@p3 = 0 OR sucursal_id = @p3) AND (@p4 = 0 OR usuario_id = @p4) ORDER BY id DESC",
+                                            anulada, entidad_id, If(soloPendientes, 1, 0), sucursal_id, usuario_id)
+    End Function
+
 End Class

@@ -33,4 +33,15 @@ Partial Public Class producto_cantidad
             pc.Update(conn, trn)
         End If
     End Sub
+    <TablaDB.NoColumna> Public Property v_factura_linea_nueva As Boolean
+    <TablaDB.NoColumna> Public Property v_prefactura_linea_nueva As Boolean
+    <TablaDB.NoColumna> Public Property v_orden_linea_id As Integer
+    <TablaDB.NoColumna> Public Property v_orden_linea_nueva As Boolean
+
+    ''' <summary>Las cantidades en depósito de los productos dados con al menos la cantidad pedida (0: todas).</summary>
+    Public Shared Function FillListByProductoIds(ids As List(Of Integer), conn As MySqlConnection, Optional cantidadMinima As Decimal = 0) As List(Of producto_cantidad)
+        If ids Is Nothing OrElse ids.Count = 0 Then Return New List(Of producto_cantidad)
+        Return FillListWhere(Of producto_cantidad)(conn, "producto_id IN (@p0) AND cantidad >= @p1 ORDER BY producto_id, deposito_id", ids, cantidadMinima)
+    End Function
+
 End Class

@@ -78,4 +78,13 @@ Partial Public Class servicio
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>Si el servicio es del tipo dado (el tipo puede listar varios separados por |).</summary>
+    Public Function vEsTipo(t As String) As Boolean
+        Return If(tipo, "").Split("|"c).Any(Function(x) String.Equals(x.Trim, t, StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    Public Function get_vEsTipo(t As String) As Boolean
+        Return vEsTipo(t)
+    End Function
+
 End Class
