@@ -1072,10 +1072,10 @@ CREATE TABLE `hoja_ruta_comprobante` (
 
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
   `cuenta_id` INT NOT NULL DEFAULT 0,
+  `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cuenta_id`)
@@ -1139,8 +1139,8 @@ CREATE TABLE `lista_precio` (
 
 CREATE TABLE `localidad` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `vIdWebAdic` INT NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
+  `vIdWebAdic` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2385,16 +2385,16 @@ CREATE TABLE `salutacion` (
 
 CREATE TABLE `salutacion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `cliente_id` INT NOT NULL DEFAULT 0,
+  `factura_id` INT NOT NULL DEFAULT 0,
   `salutacion_id` INT NOT NULL DEFAULT 0,
   `fecha_salutacion` DATETIME NULL,
   `vEnviado` TINYINT(1) NOT NULL DEFAULT 0,
-  `cliente_id` INT NOT NULL DEFAULT 0,
-  `factura_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`salutacion_id`),
   KEY (`cliente_id`),
-  KEY (`factura_id`)
+  KEY (`factura_id`),
+  KEY (`salutacion_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `salutacion_plantilla` (

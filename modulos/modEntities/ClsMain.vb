@@ -44,4 +44,15 @@ Public Class ClsMain
             End Using
         End Get
     End Property
+
+    ''' <summary>El primer día del mes de la fecha (de hoy, sin fecha).</summary>
+    Public Function FirstDay(Optional fecha As Date = Nothing) As Date
+        If fecha = Date.MinValue Then fecha = FechaHoy
+        Return New Date(fecha.Year, fecha.Month, 1)
+    End Function
+
+    ''' <summary>El último día del mes de la fecha (de hoy, sin fecha).</summary>
+    Public Function LastDay(Optional fecha As Date = Nothing) As Date
+        Return FirstDay(fecha).AddMonths(1).AddDays(-1)
+    End Function
 End Class

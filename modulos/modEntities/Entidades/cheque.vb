@@ -26,4 +26,9 @@ Partial Public Class cheque
     Public Property pertenece As String
     Public Property rechazado As String
     Public Property vencimiento As Date
+
+    ''' <summary>Los cheques que el cliente entregó en pago de sus comprobantes.</summary>
+    Public Shared Function FillListByEntidad(entidad_id As Integer, conn As MySqlConnection) As List(Of cheque)
+        Return FillListWhere(Of cheque)(conn, "id IN (SELECT cm.cheque_id FROM cheque_movimiento cm JOIN pago p ON p.id = cm.pago_id JOIN factura f ON f.id = p.factura_id WHERE f.entidad_id = @p0) ORDER BY id", entidad_id)
+    End Function
 End Class

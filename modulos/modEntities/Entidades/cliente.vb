@@ -165,4 +165,30 @@ Partial Public Class cliente
         Return FillListWhere(Of cliente)(conn, "id IN (@p0) ORDER BY id", ids)
     End Function
 
+    Public ReadOnly Property vBaja As Boolean
+        Get
+            Return baja
+        End Get
+    End Property
+
+    ''' <summary>Condición del cliente ante Ingresos Brutos, a la que se aplican las percepciones.</summary>
+    <TablaDB.NoColumna>
+    Public Property iibb As String
+        Get
+            Return getAdicional("iibb")
+        End Get
+        Set(value As String)
+            setAdicional("iibb", value)
+        End Set
+    End Property
+
+    Public Shared Function FillListByEntidadIdsCliente(ids As List(Of Integer), conn As MySqlConnection, incluirBajas As Boolean) As List(Of cliente)
+        Dim lst = FillListBy(Of cliente)(conn, "id", ids)
+        Return If(incluirBajas, lst, lst.FindAll(Function(c) Not c.baja))
+    End Function
+
+    ''' <summary>Los clientes del usuario de la tienda web.</summary>
+    Public Shared Function FillListByIdWeb(idWeb As Integer, conn As MySqlConnection) As List(Of cliente)
+        Return FillListBy(Of cliente)(conn, "id_web", idWeb)
+    End Function
 End Class

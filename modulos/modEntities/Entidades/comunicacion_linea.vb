@@ -17,4 +17,8 @@ Partial Public Class comunicacion_linea
             SetRef(NameOf(comunicacion_id), value)
         End Set
     End Property
+
+    Public Shared Function FillListByEntidad(entidadId As Integer, conn As MySqlConnection) As List(Of comunicacion_linea)
+        Return FillListBy(Of comunicacion_linea)(conn, "entidad_id", entidadId)
+    End Function
 End Class

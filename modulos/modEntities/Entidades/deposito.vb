@@ -29,4 +29,9 @@ Partial Public Class deposito
         End Get
     End Property
 
+    Public ReadOnly Property nro_deposito As Integer
+        Get
+            Return id
+        End Get
+    End Property
 End Class

@@ -13,4 +13,5 @@ Partial Public Class impuesto
         Return If(i Is Nothing, 0, i.cuenta_id)
     End Function
 
+    Public Property valor As Decimal
 End Class

@@ -4,4 +4,14 @@ Partial Public Class localidad
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property nombre As String
+
+    ''' <summary>El id de la localidad en la tienda web.</summary>
+    Public Property vIdWebAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("id_web")))
+        End Get
+        Set(value As Integer)
+            setAdicional("id_web", value)
+        End Set
+    End Property
 End Class

@@ -29,4 +29,12 @@ Partial Public Class parametro
                                     Optional acceso As ClsEnumerados.Acceso = ClsEnumerados.Acceso.Sistema, Optional modulo As String = "") As String
         Return GetValor(nombre, valorDefecto, descripcion, 0, acceso, modulo)
     End Function
+
+    ''' <summary>El valor guardado del parámetro, de la sucursal de la sesión o general; "" si no existe. No lo crea.</summary>
+    Public Shared Function GetValor(nombre As String, porSucursal As Boolean) As String
+        Dim p As New parametro
+        Dim sucursalId = If(porSucursal, ClsVariablesSesion.Instancia.Sucursal.id, 0)
+        If p.FillBy(ClsVariablesSesion.Instancia.getConn, "nombre", nombre, "sucursal_id", sucursalId) Then Return p.valor
+        Return ""
+    End Function
 End Class

@@ -73,4 +73,16 @@ Partial Public Class pedido
                                         sucursal_id, cliente_sucursal_id)
     End Function
 
+    ''' <summary>Los pedidos entre las fechas, de la sucursal, del vendedor y del cliente dados (0: todos), en los estados PENDIENTE y/o FACTURADO.</summary>
+    Public Shared Function FillListByFiltrer(desde As Date, hasta As Date, sucursal_id As Integer, vendedor_id As Integer, cliente_id As Integer, lstEstados As List(Of String)) As List(Of pedido)
+        Dim pendiente = lstEstados.Contains("PENDIENTE")
+        Dim facturado = lstEstados.Contains("FACTURADO")
+        If Not pendiente AndAlso Not facturado Then Return New List(Of pedido)
+        Dim where = "fechahora >= @p0 AND fechahora < @p1 AND (@p2 = 0 OR sucursal_id = @p2) AND (@p3 = 0 OR vendedor_id = @p3) AND " &
+                    "(@p4 = 0 OR cliente_sucursal_id IN (SELECT id FROM cliente_sucursal WHERE cliente_id = @p4))"
+        If pendiente Xor facturado Then
+            where &= If(pendiente, " AND NOT", " AND") & " EXISTS (SELECT 1 FROM pedido_linea l WHERE l.pedido_id = pedido.id AND l.factura_linea_id > 0)"
+        End If
+        Return FillListWhere(Of pedido)(Nothing, where & " ORDER BY fechahora, id", desde.Date, hasta.Date.AddDays(1), sucursal_id, vendedor_id, cliente_id)
+    End Function
 End Class

@@ -73,4 +73,77 @@ Partial Public Class pedido_linea
         End Set
     End Property
     Public Property factura_linea_id As Integer
+
+    ''' <summary>Cantidad por precio, menos la bonificación (precios con IVA).</summary>
+    Public ReadOnly Property v_SubTotal As Decimal
+        Get
+            Return cantidad * precio - bonificacion
+        End Get
+    End Property
+
+    ''' <summary>El IVA que contiene el importe bruto de la línea.</summary>
+    Public ReadOnly Property v_montoIvaPeso As Decimal
+        Get
+            Return Math.Round(cantidad * precio * iva / (100 + iva), 2)
+        End Get
+    End Property
+
+    ''' <summary>El IVA que contiene la bonificación de la línea.</summary>
+    Public ReadOnly Property v_iva_bonificacion As Decimal
+        Get
+            Return Math.Round(bonificacion * iva / (100 + iva), 2)
+        End Get
+    End Property
+
+    Public ReadOnly Property v_ProdCodigo As String
+        Get
+            Return If(producto_id > 0, Producto.cod_bar, "")
+        End Get
+    End Property
+
+    ''' <summary>La existencia del producto en los depósitos de la sucursal.</summary>
+    Public ReadOnly Property v_ProductoStock As Decimal
+        Get
+            If producto_id = 0 Then Return 0
+            Dim depIds = ClsEnumerados.Instancia.lst_DepositoSucursal.Select(Function(d) d.id).ToList
+            Return FillListBy(Of producto_cantidad)(Nothing, "producto_id", producto_id, "deposito_id", depIds).Sum(Function(pc) pc.cantidad)
+        End Get
+    End Property
+
+    ''' <summary>Línea de cambio (el cliente devuelve la mercadería y se le entrega otra igual).</summary>
+    <TablaDB.NoColumna>
+    Public Property vEsCambio As Boolean
+        Get
+            Return getAdicional("es_cambio") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("es_cambio", If(value, "1", "0"))
+        End Set
+    End Property
+
+    ''' <summary>Línea de promoción que solo lleva el descuento (precio 0) de una promoción FACTURA CLIENTE.</summary>
+    <TablaDB.NoColumna>
+    Public Property vEsLineaPromoFacturaCliente As Boolean
+        Get
+            Return getAdicional("promo_factura_cliente") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("promo_factura_cliente", If(value, "1", "0"))
+        End Set
+    End Property
+
+    ''' <summary>El producto al que corresponde una línea de promoción.</summary>
+    <TablaDB.NoColumna>
+    Public Property vProductoIdAdic As Integer
+        Get
+            Return CInt(Val(getAdicional("producto_id")))
+        End Get
+        Set(value As Integer)
+            setAdicional("producto_id", value)
+        End Set
+    End Property
+
+    ''' <summary>Cantidad elegida para quitar de la línea (no se guarda).</summary>
+    <TablaDB.NoColumna>
+    Public Property v_CantidadSeleccionada As Decimal
 End Class

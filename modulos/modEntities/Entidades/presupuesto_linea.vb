@@ -84,4 +84,10 @@ Partial Public Class presupuesto_linea
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>Precio por cantidad, menos el descuento de la línea.</summary>
+    Public ReadOnly Property vTotalLinea As Decimal
+        Get
+            Return cantidad * precio - descuento
+        End Get
+    End Property
 End Class

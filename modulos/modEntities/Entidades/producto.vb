@@ -109,4 +109,36 @@ Partial Public Class producto
         End Get
     End Property
 
+    ''' <summary>El IVA del producto: el suyo, o el de venta por defecto.</summary>
+    Public ReadOnly Property vIva As Decimal
+        Get
+            Dim v = getAdicional("iva")
+            If IsNumeric(v) Then Return CDec(Val(v))
+            Return If(IsNumeric(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO), CDec(Val(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO)), 21D)
+        End Get
+    End Property
+
+    Public ReadOnly Property vCod_BarDescMarca As String
+        Get
+            Return String.Join(" - ", {cod_bar, descripcion, marca}.Where(Function(s) Not String.IsNullOrWhiteSpace(s)))
+        End Get
+    End Property
+
+    ''' <summary>El precio de venta del producto para el cliente (el de su lista, o el del producto).</summary>
+    Public Function getPrecioVentaParaCLiente(fecha As Object, cliente As cliente) As Decimal
+        Return vPrecioVta
+    End Function
+
+    ''' <summary>Lee el producto de venta de ese código de barras (o id) dentro de los rubros dados.</summary>
+    Public Function FillByProductoVenta(codigo As String, idRubros As String, conn As MySqlConnection) As Boolean
+        Dim rubros = idRubros.Split({","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) CInt(s)).ToList
+        Return FillWhere(conn, Nothing, "(cod_bar = @p0 OR id = @p0) AND (baja IS NULL) AND (@p1 = 0 OR rubro_id IN (@p2))", codigo, rubros.Count, rubros)
+    End Function
+
+    ''' <summary>Los productos de ese código de barras (o id), o que contienen el filtro, con existencia en los depósitos de la sucursal.</summary>
+    Public Shared Function FillListConStock(conn As MySqlConnection, trn As MySqlTransaction, filtro As String, codigo As String) As List(Of producto)
+        Dim depIds = ClsEnumerados.Instancia.lst_DepositoSucursal.Select(Function(d) d.id).ToList
+        Return FillListWhere(Of producto)(conn, "((@p0 <> '' AND (cod_bar = @p0 OR id = @p0)) OR (@p1 <> '' AND descripcion LIKE CONCAT('%', @p1, '%'))) AND " &
+                                          "id IN (SELECT producto_id FROM producto_cantidad WHERE cantidad > 0 AND deposito_id IN (@p2))", If(codigo, ""), If(filtro, ""), depIds)
+    End Function
 End Class

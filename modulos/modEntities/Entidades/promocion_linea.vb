@@ -117,4 +117,30 @@ Partial Public Class promocion_linea
             setAdicional("quita_senia_nc", If(value, "1", "0"))
         End Set
     End Property
+
+    ''' <summary>Si la promoción se aplica a ese tipo de comprobante (aplicable: lista separada por comas).</summary>
+    Public Function vAplicableA(tipo As String) As Boolean
+        Return If(aplicable, "").Split(","c).Any(Function(a) a.Trim.Equals(tipo, StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    Public ReadOnly Property vDescripcionLarga As String
+        Get
+            Return descripcion & If(tipo = "PORCENTAJE", " (" & descuento.ToString("0.##") & "%)", " ($" & descuento.ToString("N2") & ")")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Las líneas de promociones automáticas aplicables al comprobante, vigentes para el producto (o sin producto), que alcanzan la
+    ''' cantidad desde; categorías, lista y entidad no filtran cuando la promoción no las nombra.
+    ''' </summary>
+    Public Shared Function getLstPromocionLinea(aplicable As String, producto As producto, lstClienteCategoriaId As Object, lista_precio_id As Integer,
+                                                cant As Decimal, Optional tope As Object = Nothing, Optional codigo As String = "", Optional entidad_id As Integer = 0) As List(Of promocion_linea)
+        Dim tipos = If(aplicable, "").Split(","c).Select(Function(a) a.Trim).ToList
+        Dim prodId = If(producto Is Nothing, 0, producto.id)
+        Return FillListAll(Of promocion_linea)(Nothing).FindAll(Function(pl) pl.vAutomaticaAdic AndAlso tipos.Any(Function(t) pl.vAplicableA(t)) AndAlso
+                                                                     (pl.producto_id = 0 OrElse pl.producto_id = prodId) AndAlso
+                                                                     (pl.entidad_id = 0 OrElse pl.entidad_id = entidad_id) AndAlso
+                                                                     (codigo = "" OrElse pl.codigo = codigo) AndAlso
+                                                                     (Val(pl.vPLCantCadaAdic) = 0 OrElse cant >= CDec(Val(pl.vPLCantCadaAdic))))
+    End Function
 End Class

@@ -46,4 +46,7 @@ Partial Public Class rubro
         Return Fill(id, conn)
     End Function
 
+    Public Shared Function GetListaIdRubros(lst As List(Of rubro)) As List(Of Integer)
+        Return lst.Select(Function(r) r.id).ToList
+    End Function
 End Class

@@ -54,4 +54,9 @@ Partial Public Class sucursal
 
     Public Property nro As Integer
 
+    Public ReadOnly Property v_EmpresaSucursal As String
+        Get
+            Return Empresa.nombre & " - " & nombre
+        End Get
+    End Property
 End Class

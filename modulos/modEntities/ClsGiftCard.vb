@@ -1,20 +1,5 @@
 Imports MySql.Data.MySqlClient
 
-' Miembros que usan ClsFacturaVta y ClsVentaContable.
-
-Partial Public Class ClsMain
-End Class
-
-Partial Public Class parametro
-    ''' <summary>El valor guardado del parámetro, de la sucursal de la sesión o general; "" si no existe. No lo crea.</summary>
-    Public Shared Function GetValor(nombre As String, porSucursal As Boolean) As String
-        Dim p As New parametro
-        Dim sucursalId = If(porSucursal, ClsVariablesSesion.Instancia.Sucursal.id, 0)
-        If p.FillBy(ClsVariablesSesion.Instancia.getConn, "nombre", nombre, "sucursal_id", sucursalId) Then Return p.valor
-        Return ""
-    End Function
-End Class
-
 ''' <summary>Configuración de las gift cards: si se emiten y con qué servicio se venden.</summary>
 Partial Public Class ClsGiftCard
     ''' <summary>Las gift cards están activas cuando el parámetro "GIFT CARD ACTIVO" vale 1.</summary>
