@@ -430,6 +430,7 @@ CREATE TABLE `comunicacion_cat` (
 
 CREATE TABLE `comunicacion_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1446,6 +1447,7 @@ CREATE TABLE `orden_producto_stk` (
   `producto_stk_id` INT NOT NULL DEFAULT 0,
   `promocion_linea_id` INT NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
+  `anulado` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_id`),

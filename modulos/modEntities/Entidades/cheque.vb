@@ -31,4 +31,28 @@ Partial Public Class cheque
     Public Shared Function FillListByEntidad(entidad_id As Integer, conn As MySqlConnection) As List(Of cheque)
         Return FillListWhere(Of cheque)(conn, "id IN (SELECT cm.cheque_id FROM cheque_movimiento cm JOIN pago p ON p.id = cm.pago_id JOIN factura f ON f.id = p.factura_id WHERE f.entidad_id = @p0) ORDER BY id", entidad_id)
     End Function
+    ''' <summary>Si el cheque ya tiene sus datos (número, banco y vencimiento).</summary>
+    Public ReadOnly Property vDatosCargados As Boolean
+        Get
+            Return nro_cheque > 0 AndAlso If(banco, "").Trim <> "" AndAlso vencimiento <> Date.MinValue
+        End Get
+    End Property
+
+    ''' <summary>El último movimiento del cheque en la sucursal de la sesión (se puede fijar).</summary>
+    <TablaDB.NoColumna>
+    Public Property v_UltimoMovimientoSuc As cheque_movimiento
+        Get
+            Return Cache(Function() lstChequeMovimiento.OrderByDescending(Function(x) x.fechahora).FirstOrDefault(Function(x) x.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id))
+        End Get
+        Set(value As cheque_movimiento)
+            SetCache(value)
+        End Set
+    End Property
+
+    Public ReadOnly Property vDetalle As String
+        Get
+            Return "Cheque Nro " & nro_cheque & " - " & banco & " - Vto " & vencimiento.ToShortDateString & " - $ " & importe.ToString("0.00")
+        End Get
+    End Property
+
 End Class

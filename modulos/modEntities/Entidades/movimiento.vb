@@ -31,4 +31,13 @@ Partial Public Class movimiento
         Update(conn, trn)
     End Sub
 
+    Public Property Deposito As deposito
+        Get
+            Return Ref(Of deposito)(NameOf(deposito_id))
+        End Get
+        Set(value As deposito)
+            SetRef(NameOf(deposito_id), value)
+        End Set
+    End Property
+
 End Class

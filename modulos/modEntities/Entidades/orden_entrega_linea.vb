@@ -74,4 +74,10 @@ Partial Public Class orden_entrega_linea
             Return If(anulada, 0D, cantidad - cantidad_entregada)
         End Get
     End Property
+    Public ReadOnly Property vEstaAnulada As Boolean
+        Get
+            Return anulada
+        End Get
+    End Property
+
 End Class

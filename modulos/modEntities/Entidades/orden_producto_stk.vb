@@ -25,4 +25,19 @@ Partial Public Class orden_producto_stk
     Public Property producto_stk_id As Integer
     Public Property promocion_linea_id As Integer
     Public Property tipo As String
+    Public Property anulado As Integer
+
+    Public ReadOnly Property vAnulado As Boolean
+        Get
+            Return anulado <> 0
+        End Get
+    End Property
+
+    ''' <summary>La cantidad por el precio de la línea de presupuesto.</summary>
+    Public ReadOnly Property vSubTotal As Decimal
+        Get
+            Return cantidad * PresupuestoLinea.precio
+        End Get
+    End Property
+
 End Class

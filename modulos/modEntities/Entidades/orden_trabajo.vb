@@ -33,4 +33,10 @@ Partial Public Class orden_trabajo
     End Property
     Public Property anulado As Integer
     Public Property promocion_linea_cliente_id As Integer
+    Public ReadOnly Property vAnulado As Boolean
+        Get
+            Return anulado <> 0
+        End Get
+    End Property
+
 End Class

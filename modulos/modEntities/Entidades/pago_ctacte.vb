@@ -22,4 +22,9 @@ Partial Public Class pago_ctacte
         Return importe - Math.Round(importe / cuotas, 2, MidpointRounding.AwayFromZero) * (cuotas - 1)
     End Function
 
+    ''' <summary>El interés en pesos, a la cotización de la moneda del pago.</summary>
+    Public Function vInteresPeso() As Decimal
+        Return If(Pago.moneda_id = 0, interes, Pago.Moneda.Cotizar(interes))
+    End Function
+
 End Class

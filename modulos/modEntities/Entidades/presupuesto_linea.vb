@@ -90,4 +90,11 @@ Partial Public Class presupuesto_linea
             Return cantidad * precio - descuento
         End Get
     End Property
+    ''' <summary>El código de barras del producto de la línea ("" si no es de producto).</summary>
+    Public ReadOnly Property v_Codigo As String
+        Get
+            Return If(producto_id > 0, Producto.cod_bar, "")
+        End Get
+    End Property
+
 End Class

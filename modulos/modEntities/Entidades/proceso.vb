@@ -88,4 +88,11 @@ Partial Public Class proceso
         End Get
     End Property
 
+    ''' <summary>Guarda el proceso con la fecha y hora actuales (y la fecha de operación de hoy si no tiene); devuelve su id.</summary>
+    Public Function InsertConFecha(conn As MySqlConnection, trn As MySqlTransaction) As Integer
+        fechahora = ClsVariablesSesion.Instancia.FechaHora
+        If fecha_operacion = Date.MinValue Then fecha_operacion = ClsVariablesSesion.Instancia.FechaHoy
+        Return Insert(conn, trn)
+    End Function
+
 End Class

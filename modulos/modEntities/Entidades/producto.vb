@@ -141,4 +141,10 @@ Partial Public Class producto
         Return FillListWhere(Of producto)(conn, "((@p0 <> '' AND (cod_bar = @p0 OR id = @p0)) OR (@p1 <> '' AND descripcion LIKE CONCAT('%', @p1, '%'))) AND " &
                                           "id IN (SELECT producto_id FROM producto_cantidad WHERE cantidad > 0 AND deposito_id IN (@p2))", If(codigo, ""), If(filtro, ""), depIds)
     End Function
+    ''' <summary>El precio de venta para el cliente: el cálculo PRECIO VENTA propio de la empresa de la sesión, o el precio de venta del producto.</summary>
+    Public Function ObtenerPrecioVtaCliente(lst As List(Of producto_calculo), cli As cliente) As Decimal
+        Dim p = producto_calculo.Obtener(If(lst, New List(Of producto_calculo)).FindAll(Function(x) x.empresa_id = ClsVariablesSesion.Instancia.Empresa.id), "PRECIO VENTA", 0)
+        Return If(p <> 0, p, precio_vta)
+    End Function
+
 End Class
