@@ -732,7 +732,6 @@ CREATE TABLE `factura` (
   `fiscal_lote_linea_id` INT NOT NULL DEFAULT 0,
   `devengamiento_proceso_id` INT NOT NULL DEFAULT 0,
   `AyNentidad` VARCHAR(255) NULL,
-  `JsonFactura` TEXT NULL,
   `ProcesoAnulacion` VARCHAR(255) NULL,
   `ProveedorOrdenBeneficio` VARCHAR(255) NULL,
   `Tipo` VARCHAR(255) NULL,
@@ -751,7 +750,6 @@ CREATE TABLE `factura` (
   `json` TEXT NULL,
   `marcado` TINYINT(1) NOT NULL DEFAULT 0,
   `np_id_auxiliar` VARCHAR(255) NULL,
-  `nplstGarantesContratoCtaCte` VARCHAR(255) NULL,
   `nro_factura` VARCHAR(255) NULL,
   `observacion` TEXT NULL,
   `pagado` TINYINT(1) NOT NULL DEFAULT 0,
@@ -1300,6 +1298,7 @@ CREATE TABLE `movimiento_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
+  `efecto` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1448,6 +1447,8 @@ CREATE TABLE `orden_producto_stk` (
   `promocion_linea_id` INT NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
   `anulado` INT NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
+  `bonificacion` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_id`),
@@ -1720,7 +1721,6 @@ CREATE TABLE `precheque` (
 
 CREATE TABLE `prefactura` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `JsonPreFactura` TEXT NULL,
   `anulada` TINYINT(1) NOT NULL DEFAULT 0,
   `baja` DATETIME NULL,
   `comunicacion_linea_id` INT NOT NULL DEFAULT 0,
@@ -1729,7 +1729,6 @@ CREATE TABLE `prefactura` (
   `factura_id` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
   `json` TEXT NULL,
-  `nplstGarantesContratoCtaCte` VARCHAR(255) NULL,
   `nro_prefactura` VARCHAR(255) NULL,
   `observaciones` TEXT NULL,
   `pto_vta_id` INT NOT NULL DEFAULT 0,
@@ -2385,6 +2384,13 @@ CREATE TABLE `salutacion` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `salutacion_categoria` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `salutacion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cliente_id` INT NOT NULL DEFAULT 0,
@@ -2402,8 +2408,10 @@ CREATE TABLE `salutacion_linea` (
 CREATE TABLE `salutacion_plantilla` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
+  `salutacion_categoria_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`salutacion_categoria_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `sector` (

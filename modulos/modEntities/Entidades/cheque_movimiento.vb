@@ -29,4 +29,13 @@ Partial Public Class cheque_movimiento
     Public Property pago_prov_id As Integer
     Public Property factura_linea_id As Integer
 
+    Public Property Movimiento_estado As movimiento_estado
+        Get
+            Return Ref(Of movimiento_estado)(NameOf(movimiento_estado_id))
+        End Get
+        Set(value As movimiento_estado)
+            SetRef(NameOf(movimiento_estado_id), value)
+        End Set
+    End Property
+
 End Class

@@ -21,4 +21,13 @@ Partial Public Class comunicacion_linea
     Public Shared Function FillListByEntidad(entidadId As Integer, conn As MySqlConnection) As List(Of comunicacion_linea)
         Return FillListBy(Of comunicacion_linea)(conn, "entidad_id", entidadId)
     End Function
+    Public Property lst_Tarea As List(Of tarea)
+        Get
+            Return RefList(Of tarea)("comunicacion_linea_id")
+        End Get
+        Set(value As List(Of tarea))
+            SetCache(value)
+        End Set
+    End Property
+
 End Class

@@ -69,7 +69,6 @@ Partial Public Class factura
             SetRef(NameOf(fiscal_lote_linea_id), value)
         End Set
     End Property
-    Public Property JsonFactura As String
     Public Property Prefactura As prefactura
         Get
             Return Ref(Of prefactura)(NameOf(prefactura_id))
@@ -133,7 +132,44 @@ Partial Public Class factura
     Public Property fe_response As String
     Public Property fecha As Date
     Public Property id_web As String
+    Private _json As String = ""
+    ''' <summary>Datos adicionales en JSON (ver JsonFactura); al cambiar, se vuelven a leer.</summary>
     Public Property json As String
+        Get
+            Return _json
+        End Get
+        Set(value As String)
+            _json = value
+            SetCache(Nothing, NameOf(JsonFactura))
+            SetCache(Nothing, NameOf(nplstGarantesContratoCtaCte))
+        End Set
+    End Property
+
+    <TablaDB.NoColumna>
+    Public Property JsonFactura As DatosJsonComprobante
+        Get
+            Return Cache(Function() DatosJsonComprobante.Leer(_json))
+        End Get
+        Set(value As DatosJsonComprobante)
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>Los garantes del contrato en cuenta corriente guardados en el json; asignarle Nothing hace que se vuelvan a leer.</summary>
+    <TablaDB.NoColumna>
+    Public Property nplstGarantesContratoCtaCte As List(Of entidad)
+        Get
+            Return Cache(Function() JsonFactura.Garantes)
+        End Get
+        Set(value As List(Of entidad))
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>Pasa los datos de JsonFactura a la columna json.</summary>
+    Public Sub ConvertJsonToString()
+        _json = Newtonsoft.Json.JsonConvert.SerializeObject(JsonFactura)
+    End Sub
     Public Property lstHojaRutaComprobante As List(Of hoja_ruta_comprobante)
         Get
             Return RefList(Of hoja_ruta_comprobante)("factura_id")
@@ -208,7 +244,6 @@ Partial Public Class factura
     End Property
     Public Property marcado As Boolean
     Public Property np_id_auxiliar As String
-    Public Property nplstGarantesContratoCtaCte As String
     Public Property nro_factura As String
     Public Property observacion As String
     Public Property pagado As Boolean

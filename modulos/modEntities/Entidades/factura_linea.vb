@@ -642,4 +642,11 @@ Partial Public Class factura_linea
         Return FillListBy(Of factura_linea)(Nothing, "presupuesto_linea_id", ids)
     End Function
 
+    ''' <summary>El código y la descripción de la línea.</summary>
+    Public ReadOnly Property vDescripcionCompleta As String
+        Get
+            Return If(String.IsNullOrEmpty(cod_bar), descripcion, cod_bar & " - " & descripcion)
+        End Get
+    End Property
+
 End Class

@@ -21,4 +21,10 @@ Partial Public Class foto
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>Las fotos de los productos dados (la fecha no filtra: las fotos no la guardan).</summary>
+    Public Shared Function FillListByProductoIds(ids As List(Of Integer), conn As MySqlConnection, desde As Date) As List(Of foto)
+        If ids Is Nothing OrElse ids.Count = 0 Then Return New List(Of foto)
+        Return FillListBy(Of foto)(conn, "producto_id", ids)
+    End Function
+
 End Class

@@ -14,4 +14,6 @@ Partial Public Class movimiento_estado
         e = New movimiento_estado With {.nombre = nombre, .tipo = tipo}
         Return e.Insert(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
     End Function
+    Public Property efecto As String
+
 End Class

@@ -40,4 +40,15 @@ Partial Public Class orden_producto_stk
         End Get
     End Property
 
+    Public Property descripcion As String
+    Public Property bonificacion As Decimal
+    Public Property Producto_stk As producto_stk
+        Get
+            Return Ref(Of producto_stk)(NameOf(producto_stk_id))
+        End Get
+        Set(value As producto_stk)
+            SetRef(NameOf(producto_stk_id), value)
+        End Set
+    End Property
+
 End Class

@@ -27,4 +27,9 @@ Partial Public Class pago_ctacte
         Return If(Pago.moneda_id = 0, interes, Pago.Moneda.Cotizar(interes))
     End Function
 
+    Public Shared Function FillListByPagoIds(ids As List(Of Integer), conn As MySqlConnection) As List(Of pago_ctacte)
+        If ids Is Nothing OrElse ids.Count = 0 Then Return New List(Of pago_ctacte)
+        Return FillListBy(Of pago_ctacte)(conn, "pago_id", ids)
+    End Function
+
 End Class

@@ -87,4 +87,11 @@ Partial Public Class pago_tarjeta
     Public Property tarjeta_promocion_id As Integer
     Public Property tope_cliente As String
     Public Property vencimiento As Date
+    ''' <summary>El cupón y su lote ("cupón/lote").</summary>
+    Public ReadOnly Property v_cuponLote As String
+        Get
+            Return cupon & "/" & lote
+        End Get
+    End Property
+
 End Class

@@ -35,7 +35,6 @@ Partial Public Class prefactura
             SetRef(NameOf(factura_id), value)
         End Set
     End Property
-    Public Property JsonPreFactura As String
     Public Property Sucursal As sucursal
         Get
             Return Ref(Of sucursal)(NameOf(sucursal_id))
@@ -59,7 +58,44 @@ Partial Public Class prefactura
     Public Property entidad_id As Integer
     Public Property factura_id As Integer
     Public Property fecha As Date
+    Private _json As String = ""
+    ''' <summary>Datos adicionales en JSON (ver JsonPreFactura); al cambiar, se vuelven a leer.</summary>
     Public Property json As String
+        Get
+            Return _json
+        End Get
+        Set(value As String)
+            _json = value
+            SetCache(Nothing, NameOf(JsonPreFactura))
+            SetCache(Nothing, NameOf(nplstGarantesContratoCtaCte))
+        End Set
+    End Property
+
+    <TablaDB.NoColumna>
+    Public Property JsonPreFactura As DatosJsonComprobante
+        Get
+            Return Cache(Function() DatosJsonComprobante.Leer(_json))
+        End Get
+        Set(value As DatosJsonComprobante)
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>Los garantes del contrato en cuenta corriente guardados en el json; asignarle Nothing hace que se vuelvan a leer.</summary>
+    <TablaDB.NoColumna>
+    Public Property nplstGarantesContratoCtaCte As List(Of entidad)
+        Get
+            Return Cache(Function() JsonPreFactura.Garantes)
+        End Get
+        Set(value As List(Of entidad))
+            SetCache(value)
+        End Set
+    End Property
+
+    ''' <summary>Pasa los datos de JsonPreFactura a la columna json.</summary>
+    Public Sub ConvertJsonToString()
+        _json = Newtonsoft.Json.JsonConvert.SerializeObject(JsonPreFactura)
+    End Sub
     Public Property lstMovimiento As List(Of movimiento)
         Get
             Return RefList(Of movimiento)("prefactura_id")
@@ -92,7 +128,6 @@ Partial Public Class prefactura
             SetCache(value)
         End Set
     End Property
-    Public Property nplstGarantesContratoCtaCte As String
     Public Property nro_prefactura As String
     Public Property observaciones As String
     Public Property pto_vta_id As Integer

@@ -102,4 +102,10 @@ Partial Public Class producto_stk
                                               producto_id, deposito_id, ex).FirstOrDefault
     End Function
 
+    Public ReadOnly Property v_deposito_id As Integer
+        Get
+            Return deposito_id
+        End Get
+    End Property
+
 End Class
