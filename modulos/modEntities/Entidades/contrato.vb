@@ -100,4 +100,56 @@ Partial Public Class contrato
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>Si el contrato está dado de baja (fecha de baja cumplida).</summary>
+    Public ReadOnly Property vBaja As Boolean
+        Get
+            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= ClsVariablesSesion.Instancia.FechaHoy
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Los contratos activos (sin baja cumplida), conciliados o no (Nothing: ambos), del cliente y la sucursal (0: cualquiera),
+    ''' iniciados entre las fechas (Date.MinValue: sin límite).
+    ''' </summary>
+    Public Shared Function FillListByActivos(conn As MySqlConnection, Optional conciliado As Boolean? = Nothing, Optional entidad_id As Integer = 0, Optional sucursal_id As Integer = 0,
+                                             Optional desde As Date = Nothing, Optional hasta As Date = Nothing) As List(Of contrato)
+        Return FillListWhere(Of contrato)(conn, "(fecha_baja IS NULL OR fecha_baja > @p0) AND (@p1 < 0 OR conciliado = @p1) AND (@p2 = 0 OR cliente_id = @p2) AND (@p3 = 0 OR sucursal_id = @p3)" &
+                                          " AND (@p4 = @p6 OR fecha_inicio >= @p4) AND (@p5 = @p6 OR fecha_inicio < @p5) ORDER BY id",
+                                          ClsVariablesSesion.Instancia.FechaHoy, If(conciliado.HasValue, If(conciliado.Value, 1, 0), -1), entidad_id, sucursal_id,
+                                          desde.Date, If(hasta = Date.MinValue, hasta, hasta.Date.AddDays(1)), Date.MinValue)
+    End Function
+
+    ''' <summary>Los contratos del cliente (0: todos) iniciados entre las fechas.</summary>
+    Public Shared Function FillListByFilterClienteFecha(conn As MySqlConnection, cliente_id As Integer, desde As Date, hasta As Date) As List(Of contrato)
+        Return FillListWhere(Of contrato)(conn, "(@p0 = 0 OR cliente_id = @p0) AND fecha_inicio >= @p1 AND fecha_inicio < @p2 ORDER BY fecha_inicio, id", cliente_id, desde.Date, hasta.Date.AddDays(1))
+    End Function
+
+    ''' <summary>Los contratos cuya baja cae entre hoy y los días dados.</summary>
+    Public Shared Function FillListByProximosAVencer(conn As MySqlConnection, dias As Integer) As List(Of contrato)
+        Dim hoy = ClsVariablesSesion.Instancia.FechaHoy
+        Return FillListWhere(Of contrato)(conn, "fecha_baja >= @p0 AND fecha_baja <= @p1 ORDER BY fecha_baja, id", hoy, hoy.AddDays(dias))
+    End Function
+
+    ''' <summary>Los contratos con la baja ya cumplida.</summary>
+    Public Shared Function FillListByVencidos(conn As MySqlConnection) As List(Of contrato)
+        Return FillListWhere(Of contrato)(conn, "fecha_baja IS NOT NULL AND fecha_baja < @p0 ORDER BY fecha_baja, id", ClsVariablesSesion.Instancia.FechaHoy)
+    End Function
+
+    ''' <summary>Deja cargados en los contratos sus servicios (leídos juntos). Los demás parámetros no se usan.</summary>
+    Public Shared Function CargarRelaciones(contratos As List(Of contrato), Optional p2 As Object = Nothing, Optional p3 As Object = Nothing, Optional p4 As Object = Nothing, Optional p5 As Object = Nothing) As List(Of contrato)
+        If contratos Is Nothing OrElse contratos.Count = 0 Then Return contratos
+        Dim servicios = FillListBy(Of contrato_servicio)(ClsVariablesSesion.Instancia.getConn, "contrato_id", contratos.Select(Function(c) c.id).Distinct.ToList).ToLookup(Function(s) s.contrato_id)
+        For Each c In contratos
+            c.lstContratoServicio = servicios(c.id).ToList
+        Next
+        Return contratos
+    End Function
+
+    ''' <summary>El número siguiente de contrato de la sucursal y el punto de venta.</summary>
+    Public Function ReturnLastNro(sucursal_id As Integer, pto_vta_id As Integer) As Integer
+        Using cmd = Comando("SELECT COALESCE(MAX(numero), 0) FROM contrato WHERE sucursal_id = @p0 AND pto_vta_id = @p1", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {sucursal_id, pto_vta_id})
+            Return CInt(cmd.ExecuteScalar) + 1
+        End Using
+    End Function
+
 End Class
