@@ -144,8 +144,10 @@ CREATE TABLE `cheque` (
   `pertenece` VARCHAR(255) NULL,
   `rechazado` VARCHAR(255) NULL,
   `vencimiento` DATETIME NULL,
+  `banco_sucursal_cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`banco_sucursal_cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `cheque_movimiento` (
@@ -1140,8 +1142,10 @@ CREATE TABLE `localidad` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
   `vIdWebAdic` INT NOT NULL DEFAULT 0,
+  `provincia_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`provincia_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `log` (
@@ -1449,6 +1453,7 @@ CREATE TABLE `orden_producto_stk` (
   `anulado` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `bonificacion` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `precio_pactado` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_id`),
@@ -1669,10 +1674,12 @@ CREATE TABLE `percepcion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `rubro_id` INT NOT NULL DEFAULT 0,
   `impuesto_id` INT NOT NULL DEFAULT 0,
+  `provincia_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`rubro_id`),
-  KEY (`impuesto_id`)
+  KEY (`impuesto_id`),
+  KEY (`provincia_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `permiso` (
@@ -2483,8 +2490,10 @@ CREATE TABLE `tarea` (
 CREATE TABLE `tarjeta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `tarjeta_banco` (

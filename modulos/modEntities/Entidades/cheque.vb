@@ -55,4 +55,14 @@ Partial Public Class cheque
         End Get
     End Property
 
+    Public Property banco_sucursal_cuenta_id As Integer
+    Public Property Banco_Sucursal_Cuenta As banco_sucursal_cuenta
+        Get
+            Return Ref(Of banco_sucursal_cuenta)(NameOf(banco_sucursal_cuenta_id))
+        End Get
+        Set(value As banco_sucursal_cuenta)
+            SetRef(NameOf(banco_sucursal_cuenta_id), value)
+        End Set
+    End Property
+
 End Class

@@ -108,4 +108,10 @@ Partial Public Class entidad
         Return FillListBy(Of entidad)(conn, "id", ids)
     End Function
 
+    ''' <summary>La entidad de apellido dado que es cliente de la categoría dada (0 o Nothing: cualquiera); Nothing si no hay.</summary>
+    Public Shared Function FillByApeyNom(apellido As String, cliente_categoria_id As Integer?) As entidad
+        Return FillListWhere(Of entidad)(ClsVariablesSesion.Instancia.getConn, "apellido = @p0 AND (@p1 = 0 OR id IN (SELECT cc.cliente_id FROM cliente_cliente_cat cc WHERE cc.cliente_categoria_id = @p1)) ORDER BY id",
+                                         apellido, cliente_categoria_id.GetValueOrDefault).FirstOrDefault
+    End Function
+
 End Class

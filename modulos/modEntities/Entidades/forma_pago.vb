@@ -50,4 +50,9 @@ Partial Public Class forma_pago
         End Set
     End Property
 
+    ''' <summary>La lista sin las formas de pago de tipo INCOBRABLE.</summary>
+    Public Shared Function ExcluirIncobrable(lst As List(Of forma_pago)) As List(Of forma_pago)
+        Return lst.Where(Function(f) Not String.Equals(If(f.tipo, "").Trim, "INCOBRABLE", StringComparison.OrdinalIgnoreCase)).ToList
+    End Function
+
 End Class

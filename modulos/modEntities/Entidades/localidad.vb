@@ -14,4 +14,6 @@ Partial Public Class localidad
             setAdicional("id_web", value)
         End Set
     End Property
+    Public Property provincia_id As Integer
+
 End Class

@@ -51,4 +51,6 @@ Partial Public Class orden_producto_stk
         End Set
     End Property
 
+    Public Property precio_pactado As Decimal
+
 End Class

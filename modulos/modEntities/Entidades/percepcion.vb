@@ -22,4 +22,17 @@ Partial Public Class percepcion
             SetRef(NameOf(impuesto_id), value)
         End Set
     End Property
+    Public Property provincia_id As Integer
+
+    ''' <summary>Si la percepción aplica a comprobantes que no son facturas A (adicional pa_no_facturada = 1).</summary>
+    <TablaDB.NoColumna>
+    Public Property vPaNoFacturada As Boolean
+        Get
+            Return getAdicional("pa_no_facturada") = "1"
+        End Get
+        Set(value As Boolean)
+            setAdicional("pa_no_facturada", If(value, "1", "0"))
+        End Set
+    End Property
+
 End Class

@@ -5,4 +5,6 @@ Partial Public Class tarjeta
 
     Public Property nombre As String
 
+    Public Property cuenta_id As Integer
+
 End Class
