@@ -27,4 +27,7 @@ Partial Public Class foto
         Return FillListBy(Of foto)(conn, "producto_id", ids)
     End Function
 
+    ''' <summary>El archivo (PDF...) por guardar en la foto.</summary>
+    <TablaDB.NoColumna> Public Property vArchivoAGuardar As Byte()
+
 End Class

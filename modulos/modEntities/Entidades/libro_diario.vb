@@ -152,4 +152,9 @@ Partial Public Class libro_diario
         Next
     End Sub
 
+    ''' <summary>Guarda todas las líneas del asiento (como AsientoContable).</summary>
+    Public Shared Sub AsientoContableTodo(lineas As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
+        AsientoContable(lineas, conn, trn)
+    End Sub
+
 End Class

@@ -12,4 +12,8 @@ Partial Public Class orden_entrega_retiro_linea
             SetRef(NameOf(orden_entrega_linea_id), value)
         End Set
     End Property
+    Public Shared Function FillListByOrden_entrega_linea(orden_entrega_linea_id As Integer, conn As MySqlConnection) As List(Of orden_entrega_retiro_linea)
+        Return FillListBy(Of orden_entrega_retiro_linea)(conn, "orden_entrega_linea_id", orden_entrega_linea_id)
+    End Function
+
 End Class

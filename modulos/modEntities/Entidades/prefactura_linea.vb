@@ -124,4 +124,11 @@ Partial Public Class prefactura_linea
         End Get
     End Property
 
+    ''' <summary>Si es una línea de producto que viene de una orden.</summary>
+    Public ReadOnly Property vProductoTieneOrdenAsociada As Boolean
+        Get
+            Return (producto_id > 0 OrElse producto_stk_id > 0) AndAlso orden_id > 0
+        End Get
+    End Property
+
 End Class
