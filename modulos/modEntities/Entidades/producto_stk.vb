@@ -108,4 +108,20 @@ Partial Public Class producto_stk
         End Get
     End Property
 
+    ''' <summary>
+    ''' Las unidades de stock de los productos dados (vacía: todos) y del producto (0: cualquiera), en un depósito si enDeposito,
+    ''' de la sucursal y el depósito (0: cualquiera), sin vender si soloSinVender, en depósitos cuyo sector es del tipo dado ("": cualquiera).
+    ''' Los demás parámetros no filtran.
+    ''' </summary>
+    Public Shared Function FillListByParameters(enDeposito As Boolean, producto_ids As List(Of Integer), p3 As String, sucursal_id As Integer, p5 As Integer, deposito_id As Integer,
+                                                soloSinVender As Boolean, p8 As Integer, p9 As String, p10 As Boolean, p11 As Boolean, p12 As Object, tipoSector As String,
+                                                producto_id As Integer, p15 As Integer, p16 As Object, p17 As Boolean, p18 As Object, p19 As Boolean, p20 As Object,
+                                                p21 As Date, p22 As Date, p23 As Boolean, p24 As Integer, p25 As Decimal, p26 As Object, p27 As Object) As List(Of producto_stk)
+        Dim ids = If(producto_ids, New List(Of Integer)).ToList
+        Return FillListWhere(Of producto_stk)(ClsVariablesSesion.Instancia.getConn,
+            "(@p0 = 0 OR producto_id IN (@p1)) AND (@p2 = 0 OR producto_id = @p2) AND (@p3 = 0 OR deposito_id > 0) AND (@p4 = 0 OR deposito_id = @p4) AND (@p5 = 0 OR vendido = 0)" &
+            " AND (@p6 = 0 OR deposito_id IN (SELECT d.id FROM deposito d WHERE d.sucursal_id = @p6)) AND (@p7 = '' OR deposito_id IN (SELECT d.id FROM deposito d INNER JOIN sector s ON s.id = d.sector_id WHERE s.tipo = @p7)) ORDER BY id",
+            ids.Count, If(ids.Count = 0, New List(Of Integer) From {0}, ids), producto_id, If(enDeposito, 1, 0), deposito_id, If(soloSinVender, 1, 0), sucursal_id, If(tipoSector, ""))
+    End Function
+
 End Class
