@@ -157,4 +157,16 @@ Partial Public Class libro_diario
         AsientoContable(lineas, conn, trn)
     End Sub
 
+    Public ReadOnly Property vEntidadAyN As String
+        Get
+            Return Entidad.ApeyNom
+        End Get
+    End Property
+
+    Public ReadOnly Property vVencimiento As Date
+        Get
+            Return vencimiento
+        End Get
+    End Property
+
 End Class

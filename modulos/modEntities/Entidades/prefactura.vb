@@ -253,4 +253,11 @@ Partial Public Class prefactura
                                             anulada, entidad_id, If(soloPendientes, 1, 0), sucursal_id, usuario_id)
     End Function
 
+    ''' <summary>Las unidades de stock de las líneas no borradas.</summary>
+    Public ReadOnly Property lst_Productos_stk As List(Of producto_stk)
+        Get
+            Return lst_PrefacturaLinea.Where(Function(l) l.EstadoFila <> "D" AndAlso l.producto_stk_id > 0).Select(Function(l) l.Producto_stk).ToList
+        End Get
+    End Property
+
 End Class

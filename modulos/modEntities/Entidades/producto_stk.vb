@@ -124,4 +124,10 @@ Partial Public Class producto_stk
             ids.Count, If(ids.Count = 0, New List(Of Integer) From {0}, ids), producto_id, If(enDeposito, 1, 0), deposito_id, If(soloSinVender, 1, 0), sucursal_id, If(tipoSector, ""))
     End Function
 
+    Public ReadOnly Property vCodDesc As String
+        Get
+            Return Producto.vCodDesc & If(String.IsNullOrEmpty(serie), "", " (" & serie & ")")
+        End Get
+    End Property
+
 End Class
