@@ -11,6 +11,7 @@ CREATE TABLE `afip_tablas` (
 
 CREATE TABLE `banco` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -419,9 +420,14 @@ CREATE TABLE `comision_sucursal` (
 CREATE TABLE `comunicacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `comunicacion_estado_id` INT NOT NULL DEFAULT 0,
+  `comunicacion_cat_id` INT NOT NULL DEFAULT 0,
+  `entidad_id` INT NOT NULL DEFAULT 0,
+  `fecha_hora` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`comunicacion_estado_id`)
+  KEY (`comunicacion_estado_id`),
+  KEY (`comunicacion_cat_id`),
+  KEY (`entidad_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `comunicacion_cat` (

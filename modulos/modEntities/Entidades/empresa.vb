@@ -9,4 +9,13 @@ Partial Public Class empresa
     Public Property razonsocial As String
     Public Property nombre As String
 
+    Public Property Sucursales As List(Of sucursal)
+        Get
+            Return RefList(Of sucursal)("empresa_id")
+        End Get
+        Set(value As List(Of sucursal))
+            SetCache(value)
+        End Set
+    End Property
+
 End Class
