@@ -25,4 +25,32 @@ Partial Public Class orden_producto_stk
     Public Property producto_stk_id As Integer
     Public Property promocion_linea_id As Integer
     Public Property tipo As String
+    Public Property anulado As Integer
+
+    Public ReadOnly Property vAnulado As Boolean
+        Get
+            Return anulado <> 0
+        End Get
+    End Property
+
+    ''' <summary>La cantidad por el precio de la línea de presupuesto.</summary>
+    Public ReadOnly Property vSubTotal As Decimal
+        Get
+            Return cantidad * PresupuestoLinea.precio
+        End Get
+    End Property
+
+    Public Property descripcion As String
+    Public Property bonificacion As Decimal
+    Public Property Producto_stk As producto_stk
+        Get
+            Return Ref(Of producto_stk)(NameOf(producto_stk_id))
+        End Get
+        Set(value As producto_stk)
+            SetRef(NameOf(producto_stk_id), value)
+        End Set
+    End Property
+
+    Public Property precio_pactado As Decimal
+
 End Class

@@ -84,4 +84,17 @@ Partial Public Class presupuesto_linea
         Return Fill(id, conn)
     End Function
 
+    ''' <summary>Precio por cantidad, menos el descuento de la línea.</summary>
+    Public ReadOnly Property vTotalLinea As Decimal
+        Get
+            Return cantidad * precio - descuento
+        End Get
+    End Property
+    ''' <summary>El código de barras del producto de la línea ("" si no es de producto).</summary>
+    Public ReadOnly Property v_Codigo As String
+        Get
+            Return If(producto_id > 0, Producto.cod_bar, "")
+        End Get
+    End Property
+
 End Class

@@ -85,4 +85,66 @@ Partial Public Class producto
         pc.Producto = Me
         Return pc
     End Function
+    ''' <summary>El IVA del producto según sus cálculos dados (del proveedor dado; 0: el propio).</summary>
+    Public Function ObtenerIVA(lst As List(Of producto_calculo), Optional venta As Boolean = True, Optional proveedor_id As Integer = 0, Optional fecha As Date = Nothing, Optional moneda_id As Integer = 0, Optional lista_precio_id As Integer = 0) As Decimal
+        Return producto_calculo.Obtener(lst, "IVA", proveedor_id)
+    End Function
+
+    Public ReadOnly Property vCodDesc As String
+        Get
+            Return cod_bar & " - " & descripcion
+        End Get
+    End Property
+
+    Public ReadOnly Property v_CodigoBarra As String
+        Get
+            Return cod_bar
+        End Get
+    End Property
+
+    ''' <summary>El costo del producto (cálculo COSTO propio de la empresa de la sesión).</summary>
+    Public ReadOnly Property vCostoBruto As Decimal
+        Get
+            Return producto_calculo.Obtener(lstProductoCalculo.FindAll(Function(x) x.empresa_id = ClsVariablesSesion.Instancia.Empresa.id), "COSTO", 0)
+        End Get
+    End Property
+
+    ''' <summary>El IVA del producto: el suyo, o el de venta por defecto.</summary>
+    Public ReadOnly Property vIva As Decimal
+        Get
+            Dim v = getAdicional("iva")
+            If IsNumeric(v) Then Return CDec(Val(v))
+            Return If(IsNumeric(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO), CDec(Val(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO)), 21D)
+        End Get
+    End Property
+
+    Public ReadOnly Property vCod_BarDescMarca As String
+        Get
+            Return String.Join(" - ", {cod_bar, descripcion, marca}.Where(Function(s) Not String.IsNullOrWhiteSpace(s)))
+        End Get
+    End Property
+
+    ''' <summary>El precio de venta del producto para el cliente (el de su lista, o el del producto).</summary>
+    Public Function getPrecioVentaParaCLiente(fecha As Object, cliente As cliente) As Decimal
+        Return vPrecioVta
+    End Function
+
+    ''' <summary>Lee el producto de venta de ese código de barras (o id) dentro de los rubros dados.</summary>
+    Public Function FillByProductoVenta(codigo As String, idRubros As String, conn As MySqlConnection) As Boolean
+        Dim rubros = idRubros.Split({","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) CInt(s)).ToList
+        Return FillWhere(conn, Nothing, "(cod_bar = @p0 OR id = @p0) AND (baja IS NULL) AND (@p1 = 0 OR rubro_id IN (@p2))", codigo, rubros.Count, rubros)
+    End Function
+
+    ''' <summary>Los productos de ese código de barras (o id), o que contienen el filtro, con existencia en los depósitos de la sucursal.</summary>
+    Public Shared Function FillListConStock(conn As MySqlConnection, trn As MySqlTransaction, filtro As String, codigo As String) As List(Of producto)
+        Dim depIds = ClsEnumerados.Instancia.lst_DepositoSucursal.Select(Function(d) d.id).ToList
+        Return FillListWhere(Of producto)(conn, "((@p0 <> '' AND (cod_bar = @p0 OR id = @p0)) OR (@p1 <> '' AND descripcion LIKE CONCAT('%', @p1, '%'))) AND " &
+                                          "id IN (SELECT producto_id FROM producto_cantidad WHERE cantidad > 0 AND deposito_id IN (@p2))", If(codigo, ""), If(filtro, ""), depIds)
+    End Function
+    ''' <summary>El precio de venta para el cliente: el cálculo PRECIO VENTA propio de la empresa de la sesión, o el precio de venta del producto.</summary>
+    Public Function ObtenerPrecioVtaCliente(lst As List(Of producto_calculo), cli As cliente) As Decimal
+        Dim p = producto_calculo.Obtener(If(lst, New List(Of producto_calculo)).FindAll(Function(x) x.empresa_id = ClsVariablesSesion.Instancia.Empresa.id), "PRECIO VENTA", 0)
+        Return If(p <> 0, p, precio_vta)
+    End Function
+
 End Class

@@ -40,7 +40,7 @@ Partial Public Class sucursal
             SetCache(value)
         End Set
     End Property
-    Public Property pic_icon As String
+    Public Property pic_icon As Byte()
     Public Property lst_UsuarioSucursal As List(Of usuario_sucursal)
         Get
             Return RefList(Of usuario_sucursal)("sucursal_id")
@@ -54,4 +54,9 @@ Partial Public Class sucursal
 
     Public Property nro As Integer
 
+    Public ReadOnly Property v_EmpresaSucursal As String
+        Get
+            Return Empresa.nombre & " - " & nombre
+        End Get
+    End Property
 End Class
