@@ -13,6 +13,7 @@ CREATE TABLE `afip_tablas` (
 
 CREATE TABLE `banco` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -77,6 +78,7 @@ CREATE TABLE `caja` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
   `sucursal_id` INT NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`sucursal_id`)
@@ -99,9 +101,11 @@ CREATE TABLE `caja_operacion` (
 CREATE TABLE `caja_pto_vta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `caja_id` INT NOT NULL DEFAULT 0,
+  `pto_vta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`caja_id`)
+  KEY (`caja_id`),
+  KEY (`pto_vta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `caracteristica` (
@@ -143,8 +147,10 @@ CREATE TABLE `cheque` (
   `pertenece` VARCHAR(255) NULL,
   `rechazado` VARCHAR(255) NULL,
   `vencimiento` DATETIME NULL,
+  `banco_sucursal_cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`banco_sucursal_cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `cheque_movimiento` (
@@ -416,9 +422,14 @@ CREATE TABLE `comision_sucursal` (
 CREATE TABLE `comunicacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `comunicacion_estado_id` INT NOT NULL DEFAULT 0,
+  `comunicacion_cat_id` INT NOT NULL DEFAULT 0,
+  `entidad_id` INT NOT NULL DEFAULT 0,
+  `fecha_hora` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`comunicacion_estado_id`)
+  KEY (`comunicacion_estado_id`),
+  KEY (`comunicacion_cat_id`),
+  KEY (`entidad_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `comunicacion_cat` (
@@ -429,6 +440,7 @@ CREATE TABLE `comunicacion_cat` (
 
 CREATE TABLE `comunicacion_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -555,7 +567,6 @@ CREATE TABLE `contrato_servicio` (
 
 CREATE TABLE `cred_deb` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Cred_Deb_Linea` VARCHAR(255) NULL,
   `cred_deb_linea_id` INT NOT NULL DEFAULT 0,
   `factura_linea_id` INT NOT NULL DEFAULT 0,
   `observaciones` TEXT NULL,
@@ -734,8 +745,6 @@ CREATE TABLE `factura` (
   `fiscal_lote_linea_id` INT NOT NULL DEFAULT 0,
   `devengamiento_proceso_id` INT NOT NULL DEFAULT 0,
   `AyNentidad` VARCHAR(255) NULL,
-  `FacturaGarantia` VARCHAR(255) NULL,
-  `JsonFactura` TEXT NULL,
   `ProcesoAnulacion` VARCHAR(255) NULL,
   `ProveedorOrdenBeneficio` VARCHAR(255) NULL,
   `Tipo` VARCHAR(255) NULL,
@@ -754,7 +763,6 @@ CREATE TABLE `factura` (
   `json` TEXT NULL,
   `marcado` TINYINT(1) NOT NULL DEFAULT 0,
   `np_id_auxiliar` VARCHAR(255) NULL,
-  `nplstGarantesContratoCtaCte` VARCHAR(255) NULL,
   `nro_factura` VARCHAR(255) NULL,
   `observacion` TEXT NULL,
   `pagado` TINYINT(1) NOT NULL DEFAULT 0,
@@ -1017,8 +1025,10 @@ CREATE TABLE `gift_card` (
   `fechahora` DATETIME NULL,
   `importe_inicial` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `saldo` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `factura_linea_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`factura_linea_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `habitacion` (
@@ -1074,9 +1084,9 @@ CREATE TABLE `hoja_ruta_comprobante` (
 
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
-  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
@@ -1142,10 +1152,12 @@ CREATE TABLE `lista_precio` (
 
 CREATE TABLE `localidad` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `vIdWebAdic` INT NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
+  `vIdWebAdic` INT NOT NULL DEFAULT 0,
+  `provincia_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`provincia_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `log` (
@@ -1225,8 +1237,12 @@ CREATE TABLE `moneda` (
 
 CREATE TABLE `motivo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `motivo_padre_id` INT NOT NULL DEFAULT 0,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`motivo_padre_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `movimiento` (
@@ -1298,6 +1314,7 @@ CREATE TABLE `movimiento_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
+  `efecto` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1445,6 +1462,10 @@ CREATE TABLE `orden_producto_stk` (
   `producto_stk_id` INT NOT NULL DEFAULT 0,
   `promocion_linea_id` INT NOT NULL DEFAULT 0,
   `tipo` VARCHAR(255) NULL,
+  `anulado` INT NOT NULL DEFAULT 0,
+  `descripcion` VARCHAR(255) NULL,
+  `bonificacion` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `precio_pactado` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`orden_id`),
@@ -1665,10 +1686,12 @@ CREATE TABLE `percepcion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `rubro_id` INT NOT NULL DEFAULT 0,
   `impuesto_id` INT NOT NULL DEFAULT 0,
+  `provincia_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`rubro_id`),
-  KEY (`impuesto_id`)
+  KEY (`impuesto_id`),
+  KEY (`provincia_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `permiso` (
@@ -1717,7 +1740,6 @@ CREATE TABLE `precheque` (
 
 CREATE TABLE `prefactura` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `JsonPreFactura` TEXT NULL,
   `anulada` TINYINT(1) NOT NULL DEFAULT 0,
   `baja` DATETIME NULL,
   `comunicacion_linea_id` INT NOT NULL DEFAULT 0,
@@ -1726,8 +1748,7 @@ CREATE TABLE `prefactura` (
   `factura_id` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
   `json` TEXT NULL,
-  `nplstGarantesContratoCtaCte` VARCHAR(255) NULL,
-  `nro_prefactura` INT NOT NULL DEFAULT 0,
+  `nro_prefactura` VARCHAR(255) NULL,
   `observaciones` TEXT NULL,
   `pto_vta_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
@@ -2387,29 +2408,32 @@ CREATE TABLE `salutacion` (
 
 CREATE TABLE `salutacion_categoria` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `salutacion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `cliente_id` INT NOT NULL DEFAULT 0,
+  `factura_id` INT NOT NULL DEFAULT 0,
   `salutacion_id` INT NOT NULL DEFAULT 0,
   `fecha_salutacion` DATETIME NULL,
   `vEnviado` TINYINT(1) NOT NULL DEFAULT 0,
-  `cliente_id` INT NOT NULL DEFAULT 0,
-  `factura_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`salutacion_id`),
   KEY (`cliente_id`),
-  KEY (`factura_id`)
+  KEY (`factura_id`),
+  KEY (`salutacion_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `salutacion_plantilla` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
+  `salutacion_categoria_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`salutacion_categoria_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `sector` (
@@ -2456,7 +2480,7 @@ CREATE TABLE `sucursal` (
   `empresa_id` INT NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `localidad_id` INT NOT NULL DEFAULT 0,
-  `pic_icon` VARCHAR(255) NULL,
+  `pic_icon` LONGBLOB NULL,
   `nombre` VARCHAR(255) NULL,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `nro` INT NOT NULL DEFAULT 0,
@@ -2482,8 +2506,10 @@ CREATE TABLE `tarea` (
 CREATE TABLE `tarjeta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `tarjeta_banco` (
@@ -2566,6 +2592,7 @@ CREATE TABLE `telefono` (
 
 CREATE TABLE `tipo_producto_calculo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;

@@ -65,19 +65,7 @@ Partial Public Class libro_diario
         Me.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
     End Sub
 
-    ''' <summary>Debe menos haber.</summary>
-    Public ReadOnly Property v_Importe As Decimal
-        Get
-            Return debe - haber
-        End Get
-    End Property
 
-    ''' <summary>Guarda todos los renglones del asiento: los nuevos (id 0) se insertan y los demás se actualizan.</summary>
-    Public Shared Sub AsientoContableTodo(lst As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
-        For Each l In lst
-            If l.id = 0 Then l.Insert(conn, trn) Else l.Update(conn, trn)
-        Next
-    End Sub
 
 End Class
 
@@ -104,22 +92,7 @@ Partial Public Class factura_linea
 End Class
 
 Partial Public Class prefactura_linea
-    ''' <summary>La línea de factura que la línea devuelve o aplica (adicional factura_linea_id); vacía si no hay.</summary>
-    Public ReadOnly Property vFacturaLineaOrigen As factura_linea
-        Get
-            Dim fl As New factura_linea
-            Dim id = Val(getAdicional("factura_linea_id"))
-            If id > 0 Then fl.FillByfactura_linea(CInt(id), ClsVariablesSesion.Instancia.getConn)
-            Return fl
-        End Get
-    End Property
 
-    ''' <summary>La línea de la factura a la que se hace la nota de crédito (la misma línea de origen).</summary>
-    Public ReadOnly Property vFacturaLineaDeNota As factura_linea
-        Get
-            Return vFacturaLineaOrigen
-        End Get
-    End Property
 End Class
 
 Partial Public Class factura
@@ -137,67 +110,25 @@ Partial Public Class pto_vta
 End Class
 
 Partial Public Class producto_stk
-    ''' <summary>La unidad está en stock si no se vendió y, dado un depósito (o su id), si su último movimiento es en ese depósito.</summary>
-    Public ReadOnly Property isStock(Optional dep As Object = Nothing) As Boolean
-        Get
-            If vendido Then Return False
-            Dim depId = If(TypeOf dep Is deposito, DirectCast(dep, deposito).id, CInt(Val(If(dep, 0))))
-            If depId = 0 Then Return True
-            Dim ultimo = FillListBy(Of movimiento)(ClsVariablesSesion.Instancia.getConn, "producto_stk_id", id).OrderByDescending(Function(m) m.fechahora).FirstOrDefault
-            Return ultimo IsNot Nothing AndAlso ultimo.deposito_id = depId
-        End Get
-    End Property
 End Class
 
 Partial Public Class movimiento
-    ''' <summary>Corre un segundo la hora del movimiento guardado, para que quede después del anterior de la misma unidad.</summary>
-    Public Sub IncrementarSegundos(conn As MySqlConnection, trn As MySqlTransaction)
-        fechahora = fechahora.AddSeconds(1)
-        Update(conn, trn)
-    End Sub
 End Class
 
 Partial Public Class producto_cantidad
-    <TablaDB.NoColumna> Public Property v_prefactura_linea_nueva As Boolean
-    <TablaDB.NoColumna> Public Property v_orden_linea_id As Integer
-    <TablaDB.NoColumna> Public Property v_orden_linea_nueva As Boolean
 End Class
 
 Partial Public Class impuesto
-    Public Property nombre As String
-    Public Property tipo As String
     Public Property porcentaje As Decimal
-    Public Property cuenta_id As Integer
 
-    ''' <summary>La cuenta contable del impuesto (IVA, SUNTUARIO...) de ese tipo (DEBITO o CREDITO) y tasa; 0 si no hay.</summary>
-    Public Shared Function getCuentaId(nombre As String, tipo As String, porcentaje As Decimal) As Integer
-        Dim imp = FillListBy(Of impuesto)(ClsVariablesSesion.Instancia.getConn, "nombre", nombre, "tipo", tipo).Find(Function(i) i.porcentaje = porcentaje)
-        Return If(imp Is Nothing, 0, imp.cuenta_id)
-    End Function
 End Class
 
 Partial Public Class factura
 
 
-    ''' <summary>Deja cargadas las líneas y los pagos de cada factura; con las líneas ya leídas, reparte esas.</summary>
-    Public Shared Function CargarRelaciones(lst As List(Of factura), Optional lineas As List(Of factura_linea) = Nothing, Optional conPagos As Boolean = True) As List(Of factura)
-        For Each f In lst
-            f.lst_FacturaLinea = If(lineas Is Nothing, f.lst_FacturaLinea, lineas.FindAll(Function(l) l.factura_id = f.id))
-            If conPagos Then f.lst_Pago = f.lst_Pago
-        Next
-        Return lst
-    End Function
 End Class
 
 Partial Public Class prefactura
-    ''' <summary>Deja cargadas las líneas y los pagos de cada prefactura; con las líneas ya leídas, reparte esas.</summary>
-    Public Shared Function CargarRelaciones(lst As List(Of prefactura), lineas As List(Of prefactura_linea)) As List(Of prefactura)
-        For Each p In lst
-            p.lst_PrefacturaLinea = If(lineas Is Nothing, p.lst_PrefacturaLinea, lineas.FindAll(Function(l) l.prefactura_id = p.id))
-            p.lst_PrefacturaPago = p.lst_PrefacturaPago
-        Next
-        Return lst
-    End Function
 End Class
 
 Partial Public Class factura_linea
@@ -247,18 +178,7 @@ Partial Public Class factura
 End Class
 
 Partial Public Class producto
-    Public ReadOnly Property v_CodigoBarra As String
-        Get
-            Return cod_bar
-        End Get
-    End Property
 
-    ''' <summary>Código y descripción, como "7790001 - YERBA 1KG".</summary>
-    Public ReadOnly Property vCodDesc As String
-        Get
-            Return cod_bar & " - " & descripcion
-        End Get
-    End Property
 End Class
 
 Partial Public Class factura_linea
@@ -274,10 +194,6 @@ Partial Public Class servicio
         End Get
     End Property
 
-    ''' <summary>Si el servicio es de ese tipo (SENIA, GARANTIA...).</summary>
-    Public Function vEsTipo(tipoBuscado As String) As Boolean
-        Return String.Equals(If(tipo, "").Trim, tipoBuscado, StringComparison.OrdinalIgnoreCase)
-    End Function
 
     Public ReadOnly Property isSenia As Boolean
         Get

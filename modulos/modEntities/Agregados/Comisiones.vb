@@ -22,12 +22,6 @@ Partial Public Class usuario_comision
 End Class
 
 Partial Public Class libro_diario
-    ''' <summary>Guarda los renglones del asiento que tienen importe.</summary>
-    Public Shared Sub AsientoContable(lst As List(Of libro_diario), conn As MySqlConnection, trn As MySqlTransaction)
-        For Each l In lst.FindAll(Function(x) x.debe <> 0 OrElse x.haber <> 0)
-            If l.id = 0 Then l.Insert(conn, trn) Else l.Update(conn, trn)
-        Next
-    End Sub
 End Class
 
 Partial Public Class usuario_comision

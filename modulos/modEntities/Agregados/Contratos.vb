@@ -26,20 +26,8 @@ Partial Public Class contrato
         Return lst
     End Function
 
-    Public Shared Function FillListByFilterClienteFecha(conn As MySqlConnection, cliente_id As Integer, desde As Date, hasta As Date) As List(Of contrato)
-        Return FillListWhere(Of contrato)(conn, "cliente_id = @p0 AND fecha_inicio >= @p1 AND fecha_inicio < @p2 ORDER BY id", cliente_id, desde.Date, hasta.Date.AddDays(1))
-    End Function
 
-    ''' <summary>Contratos cuya baja cae entre hoy y dentro de los días dados.</summary>
-    Public Shared Function FillListByProximosAVencer(conn As MySqlConnection, dias As Integer) As List(Of contrato)
-        Dim hoy = Dia(Nothing)
-        Return FillListWhere(Of contrato)(conn, "fecha_baja >= @p0 AND fecha_baja < @p1 ORDER BY fecha_baja", hoy, hoy.AddDays(dias + 1))
-    End Function
 
-    ''' <summary>Contratos cuya baja ya pasó.</summary>
-    Public Shared Function FillListByVencidos(conn As MySqlConnection) As List(Of contrato)
-        Return FillListWhere(Of contrato)(conn, "fecha_baja > @p0 AND fecha_baja < @p1 ORDER BY fecha_baja", Date.MinValue, Dia(Nothing))
-    End Function
 
     ''' <summary>Contratos vigentes en la fecha dada que incluyen a la persona.</summary>
     Public Shared Function FillListByFiltersClienteFechaCumpl(conn As MySqlConnection, entidad_id As Integer, fecha As Date) As List(Of contrato)
@@ -107,13 +95,6 @@ Partial Public Class contrato
         End Get
     End Property
 
-    ''' <summary>Número siguiente de contrato de la sucursal y el punto de venta (la parte después del "-").</summary>
-    Public Function ReturnLastNro(sucursal_id As Integer, pto_vta_id As Integer) As Integer
-        Using cmd = Comando("SELECT IFNULL(MAX(CAST(SUBSTRING_INDEX(numero, '-', -1) AS UNSIGNED)), 0) FROM contrato WHERE sucursal_id = @p0 AND pto_vta_id = @p1",
-                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, New Object() {sucursal_id, pto_vta_id})
-            Return CInt(cmd.ExecuteScalar) + 1
-        End Using
-    End Function
 
     ''' <summary>Importe mensual: los servicios (importe menos bonificación, por cantidad) y las entregas.</summary>
     Public ReadOnly Property vTotalImporteContrato As Decimal

@@ -17,21 +17,8 @@ Partial Public Class producto
         Return Math.Round(precio, 2, MidpointRounding.AwayFromZero)
     End Function
 
-    ''' <summary>Alícuota de IVA del producto: la de su tipo de IVA (adicional "iva"), 0 si es exento o no gravado, 21 si no tiene.</summary>
-    Public Function ObtenerIVA(lstCalculos As List(Of producto_calculo), conciliado As Boolean, Optional cantidad As Decimal = 0, Optional fecha As Date = Nothing,
-                               Optional listaPrecioId As Integer = 0, Optional clienteId As Integer = 0) As Decimal
-        If Not conciliado OrElse vTipoIvaAdic = "E" OrElse vTipoIvaAdic = "N" Then Return 0
-        Dim iva As String = getAdicional("iva")
-        Return If(IsNumeric(iva), CDec(iva), 21D)
-    End Function
 
     ''' <summary>Costo del producto sin impuestos (adicional "costo").</summary>
-    <TablaDB.NoColumna>
-    Public ReadOnly Property vCostoBruto As Decimal
-        Get
-            Return CDec(Val(getAdicional("costo")))
-        End Get
-    End Property
 
     ''' <summary>Un producto dado de baja no se vende desde el escritorio; se avisa y devuelve False.</summary>
     Public Shared Function ValidarVentaEscritorio(prod As producto) As Boolean
@@ -43,12 +30,6 @@ Partial Public Class producto
 End Class
 
 Partial Public Class factura_linea
-    <TablaDB.NoColumna>
-    Public ReadOnly Property vDescripcionCompleta As String
-        Get
-            Return If(descripcion <> "", descripcion, If(vProducto IsNot Nothing, vProducto.descripcion, ""))
-        End Get
-    End Property
 
     <TablaDB.NoColumna>
     Public ReadOnly Property vCodigoCompleto As String
@@ -69,12 +50,6 @@ End Class
 
 Partial Public Class cheque
     ''' <summary>El cheque tiene cargados número, banco, importe y vencimiento.</summary>
-    <TablaDB.NoColumna>
-    Public ReadOnly Property vDatosCargados As Boolean
-        Get
-            Return nro_cheque > 0 AndAlso Not String.IsNullOrWhiteSpace(banco) AndAlso importe <> 0 AndAlso vencimiento <> Date.MinValue
-        End Get
-    End Property
 End Class
 
 Partial Public Class equipo
@@ -234,11 +209,6 @@ Partial Public Class cliente
 End Class
 
 Partial Public Class npProductoExistencia
-    ''' <summary>Lo que ya está en la factura, para no ofrecerlo otra vez: los productos de stock de sus líneas.</summary>
-    Public Shared Function GetBlackList(fac As factura) As List(Of npProductoExistencia)
-        Return fac.lst_FacturaLinea.Where(Function(fl) fl.EstadoFila <> "D" AndAlso fl.producto_stk_id > 0).
-            Select(Function(fl) New npProductoExistencia With {.Producto = fl.Producto, .ProductoStk = fl.Producto_stk, .cantidad = fl.cantidad, .deposito_id = fl.deposito_id}).ToList
-    End Function
 End Class
 
 Partial Public Class salutacion
@@ -258,10 +228,4 @@ End Class
 Partial Public Class salutacion_categoria
     Inherits TablaDB.ClsEntidadAbstract
 
-    <TablaDB.NoColumna>
-    Public ReadOnly Property vTipoAdic As String
-        Get
-            Return getAdicional("tipo")
-        End Get
-    End Property
 End Class
