@@ -1,0 +1,2 @@
+Public Class ClsVentasOnline
+End Class

@@ -1,0 +1,4 @@
+Public Class FrmOrdenesBeneficio
+    Inherits Form
+    Public Event RefreshNeeded()
+End Class
