@@ -521,10 +521,10 @@ Public Class ClsOrdenBeneficio
         ' day 20 or later it is next month.
         If ClsVariablesSesion.Instancia.FechaHoy.Day < lastDayVenc Then
             'Facturacion adelantada, Este mes me genera deuda
-            primerVencimiento = get_LastDay(ClsVariablesSesion.Instancia.FechaHoy)
+            primerVencimiento = LastDay(ClsVariablesSesion.Instancia.FechaHoy)
         Else
             'Facturacion atrasada, No me genera deuda en este corte
-            primerVencimiento = get_LastDay(ClsVariablesSesion.Instancia.FechaHoy.AddMonths(1))
+            primerVencimiento = LastDay(ClsVariablesSesion.Instancia.FechaHoy.AddMonths(1))
         End If
         Return primerVencimiento
     End Function

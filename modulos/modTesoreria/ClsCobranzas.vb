@@ -1,7 +1,7 @@
 Imports modEntities
 
 ''' <summary>Cobranzas a clientes.</summary>
-Public Class ClsCobranzas
+Partial Public Class ClsCobranzas
     Inherits ClsMain
 
     ''' <summary>Texto que queda en el log de la operación.</summary>

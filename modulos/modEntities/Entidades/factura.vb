@@ -85,7 +85,15 @@ Partial Public Class factura
             SetRef(NameOf(proceso_id), value)
         End Set
     End Property
-    Public Property ProcesoAnulacion As String
+    ''' <summary>El proceso de la anulación (su id queda en anulado).</summary>
+    Public Property ProcesoAnulacion As proceso
+        Get
+            Return Ref(Of proceso)(NameOf(anulado))
+        End Get
+        Set(value As proceso)
+            SetRef(NameOf(anulado), value)
+        End Set
+    End Property
     Public Property Proveedor As proveedor
         Get
             Return Ref(Of proveedor)(NameOf(proveedor_id))
@@ -94,7 +102,15 @@ Partial Public Class factura
             SetRef(NameOf(proveedor_id), value)
         End Set
     End Property
-    Public Property ProveedorOrdenBeneficio As String
+    ''' <summary>El proveedor de la orden de beneficio (proveedor_id).</summary>
+    Public Property ProveedorOrdenBeneficio As proveedor
+        Get
+            Return Proveedor
+        End Get
+        Set(value As proveedor)
+            Proveedor = value
+        End Set
+    End Property
     Public Property Pto_vta As pto_vta
         Get
             Return Ref(Of pto_vta)(NameOf(pto_vta_id))

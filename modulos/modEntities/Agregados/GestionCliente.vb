@@ -1,0 +1,126 @@
+' Miembros de las entidades que usan la gestión del cliente, sus recibos y las órdenes de beneficio (modVentas).
+Imports MySql.Data.MySqlClient
+
+Partial Public Class factura
+    ''' <summary>Las órdenes de beneficio del período (fecha), filtradas por socio, proveedor, sucursal (0: todos) y anulación (Nothing: todas).</summary>
+    Public Shared Function GetOrdenesBeneficio(conn As MySqlConnection, entidadId As Integer, proveedorId As Integer, sucursalId As Integer, desde As Date, hasta As Date, anulados As Boolean?) As List(Of factura)
+        Dim w As New List(Of String) From {"tipo_factura = 'ORDEN BENEFICIO'", "fecha >= @p0", "fecha < @p1"}
+        If entidadId > 0 Then w.Add("entidad_id = @p2")
+        If proveedorId > 0 Then w.Add("proveedor_id = @p3")
+        If sucursalId > 0 Then w.Add("sucursal_id = @p4")
+        If anulados.HasValue Then w.Add(If(anulados.Value, "anulado <> 0", "anulado = 0"))
+        Return FillListWhere(Of factura)(conn, String.Join(" AND ", w) & " ORDER BY fecha, id", desde.Date, hasta.Date.AddDays(1), entidadId, proveedorId, sucursalId)
+    End Function
+
+    ''' <summary>El siguiente número de orden de beneficio del punto de venta.</summary>
+    Public Function ReturnLastNroOrdenBeneficio(pto_vta_id As Integer) As Integer
+        Using cmd = Comando("SELECT COALESCE(MAX(CAST(SUBSTRING_INDEX(nro_factura, '-', -1) AS UNSIGNED)), 0) FROM factura " &
+                            "WHERE pto_vta_id = @p0 AND tipo_factura = 'ORDEN BENEFICIO' AND id <> @p1",
+                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {pto_vta_id, id})
+            Return CInt(cmd.ExecuteScalar) + 1
+        End Using
+    End Function
+
+    ''' <summary>Las líneas de órdenes de pago que incluyen este comprobante.</summary>
+    Public Property lst_OrdenPagoLinea As List(Of orden_pago_linea)
+        Get
+            Return RefList(Of orden_pago_linea)("factura_id")
+        End Get
+        Set(value As List(Of orden_pago_linea))
+            SetCache(value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class orden_pago_linea
+    Inherits TablaDB.ClsEntidadAbstract
+
+    Public Property orden_pago_id As Integer
+    Public Property factura_id As Integer
+    Public Property importe As Decimal
+    Public Property Orden_pago As orden_pago
+        Get
+            Return Ref(Of orden_pago)(NameOf(orden_pago_id))
+        End Get
+        Set(value As orden_pago)
+            SetRef(NameOf(orden_pago_id), value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class orden_pago
+    ''' <summary>El número de la orden de pago (su id, a 8 dígitos).</summary>
+    Public ReadOnly Property vNroOrden As String
+        Get
+            Return id.ToString("00000000")
+        End Get
+    End Property
+End Class
+
+Partial Public Class proveedor
+    Public Shared Function FillListByIDS(ids As List(Of Integer), conn As MySqlConnection) As List(Of proveedor)
+        If ids Is Nothing OrElse ids.Count = 0 Then Return New List(Of proveedor)
+        Return FillListWhere(Of proveedor)(conn, "id IN (@p0) ORDER BY id", ids)
+    End Function
+
+    ''' <summary>El porcentaje de comisión del proveedor sobre las órdenes de beneficio (adicional comision).</summary>
+    <TablaDB.NoColumna>
+    Public Property vCaracteristicaProveedorComision As Decimal
+        Get
+            Return CDec(Val(getAdicional("comision")))
+        End Get
+        Set(value As Decimal)
+            setAdicional("comision", value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class recibo_linea
+    Public Property comprobante As String
+End Class
+
+Partial Public Class recibo_caracteristica
+    Public Property caracteristica_id As Integer
+    Public Property inicio As Date
+    Public Property observacion_inicio As String = ""
+    Public Property Caracteristica As caracteristica
+        Get
+            Return Ref(Of caracteristica)(NameOf(caracteristica_id))
+        End Get
+        Set(value As caracteristica)
+            SetRef(NameOf(caracteristica_id), value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class servicio
+    ''' <summary>Si el servicio se aplica a la entidad dada (adicional aplicable_a, valores separados por |).</summary>
+    Public Function vAplicableA(t As String) As Boolean
+        Return hasAdicional("aplicable_a", t)
+    End Function
+End Class
+
+Partial Public Class gasto_tipo
+    Public Property descripcion As String
+    Public Property Cuenta As cuenta
+        Get
+            Return Ref(Of cuenta)(NameOf(cuenta_id))
+        End Get
+        Set(value As cuenta)
+            SetRef(NameOf(cuenta_id), value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class combo
+    Public Shared Function FillList(conn As MySqlConnection) As List(Of combo)
+        Return FillListAll(Of combo)(conn)
+    End Function
+End Class
+
+Partial Public Class recibo
+    ''' <summary>Vuelve a leer el recibo y olvida sus listas.</summary>
+    Public Sub Refresh()
+        If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
+    End Sub
+End Class
