@@ -26,10 +26,16 @@ Public Class npProductoExistencia
     End Sub
     Public Property esIndicacion As Boolean
 
-    Public ReadOnly Property producto_id As Integer
+    ''' <summary>El id del producto; asignar otro id lee ese producto.</summary>
+    Public Property producto_id As Integer
         Get
             Return If(Producto Is Nothing, 0, Producto.id)
         End Get
+        Set(value As Integer)
+            If value = producto_id Then Return
+            Producto = New producto
+            If value <> 0 Then Producto.Fill(value, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
+        End Set
     End Property
 
     Public ReadOnly Property producto_stk_id As Integer

@@ -124,3 +124,86 @@ Partial Public Class recibo
         If id > 0 Then Fill(id, ClsVariablesSesion.Instancia.getConn)
     End Sub
 End Class
+
+Partial Public Class recibo
+    ''' <summary>El cobrador del recibo.</summary>
+    Public Property Usuario As usuario
+        Get
+            Return Ref(Of usuario)(NameOf(usuario_id))
+        End Get
+        Set(value As usuario)
+            SetRef(NameOf(usuario_id), value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class producto
+    ''' <summary>Los productos con ese código de barras (no dados de baja).</summary>
+    Public Shared Function FillListByCodBar(cod_bar As String, conn As MySqlConnection) As List(Of producto)
+        Return FillListWhere(Of producto)(conn, "cod_bar = @p0 AND baja IS NULL ORDER BY id", cod_bar)
+    End Function
+
+    ''' <summary>Las variantes (hijos) del producto dado.</summary>
+    Public Shared Function FillListByPadreProducto(padre_producto_id As Integer, conn As MySqlConnection) As List(Of producto)
+        Return FillListBy(Of producto)(conn, "padre_producto_id", padre_producto_id)
+    End Function
+
+    Public Property PadreProducto As producto
+        Get
+            Return Ref(Of producto)(NameOf(padre_producto_id))
+        End Get
+        Set(value As producto)
+            SetRef(NameOf(padre_producto_id), value)
+        End Set
+    End Property
+
+    Public Property lst_HijoProducto As List(Of producto)
+        Get
+            Return RefList(Of producto)("padre_producto_id")
+        End Get
+        Set(value As List(Of producto))
+            SetCache(value)
+        End Set
+    End Property
+End Class
+
+Partial Public Class producto_cantidad
+    Public ReadOnly Property v_cod_bar As String
+        Get
+            Return Producto.cod_bar
+        End Get
+    End Property
+
+    Public ReadOnly Property vProductoDescripcion As String
+        Get
+            Return Producto.descripcion
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Las existencias por código y descripción del producto, depósito, productos dados y, con soloConStock,
+    ''' solo las de cantidad positiva. Los filtros vacíos o en cero no filtran.
+    ''' </summary>
+    Public Shared Function FillListByFilter(codigo As String, descripcion As String, marca As String, rubro_id As Integer, magnitud As String,
+                                            incluirBajas As Boolean, soloProductosStk As Boolean, soloProductosCantidad As Boolean, deposito_id As Integer,
+                                            agruparPorDeposito As Boolean, conLotes As Boolean, nroLote As String, productoIds As List(Of Integer),
+                                            idWeb As String, sucursal_id As Integer, lstDepositoIds As List(Of Integer), soloConStock As Boolean) As List(Of producto_cantidad)
+        Dim w As New List(Of String) From {"1 = 1"}
+        If Not String.IsNullOrEmpty(codigo) Then w.Add("producto_id IN (SELECT id FROM producto WHERE cod_bar = @p0)")
+        If Not String.IsNullOrEmpty(descripcion) Then w.Add("producto_id IN (SELECT id FROM producto WHERE descripcion LIKE CONCAT('%', @p1, '%'))")
+        If deposito_id > 0 Then w.Add("deposito_id = @p2")
+        If productoIds IsNot Nothing AndAlso productoIds.Count > 0 Then w.Add("producto_id IN (@p3)")
+        If lstDepositoIds IsNot Nothing AndAlso lstDepositoIds.Count > 0 Then w.Add("deposito_id IN (@p4)")
+        If soloConStock Then w.Add("cantidad > 0")
+        Return FillListWhere(Of producto_cantidad)(Nothing, String.Join(" AND ", w) & " ORDER BY id", If(codigo, ""), If(descripcion, ""), deposito_id,
+                                                   If(productoIds, New List(Of Integer)), If(lstDepositoIds, New List(Of Integer)))
+    End Function
+End Class
+
+Partial Public Class cliente
+    ''' <summary>Los clientes de la categoría (sin los dados de baja, salvo incluirBajas).</summary>
+    Public Shared Function FillListByCategoria(conn As MySqlConnection, cliente_categoria_id As Integer, incluirBajas As Boolean, Optional trn As MySqlTransaction = Nothing) As List(Of cliente)
+        Dim lst = FillListWhere(Of cliente)(conn, "id IN (SELECT cliente_id FROM cliente_cliente_cat WHERE cliente_categoria_id = @p0) ORDER BY id", cliente_categoria_id)
+        Return If(incluirBajas, lst, lst.FindAll(Function(c) Not c.baja))
+    End Function
+End Class
