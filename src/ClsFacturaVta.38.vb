@@ -47,7 +47,7 @@ Partial Public Class ClsFacturaVta
             depos_res = CStr(ClsEnumerados.Instancia.lst_DepositoSucursal.Find(Function(x) x.v_CodigoSist = depos_res).id)
             ' The return depot is asked for only when no delivery-order line of the invoice sits
             ' in the reserved depot; otherwise depAdicional keeps the value it came in with.
-            If Not Factura.lst_FacturaLinea.Exists(Function(y) Not y.ordenEntregaLinea Is Nothing AndAlso Not y.ordenEntregaLinea.deposito_id Is Nothing AndAlso y.ordenEntregaLinea.deposito_id.ToString = depos_res) Then
+            If Not Factura.lst_FacturaLinea.Exists(Function(y) Not y.ordenEntregaLinea Is Nothing AndAlso y.ordenEntregaLinea.deposito_id <> 0 AndAlso y.ordenEntregaLinea.deposito_id.ToString = depos_res) Then
                 Dim frmIngresar As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
                 If frmIngresar.ShowDialog = DialogResult.OK Then
                     depAdicional = frmIngresar.Tag

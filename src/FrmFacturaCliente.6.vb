@@ -108,7 +108,7 @@ Partial Public Class FrmFacturaCliente
     Private Function ValidarDevolucionLineasConEntrega() As Boolean
         Dim pendientes As List(Of factura_linea) = Cls.Factura.lst_FacturaLinea.FindAll(
             Function(fl) fl.EstadoFila <> "D" AndAlso fl.lst_OrdenEntregaLinea IsNot Nothing AndAlso
-                         fl.lst_OrdenEntregaLinea.Exists(Function(oel) Not oel.anulada AndAlso oel.remito_linea_id = 0))
+                         fl.lst_OrdenEntregaLinea.Exists(Function(oel) Not oel.vEstaAnulada AndAlso oel.remito_linea_id = 0))
         If pendientes.Count = 0 Then Return True
         Dim msg As String = "Las líneas " & String.Join(", ", pendientes.Select(Function(fl) fl.descripcion).Distinct) &
                             " tienen entregas pendientes, que se anularán. ¿Desea continuar?"

@@ -408,7 +408,7 @@ Partial Public Class FrmFacturaExistencia
 
     ''' <summary>No se devuelve lo que ya tiene una orden de entrega en curso.</summary>
     Private Function ValidarDevolucionLineasConEntrega() As Boolean
-        Dim conEntrega = Cls.Factura.lst_FacturaLinea.FindAll(Function(l) l.EstadoFila <> "D" AndAlso l.lst_OrdenEntregaLinea.Exists(Function(x) Not x.anulada))
+        Dim conEntrega = Cls.Factura.lst_FacturaLinea.FindAll(Function(l) l.EstadoFila <> "D" AndAlso l.lst_OrdenEntregaLinea.Exists(Function(x) Not x.vEstaAnulada))
         If conEntrega.Any Then
             MessageBox.Show("Hay líneas con una orden de entrega en curso: " & String.Join(", ", conEntrega.Select(Function(l) l.descripcion)) & ". Anule la entrega antes de devolver.",
                             "Entregas", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -34,12 +34,12 @@ Partial Public Class ClsFacturaVta
             ' The nomComp comparison against "FACTURA" is exact, so other voucher types never
             ' qualify. Sorting by orden decides which point of sale is picked first.
             lstPtoVta = (From cpv In ClsVariablesSesion.Instancia.CajaOperacion.Caja.lstCajaPtoVta
-                         Where cpv.Pto_vta.conciliada = conciliada AndAlso cpv.Pto_vta.nomComp = "FACTURA"
+                         Where cpv.Pto_vta.conciliado = conciliada AndAlso cpv.Pto_vta.nomComp = "FACTURA"
                          Order By cpv.Pto_vta.orden
                          Select cpv.Pto_vta).ToList
         Else
             lstPtoVta = (From pt In ClsEnumerados.Instancia.lstPtoVtaSucursal
-                         Where pt.conciliada = conciliada AndAlso pt.nomComp = "FACTURA"
+                         Where pt.conciliado = conciliada AndAlso pt.nomComp = "FACTURA"
                          Order By pt.orden).ToList
         End If
 

@@ -85,7 +85,14 @@ Partial Public Class factura
             SetRef(NameOf(proceso_id), value)
         End Set
     End Property
-    Public Property ProcesoAnulacion As String
+    Public Property ProcesoAnulacion As proceso
+        Get
+            Return Ref(Of proceso)(NameOf(anulado))
+        End Get
+        Set(value As proceso)
+            SetRef(NameOf(anulado), value)
+        End Set
+    End Property
     Public Property Proveedor As proveedor
         Get
             Return Ref(Of proveedor)(NameOf(proveedor_id))

@@ -356,7 +356,12 @@ Partial Public Class factura_linea
     End Property
     Public Property combo_id As Integer
     Public Property lista_precio_id As Integer
-    Public Property ordenEntregaLinea As String
+    ''' <summary>La línea de orden de entrega no anulada de la línea; Nothing si no tiene.</summary>
+    Public ReadOnly Property ordenEntregaLinea As orden_entrega_linea
+        Get
+            Return lst_OrdenEntregaLinea.FirstOrDefault(Function(oel) Not oel.vEstaAnulada)
+        End Get
+    End Property
     Public Property producto_unidad_afectada_id As Integer
     Public Property remito_id As Integer
     Public Property unidad_id As Integer

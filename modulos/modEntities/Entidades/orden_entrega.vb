@@ -28,7 +28,7 @@ Partial Public Class orden_entrega
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property anulada As Boolean
+    Public Property anulada As Date
     Public Property cerrada As Boolean
     Public Property cliente_sucursal_id As Integer
     Public Property entidad_id As Integer
@@ -76,7 +76,7 @@ Partial Public Class orden_entrega
 
     Public ReadOnly Property vEstaAnulada As Boolean
         Get
-            Return anulada
+            Return anulada <> Date.MinValue
         End Get
     End Property
 End Class

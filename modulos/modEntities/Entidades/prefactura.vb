@@ -51,8 +51,8 @@ Partial Public Class prefactura
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property anulada As Boolean
-    Public Property baja As Date
+    Public Property anulada As Date
+    Public Property baja As Boolean
     Public Property comunicacion_linea_id As Integer
     Public Property conciliado As Boolean
     Public Property entidad_id As Integer
@@ -168,7 +168,7 @@ Partial Public Class prefactura
 
     Public ReadOnly Property v_estaAnulada As Boolean
         Get
-            Return anulada OrElse baja <> Date.MinValue
+            Return anulada <> Date.MinValue OrElse baja
         End Get
     End Property
 
@@ -213,7 +213,7 @@ Partial Public Class prefactura
     Public Shared Function FillListByParameters(desde As Date, hasta As Date, nro As String, anulada As Boolean?, usuario_id As Integer, sucursal_id As Integer,
                                                 entidad_id As Integer, p8 As Object, p9 As Object, p10 As Integer, p11 As Integer, p12 As Integer,
                                                 conn As MySqlConnection) As List(Of prefactura)
-        Return FillListWhere(Of prefactura)(conn, "(@p0 = @p7 OR fecha >= @p0) AND (@p1 = @p7 OR fecha < @p1) AND (@p2 = '' OR nro_prefactura = @p2) AND (@p3 < 0 OR anulada = @p3) " &
+        Return FillListWhere(Of prefactura)(conn, "(@p0 = @p7 OR fecha >= @p0) AND (@p1 = @p7 OR fecha < @p1) AND (@p2 = '' OR nro_prefactura = @p2) AND (@p3 < 0 OR (anulada IS NOT NULL) = @p3) " &
                                             "AND (@p4 = 0 OR usuario_id = @p4) AND (@p5 = 0 OR sucursal_id = @p5) AND (@p6 = 0 OR entidad_id = @p6) ORDER BY fecha, id",
                                             desde.Date, If(hasta = Date.MinValue, hasta, hasta.Date.AddDays(1)), If(nro, ""), If(anulada.HasValue, If(anulada.Value, 1, 0), -1),
                                             usuario_id, sucursal_id, entidad_id, Date.MinValue)
@@ -249,7 +249,7 @@ Partial Public Class prefactura
 
     ''' <summary>Las prefacturas anuladas o no, del cliente, la sucursal y el vendedor dados (0: cualquiera); soloPendientes deja las que no tienen factura.</summary>
     Public Shared Function FillList(conn As MySqlConnection, anulada As Boolean, entidad_id As Integer, soloPendientes As Boolean, sucursal_id As Integer, usuario_id As Integer, p7 As Boolean) As List(Of prefactura)
-        Return FillListWhere(Of prefactura)(conn, "anulada = @p0 AND (@p1 = 0 OR entidad_id = @p1) AND (@p2 = 0 OR factura_id = 0) AND (@p3 = 0 OR sucursal_id = @p3) AND (@p4 = 0 OR usuario_id = @p4) ORDER BY id DESC",
+        Return FillListWhere(Of prefactura)(conn, "(anulada IS NOT NULL) = @p0 AND (@p1 = 0 OR entidad_id = @p1) AND (@p2 = 0 OR factura_id = 0) AND (@p3 = 0 OR sucursal_id = @p3) AND (@p4 = 0 OR usuario_id = @p4) ORDER BY id DESC",
                                             anulada, entidad_id, If(soloPendientes, 1, 0), sucursal_id, usuario_id)
     End Function
 

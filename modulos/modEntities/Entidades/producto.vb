@@ -49,7 +49,14 @@ Partial Public Class producto
             SetCache(value)
         End Set
     End Property
-    Public Property prod_precio As Decimal
+    Public Property prod_precio As List(Of prod_precio)
+        Get
+            Return RefList(Of prod_precio)("producto_id")
+        End Get
+        Set(value As List(Of prod_precio))
+            SetCache(value)
+        End Set
+    End Property
     <TablaDB.NoColumna>
     Public Property vTipoIvaAdic As String
         Get
