@@ -348,3 +348,23 @@ Partial Public Class pto_vta
     ''' <summary>El comprobante que emite el punto de venta (FACTURA...).</summary>
     Public Property nomComp As String
 End Class
+
+Partial Public Class factura
+    ''' <summary>Las líneas de la factura que vienen de un contrato (su contrato_id).</summary>
+    Public ReadOnly Property Lst_factura_contrato As List(Of factura_linea)
+        Get
+            Return lst_FacturaLinea.FindAll(Function(l) l.contrato_id > 0)
+        End Get
+    End Property
+End Class
+
+Partial Public Class orden_entrega_linea
+    Public Property lstOrdenEntregaRetiroLinea As List(Of orden_entrega_retiro_linea)
+        Get
+            Return RefList(Of orden_entrega_retiro_linea)("orden_entrega_linea_id")
+        End Get
+        Set(value As List(Of orden_entrega_retiro_linea))
+            SetCache(value)
+        End Set
+    End Property
+End Class
