@@ -44,7 +44,7 @@ Partial Public Class ClsVentaAgilProdCant
                     .descripcion = prodCant.Producto.descripcion
                     .vDescripcionResguardo = .descripcion
                     .vAdicListaPrecioId = listaPrecioId
-                    .precio = prodCant.Producto.get_vPrecioVta(0, listaPrecioId)
+                    .precio = prodCant.Producto.vPrecioVta(0, listaPrecioId)
                     .producto_id = prodCant.producto_id
                     .Producto = prodCant.Producto
                     .v_deposito_id = Me.Deposito.id

@@ -52,7 +52,7 @@ Partial Public Class ClsVentaAgilProdCant
 #End Region
 
     Friend Sub VerFacturasTurno(formSender As Form)
-        Dim x = loadMForm(New FrmAdmFacturasVta(ClsVariablesSesion.Instancia.CajaOperacion))
+        Dim x = ClsPermisos.loadMForm(New FrmAdmFacturasVta(ClsVariablesSesion.Instancia.CajaOperacion))
 
         x.MdiParent = formSender.MdiParent
         x.WindowState = formSender.WindowState
@@ -119,7 +119,7 @@ Partial Public Class ClsVentaAgilProdCant
             MessageBox.Show($"El comprobante {fac.v_PrefijoTipoNro} ya ha sido conciliado.")
             Exit Sub
         End If
-        Dim x = loadMForm(New FrmConciliarPrueba(fac, True))
+        Dim x = ClsPermisos.loadMForm(New FrmConciliarPrueba(fac, True))
         ' The form is detached from the MDI parent because Windows Forms does not allow an MDI
         ' child to be shown as a modal dialog.
         x.MdiParent = Nothing
@@ -141,7 +141,7 @@ Partial Public Class ClsVentaAgilProdCant
         ClsEstilo.AplicarEstilo(fc, ClsVariablesSesion.Instancia)
 
         If fc.ShowDialog() = DialogResult.Yes Then
-            Dim y = loadMForm(New FrmVentaAgilProdCant(fac))
+            Dim y = ClsPermisos.loadMForm(New FrmVentaAgilProdCant(fac))
             y.MdiParent = Nothing
             y.ShowDialog()
         End If

@@ -153,7 +153,7 @@ Partial Public Class ClsVentaAgilProdCant
 
 
     Function ActPromocionesFact()
-        Dim ofertasWeb As LineasPromoWeb = Nothing
+        Dim ofertasWeb As HashSet(Of Integer) = Nothing
         ' Credit notes never go through the web recalculation.
         If ClsPromocionesWeb.CalcularEnLaWeb AndAlso Factura.tipo_factura <> "NOTA DE CREDITO" Then
 

@@ -90,7 +90,7 @@ Public Class FrmConciliarPrueba
             If .DataSource.Count = 1 Then .Enabled = False
 
             ' The preselected id comes from the whole branch list, not from lista.
-            If Not Cls.Factura.conciliado AndAlso (modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal.Count(Function(pt As modEntities.pto_vta) pt.conciliado And pt.fiscal) > 0) Then
+            If Not Cls.Factura.conciliado AndAlso (modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal.Where(Function(pt As modEntities.pto_vta) pt.conciliado And pt.fiscal).Count > 0) Then
                 .SelectedValue = (From pt In modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal Where pt.conciliado And pt.fiscal).First.id
             End If
 

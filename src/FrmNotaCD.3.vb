@@ -166,7 +166,7 @@ Partial Public Class FrmNotaCD
             ' OrElse shows the password dialog only to users who lack the permission.
             If usuario_autorizado.EstaAutorizado("CAMBIAR DESCRIPCION FACTURA",
                                                     "Permite cambiar la descripción de una línea de factura.", 0) OrElse frmPass.ShowDialog = Windows.Forms.DialogResult.OK Then
-                Dim frm As New FrmIngresar("Ingrese la nueva descripción: ", "Descripción", Cls.FacturaLinea.descripcion, "V", 0, True, True)
+                Dim frm As New FrmIngresar("Ingrese la nueva descripción: ", "Descripción", Cls.FacturaLinea.descripcion, "V"c, 0, True, True)
                 ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
                 If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
                     If Me.dgvFacturaLineas.CurrentRow.DataBoundItem.cant > 1 Then

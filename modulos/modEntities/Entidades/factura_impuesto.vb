@@ -3,7 +3,14 @@ Imports MySql.Data.MySqlClient
 Partial Public Class factura_impuesto
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property Impuesto As Decimal
+    Public Property Impuesto As impuesto
+        Get
+            Return Ref(Of impuesto)(NameOf(impuesto_id))
+        End Get
+        Set(value As impuesto)
+            SetRef(NameOf(impuesto_id), value)
+        End Set
+    End Property
     Public Property ReturnLastNroFacturaImpuesto As Decimal
     Public Property factura_id As Integer
     Public Property importe As Decimal

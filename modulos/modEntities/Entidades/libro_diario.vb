@@ -28,7 +28,14 @@ Partial Public Class libro_diario
             SetRef(NameOf(entidad_id), value)
         End Set
     End Property
-    Public Property Libro_Iva_Linea As Decimal
+    Public Property Libro_Iva_Linea As libro_iva_linea
+        Get
+            Return RefHijo(Of libro_iva_linea)("libro_diario_id")
+        End Get
+        Set(value As libro_iva_linea)
+            SetCache(value)
+        End Set
+    End Property
     Public Property comprobante As String
     Public Property conciliado As Boolean
     Public Property cuenta_id As Integer

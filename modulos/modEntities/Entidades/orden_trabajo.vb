@@ -22,7 +22,14 @@ Partial Public Class orden_trabajo
             SetRef(NameOf(orden_id), value)
         End Set
     End Property
-    Public Property PromocionLineaCliente As String
+    Public Property PromocionLineaCliente As promocion_linea
+        Get
+            Return Ref(Of promocion_linea)(NameOf(promocion_linea_cliente_id))
+        End Get
+        Set(value As promocion_linea)
+            SetRef(NameOf(promocion_linea_cliente_id), value)
+        End Set
+    End Property
     Public Property Trabajo_precio As trabajo_precio
         Get
             Return Ref(Of trabajo_precio)(NameOf(trabajo_precio_id))

@@ -20,12 +20,14 @@ Partial Public Class servicio
     Public Property observacion As String
     Public Property tipo As String
     <TablaDB.NoColumna>
-    Public Property vCategoriaProvAdic As String
+    Public Property vCategoriaProvAdic As proveedor_categoria
         Get
-            Return getAdicional("categoria_prov")
+            Dim c As New proveedor_categoria
+            c.Fill(vCategoriaProvIdAdic, ClsVariablesSesion.Instancia.getConn)
+            Return c
         End Get
-        Set(value As String)
-            setAdicional("categoria_prov", value)
+        Set(value As proveedor_categoria)
+            vCategoriaProvIdAdic = If(value Is Nothing, 0, value.id)
         End Set
     End Property
     <TablaDB.NoColumna>
