@@ -85,7 +85,6 @@ Partial Public Class factura
             SetRef(NameOf(proceso_id), value)
         End Set
     End Property
-    ''' <summary>El proceso de la anulación (su id queda en anulado).</summary>
     Public Property ProcesoAnulacion As proceso
         Get
             Return Ref(Of proceso)(NameOf(anulado))
@@ -281,12 +280,14 @@ Partial Public Class factura
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vClienteSucursalAdicc As String
+    Public Property vClienteSucursalAdicc As cliente_sucursal
         Get
-            Return getAdicional("cliente_sucursal_adicc")
+            Dim cs As New cliente_sucursal
+            cs.Fill(CInt(Val(getAdicional("cliente_sucursal_id"))), ClsVariablesSesion.Instancia.getConn)
+            Return cs
         End Get
-        Set(value As String)
-            setAdicional("cliente_sucursal_adicc", value)
+        Set(value As cliente_sucursal)
+            setAdicional("cliente_sucursal_id", If(value Is Nothing, 0, value.id))
         End Set
     End Property
     <TablaDB.NoColumna>
