@@ -101,7 +101,6 @@ Partial Public Class servicio
 End Class
 
 Partial Public Class gasto_tipo
-    Public Property descripcion As String
     Public Property Cuenta As cuenta
         Get
             Return Ref(Of cuenta)(NameOf(cuenta_id))
