@@ -21,7 +21,7 @@ Partial Public Class contrato
     End Property
     Public Property cliente_id As Integer
     Public Property conciliado As Boolean
-    Public Property fecha_a_pagar As Date
+    Public Property fecha_a_pagar As Integer
     Public Property fecha_baja As Date
     Public Property fecha_inicio As Date
     Public Property forma_de_pago_id As Integer
@@ -65,8 +65,13 @@ Partial Public Class contrato
             SetCache(value)
         End Set
     End Property
-    Public Property nroRepetido As Integer
-    Public Property numero As Integer
+    ''' <summary>Si otro contrato ya tiene este número.</summary>
+    Public ReadOnly Property nroRepetido As Boolean
+        Get
+            Return FillListWhere(Of contrato)(Nothing, "numero = @p0 AND id <> @p1", numero, id).Count > 0
+        End Get
+    End Property
+    Public Property numero As String
     Public Property observacion As String
     Public Property pto_vta_id As Integer
     Public Property sucursal_id As Integer
@@ -147,7 +152,7 @@ Partial Public Class contrato
 
     ''' <summary>El número siguiente de contrato de la sucursal y el punto de venta.</summary>
     Public Function ReturnLastNro(sucursal_id As Integer, pto_vta_id As Integer) As Integer
-        Using cmd = Comando("SELECT COALESCE(MAX(numero), 0) FROM contrato WHERE sucursal_id = @p0 AND pto_vta_id = @p1", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {sucursal_id, pto_vta_id})
+        Using cmd = Comando("SELECT COALESCE(MAX(CAST(SUBSTRING_INDEX(numero, '-', -1) AS UNSIGNED)), 0) FROM contrato WHERE sucursal_id = @p0 AND pto_vta_id = @p1", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {sucursal_id, pto_vta_id})
             Return CInt(cmd.ExecuteScalar) + 1
         End Using
     End Function

@@ -36,7 +36,7 @@ Partial Public Class libro_diario
     Public Property cuotas As Integer
     Public Property debe As Decimal
     Public Property entidad_id As Integer
-    Public Property group_concat_id As Integer
+    Public Property group_concat_id As String
     Public Property haber As Decimal
     Public Property moneda_id As Integer
     Public Property proceso_id As Integer

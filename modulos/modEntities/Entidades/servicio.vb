@@ -11,7 +11,7 @@ Partial Public Class servicio
             SetRef(NameOf(cuenta_id), value)
         End Set
     End Property
-    Public Property aplicable As Boolean
+    Public Property aplicable As String
     Public Property cuenta_id As Integer
     Public Property descripcion As String
     Public Property detalle As String
@@ -47,12 +47,14 @@ Partial Public Class servicio
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vListaPrecioAdic As Decimal
+    Public Property vListaPrecioAdic As lista_precio
         Get
-            Return CDec(Val(getAdicional("lista_precio")))
+            Dim l As New lista_precio
+            l.Fill(CInt(Val(getAdicional("lista_precio"))), ClsVariablesSesion.Instancia.getConn)
+            Return l
         End Get
-        Set(value As Decimal)
-            setAdicional("lista_precio", value)
+        Set(value As lista_precio)
+            setAdicional("lista_precio", If(value Is Nothing, 0, value.id))
         End Set
     End Property
     <TablaDB.NoColumna>
