@@ -286,7 +286,7 @@ Public Class ClsDevengamientos : Inherits ClsMain
         Dim lstDNis As List(Of UInteger) = dnis.Select(Function(x) x.dni).Distinct.ToList
         ' Rows are grouped by nro_documento because several clients can share one DNI.
         Dim dicClientesPorDni As Dictionary(Of UInteger, List(Of cliente)) = modEntities.cliente.FillListByClienteDnis(lstDNis, MyBase.getConn(), False).
-            GroupBy(Function(x) x.nro_documento).ToDictionary(Function(g) g.Key, Function(g) g.ToList)
+            GroupBy(Function(x) CUInt(x.nro_documento)).ToDictionary(Function(g) g.Key, Function(g) g.ToList)
 
         Dim dnisAgregados As New HashSet(Of UInteger)
         For Each Fila In dnis
