@@ -80,6 +80,11 @@ Partial Public Class libro_diario
         Return If(TryCast(v, List(Of T)), New List(Of T))
     End Function
 
+    ''' <summary>Los ids a excluir con NOT IN: una lista vacía (o Nothing) no excluye ninguno.</summary>
+    Private Shared Function Excluidos(ids As List(Of Integer)) As List(Of Integer)
+        Return If(ids Is Nothing OrElse ids.Count = 0, New List(Of Integer) From {0}, ids)
+    End Function
+
     ''' <summary>
     ''' Las cuotas de cuenta corriente de la entidad (cuentas de las formas de pago CTA CTE de clientes), una fila por
     ''' comprobante, cuota y cuenta con su saldo (debe - haber). Filtros opcionales: ids a excluir, comprobante,
@@ -92,7 +97,7 @@ Partial Public Class libro_diario
                          ClsEnumerados.Instancia.Formas_Pago.FindAll(Function(x) x.aplicable.ToUpper.Contains("CLIENTE") AndAlso x.tipo = "CTA CTE").Select(Function(x) x.cuenta_id).Distinct.ToList)
         Dim filas = FillListWhere(Of libro_diario)(conn, "entidad_id = @p0 AND cuenta_id IN (@p1) AND id NOT IN (@p2) AND (@p3 = 0 OR comprobante = @p4) AND (@p5 = 0 OR sucursal_id IN (@p6)) " &
                                                    "AND (@p7 < 0 OR conciliado = @p7) AND (@p8 IS NULL OR fecha >= @p8) AND (@p9 IS NULL OR fecha <= @p9) AND reg_real = @p10 ORDER BY vencimiento, cuota, id",
-                                                   entidad_id, cuentas, Nulo(Of Integer)(idsExcluidos), If(filtrarComprobante, 1, 0), If(comprobante, ""),
+                                                   entidad_id, cuentas, Excluidos(idsExcluidos), If(filtrarComprobante, 1, 0), If(comprobante, ""),
                                                    If(sucursales Is Nothing, 0, 1), If(sucursales, New List(Of sucursal)).Select(Function(s) s.id).ToList,
                                                    If(conciliado.HasValue, If(conciliado.Value, 1, 0), -1), If(desde.HasValue, CObj(desde.Value), Nothing), If(hasta.HasValue, CObj(hasta.Value), Nothing), reg_real)
         Dim r As New List(Of libro_diario)
@@ -116,10 +121,10 @@ Partial Public Class libro_diario
         Dim filas = FillListWhere(Of libro_diario)(conn,
             "(cuenta_id IN (SELECT id FROM cuenta WHERE madre_id IN (@p0)) OR cuenta_id IN (@p1)) AND entidad_id > 0 AND entidad_id NOT IN (@p2) " &
             "AND (@p3 = 0 OR entidad_id IN (SELECT cliente_id FROM entidad_caracteristica WHERE caracteristica_id = @p3)) " &
-            "AND proceso_id NOT IN (SELECT f.proceso_id FROM factura f JOIN factura_linea fl ON fl.factura_id = f.id WHERE fl.Servicio_id IN (@p4)) " &
+            "AND proceso_id NOT IN (SELECT f.proceso_id FROM factura f JOIN factura_linea fl ON fl.factura_id = f.id WHERE f.proceso_id > 0 AND fl.Servicio_id IN (@p4)) " &
             "AND (@p5 = 0 OR sucursal_id IN (@p6)) AND (@p7 IS NULL OR fecha <= @p7) AND (@p8 = 0 OR conciliado = 1) " &
             "AND (debe = 0 OR vencimiento IS NULL OR ((@p9 IS NULL OR vencimiento >= @p9) AND vencimiento <= @p10)) ORDER BY entidad_id, vencimiento, id",
-            Nulo(Of Integer)(cuentasMadre), Nulo(Of Integer)(cuentas), Nulo(Of Integer)(entidadesExcluidas), caracteristica_id, Nulo(Of Integer)(serviciosExcluidos),
+            Nulo(Of Integer)(cuentasMadre), Nulo(Of Integer)(cuentas), Excluidos(entidadesExcluidas), caracteristica_id, Nulo(Of Integer)(serviciosExcluidos),
             If(sucursales Is Nothing OrElse sucursales.Count = 0, 0, 1), Nulo(Of Integer)(sucursales), If(fechaImputacion = Date.MinValue, Nothing, CObj(fechaImputacion.Date.AddDays(1).AddSeconds(-1))),
             If(soloConciliados, 1, 0), If(desde = Date.MinValue, Nothing, CObj(desde.Date)), hasta.Date)
         Dim r As New List(Of libro_diario)
@@ -351,10 +356,10 @@ End Class
 
 Partial Public Class producto
 
-    ''' <summary>El precio de venta del producto en la lista de precios dada (0: el del producto).</summary>
+    ''' <summary>El precio de venta del producto, sin IVA, en la lista de precios dada (0: el del producto).</summary>
     Public ReadOnly Property vPrecioVta(cantidad As Decimal, lista_precio_id As Integer) As Decimal
         Get
-            Return vPrecioVta
+            Return ObtenerPrecioVta(Nothing, False, cantidad, lista_precio_id)
         End Get
     End Property
 
