@@ -85,7 +85,14 @@ Partial Public Class factura
             SetRef(NameOf(proceso_id), value)
         End Set
     End Property
-    Public Property ProcesoAnulacion As String
+    Public Property ProcesoAnulacion As proceso
+        Get
+            Return Ref(Of proceso)(NameOf(anulado))
+        End Get
+        Set(value As proceso)
+            SetRef(NameOf(anulado), value)
+        End Set
+    End Property
     Public Property Proveedor As proveedor
         Get
             Return Ref(Of proveedor)(NameOf(proveedor_id))
@@ -265,12 +272,14 @@ Partial Public Class factura
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vClienteSucursalAdicc As String
+    Public Property vClienteSucursalAdicc As cliente_sucursal
         Get
-            Return getAdicional("cliente_sucursal_adicc")
+            Dim cs As New cliente_sucursal
+            cs.Fill(CInt(Val(getAdicional("cliente_sucursal_id"))), ClsVariablesSesion.Instancia.getConn)
+            Return cs
         End Get
-        Set(value As String)
-            setAdicional("cliente_sucursal_adicc", value)
+        Set(value As cliente_sucursal)
+            setAdicional("cliente_sucursal_id", If(value Is Nothing, 0, value.id))
         End Set
     End Property
     <TablaDB.NoColumna>
