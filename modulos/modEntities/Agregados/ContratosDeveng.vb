@@ -86,31 +86,6 @@ Partial Public Class libro_diario
     End Function
 
     ''' <summary>
-    ''' Las cuotas de cuenta corriente de la entidad (cuentas de las formas de pago CTA CTE de clientes), una fila por
-    ''' comprobante, cuota y cuenta con su saldo (debe - haber). Filtros opcionales: ids a excluir, comprobante,
-    ''' sucursales, conciliado, fechas y cuenta; sin incluirSaldadas quedan solo las de saldo distinto de 0.
-    ''' </summary>
-    Public Shared Function FillListByCuotasCliente(conn As MySqlConnection, entidad_id As Integer, idsExcluidos As List(Of Integer), filtrarComprobante As Boolean,
-                                                   comprobante As String, sucursales As List(Of sucursal), conciliado As Boolean?, desde As Date?, hasta As Date?,
-                                                   cuenta_id As Integer, incluirSaldadas As Boolean, reg_real As Boolean) As List(Of libro_diario)
-        Dim cuentas = If(cuenta_id > 0, New List(Of Integer) From {cuenta_id},
-                         ClsEnumerados.Instancia.Formas_Pago.FindAll(Function(x) x.aplicable.ToUpper.Contains("CLIENTE") AndAlso x.tipo = "CTA CTE").Select(Function(x) x.cuenta_id).Distinct.ToList)
-        Dim filas = FillListWhere(Of libro_diario)(conn, "entidad_id = @p0 AND cuenta_id IN (@p1) AND id NOT IN (@p2) AND (@p3 = 0 OR comprobante = @p4) AND (@p5 = 0 OR sucursal_id IN (@p6)) " &
-                                                   "AND (@p7 < 0 OR conciliado = @p7) AND (@p8 IS NULL OR fecha >= @p8) AND (@p9 IS NULL OR fecha <= @p9) AND reg_real = @p10 ORDER BY vencimiento, cuota, id",
-                                                   entidad_id, cuentas, Excluidos(idsExcluidos), If(filtrarComprobante, 1, 0), If(comprobante, ""),
-                                                   If(sucursales Is Nothing, 0, 1), If(sucursales, New List(Of sucursal)).Select(Function(s) s.id).ToList,
-                                                   If(conciliado.HasValue, If(conciliado.Value, 1, 0), -1), If(desde.HasValue, CObj(desde.Value), Nothing), If(hasta.HasValue, CObj(hasta.Value), Nothing), reg_real)
-        Dim r As New List(Of libro_diario)
-        For Each g In filas.GroupBy(Function(x) x.comprobante & "|" & x.cuota & "|" & x.cuenta_id)
-            Dim l = DirectCast(g.First.Clone, libro_diario)
-            l.debe = g.Sum(Function(x) x.debe)
-            l.haber = g.Sum(Function(x) x.haber)
-            If incluirSaldadas OrElse l.v_Importe <> 0 Then r.Add(l)
-        Next
-        Return r
-    End Function
-
-    ''' <summary>
     ''' La deuda de cada entidad en las cuentas hijas de las cuentas madre dadas, una fila por entidad: saldo (debe - haber),
     ''' primer vencimiento y los procesos que la forman (group_concat_id). Cuentan las filas que vencen entre desde y hasta,
     ''' y los pagos; quedan las entidades con saldo mayor que importeMin.
