@@ -279,7 +279,7 @@ Partial Public Class recibo
 
     ''' <summary>Los recibos no anulados de los clientes fechados entre desde y hasta, de las sucursales dadas (Nothing: todas).</summary>
     Public Shared Function FillListByDateClientes(conn As MySqlConnection, clienteIds As List(Of Integer), desde As Date, hasta As Date, sucursalIds As List(Of Integer)) As List(Of recibo)
-        Return FillListWhere(Of recibo)(conn, "anulado = 0 AND cliente_id IN (@p0) AND fecha >= @p1 AND fecha < @p2 AND (@p3 = 0 OR sucursal_id IN (@p4)) ORDER BY id",
+        Return FillListWhere(Of recibo)(conn, "anulado = 0 AND cliente_id IN (@p0) AND fechahora >= @p1 AND fechahora < @p2 AND (@p3 = 0 OR sucursal_id IN (@p4)) ORDER BY id",
                                         If(clienteIds, New List(Of Integer)), desde.Date, hasta.Date.AddDays(1), If(sucursalIds Is Nothing, 0, 1), If(sucursalIds, New List(Of Integer)))
     End Function
 
