@@ -601,13 +601,13 @@ Public Class ClsEnumerados
 
     Public ReadOnly Property lstServicioTipo As List(Of String)
         Get
-            Return New List(Of String) From {"PRODUCTO", "SERVICIO", "GARANTIA", "SENIA", "INTERES", "CONCEPTO"}
+            Return New List(Of String) From {"PRODUCTO", "SERVICIO", "CONTRATO", "GARANTIA", "SENIA", "INTERES", "INTERES PUNITORIO", "FACTURA", "COSTO DE ENVIO", "CONCEPTO"}
         End Get
     End Property
 
     Public ReadOnly Property lstServicioAplicable As List(Of String)
         Get
-            Return New List(Of String) From {"TODOS", "FACTURA", "CONTRATO", "PRESUPUESTO"}
+            Return New List(Of String) From {"CLIENTE", "PROVEEDOR", "CLIENTE,PROVEEDOR"}
         End Get
     End Property
 

@@ -84,7 +84,7 @@ Partial Public Class servicio
 
     ''' <summary>Si el servicio es del tipo dado (el tipo puede listar varios separados por |).</summary>
     Public Function vEsTipo(t As String) As Boolean
-        Return If(tipo, "").Split("|"c).Any(Function(x) String.Equals(x.Trim, t, StringComparison.OrdinalIgnoreCase))
+        Return If(tipo, "").Split({","c, "|"c}).Any(Function(x) String.Equals(x.Trim, t, StringComparison.OrdinalIgnoreCase))
     End Function
 
     Public Function get_vEsTipo(t As String) As Boolean
