@@ -82,7 +82,7 @@ Partial Public Class servicio
         Return Fill(id, conn)
     End Function
 
-    ''' <summary>Si el servicio es del tipo dado (el tipo puede listar varios separados por |).</summary>
+    ''' <summary>Si el servicio es del tipo dado (el tipo puede listar varios separados por coma o |).</summary>
     Public Function vEsTipo(t As String) As Boolean
         Return If(tipo, "").Split({","c, "|"c}).Any(Function(x) String.Equals(x.Trim, t, StringComparison.OrdinalIgnoreCase))
     End Function
