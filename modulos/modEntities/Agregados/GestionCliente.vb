@@ -93,13 +93,6 @@ Partial Public Class recibo_caracteristica
     End Property
 End Class
 
-Partial Public Class servicio
-    ''' <summary>Si el servicio se aplica a la entidad dada (adicional aplicable_a, valores separados por |).</summary>
-    Public Function vAplicableA(t As String) As Boolean
-        Return hasAdicional("aplicable_a", t)
-    End Function
-End Class
-
 Partial Public Class gasto_tipo
     Public Property Cuenta As cuenta
         Get
