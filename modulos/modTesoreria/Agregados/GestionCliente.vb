@@ -286,7 +286,7 @@ Public Class FrmCobranzas
     Private WithEvents btnGuardar As New Button With {.Text = "Guardar"}
     Private ReadOnly btnCancelar As New Button With {.Text = "Cancelar", .DialogResult = DialogResult.Cancel}
 
-    ''' <summary>agruparPorCuenta junta los pagos de una misma cuenta contable en una sola línea de pago.</summary>
+    ''' <summary>El recibo lleva un solo pago, así que agruparPorCuenta no tiene pagos que juntar; se cierra con OK al guardar.</summary>
     Public Sub New(cli As cliente, conciliado As Boolean, ses As ClsVariablesSesion, factura As factura, agruparPorCuenta As Boolean, dialogo As Boolean, imprimir As Boolean)
         Cls.Cliente = cli
         Me.conciliado = conciliado
