@@ -103,7 +103,8 @@ Partial Public Class ClsCobranzas
     ''' <summary>Borra el recibo, sus líneas, pagos, características y asiento, en la transacción en curso.</summary>
     Public Sub EliminarRecibo()
         If Recibo.id = 0 Then Throw New Exception("No hay un recibo elegido.")
-        For Each ld In libro_diario.FillListByProceso(Recibo.proceso_id, getConn)
+        ' Un recibo anulado también tiene el asiento inverso de su anulación (su proceso queda en anulado).
+        For Each ld In libro_diario.FillListByProceso(Recibo.proceso_id, getConn).Concat(If(Recibo.anulado > 0, libro_diario.FillListByProceso(Recibo.anulado, getConn), New List(Of libro_diario)))
             ld.Delete(getConn, gettrn)
         Next
         For Each p In Recibo.lst_Pago
