@@ -3,7 +3,6 @@ Imports MySql.Data.MySqlClient
 ' Miembros de las entidades que usan las promociones (nueva y pronto consumo), los productos y sus lotes por vencer.
 
 Partial Public Class promocion
-    Public Property cuenta_recargo_id As Integer
     Public Property cliente_categoria_id As Integer
 
     ''' <summary>La cuenta del descuento.</summary>
@@ -218,7 +217,6 @@ Partial Public Class deposito
 End Class
 
 Partial Public Class gasto_tipo
-    Public Property descripcion As String
     ''' <summary>El grupo de gastos al que pertenece el tipo (p. ej. GASTOS BAJA).</summary>
     Public Property pertenece As String
 End Class
