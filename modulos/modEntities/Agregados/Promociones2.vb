@@ -3,6 +3,19 @@ Imports MySql.Data.MySqlClient
 ' Miembros de las entidades que usan las promociones (nueva y pronto consumo), los productos y sus lotes por vencer.
 
 Partial Public Class promocion
+    ''' <summary>La fecha de fin, o vacío si la promoción no tiene fin.</summary>
+    Public ReadOnly Property finPromo As String
+        Get
+            Return If(fecha_fin = Date.MinValue, "", fecha_fin.ToShortDateString)
+        End Get
+    End Property
+
+    Public ReadOnly Property vStrFechaBaja As String
+        Get
+            Return If(vDadaDeBaja, fecha_baja.ToShortDateString, "")
+        End Get
+    End Property
+
     Public Property cliente_categoria_id As Integer
 
     ''' <summary>La cuenta del descuento.</summary>
