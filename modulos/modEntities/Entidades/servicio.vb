@@ -11,7 +11,7 @@ Partial Public Class servicio
             SetRef(NameOf(cuenta_id), value)
         End Set
     End Property
-    Public Property aplicable As Boolean
+    Public Property aplicable As String
     Public Property cuenta_id As Integer
     Public Property descripcion As String
     Public Property detalle As String
@@ -49,12 +49,14 @@ Partial Public Class servicio
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vListaPrecioAdic As Decimal
+    Public Property vListaPrecioAdic As lista_precio
         Get
-            Return CDec(Val(getAdicional("lista_precio")))
+            Dim l As New lista_precio
+            l.Fill(CInt(Val(getAdicional("lista_precio"))), ClsVariablesSesion.Instancia.getConn)
+            Return l
         End Get
-        Set(value As Decimal)
-            setAdicional("lista_precio", value)
+        Set(value As lista_precio)
+            setAdicional("lista_precio", If(value Is Nothing, 0, value.id))
         End Set
     End Property
     <TablaDB.NoColumna>
@@ -80,9 +82,9 @@ Partial Public Class servicio
         Return Fill(id, conn)
     End Function
 
-    ''' <summary>Si el servicio es del tipo dado (el tipo puede listar varios separados por |).</summary>
+    ''' <summary>Si el servicio es del tipo dado (el tipo puede listar varios separados por coma o |).</summary>
     Public Function vEsTipo(t As String) As Boolean
-        Return If(tipo, "").Split("|"c).Any(Function(x) String.Equals(x.Trim, t, StringComparison.OrdinalIgnoreCase))
+        Return If(tipo, "").Split({","c, "|"c}).Any(Function(x) String.Equals(x.Trim, t, StringComparison.OrdinalIgnoreCase))
     End Function
 
     Public Function get_vEsTipo(t As String) As Boolean
