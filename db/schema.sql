@@ -108,6 +108,15 @@ CREATE TABLE `caja_pto_vta` (
   KEY (`pto_vta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `calendario_producto` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
+  `menu_plato_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`menu_plato_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `caracteristica` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `descripcion` VARCHAR(255) NULL,
@@ -283,6 +292,10 @@ CREATE TABLE `combo_producto` (
 
 CREATE TABLE `comision` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `visibleTodasSuc` TINYINT(1) NOT NULL DEFAULT 0,
+  `visibleTodasCats` TINYINT(1) NOT NULL DEFAULT 0,
+  `categorias` VARCHAR(255) NULL,
   `fecha_vigencia` DATETIME NULL,
   `fijo` VARCHAR(255) NULL,
   `nombre` VARCHAR(255) NULL,
@@ -292,6 +305,7 @@ CREATE TABLE `comision` (
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`sucursal_id`),
   KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -434,6 +448,8 @@ CREATE TABLE `comunicacion` (
 
 CREATE TABLE `comunicacion_cat` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -461,16 +477,22 @@ CREATE TABLE `comunicacion_linea` (
   KEY (`usuario_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `condicion_iva` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `contrato` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
-  `fecha_a_pagar` DATETIME NULL,
+  `fecha_a_pagar` INT NOT NULL DEFAULT 0,
   `fecha_baja` DATETIME NULL,
   `fecha_inicio` DATETIME NULL,
   `forma_de_pago_id` INT NOT NULL DEFAULT 0,
-  `nroRepetido` INT NOT NULL DEFAULT 0,
-  `numero` INT NOT NULL DEFAULT 0,
+  `numero` VARCHAR(255) NULL,
   `observacion` TEXT NULL,
   `pto_vta_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
@@ -480,6 +502,19 @@ CREATE TABLE `contrato` (
   KEY (`forma_de_pago_id`),
   KEY (`pto_vta_id`),
   KEY (`sucursal_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `contrato_calendario_producto` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `contrato_id` INT NOT NULL DEFAULT 0,
+  `calendario_producto_id` INT NOT NULL DEFAULT 0,
+  `orden_produccion_linea_id` INT NOT NULL DEFAULT 0,
+  `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`contrato_id`),
+  KEY (`calendario_producto_id`),
+  KEY (`orden_produccion_linea_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `contrato_entidad` (
@@ -565,6 +600,18 @@ CREATE TABLE `contrato_servicio` (
   KEY (`servicio_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `convenio` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
+  `comision` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
+  `centro_costo_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`),
+  KEY (`centro_costo_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `cred_deb` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cred_deb_linea_id` INT NOT NULL DEFAULT 0,
@@ -586,8 +633,8 @@ CREATE TABLE `cred_deb_tipo` (
 
 CREATE TABLE `cuenta` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `acobrar` VARCHAR(255) NULL,
-  `ingreso` VARCHAR(255) NULL,
+  `acobrar` INT NOT NULL DEFAULT 0,
+  `ingreso` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `madre_id` INT NOT NULL DEFAULT 0,
   `moneda_id` INT NOT NULL DEFAULT 0,
@@ -688,9 +735,11 @@ CREATE TABLE `entidad` (
 
 CREATE TABLE `entidad_caracteristica` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `caracteristica_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`caracteristica_id`),
   KEY (`cliente_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -745,8 +794,6 @@ CREATE TABLE `factura` (
   `fiscal_lote_linea_id` INT NOT NULL DEFAULT 0,
   `devengamiento_proceso_id` INT NOT NULL DEFAULT 0,
   `AyNentidad` VARCHAR(255) NULL,
-  `ProcesoAnulacion` VARCHAR(255) NULL,
-  `ProveedorOrdenBeneficio` VARCHAR(255) NULL,
   `Tipo` VARCHAR(255) NULL,
   `Tipo_factura` VARCHAR(255) NULL,
   `UsuarioNombre` VARCHAR(255) NULL,
@@ -832,7 +879,6 @@ CREATE TABLE `factura_extra` (
 
 CREATE TABLE `factura_impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Impuesto` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `ReturnLastNroFacturaImpuesto` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -846,6 +892,7 @@ CREATE TABLE `factura_impuesto` (
 
 CREATE TABLE `factura_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `np_id_prefactura_linea` INT NOT NULL DEFAULT 0,
   `producto_cantidad_id` INT NOT NULL DEFAULT 0,
   `pedido_linea_id` INT NOT NULL DEFAULT 0,
   `factura_pendiente_id` INT NOT NULL DEFAULT 0,
@@ -882,7 +929,6 @@ CREATE TABLE `factura_linea` (
   `reserva_linea_id` INT NOT NULL DEFAULT 0,
   `combo_id` INT NOT NULL DEFAULT 0,
   `lista_precio_id` INT NOT NULL DEFAULT 0,
-  `ordenEntregaLinea` VARCHAR(255) NULL,
   `producto_unidad_afectada_id` INT NOT NULL DEFAULT 0,
   `remito_id` INT NOT NULL DEFAULT 0,
   `unidad_id` INT NOT NULL DEFAULT 0,
@@ -973,6 +1019,8 @@ CREATE TABLE `fiscal_lote_linea` (
 
 CREATE TABLE `forma_pago` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `signo` INT NOT NULL DEFAULT 0,
+  `idioma_pais_id` INT NOT NULL DEFAULT 0,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
@@ -982,6 +1030,7 @@ CREATE TABLE `forma_pago` (
   `orden` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`idioma_pais_id`),
   KEY (`cuenta_id`),
   KEY (`moneda_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1012,6 +1061,7 @@ CREATE TABLE `foto` (
 
 CREATE TABLE `gasto_tipo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -1053,14 +1103,18 @@ CREATE TABLE `habitacion_estado` (
 
 CREATE TABLE `habitacion_servicio` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `servicio_id` INT NOT NULL DEFAULT 0,
   `habitacion_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`servicio_id`),
   KEY (`habitacion_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `hoja_ruta` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nro` INT NOT NULL DEFAULT 0,
+  `descarga_validada` TINYINT(1) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1114,7 +1168,6 @@ CREATE TABLE `indicaciones` (
 CREATE TABLE `libro_diario` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cheque_movimiento_id` INT NOT NULL DEFAULT 0,
-  `Libro_Iva_Linea` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `comprobante` VARCHAR(255) NULL,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `cuenta_id` INT NOT NULL DEFAULT 0,
@@ -1122,7 +1175,7 @@ CREATE TABLE `libro_diario` (
   `cuotas` INT NOT NULL DEFAULT 0,
   `debe` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
-  `group_concat_id` INT NOT NULL DEFAULT 0,
+  `group_concat_id` VARCHAR(255) NULL,
   `haber` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `moneda_id` INT NOT NULL DEFAULT 0,
   `proceso_id` INT NOT NULL DEFAULT 0,
@@ -1142,6 +1195,15 @@ CREATE TABLE `libro_diario` (
   KEY (`proceso_id`),
   KEY (`sucursal_id`),
   KEY (`movimiento_tipo_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `libro_iva_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `libro_diario_id` INT NOT NULL DEFAULT 0,
+  `excluir` TINYINT(1) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`libro_diario_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `lista_precio` (
@@ -1226,6 +1288,35 @@ CREATE TABLE `marketing` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `material` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
+  `costo` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `moneda_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`moneda_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `menu` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
+  `servicio_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`servicio_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `menu_plato` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `menu_id` INT NOT NULL DEFAULT 0,
+  `producto_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`menu_id`),
+  KEY (`producto_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `moneda` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `nombre` VARCHAR(255) NULL,
@@ -1247,6 +1338,7 @@ CREATE TABLE `motivo` (
 
 CREATE TABLE `movimiento` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `orden_linea_id` INT NOT NULL DEFAULT 0,
   `deposito_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `fechahora` DATETIME NULL,
@@ -1257,6 +1349,7 @@ CREATE TABLE `movimiento` (
   `usuario_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`orden_linea_id`),
   KEY (`deposito_id`),
   KEY (`factura_id`),
   KEY (`movimiento_estado_id`),
@@ -1334,6 +1427,7 @@ CREATE TABLE `ocupacion` (
 
 CREATE TABLE `orden` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `usuario_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `cliente_sucursal_id` INT NOT NULL DEFAULT 0,
   `nro_orden` INT NOT NULL DEFAULT 0,
@@ -1342,6 +1436,7 @@ CREATE TABLE `orden` (
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`usuario_id`),
   KEY (`cliente_id`),
   KEY (`cliente_sucursal_id`),
   KEY (`vehiculo_id`),
@@ -1364,7 +1459,7 @@ CREATE TABLE `orden_caracteristica` (
 CREATE TABLE `orden_entrega` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `presupuesto_id` INT NOT NULL DEFAULT 0,
-  `anulada` TINYINT(1) NOT NULL DEFAULT 0,
+  `anulada` DATETIME NULL,
   `cerrada` TINYINT(1) NOT NULL DEFAULT 0,
   `cliente_sucursal_id` INT NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
@@ -1392,7 +1487,7 @@ CREATE TABLE `orden_entrega` (
 CREATE TABLE `orden_entrega_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `Orden_entrega_id` INT NOT NULL DEFAULT 0,
-  `anulada` TINYINT(1) NOT NULL DEFAULT 0,
+  `anulada` DATETIME NULL,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `cod_bar` VARCHAR(255) NULL,
   `deposito_id` INT NOT NULL DEFAULT 0,
@@ -1436,6 +1531,22 @@ CREATE TABLE `orden_linea` (
   KEY (`sucursal_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `orden_material` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `orden_id` INT NOT NULL DEFAULT 0,
+  `material_id` INT NOT NULL DEFAULT 0,
+  `pertenece` VARCHAR(255) NULL,
+  `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `bonificacion` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `promocion_linea_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`orden_id`),
+  KEY (`material_id`),
+  KEY (`promocion_linea_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `orden_pago` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `fecha` DATETIME NULL,
@@ -1452,6 +1563,38 @@ CREATE TABLE `orden_pago` (
   KEY (`sucursal_id`),
   KEY (`usuario_id`),
   KEY (`proceso_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_pago_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `orden_pago_id` INT NOT NULL DEFAULT 0,
+  `factura_id` INT NOT NULL DEFAULT 0,
+  `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`orden_pago_id`),
+  KEY (`factura_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_produccion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nro_orden` INT NOT NULL DEFAULT 0,
+  `fecha` DATETIME NULL,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`sucursal_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `orden_produccion_linea` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `orden_produccion_id` INT NOT NULL DEFAULT 0,
+  `producto_id` INT NOT NULL DEFAULT 0,
+  `cantidad_solicitada` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`orden_produccion_id`),
+  KEY (`producto_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `orden_producto_stk` (
@@ -1476,10 +1619,11 @@ CREATE TABLE `orden_producto_stk` (
 
 CREATE TABLE `orden_trabajo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `precio_pactado` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `bonificacion_cliente` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `orden_id` INT NOT NULL DEFAULT 0,
   `presupuesto_linea_id` INT NOT NULL DEFAULT 0,
   `trabajo_precio_id` INT NOT NULL DEFAULT 0,
-  `PromocionLineaCliente` VARCHAR(255) NULL,
   `anulado` INT NOT NULL DEFAULT 0,
   `promocion_linea_cliente_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
@@ -1609,11 +1753,13 @@ CREATE TABLE `pago_tarjeta` (
 
 CREATE TABLE `pago_vale` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `convenio_id` INT NOT NULL DEFAULT 0,
   `cuotas` INT NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `pago_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`convenio_id`),
   KEY (`entidad_id`),
   KEY (`pago_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1740,8 +1886,8 @@ CREATE TABLE `precheque` (
 
 CREATE TABLE `prefactura` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `anulada` TINYINT(1) NOT NULL DEFAULT 0,
-  `baja` DATETIME NULL,
+  `anulada` DATETIME NULL,
+  `baja` TINYINT(1) NOT NULL DEFAULT 0,
   `comunicacion_linea_id` INT NOT NULL DEFAULT 0,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
@@ -1953,6 +2099,7 @@ CREATE TABLE `prepago_vale_linea` (
 
 CREATE TABLE `presupuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `plan_financiacion_id` INT NOT NULL DEFAULT 0,
   `vehiculo_estado_presupuesto_id` INT NOT NULL DEFAULT 0,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `cliente_sucursal_id` INT NOT NULL DEFAULT 0,
@@ -1969,6 +2116,7 @@ CREATE TABLE `presupuesto` (
   `fecha` DATETIME NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`plan_financiacion_id`),
   KEY (`vehiculo_estado_presupuesto_id`),
   KEY (`cliente_id`),
   KEY (`cliente_sucursal_id`),
@@ -2041,6 +2189,17 @@ CREATE TABLE `proceso` (
   KEY (`proceso_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `prod_precio` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `producto_id` INT NOT NULL DEFAULT 0,
+  `lista_precio_id` INT NOT NULL DEFAULT 0,
+  `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`producto_id`),
+  KEY (`lista_precio_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `producto` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `padre_producto_id` INT NOT NULL DEFAULT 0,
@@ -2058,7 +2217,6 @@ CREATE TABLE `producto` (
   `marca_id` INT NOT NULL DEFAULT 0,
   `rubro_id` INT NOT NULL DEFAULT 0,
   `control_lote` TINYINT(1) NOT NULL DEFAULT 0,
-  `prod_precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `precio_vta` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `fecha_baja` DATETIME NULL,
   `adicionales` TEXT NULL,
@@ -2129,6 +2287,7 @@ CREATE TABLE `producto_lote` (
 
 CREATE TABLE `producto_stk` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `isStockSistema` TINYINT(1) NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `deposito_id` INT NOT NULL DEFAULT 0,
   `producto_id` INT NOT NULL DEFAULT 0,
@@ -2159,6 +2318,7 @@ CREATE TABLE `profesion` (
 CREATE TABLE `promocion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cuenta_id` INT NOT NULL DEFAULT 0,
+  `cuenta_recargo_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `empresa_id` INT NOT NULL DEFAULT 0,
   `fecha_fin` DATETIME NULL,
@@ -2170,6 +2330,7 @@ CREATE TABLE `promocion` (
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cuenta_id`),
+  KEY (`cuenta_recargo_id`),
   KEY (`empresa_id`),
   KEY (`marketing_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2224,16 +2385,26 @@ CREATE TABLE `propiedad_producto_stk` (
 
 CREATE TABLE `proveedor` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `proveedor_categoria_id` INT NOT NULL DEFAULT 0,
   `ApellidoProv` VARCHAR(255) NULL,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `razon_social` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`proveedor_categoria_id`),
   KEY (`entidad_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `proveedor_categoria` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `categoria` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `pto_vta` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nomComp` VARCHAR(255) NULL,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `fiscal` TINYINT(1) NOT NULL DEFAULT 0,
   `nro` INT NOT NULL DEFAULT 0,
@@ -2273,14 +2444,19 @@ CREATE TABLE `recibo` (
 
 CREATE TABLE `recibo_caracteristica` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `caracteristica_id` INT NOT NULL DEFAULT 0,
+  `inicio` DATETIME NULL,
+  `observacion_inicio` TEXT NULL,
   `recibo_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`caracteristica_id`),
   KEY (`recibo_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `recibo_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `comprobante` VARCHAR(255) NULL,
   `recibo_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `moneda_id` INT NOT NULL DEFAULT 0,
@@ -2373,9 +2549,11 @@ CREATE TABLE `reserva_linea` (
 
 CREATE TABLE `retencion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `cuenta_id` INT NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`cuenta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `rol` (
@@ -2387,6 +2565,7 @@ CREATE TABLE `rol` (
 
 CREATE TABLE `rubro` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `orden` INT NOT NULL DEFAULT 0,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `DescripcionModif` VARCHAR(255) NULL,
   `descripcion` VARCHAR(255) NULL,
@@ -2415,6 +2594,7 @@ CREATE TABLE `salutacion_categoria` (
 
 CREATE TABLE `salutacion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fechahora_envio` DATETIME NULL,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `salutacion_id` INT NOT NULL DEFAULT 0,
@@ -2449,7 +2629,7 @@ CREATE TABLE `sector` (
 CREATE TABLE `servicio` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `codigo` VARCHAR(255) NULL,
-  `aplicable` TINYINT(1) NOT NULL DEFAULT 0,
+  `aplicable` VARCHAR(255) NULL,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `detalle` VARCHAR(255) NULL,
@@ -2527,6 +2707,7 @@ CREATE TABLE `tarjeta_banco` (
 
 CREATE TABLE `tarjeta_cobro` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `servicio_id` INT NOT NULL DEFAULT 0,
   `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `cuota` INT NOT NULL DEFAULT 0,
   `desde` DATETIME NULL,
@@ -2539,6 +2720,7 @@ CREATE TABLE `tarjeta_cobro` (
   `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`servicio_id`),
   KEY (`tarjeta_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
@@ -2656,11 +2838,14 @@ CREATE TABLE `usuario_autorizado` (
 
 CREATE TABLE `usuario_comision` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `comision_id` INT NOT NULL DEFAULT 0,
   `fecha_baja` DATETIME NULL,
   `usuario_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`sucursal_id`),
   KEY (`comision_id`),
   KEY (`usuario_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;

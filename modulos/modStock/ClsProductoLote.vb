@@ -15,7 +15,7 @@ Public Class ClsProductoLote
         Dim lote = producto_lote.FillListWhere(Of producto_lote)(ClsVariablesSesion.Instancia.getConn, "producto_id = @p0 AND deposito_id = @p1" &
                         If(soloConStock, " AND cantidad > 0", "") & " ORDER BY vencimiento, id", producto.id, depId).
                         FirstOrDefault(Function(l) lstExcluidos Is Nothing OrElse Not lstExcluidos.Contains(l.id))
-        If lote Is Nothing Then lote = New producto_lote With {.producto_id = producto.id, .deposito_id = depId, .nro_lote = ""}
+        If lote Is Nothing Then lote = New producto_lote With {.producto_id = producto.id, .deposito_id = depId, .nro_lote = 0}
         Return lote
     End Function
 
