@@ -595,7 +595,7 @@ Public Class ClsEnumerados
 
     Public ReadOnly Property lstPromocionTipo As List(Of String)
         Get
-            Return New List(Of String) From {"PORCENTAJE", "IMPORTE", "CANTIDAD"}
+            Return New List(Of String) From {"NORMAL", "GARANTIA", "ANULACION", "PRONTO CONSUMO"}
         End Get
     End Property
 
