@@ -44,7 +44,7 @@ Partial Public Class ClsFacturaVta
 
             '#CLIENTES DE ALTA#'
             Dim listaFactLinea As List(Of factura_linea)
-            listaFactLinea = factGroup.Group.Where(Function(w) w.Factura.marca_id = factGroup.marca_id AndAlso w.Factura.usuario_id = factGroup.usuario_id AndAlso w.Factura.ClienteSucursal.zona_id = factGroup.zona_id).ToList
+            listaFactLinea = factGroup.Group.Where(Function(w) If(w.Producto.marca_id > 0, w.Producto.marca_id, w.Producto_stk.marca_id) = factGroup.marca_id AndAlso w.Factura.usuario_id = factGroup.usuario_id AndAlso w.Factura.ClienteSucursal.zona_id = factGroup.zona_id).ToList
 
             Dim listaEntidadesId As List(Of Integer) = listaFactLinea.Select(Function(x) x.entidad_id).ToList()
             ' Distinct entidad_id values, so several lines for one customer count once.

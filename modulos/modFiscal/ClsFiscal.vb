@@ -6,7 +6,7 @@ Imports FiscalPrinterLib
 ''' TIPO_FACTURA = E), else to its fiscal printer (Hasar, or Epson when the brand says so). Every failure leaves
 ''' its text in oFiscalElectronica.Errmensaje.
 ''' </summary>
-Public Class ClsFiscal
+Partial Public Class ClsFiscal
     Public Property oFiscalElectronica As New ClsFiscalElectronica
     ''' <summary>The controller of the last ControlarSiTieneFiscal.</summary>
     Public Property Fiscal As fiscal

@@ -3,8 +3,23 @@ Imports MySql.Data.MySqlClient
 Partial Public Class factura_impuesto
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property Impuesto As Decimal
-    Public Property ReturnLastNroFacturaImpuesto As Decimal
+    Public Property Impuesto As impuesto
+        Get
+            Return Ref(Of impuesto)(NameOf(impuesto_id))
+        End Get
+        Set(value As impuesto)
+            SetRef(NameOf(impuesto_id), value)
+        End Set
+    End Property
+    ''' <summary>El número que sigue al último comprobante de retención "PA-" de las facturas.</summary>
+    Public ReadOnly Property ReturnLastNroFacturaImpuesto As Integer
+        Get
+            Using cmd = Comando("SELECT COALESCE(MAX(CAST(SUBSTRING(nro_comprobante, 4) AS UNSIGNED)), 0) FROM factura_impuesto WHERE nro_comprobante LIKE 'PA-%'",
+                                ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, Nothing)
+                Return CInt(cmd.ExecuteScalar) + 1
+            End Using
+        End Get
+    End Property
     Public Property factura_id As Integer
     Public Property importe As Decimal
     Public Property impuesto_id As Integer
@@ -46,5 +61,5 @@ Partial Public Class factura_impuesto
     End Property
     Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
     Public Const vNombreAdicPorcInteres As String = "porc_interes"
-    Public Property nro_comprobante As Integer
+    Public Property nro_comprobante As String
 End Class

@@ -271,13 +271,10 @@ Partial Public Class factura_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vLstNombresAdicionales As String
+    Public ReadOnly Property vLstNombresAdicionales As List(Of String)
         Get
-            Return getAdicional("lst_nombres_adicionales")
+            Return If(adicionales, "").Split(","c).Where(Function(par) par.IndexOf("="c) > 0).Select(Function(par) par.Substring(0, par.IndexOf("="c)).Trim).ToList
         End Get
-        Set(value As String)
-            setAdicional("lst_nombres_adicionales", value)
-        End Set
     End Property
     Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
     Public Const vNombreAdicPorcInteres As String = "porc_interes"
@@ -293,13 +290,17 @@ Partial Public Class factura_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vProductoPromocionAdic As String
+    Public ReadOnly Property vProductoPromocionAdic As producto
         Get
-            Return getAdicional("producto_promocion")
+            Dim p = Cache(Function() New producto)
+            Dim pid = CInt(Val(vAdicProductoIDPromocion))
+            If p.id <> pid Then
+                p = New producto
+                If pid > 0 Then p.Fill(pid, Nothing)
+                SetCache(p)
+            End If
+            Return p
         End Get
-        Set(value As String)
-            setAdicional("producto_promocion", value)
-        End Set
     End Property
     <TablaDB.NoColumna>
     Public Property vPromoQuitadaEnNCAdic As String
@@ -311,13 +312,16 @@ Partial Public Class factura_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vRemitoDirectoLineaAdic As String
+    Public ReadOnly Property vRemitoDirectoLineaAdic As remito_linea
         Get
-            Return getAdicional("remito_directo_linea")
+            Dim rl = Cache(Function() New remito_linea)
+            If rl.id <> vRemitoLineaIdAdic Then
+                rl = New remito_linea
+                If vRemitoLineaIdAdic > 0 Then rl.Fill(vRemitoLineaIdAdic, Nothing)
+                SetCache(rl)
+            End If
+            Return rl
         End Get
-        Set(value As String)
-            setAdicional("remito_directo_linea", value)
-        End Set
     End Property
     <TablaDB.NoColumna>
     Public Property vRemitoLineaIdAdic As Integer
@@ -613,17 +617,38 @@ Partial Public Class factura_linea
     End Property
 
     ''' <summary>El descuento de la promoción de la línea (adicional promocion_factura, "id_de_promocion_linea:importe|...").</summary>
-    Public Function vAdicPromocionFactura(promocion_linea_id As Integer) As Decimal
-        For Each par In getAdicional(vNombreAdicPromocionFactura).Split("|"c)
+    Public Property vAdicPromocionFactura(promocion_linea_id As Integer) As Decimal
+        Get
+            Return ImportePorPromocion(vNombreAdicPromocionFactura, promocion_linea_id)
+        End Get
+        Set(value As Decimal)
+            SetImportePorPromocion(vNombreAdicPromocionFactura, promocion_linea_id, value)
+        End Set
+    End Property
+
+    ''' <summary>El descuento de la promoción tal como estaba antes de repartirlo en una nota de crédito (adicional original_promocion_factura, mismo formato).</summary>
+    Public Property vAdicPromocionFacturaOriginal(promocion_linea_id As Integer) As Decimal
+        Get
+            Return ImportePorPromocion("original_" & vNombreAdicPromocionFactura, promocion_linea_id)
+        End Get
+        Set(value As Decimal)
+            SetImportePorPromocion("original_" & vNombreAdicPromocionFactura, promocion_linea_id, value)
+        End Set
+    End Property
+
+    Private Function ImportePorPromocion(clave As String, promocion_linea_id As Integer) As Decimal
+        For Each par In getAdicional(clave).Split("|"c)
             Dim p = par.Split(":"c)
             If p.Length = 2 AndAlso CInt(Val(p(0))) = promocion_linea_id Then Return CDec(Val(p(1)))
         Next
         Return 0
     End Function
 
-    Public Function get_vAdicPromocionFactura(promocion_linea_id As Integer) As Decimal
-        Return vAdicPromocionFactura(promocion_linea_id)
-    End Function
+    Private Sub SetImportePorPromocion(clave As String, promocion_linea_id As Integer, valor As Decimal)
+        Dim pares = getAdicional(clave).Split("|"c).Where(Function(par) par.Contains(":") AndAlso CInt(Val(par.Split(":"c)(0))) <> promocion_linea_id).ToList
+        pares.Add(promocion_linea_id & ":" & valor.ToString(Globalization.CultureInfo.InvariantCulture))
+        setAdicional(clave, String.Join("|", pares))
+    End Sub
 
     ''' <summary>El porcentaje de promoción guardado en un adicional (texto con punto decimal), como texto para guardar de nuevo.</summary>
     Public Shared Function PorcPromocionDeAdicional(valor As Decimal) As String

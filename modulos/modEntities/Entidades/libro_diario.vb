@@ -28,7 +28,12 @@ Partial Public Class libro_diario
             SetRef(NameOf(entidad_id), value)
         End Set
     End Property
-    Public Property Libro_Iva_Linea As Decimal
+    ''' <summary>La línea del libro de IVA del asiento; una nueva si no tiene.</summary>
+    Public ReadOnly Property Libro_Iva_Linea As libro_iva_linea
+        Get
+            Return Cache(Function() If(If(id = 0, Nothing, FillListBy(Of libro_iva_linea)(Nothing, "libro_diario_id", id).FirstOrDefault), New libro_iva_linea))
+        End Get
+    End Property
     Public Property comprobante As String
     Public Property conciliado As Boolean
     Public Property cuenta_id As Integer
@@ -42,7 +47,12 @@ Partial Public Class libro_diario
     Public Property proceso_id As Integer
     Public Property sucursal_id As Integer
     Public Property vencimiento As Date
-    Public Property Banco_Conciliacion As String
+    ''' <summary>La conciliación bancaria del asiento; una nueva si no tiene.</summary>
+    Public ReadOnly Property Banco_Conciliacion As banco_conciliacion
+        Get
+            Return Cache(Function() If(If(id = 0, Nothing, FillListBy(Of banco_conciliacion)(Nothing, "libro_diario_id", id).FirstOrDefault), New banco_conciliacion))
+        End Get
+    End Property
     Public Property Moneda As moneda
         Get
             Return Ref(Of moneda)(NameOf(moneda_id))

@@ -28,7 +28,8 @@ Partial Public Class orden_entrega
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property anulada As Boolean
+    ''' <summary>La fecha y hora de anulación (sin fecha: vigente).</summary>
+    Public Property anulada As Date
     Public Property cerrada As Boolean
     Public Property cliente_sucursal_id As Integer
     Public Property entidad_id As Integer
@@ -46,7 +47,7 @@ Partial Public Class orden_entrega
         End Set
     End Property
     Public Property nro_factura As Integer
-    Public Property nro_orden As Integer
+    Public Property nro_orden As String
     Public Property observacion As String
     Public Property retira_orden As String
     Public Property sucursal_id As Integer
@@ -76,7 +77,7 @@ Partial Public Class orden_entrega
 
     Public ReadOnly Property vEstaAnulada As Boolean
         Get
-            Return anulada
+            Return anulada <> Date.MinValue
         End Get
     End Property
 End Class

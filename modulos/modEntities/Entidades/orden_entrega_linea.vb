@@ -44,7 +44,8 @@ Partial Public Class orden_entrega_linea
             SetRef(NameOf(trabajo_precio_id), value)
         End Set
     End Property
-    Public Property anulada As Boolean
+    ''' <summary>La fecha y hora de anulación (sin fecha: vigente).</summary>
+    Public Property anulada As Date
     Public Property cantidad As Decimal
     Public Property cod_bar As String
     Public Property deposito_id As Integer
@@ -71,12 +72,12 @@ Partial Public Class orden_entrega_linea
 
     Public ReadOnly Property v_CantidadPendienteEntrega As Decimal
         Get
-            Return If(anulada, 0D, cantidad - cantidad_entregada)
+            Return If(vEstaAnulada, 0D, cantidad - cantidad_entregada)
         End Get
     End Property
     Public ReadOnly Property vEstaAnulada As Boolean
         Get
-            Return anulada
+            Return anulada <> Date.MinValue
         End Get
     End Property
 

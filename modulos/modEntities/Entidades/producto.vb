@@ -4,7 +4,14 @@ Partial Public Class producto
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property DescMarc As String
-    Public Property MarKa As String
+    Public Property MarKa As marca
+        Get
+            Return Ref(Of marca)(NameOf(marca_id))
+        End Get
+        Set(value As marca)
+            SetRef(NameOf(marca_id), value)
+        End Set
+    End Property
     Public Property Rubro As rubro
         Get
             Return Ref(Of rubro)(NameOf(rubro_id))

@@ -20,7 +20,8 @@ Partial Public Class reserva
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    Public Property checkout As Boolean
+    ''' <summary>La fecha y hora de salida (sin fecha: todavía no salió).</summary>
+    Public Property checkout As Date
     Public Property habitacion_id As Integer
     Public Property lstReservaLinea As List(Of reserva_linea)
         Get
