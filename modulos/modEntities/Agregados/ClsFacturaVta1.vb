@@ -39,13 +39,6 @@ Partial Public Class producto
     End Property
 End Class
 
-Partial Public Class producto_stk
-    ''' <summary>El producto de la unidad.</summary>
-    Public Shared Narrowing Operator CType(ps As producto_stk) As producto
-        Return If(ps Is Nothing, Nothing, ps.Producto)
-    End Operator
-End Class
-
 Partial Public Class producto_cantidad
     ''' <summary>El depósito de la orden de trabajo de la que sale la cantidad (0: ninguno).</summary>
     <TablaDB.NoColumna>
@@ -64,39 +57,6 @@ Partial Public Class factura
         Return FillListByParameters(conn, "", desde, hasta, 0, todasLasSucursales, tipoEntidad, 0, fiscal, incluirAnuladas,
                                     If(todasLasSucursales, 0, ClsVariablesSesion.Instancia.Sucursal.id), vendedores:=vendedores)
     End Function
-End Class
-
-Partial Public Class libro_diario
-    ''' <summary>
-    ''' Las cuotas (asientos con número de cuota) de la entidad: sin los asientos de ids excluidos, del comprobante dado (si porComprobante),
-    ''' de las sucursales dadas (Nothing: todas), conciliados o no (Nothing: ambos), con vencimiento entre las fechas (Nothing: sin límite),
-    ''' de la cuenta (0: todas), solo las vencidas a hoy si soloVencidas, y del registro real o no.
-    ''' </summary>
-    Public Shared Function FillListByCuotasCliente(conn As MySqlConnection, entidad_id As Integer, idsExcluidos As List(Of Integer), porComprobante As Boolean, comprobante As String,
-                                                   sucursales As List(Of sucursal), conciliado As Boolean?, desde As Date?, hasta As Date?, cuenta_id As Integer,
-                                                   soloVencidas As Boolean, reg_real As Boolean) As List(Of libro_diario)
-        Dim w As New List(Of String) From {"entidad_id = @p0", "cuota > 0", "reg_real = @p1"}
-        If idsExcluidos IsNot Nothing AndAlso idsExcluidos.Count > 0 Then w.Add("id NOT IN (@p2)")
-        If porComprobante Then w.Add("comprobante = @p3")
-        If sucursales IsNot Nothing Then w.Add("sucursal_id IN (@p4)")
-        If conciliado.HasValue Then w.Add("conciliado = @p5")
-        If desde.HasValue AndAlso desde.Value <> Date.MinValue Then w.Add("vencimiento >= @p6")
-        If hasta.HasValue AndAlso hasta.Value <> Date.MinValue Then w.Add("vencimiento < @p7")
-        If cuenta_id > 0 Then w.Add("cuenta_id = @p8")
-        If soloVencidas Then w.Add("vencimiento <= @p9")
-        Return FillListWhere(Of libro_diario)(conn, String.Join(" AND ", w) & " ORDER BY vencimiento, cuota, id",
-                                              entidad_id, reg_real, If(idsExcluidos, New List(Of Integer)), If(comprobante, ""),
-                                              If(sucursales, New List(Of sucursal)).Select(Function(s) s.id).DefaultIfEmpty(0).ToList, conciliado.GetValueOrDefault,
-                                              desde.GetValueOrDefault.Date, hasta.GetValueOrDefault.Date.AddDays(1), cuenta_id, ClsVariablesSesion.Instancia.FechaHoy)
-    End Function
-End Class
-
-''' <summary>La línea del libro de IVA de un asiento.</summary>
-Partial Public Class libro_iva_linea
-    Inherits TablaDB.ClsEntidadAbstract
-    Public Property libro_diario_id As Integer
-    ''' <summary>El asiento no entra en el libro de IVA.</summary>
-    Public Property excluir As Boolean
 End Class
 
 ''' <summary>La conciliación de un asiento con el extracto del banco.</summary>
@@ -161,10 +121,10 @@ Partial Public Class factura_linea
                                                If(lstEntidadId, New List(Of Integer)), If(lstMarcaId, New List(Of Integer)))
     End Function
 
-    ''' <summary>El precio unitario con la bonificación descontada.</summary>
-    Public ReadOnly Property v_PrecioBonificado As Decimal
+    ''' <summary>El subtotal de la línea sin IVA ni impuesto suntuario: el precio neto por la cantidad menos la bonificación neta.</summary>
+    Public ReadOnly Property vSubtotalSinIva As Decimal
         Get
-            Return If(cantidad = 0, precio, precio - bonificacion / cantidad)
+            Return v_PrecioSinIva * cantidad - v_BonificacionSinIva
         End Get
     End Property
 
@@ -206,15 +166,6 @@ Partial Public Class pago_tarjeta
         Get
             Dim ult = lst_MovimientoComprobante.OrderBy(Function(m) m.fechahora).ThenBy(Function(m) m.id).LastOrDefault
             Return ult Is Nothing OrElse (ult.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id AndAlso Not String.Equals(ult.Movimiento_estado.efecto, "EGRESO", StringComparison.OrdinalIgnoreCase))
-        End Get
-    End Property
-End Class
-
-Partial Public Class cheque
-    ''' <summary>El último movimiento del cheque; uno nuevo si no tiene.</summary>
-    Public ReadOnly Property vUltimoMovimiento As cheque_movimiento
-        Get
-            Return If(lstChequeMovimiento.OrderBy(Function(m) m.fechahora).ThenBy(Function(m) m.id).LastOrDefault, New cheque_movimiento)
         End Get
     End Property
 End Class
@@ -313,32 +264,6 @@ End Class
 
 Partial Public Class orden_trabajo
     Public Property observacion As String
-    Public Property precio_pactado As Decimal
-    Public Property moneda_id As Integer
-    Public Property bonificacion_cliente As Decimal
-    Public Property Moneda As moneda
-        Get
-            Return Ref(Of moneda)(NameOf(moneda_id))
-        End Get
-        Set(value As moneda)
-            SetRef(NameOf(moneda_id), value)
-        End Set
-    End Property
-
-    ''' <summary>El precio pactado, en pesos.</summary>
-    Public ReadOnly Property vPrecioPactadoPesos As Decimal
-        Get
-            Return If(moneda_id = 0, precio_pactado, Moneda.Cotizar(precio_pactado))
-        End Get
-    End Property
-
-    ''' <summary>El precio pactado en pesos menos la bonificación al cliente.</summary>
-    Public ReadOnly Property vSubTotalPrecio As Decimal
-        Get
-            Return vPrecioPactadoPesos - bonificacion_cliente
-        End Get
-    End Property
-
     <TablaDB.NoColumna>
     Public Property vAdicListaPrecioId As Integer
         Get

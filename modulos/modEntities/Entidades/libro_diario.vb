@@ -29,10 +29,13 @@ Partial Public Class libro_diario
         End Set
     End Property
     ''' <summary>La línea del libro de IVA del asiento; una nueva si no tiene.</summary>
-    Public ReadOnly Property Libro_Iva_Linea As libro_iva_linea
+    Public Property Libro_Iva_Linea As libro_iva_linea
         Get
             Return Cache(Function() If(If(id = 0, Nothing, FillListBy(Of libro_iva_linea)(Nothing, "libro_diario_id", id).FirstOrDefault), New libro_iva_linea))
         End Get
+        Set(value As libro_iva_linea)
+            SetCache(value)
+        End Set
     End Property
     Public Property comprobante As String
     Public Property conciliado As Boolean

@@ -28,7 +28,6 @@ Partial Public Class orden_entrega
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
-    ''' <summary>La fecha y hora de anulación (sin fecha: vigente).</summary>
     Public Property anulada As Date
     Public Property cerrada As Boolean
     Public Property cliente_sucursal_id As Integer

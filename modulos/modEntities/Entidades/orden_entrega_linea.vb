@@ -44,7 +44,6 @@ Partial Public Class orden_entrega_linea
             SetRef(NameOf(trabajo_precio_id), value)
         End Set
     End Property
-    ''' <summary>La fecha y hora de anulación (sin fecha: vigente).</summary>
     Public Property anulada As Date
     Public Property cantidad As Decimal
     Public Property cod_bar As String
