@@ -28,9 +28,10 @@ Partial Public Class libro_diario
             SetRef(NameOf(entidad_id), value)
         End Set
     End Property
+    ''' <summary>La línea del libro de IVA del asiento; una nueva si no tiene.</summary>
     Public Property Libro_Iva_Linea As libro_iva_linea
         Get
-            Return RefHijo(Of libro_iva_linea)("libro_diario_id")
+            Return Cache(Function() If(If(id = 0, Nothing, FillListBy(Of libro_iva_linea)(Nothing, "libro_diario_id", id).FirstOrDefault), New libro_iva_linea))
         End Get
         Set(value As libro_iva_linea)
             SetCache(value)
@@ -49,7 +50,12 @@ Partial Public Class libro_diario
     Public Property proceso_id As Integer
     Public Property sucursal_id As Integer
     Public Property vencimiento As Date
-    Public Property Banco_Conciliacion As String
+    ''' <summary>La conciliación bancaria del asiento; una nueva si no tiene.</summary>
+    Public ReadOnly Property Banco_Conciliacion As banco_conciliacion
+        Get
+            Return Cache(Function() If(If(id = 0, Nothing, FillListBy(Of banco_conciliacion)(Nothing, "libro_diario_id", id).FirstOrDefault), New banco_conciliacion))
+        End Get
+    End Property
     Public Property Moneda As moneda
         Get
             Return Ref(Of moneda)(NameOf(moneda_id))

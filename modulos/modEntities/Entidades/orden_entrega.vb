@@ -46,7 +46,7 @@ Partial Public Class orden_entrega
         End Set
     End Property
     Public Property nro_factura As Integer
-    Public Property nro_orden As Integer
+    Public Property nro_orden As String
     Public Property observacion As String
     Public Property retira_orden As String
     Public Property sucursal_id As Integer
