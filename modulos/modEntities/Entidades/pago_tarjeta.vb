@@ -44,7 +44,14 @@ Partial Public Class pago_tarjeta
             SetRef(NameOf(tarjeta_cobro_id), value)
         End Set
     End Property
-    Public Property Tarjeta_Promocion As String
+    Public Property Tarjeta_Promocion As tarjeta_promocion
+        Get
+            Return Ref(Of tarjeta_promocion)(NameOf(tarjeta_promocion_id))
+        End Get
+        Set(value As tarjeta_promocion)
+            SetRef(NameOf(tarjeta_promocion_id), value)
+        End Set
+    End Property
     Public Property conciliado As Boolean
     Public Property controlado As String
     Public Property cuotas As Integer

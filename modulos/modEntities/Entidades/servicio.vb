@@ -11,7 +11,7 @@ Partial Public Class servicio
             SetRef(NameOf(cuenta_id), value)
         End Set
     End Property
-    Public Property aplicable As Boolean
+    Public Property aplicable As String
     Public Property cuenta_id As Integer
     Public Property descripcion As String
     Public Property detalle As String
