@@ -1,7 +1,7 @@
 Imports MySql.Data.MySqlClient
 
 ''' <summary>Las listas de uso común leídas una vez por sesión, y los enumerados compartidos.</summary>
-Public Class ClsEnumerados
+Partial Public Class ClsEnumerados
     Private Shared _instancia As ClsEnumerados
     Private ReadOnly _listas As New Dictionary(Of String, Object)
 
@@ -311,11 +311,11 @@ Public Class ClsEnumerados
         End Set
     End Property
 
-    Public Property lstSalutacionPlantillaActiva As List(Of salutacion_plantilla)
+    Public Property lstSalutacionPlantillaActiva As List(Of salutacion)
         Get
-            Return Lista(Of salutacion_plantilla)("lstSalutacionPlantillaActiva", "activo = 1 ORDER BY id")
+            Return Lista(Of salutacion)("lstSalutacionPlantillaActiva", "activo = 1 ORDER BY id")
         End Get
-        Set(value As List(Of salutacion_plantilla))
+        Set(value As List(Of salutacion))
             _listas.Remove("lstSalutacionPlantillaActiva")
             If value IsNot Nothing Then _listas("lstSalutacionPlantillaActiva") = value
         End Set

@@ -1,7 +1,7 @@
 Imports MySql.Data.MySqlClient
 
 ''' <summary>Base de las clases de negocio: la conexión y la transacción de la sesión, y la fecha.</summary>
-Public Class ClsMain
+Partial Public Class ClsMain
 
     ''' <summary>Valores de EstadoFila de una entidad.</summary>
     Public Class enumEstadoFilaDB

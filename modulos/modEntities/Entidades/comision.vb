@@ -4,7 +4,7 @@ Partial Public Class comision
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property fecha_vigencia As Date
-    Public Property fijo As String
+    Public Property fijo As Decimal
     Public Property lstComisionClienteCategoria As List(Of comision_cliente_categoria)
         Get
             Return RefList(Of comision_cliente_categoria)("comision_id")

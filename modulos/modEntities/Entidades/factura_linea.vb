@@ -1,4 +1,4 @@
-Imports MySql.Data.MySqlClient
+﻿Imports MySql.Data.MySqlClient
 
 Partial Public Class factura_linea
     Inherits TablaDB.ClsEntidadAbstract
@@ -271,13 +271,10 @@ Partial Public Class factura_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vLstNombresAdicionales As String
+    Public ReadOnly Property vLstNombresAdicionales As List(Of String)
         Get
-            Return getAdicional("lst_nombres_adicionales")
+            Return If(adicionales, "").Split(","c).Where(Function(par) par.IndexOf("="c) > 0).Select(Function(par) par.Substring(0, par.IndexOf("="c)).Trim).ToList
         End Get
-        Set(value As String)
-            setAdicional("lst_nombres_adicionales", value)
-        End Set
     End Property
     Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
     Public Const vNombreAdicPorcInteres As String = "porc_interes"
@@ -310,14 +307,15 @@ Partial Public Class factura_linea
             setAdicional("promo_quitada_en_nc", value)
         End Set
     End Property
-    <TablaDB.NoColumna>
-    Public Property vRemitoDirectoLineaAdic As String
+    ''' <summary>La línea del remito directo de la línea (adicional remito_linea_id); una nueva si no tiene.</summary>
+    Public ReadOnly Property vRemitoDirectoLineaAdic As remito_linea
         Get
-            Return getAdicional("remito_directo_linea")
+            Return Cache(Function()
+                             Dim rl As New remito_linea
+                             If vRemitoLineaIdAdic > 0 Then rl.Fill(vRemitoLineaIdAdic, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
+                             Return rl
+                         End Function)
         End Get
-        Set(value As String)
-            setAdicional("remito_directo_linea", value)
-        End Set
     End Property
     <TablaDB.NoColumna>
     Public Property vRemitoLineaIdAdic As Integer

@@ -97,14 +97,15 @@ Partial Public Class prefactura_linea
             SetRef(NameOf(servicio_id), value)
         End Set
     End Property
-    <TablaDB.NoColumna>
-    Public Property vFacturaAnticipoAdic As Decimal
+    ''' <summary>La factura del anticipo que aplica la línea (adicional factura_anticipo_id); una nueva si no tiene.</summary>
+    Public ReadOnly Property vFacturaAnticipoAdic As factura
         Get
-            Return CDec(Val(getAdicional("factura_anticipo")))
+            Return Cache(Function()
+                             Dim f As New factura
+                             If vFacturaAnticipoIdAdic > 0 Then f.Fill(vFacturaAnticipoIdAdic, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva)
+                             Return f
+                         End Function)
         End Get
-        Set(value As Decimal)
-            setAdicional("factura_anticipo", value)
-        End Set
     End Property
     ''' <summary>La línea de factura que la línea de nota acredita o debita (adicional factura_linea_id); una nueva si no tiene.</summary>
     Public ReadOnly Property vFacturaLineaOrigen As factura_linea

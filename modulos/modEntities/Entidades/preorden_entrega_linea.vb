@@ -11,7 +11,15 @@ Partial Public Class preorden_entrega_linea
             SetRef(NameOf(deposito_id), value)
         End Set
     End Property
-    Public Property Preorden_entrega As String
+    Public Property preorden_entrega_id As Integer
+    Public Property Preorden_entrega As preorden_entrega
+        Get
+            Return Ref(Of preorden_entrega)(NameOf(preorden_entrega_id))
+        End Get
+        Set(value As preorden_entrega)
+            SetRef(NameOf(preorden_entrega_id), value)
+        End Set
+    End Property
     Public Property Producto As producto
         Get
             Return Ref(Of producto)(NameOf(producto_id))
