@@ -1092,6 +1092,27 @@ Public Class ClsPresupuesto
 
     End Sub
 
+    ''' <summary>
+    ''' Imprime el presupuesto con el tipo de IVA elegido: directo a la impresora o en el visor; sin importes muestra solo
+    ''' descripción y cantidad.
+    ''' </summary>
+    Public Sub ImprimirPresupuesto(imprimirDirecto As Boolean, Optional enviarPorMail As Boolean = False, Optional mostrarImportes As Boolean = False, Optional tipoIVA As String = "")
+        If enviarPorMail Then
+            ImprimirPresupuestoConfigurado(Nothing, True, False)
+            Exit Sub
+        End If
+        Dim rpt As New rptPresupuestoNORTARIO(ClsVariablesSesion.Instancia)
+        rpt.CargarDatos(Presupuesto, Not mostrarImportes, tipoIVA)
+        If imprimirDirecto Then
+            ClsReportes.ImprimirDirecto(rpt, "")
+        Else
+            Dim frmrpt As New FrmConsultaReports
+            frmrpt.ReportViewer1.Report = rpt
+            frmrpt.ReportViewer1.RefreshReport()
+            frmrpt.Show()
+        End If
+    End Sub
+
     <Obsolete("Ya no debe usarse, pues el ImprimirPresupuestoConfigurado lo hace mejor.")>
     Public Sub ImprimirPresupuestoBrivilix(ByRef frmSender As Form)
 

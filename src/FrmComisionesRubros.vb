@@ -173,7 +173,7 @@ Public Class FrmComisionesRubros
   Private Sub FiltrarComisionesUsuario()
     Dim lstComRubro As New List(Of comision_rubro)
     ' Each comision_id is taken once, so repeated links don't repeat its rubros.
-    For Each x In (From xx In Cls.UsuarioSel.lst_UsuarioComision Group By xx.comision_id Into Group Select Group.First.Comision).ToList
+    For Each x As comision In (From xx In Cls.UsuarioSel.lst_UsuarioComision Group By xx.comision_id Into Group Select Group.First.Comision).ToList
 
       lstComRubro.AddRange(x.lstComisionRubro)
     Next
