@@ -140,7 +140,7 @@ Partial Class FrmReporteRanking
         'colDomicilioC
         '
         Me.colDomicilioC.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.DisplayedCells
-        Me.colDomicilioC.DataPropertyName = "domicilioC"
+        Me.colDomicilioC.DataPropertyName = "DireccionV"
         DataGridViewCellStyle16.NullValue = Nothing
         Me.colDomicilioC.DefaultCellStyle = DataGridViewCellStyle16
         Me.colDomicilioC.HeaderText = "Domicilio"
@@ -151,7 +151,7 @@ Partial Class FrmReporteRanking
         'colImporte
         '
         Me.colImporte.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.DisplayedCells
-        Me.colImporte.DataPropertyName = "vImporteFact"
+        Me.colImporte.DataPropertyName = "Total"
         DataGridViewCellStyle17.Format = "C2"
         Me.colImporte.DefaultCellStyle = DataGridViewCellStyle17
         Me.colImporte.HeaderText = "Importe"
@@ -162,7 +162,7 @@ Partial Class FrmReporteRanking
         'colCantFact
         '
         Me.colCantFact.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.DisplayedCells
-        Me.colCantFact.DataPropertyName = "vCantFacturas"
+        Me.colCantFact.DataPropertyName = "CantFacturas"
         DataGridViewCellStyle18.NullValue = Nothing
         Me.colCantFact.DefaultCellStyle = DataGridViewCellStyle18
         Me.colCantFact.HeaderText = "# Facturas"
