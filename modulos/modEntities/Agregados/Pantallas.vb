@@ -417,7 +417,7 @@ Partial Public Class ClsMain
     ''' <summary>La fecha dada con la hora actual del servidor de base de datos.</summary>
     Public Shared ReadOnly Property FechaHoraDB(fecha As Date) As Date
         Get
-            Return fecha.Date.Add(FechaHoraDB.TimeOfDay)
+            Return fecha.Date.Add(ClsMain.FechaHoraDB.TimeOfDay)
         End Get
     End Property
 End Class
