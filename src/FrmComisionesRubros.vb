@@ -163,6 +163,11 @@ Public Class FrmComisionesRubros
 
   End Sub
 
+  Private Sub dgvUsuarios_SelectionChanged(sender As Object, e As EventArgs) Handles dgvUsuarios.SelectionChanged
+    Cls.UsuarioSel = If(dgvUsuarios.CurrentRow Is Nothing, Nothing, TryCast(dgvUsuarios.CurrentRow.DataBoundItem, usuario))
+    FiltrarComisionesUsuario()
+  End Sub
+
   Private Sub DetalleComision()
     With Cls.Comision
       lblComDetalle.Text = "Detalle de Comisión: " & .nombre & " | " & .v_TipoValor
