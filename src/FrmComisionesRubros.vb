@@ -163,6 +163,11 @@ Public Class FrmComisionesRubros
 
   End Sub
 
+  Private Sub dgvUsuarios_SelectionChanged(sender As Object, e As EventArgs) Handles dgvUsuarios.SelectionChanged
+    Cls.UsuarioSel = If(dgvUsuarios.CurrentRow Is Nothing, Nothing, TryCast(dgvUsuarios.CurrentRow.DataBoundItem, usuario))
+    FiltrarComisionesUsuario()
+  End Sub
+
   Private Sub DetalleComision()
     With Cls.Comision
       lblComDetalle.Text = "Detalle de Comisión: " & .nombre & " | " & .v_TipoValor
@@ -173,7 +178,7 @@ Public Class FrmComisionesRubros
   Private Sub FiltrarComisionesUsuario()
     Dim lstComRubro As New List(Of comision_rubro)
     ' Each comision_id is taken once, so repeated links don't repeat its rubros.
-    For Each x In (From xx In Cls.UsuarioSel.lst_UsuarioComision Group By xx.comision_id Into Group Select Group.First.Comision).ToList
+    For Each x As comision In (From xx In Cls.UsuarioSel.lst_UsuarioComision Group By xx.comision_id Into Group Select Group.First.Comision).ToList
 
       lstComRubro.AddRange(x.lstComisionRubro)
     Next

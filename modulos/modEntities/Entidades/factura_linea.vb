@@ -1,4 +1,4 @@
-Imports MySql.Data.MySqlClient
+﻿Imports MySql.Data.MySqlClient
 
 Partial Public Class factura_linea
     Inherits TablaDB.ClsEntidadAbstract
