@@ -186,7 +186,6 @@ Partial Public Class cliente_cliente_cat
 End Class
 
 Partial Public Class entidad_caracteristica
-    Public Property caracteristica_id As Integer
 End Class
 
 Partial Public Class factura

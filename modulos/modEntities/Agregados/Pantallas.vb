@@ -40,12 +40,6 @@ Partial Public Class cuenta
         Return c
     End Function
 
-    ''' <summary>"id - descripción".</summary>
-    Public ReadOnly Property v_IdDescripcion As String
-        Get
-            Return id & " - " & descripcion
-        End Get
-    End Property
 End Class
 
 Partial Public Class rubro
@@ -58,7 +52,6 @@ Partial Public Class rubro
 End Class
 
 Partial Public Class promocion
-    Public Property cuenta_recargo_id As Integer
 End Class
 
 Partial Public Class comision
@@ -80,11 +73,6 @@ Partial Public Class comision
 End Class
 
 Partial Public Class producto_lote
-    ''' <summary>Los lotes que vencen entre las fechas, del producto y del depósito dados (0 = todos).</summary>
-    Public Shared Function FillListByParameters(conn As MySqlConnection, desde As Date, hasta As Date, producto_id As Integer, deposito_id As Integer) As List(Of producto_lote)
-        Return FillListWhere(Of producto_lote)(conn, "(@p0 IS NULL OR vencimiento >= @p0) AND (@p1 IS NULL OR vencimiento <= @p1) AND (@p2 = 0 OR producto_id = @p2) AND (@p3 = 0 OR deposito_id = @p3) ORDER BY vencimiento",
-                                               desde, hasta, producto_id, deposito_id)
-    End Function
 End Class
 
 Partial Public Class factura

@@ -188,7 +188,6 @@ Partial Public Class promocion_linea_combinable
 End Class
 
 Partial Public Class marketing
-    Public Property descripcion As String
     Public Property fecha As Date
 End Class
 
