@@ -18,6 +18,14 @@ CREATE TABLE `banco` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `banco_conciliacion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `libro_diario_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`libro_diario_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `banco_sucursal_cuenta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cuenta_id` INT NOT NULL DEFAULT 0,
@@ -129,22 +137,48 @@ CREATE TABLE `caracteristica` (
 
 CREATE TABLE `carrito` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fechahora` DATETIME NULL,
+  `nro_comprobante` VARCHAR(255) NULL,
+  `entidad_id` INT NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`entidad_id`),
   KEY (`factura_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `carrito_estado` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `carrito_id` INT NOT NULL DEFAULT 0,
+  `fechahora` DATETIME NULL,
+  `estado_datos` VARCHAR(255) NULL,
+  `carrito_estado_tipo_id` INT NOT NULL DEFAULT 0,
+  `ml_pago_id` BIGINT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`carrito_id`),
+  KEY (`carrito_estado_tipo_id`),
+  KEY (`ml_pago_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `carrito_estado_tipo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `tipo` VARCHAR(255) NULL,
+  `efecto` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `carrito_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `carrito_id` INT NOT NULL DEFAULT 0,
+  `producto_id` INT NOT NULL DEFAULT 0,
+  `precio` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`carrito_id`),
+  KEY (`producto_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `cheque` (
@@ -297,7 +331,7 @@ CREATE TABLE `comision` (
   `visibleTodasCats` TINYINT(1) NOT NULL DEFAULT 0,
   `categorias` VARCHAR(255) NULL,
   `fecha_vigencia` DATETIME NULL,
-  `fijo` VARCHAR(255) NULL,
+  `fijo` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `periodo` VARCHAR(255) NULL,
   `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -736,6 +770,7 @@ CREATE TABLE `entidad` (
 CREATE TABLE `entidad_caracteristica` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `caracteristica_id` INT NOT NULL DEFAULT 0,
+  `valor` VARCHAR(255) NULL,
   `cliente_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -879,11 +914,10 @@ CREATE TABLE `factura_extra` (
 
 CREATE TABLE `factura_impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `ReturnLastNroFacturaImpuesto` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `factura_id` INT NOT NULL DEFAULT 0,
   `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `impuesto_id` INT NOT NULL DEFAULT 0,
-  `nro_comprobante` INT NOT NULL DEFAULT 0,
+  `nro_comprobante` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`factura_id`),
@@ -1061,6 +1095,7 @@ CREATE TABLE `foto` (
 
 CREATE TABLE `gasto_tipo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `pertenece` VARCHAR(255) NULL,
   `descripcion` VARCHAR(255) NULL,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
@@ -1138,6 +1173,7 @@ CREATE TABLE `hoja_ruta_comprobante` (
 
 CREATE TABLE `impuesto` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `descripcion` VARCHAR(255) NULL,
   `porcentaje` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
@@ -1181,7 +1217,6 @@ CREATE TABLE `libro_diario` (
   `proceso_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,
   `vencimiento` DATETIME NULL,
-  `Banco_Conciliacion` VARCHAR(255) NULL,
   `movimiento_tipo_id` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
   `reg_real` TINYINT(1) NOT NULL DEFAULT 0,
@@ -1208,6 +1243,7 @@ CREATE TABLE `libro_iva_linea` (
 
 CREATE TABLE `lista_precio` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1239,8 +1275,14 @@ CREATE TABLE `log` (
 
 CREATE TABLE `log_acceso` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `usuario_id` INT NOT NULL DEFAULT 0,
+  `fechahora` DATETIME NULL,
+  `tipo` VARCHAR(255) NULL,
+  `formulario` VARCHAR(255) NULL,
+  `parametro` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
-  PRIMARY KEY (`id`)
+  PRIMARY KEY (`id`),
+  KEY (`usuario_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `log_categoria` (
@@ -1284,6 +1326,8 @@ CREATE TABLE `marca` (
 
 CREATE TABLE `marketing` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `fecha` DATETIME NULL,
+  `descripcion` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1414,7 +1458,7 @@ CREATE TABLE `movimiento_estado` (
 
 CREATE TABLE `movimiento_tipo` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Egreso` VARCHAR(255) NULL,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -1469,7 +1513,7 @@ CREATE TABLE `orden_entrega` (
   `horario` DATETIME NULL,
   `log_cambios` VARCHAR(255) NULL,
   `nro_factura` INT NOT NULL DEFAULT 0,
-  `nro_orden` INT NOT NULL DEFAULT 0,
+  `nro_orden` VARCHAR(255) NULL,
   `observacion` TEXT NULL,
   `retira_orden` VARCHAR(255) NULL,
   `sucursal_id` INT NOT NULL DEFAULT 0,
@@ -1599,6 +1643,8 @@ CREATE TABLE `orden_produccion_linea` (
 
 CREATE TABLE `orden_producto_stk` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `producto_id` INT NOT NULL DEFAULT 0,
+  `deposito_id` INT NOT NULL DEFAULT 0,
   `orden_id` INT NOT NULL DEFAULT 0,
   `presupuesto_linea_id` INT NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
@@ -1611,6 +1657,8 @@ CREATE TABLE `orden_producto_stk` (
   `precio_pactado` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`producto_id`),
+  KEY (`deposito_id`),
   KEY (`orden_id`),
   KEY (`presupuesto_linea_id`),
   KEY (`producto_stk_id`),
@@ -1619,6 +1667,7 @@ CREATE TABLE `orden_producto_stk` (
 
 CREATE TABLE `orden_trabajo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `observacion` TEXT NULL,
   `precio_pactado` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `bonificacion_cliente` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `orden_id` INT NOT NULL DEFAULT 0,
@@ -1722,7 +1771,6 @@ CREATE TABLE `pago_retencion` (
 CREATE TABLE `pago_tarjeta` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `FechadeCobro` DATETIME NULL,
-  `Tarjeta_Promocion` VARCHAR(255) NULL,
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `controlado` VARCHAR(255) NULL,
   `cuotas` INT NOT NULL DEFAULT 0,
@@ -1850,18 +1898,21 @@ CREATE TABLE `permiso` (
 
 CREATE TABLE `planes_financiacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `empresa_id` INT NOT NULL DEFAULT 0,
   `cuenta_interes_id` INT NOT NULL DEFAULT 0,
   `cuota` INT NOT NULL DEFAULT 0,
   `forma_pago_id` INT NOT NULL DEFAULT 0,
   `interes` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`empresa_id`),
   KEY (`cuenta_interes_id`),
   KEY (`forma_pago_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `posnet` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `baja` TINYINT(1) NOT NULL DEFAULT 0,
   `empresa_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
@@ -1993,9 +2044,25 @@ CREATE TABLE `prefactura_pago` (
   KEY (`prefactura_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `preorden_entrega` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `cliente_sucursal_id` INT NOT NULL DEFAULT 0,
+  `entidad_id` INT NOT NULL DEFAULT 0,
+  `fecha_entrega` DATETIME NULL,
+  `fechahora` DATETIME NULL,
+  `horario` DATETIME NULL,
+  `log_cambios` VARCHAR(255) NULL,
+  `observacion` TEXT NULL,
+  `retira_orden` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`cliente_sucursal_id`),
+  KEY (`entidad_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `preorden_entrega_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Preorden_entrega` VARCHAR(255) NULL,
+  `preorden_entrega_id` INT NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `cod_bar` VARCHAR(255) NULL,
   `deposito_id` INT NOT NULL DEFAULT 0,
@@ -2005,6 +2072,7 @@ CREATE TABLE `preorden_entrega_linea` (
   `tipo_entrega` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`preorden_entrega_id`),
   KEY (`deposito_id`),
   KEY (`prefactura_linea_id`),
   KEY (`producto_id`)
@@ -2204,7 +2272,6 @@ CREATE TABLE `producto` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `padre_producto_id` INT NOT NULL DEFAULT 0,
   `DescMarc` VARCHAR(255) NULL,
-  `MarKa` VARCHAR(255) NULL,
   `StringRubro` VARCHAR(255) NULL,
   `baja` DATETIME NULL,
   `cod_bar` VARCHAR(255) NULL,
@@ -2288,6 +2355,7 @@ CREATE TABLE `producto_lote` (
 CREATE TABLE `producto_stk` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `isStockSistema` TINYINT(1) NOT NULL DEFAULT 0,
+  `utilidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `cantidad` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `deposito_id` INT NOT NULL DEFAULT 0,
   `producto_id` INT NOT NULL DEFAULT 0,
@@ -2318,6 +2386,7 @@ CREATE TABLE `profesion` (
 CREATE TABLE `promocion` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cuenta_id` INT NOT NULL DEFAULT 0,
+  `cliente_categoria_id` INT NOT NULL DEFAULT 0,
   `cuenta_recargo_id` INT NOT NULL DEFAULT 0,
   `descripcion` VARCHAR(255) NULL,
   `empresa_id` INT NOT NULL DEFAULT 0,
@@ -2330,6 +2399,7 @@ CREATE TABLE `promocion` (
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
   KEY (`cuenta_id`),
+  KEY (`cliente_categoria_id`),
   KEY (`cuenta_recargo_id`),
   KEY (`empresa_id`),
   KEY (`marketing_id`)
@@ -2339,6 +2409,11 @@ CREATE TABLE `promocion_linea` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `rubro_id` INT NOT NULL DEFAULT 0,
   `marca_id` INT NOT NULL DEFAULT 0,
+  `orden` INT NOT NULL DEFAULT 0,
+  `finPromo` VARCHAR(255) NULL,
+  `lista_precio_id` INT NOT NULL DEFAULT 0,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `fecha_baja` DATETIME NULL,
   `aplicable` VARCHAR(255) NULL,
   `codigo` VARCHAR(255) NULL,
   `descripcion` VARCHAR(255) NULL,
@@ -2353,6 +2428,8 @@ CREATE TABLE `promocion_linea` (
   PRIMARY KEY (`id`),
   KEY (`rubro_id`),
   KEY (`marca_id`),
+  KEY (`lista_precio_id`),
+  KEY (`sucursal_id`),
   KEY (`entidad_id`),
   KEY (`promocion_id`),
   KEY (`producto_id`)
@@ -2360,14 +2437,17 @@ CREATE TABLE `promocion_linea` (
 
 CREATE TABLE `promocion_linea_combinable` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `promocion_linea_combinable_id` INT NOT NULL DEFAULT 0,
   `promocion_linea_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`promocion_linea_combinable_id`),
   KEY (`promocion_linea_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `propiedad` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `visibilidad` VARCHAR(255) NULL,
   `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
@@ -2376,11 +2456,12 @@ CREATE TABLE `propiedad` (
 CREATE TABLE `propiedad_producto_stk` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `producto_stk_id` INT NOT NULL DEFAULT 0,
-  `Propiedad` VARCHAR(255) NULL,
-  `valor` DECIMAL(18,4) NOT NULL DEFAULT 0,
+  `propiedad_id` INT NOT NULL DEFAULT 0,
+  `valor` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`producto_stk_id`)
+  KEY (`producto_stk_id`),
+  KEY (`propiedad_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `proveedor` (
@@ -2398,6 +2479,13 @@ CREATE TABLE `proveedor` (
 CREATE TABLE `proveedor_categoria` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `categoria` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `provincia` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `nombre` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
@@ -2517,7 +2605,7 @@ CREATE TABLE `remito_linea` (
 CREATE TABLE `reserva` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `cliente_id` INT NOT NULL DEFAULT 0,
-  `checkout` TINYINT(1) NOT NULL DEFAULT 0,
+  `checkout` DATETIME NULL,
   `habitacion_id` INT NOT NULL DEFAULT 0,
   `observaciones` TEXT NULL,
   `usuario_id` INT NOT NULL DEFAULT 0,
@@ -2563,6 +2651,15 @@ CREATE TABLE `rol` (
   PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+CREATE TABLE `rol_restriccion` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `rol_id` INT NOT NULL DEFAULT 0,
+  `dias_consulta` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`rol_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
 CREATE TABLE `rubro` (
   `id` INT NOT NULL AUTO_INCREMENT,
   `orden` INT NOT NULL DEFAULT 0,
@@ -2578,6 +2675,7 @@ CREATE TABLE `rubro` (
 
 CREATE TABLE `salutacion` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `activo` TINYINT(1) NOT NULL DEFAULT 0,
   `asunto` VARCHAR(255) NULL,
   `texto` TEXT NULL,
   `tipo` VARCHAR(255) NULL,
@@ -2657,6 +2755,7 @@ CREATE TABLE `servicio_precio_historico` (
 
 CREATE TABLE `sucursal` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `sucursal_grupo_id` INT NOT NULL DEFAULT 0,
   `empresa_id` INT NOT NULL DEFAULT 0,
   `entidad_id` INT NOT NULL DEFAULT 0,
   `localidad_id` INT NOT NULL DEFAULT 0,
@@ -2666,9 +2765,18 @@ CREATE TABLE `sucursal` (
   `nro` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
+  KEY (`sucursal_grupo_id`),
   KEY (`empresa_id`),
   KEY (`entidad_id`),
   KEY (`localidad_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `sucursal_grupo` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `sucursal_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`sucursal_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `tarea` (
@@ -2685,6 +2793,7 @@ CREATE TABLE `tarea` (
 
 CREATE TABLE `tarjeta` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `tipo` VARCHAR(255) NULL,
   `nombre` VARCHAR(255) NULL,
   `cuenta_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
@@ -2694,8 +2803,6 @@ CREATE TABLE `tarjeta` (
 
 CREATE TABLE `tarjeta_banco` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `Banco` VARCHAR(255) NULL,
-  `Tarjeta` VARCHAR(255) NULL,
   `banco_id` INT NOT NULL DEFAULT 0,
   `codigo` VARCHAR(255) NULL,
   `tarjeta_id` INT NOT NULL DEFAULT 0,
@@ -2722,6 +2829,25 @@ CREATE TABLE `tarjeta_cobro` (
   PRIMARY KEY (`id`),
   KEY (`servicio_id`),
   KEY (`tarjeta_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarjeta_comercio` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `tarjeta_id` INT NOT NULL DEFAULT 0,
+  `nro_comercio` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`tarjeta_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tarjeta_comercio_posnet` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `posnet_id` INT NOT NULL DEFAULT 0,
+  `tarjeta_comercio_id` INT NOT NULL DEFAULT 0,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`),
+  KEY (`posnet_id`),
+  KEY (`tarjeta_comercio_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `tarjeta_cupon_gastos` (
@@ -2774,6 +2900,7 @@ CREATE TABLE `telefono` (
 
 CREATE TABLE `tipo_producto_calculo` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `formacalculo` VARCHAR(255) NULL,
   `tipo` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`)
@@ -2793,6 +2920,13 @@ CREATE TABLE `trabajo_precio` (
   PRIMARY KEY (`id`),
   KEY (`moneda_id`),
   KEY (`cuenta_id`)
+) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+CREATE TABLE `tramite` (
+  `id` INT NOT NULL AUTO_INCREMENT,
+  `estado` VARCHAR(255) NULL,
+  `adicionales` TEXT NULL,
+  PRIMARY KEY (`id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE `tramite_linea` (
@@ -2879,6 +3013,7 @@ CREATE TABLE `vehiculo` (
 
 CREATE TABLE `vehiculo_estado` (
   `id` INT NOT NULL AUTO_INCREMENT,
+  `km_actual` INT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
   `vehiculo_id` INT NOT NULL DEFAULT 0,
   `adicionales` TEXT NULL,
