@@ -17,7 +17,7 @@ Partial Public Class ClsFacturaVta
     ''' Almacena las gift cards emitidas
     ''' </summary>
     ''' <remarks></remarks>
-    Dim _lstGiftCardsEmitidas As List(Of gift_card)
+    Dim _lstGiftCardsEmitidas As New List(Of gift_card)
 
 #End Region
 
@@ -210,8 +210,7 @@ Partial Public Class ClsFacturaVta
     End Property
 
     Public Sub PersistirGiftCardsEmitidas()
-        ' The list must be assigned before this runs. It is emptied first so only cards from this
-        ' save are shown.
+        ' The list is emptied first so only cards from this save are shown.
         lstGiftCardsEmitidas.Clear()
 
         If Not ClsGiftCard.Activo Then Exit Sub

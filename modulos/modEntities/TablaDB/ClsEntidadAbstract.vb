@@ -303,9 +303,14 @@ Namespace TablaDB
 #End Region
 
 #Region "Relaciones"
+        ''' <summary>La columna de nombre dado, sin distinguir mayúsculas (como el lenguaje).</summary>
+        Private Shared Function Propiedad(tipo As Type, nombre As String) As PropertyInfo
+            Return tipo.GetProperty(nombre, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+        End Function
+
         ''' <summary>La entidad que apunta la columna fkColumna, leída una vez; sin valor, una nueva.</summary>
         Protected Function Ref(Of T As {ClsEntidadAbstract, New})(fkColumna As String, <CallerMemberName> Optional nombre As String = "") As T
-            Dim fk = CInt(Me.GetType.GetProperty(fkColumna).GetValue(Me))
+            Dim fk = CInt(Propiedad(Me.GetType, fkColumna).GetValue(Me))
             Dim o As Object = Nothing
             If _relaciones.TryGetValue(nombre, o) AndAlso o IsNot Nothing Then
                 Dim c = DirectCast(o, T)
@@ -320,7 +325,7 @@ Namespace TablaDB
         ''' <summary>Asigna la entidad relacionada y su id a la columna fkColumna.</summary>
         Protected Sub SetRef(Of T As ClsEntidadAbstract)(fkColumna As String, valor As T, <CallerMemberName> Optional nombre As String = "")
             _relaciones(nombre) = valor
-            If valor IsNot Nothing AndAlso fkColumna IsNot Nothing Then Me.GetType.GetProperty(fkColumna).SetValue(Me, valor.id)
+            If valor IsNot Nothing AndAlso fkColumna IsNot Nothing Then Propiedad(Me.GetType, fkColumna).SetValue(Me, valor.id)
         End Sub
 
         ''' <summary>Las filas de T cuya columna fkColumna apunta a esta entidad, leídas una vez.</summary>
@@ -339,7 +344,7 @@ Namespace TablaDB
             Dim e = If(id = 0, Nothing, FillListBy(Of T)(ClsVariablesSesion.Instancia.getConn, fkColumna, id).FirstOrDefault)
             If e Is Nothing Then
                 e = New T
-                GetType(T).GetProperty(fkColumna).SetValue(e, id)
+                Propiedad(GetType(T), fkColumna).SetValue(e, id)
             End If
             _relaciones(nombre) = e
             Return e
