@@ -648,7 +648,7 @@ Partial Public Class factura
     Public ReadOnly Property vLstNotaCredito As List(Of factura)
         Get
             Return Cache(Function() FillListWhere(Of factura)(Nothing, "tipo_factura = 'NOTA DE CREDITO' AND id IN (SELECT fl.factura_id FROM factura_linea fl " &
-                "JOIN cred_deb cd ON cd.id = fl.cred_deb_id JOIN factura_linea o ON o.id = cd.factura_linea_id WHERE o.factura_id = @p0) ORDER BY id", id))
+                "JOIN cred_deb cd ON cd.cred_deb_linea_id = fl.id JOIN factura_linea o ON o.id = cd.factura_linea_id WHERE o.factura_id = @p0) ORDER BY id", id))
         End Get
     End Property
 

@@ -6,13 +6,13 @@ Partial Public Class factura_linea
     Public Property producto_cantidad_id As Integer
     Public Property pedido_linea_id As Integer
     Public Property factura_pendiente_id As Integer
-    Public Property cred_deb_id As Integer
+    ''' <summary>Para una línea de nota: su crédito/débito (el que apunta a ella por cred_deb_linea_id); uno nuevo si no tiene.</summary>
     Public Property CredDeb As cred_deb
         Get
-            Return Ref(Of cred_deb)(NameOf(cred_deb_id))
+            Return RefHijo(Of cred_deb)("cred_deb_linea_id")
         End Get
         Set(value As cred_deb)
-            SetRef(NameOf(cred_deb_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property Deposito As deposito
@@ -509,7 +509,7 @@ Partial Public Class factura_linea
     ''' <summary>Para una línea de nota: la línea de la factura de origen (por su crédito/débito); nueva si no tiene.</summary>
     Public ReadOnly Property vFacturaLinea As factura_linea
         Get
-            Return If(cred_deb_id > 0, CredDeb.Factura_linea, New factura_linea)
+            Return If(CredDeb.factura_linea_id > 0, CredDeb.Factura_linea, New factura_linea)
         End Get
     End Property
 
@@ -524,7 +524,7 @@ Partial Public Class factura_linea
     Public ReadOnly Property v_CantidadRemanente As Decimal
         Get
             If id = 0 Then Return cantidad
-            Using cmd = Comando("SELECT COALESCE(SUM(fl.cantidad), 0) FROM factura_linea fl JOIN cred_deb cd ON cd.id = fl.cred_deb_id JOIN factura f ON f.id = fl.factura_id " &
+            Using cmd = Comando("SELECT COALESCE(SUM(fl.cantidad), 0) FROM factura_linea fl JOIN cred_deb cd ON cd.cred_deb_linea_id = fl.id JOIN factura f ON f.id = fl.factura_id " &
                                 "WHERE cd.factura_linea_id = @p0 AND f.tipo_factura = 'NOTA DE CREDITO' AND f.anulado = 0", ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {id})
                 Return cantidad - CDec(cmd.ExecuteScalar)
             End Using

@@ -366,10 +366,15 @@ Namespace TablaDB
 #End Region
 
 #Region "Copias y adicionales"
-        ''' <summary>Copia de las columnas y de las relaciones ya leídas (las mismas instancias).</summary>
+        ''' <summary>Copia de las columnas y de las relaciones ya leídas (las mismas entidades; cada lista, en una lista propia).</summary>
         Public Function Clone() As Object
             Dim c = DirectCast(MemberwiseClone(), ClsEntidadAbstract)
-            c._relaciones = New Dictionary(Of String, Object)(_relaciones)
+            c._relaciones = New Dictionary(Of String, Object)
+            For Each kv In _relaciones
+                Dim v = kv.Value
+                If TypeOf v Is IList AndAlso v.GetType.IsGenericType Then v = Activator.CreateInstance(v.GetType, v)
+                c._relaciones(kv.Key) = v
+            Next
             Return c
         End Function
 
