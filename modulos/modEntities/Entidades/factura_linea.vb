@@ -452,7 +452,7 @@ Partial Public Class factura_linea
 
     ''' <summary>El asiento al que se liga la línea mientras se arma el comprobante.</summary>
     <TablaDB.NoColumna>
-    Public Property v_LibroDiario As libro_diario
+    Public Property v_LibroDiario As New libro_diario
 
     ''' <summary>Si es la línea de una promoción sobre el comprobante (sin producto).</summary>
     Public ReadOnly Property vEsLineaPromocion As Boolean
