@@ -28,9 +28,13 @@ Partial Public Class prefactura_linea
             SetRef(NameOf(producto_id), value)
         End Set
     End Property
+    ''' <summary>
+    ''' La cantidad de producto que mueve la línea: la existencia elegida al cargarla o, sin ella, el producto, el depósito
+    ''' y la cantidad de la línea (leídos una vez).
+    ''' </summary>
     Public Property ProductoCantidad As producto_cantidad
         Get
-            Return Ref(Of producto_cantidad)(NameOf(producto_cantidad_id))
+            Return Cache(Function() New producto_cantidad With {.producto_id = producto_id, .deposito_id = deposito_id, .cantidad = cantidad})
         End Get
         Set(value As producto_cantidad)
             SetRef(NameOf(producto_cantidad_id), value)
