@@ -145,7 +145,7 @@ Partial Public Class cfg_Configuracion
 
     Public Shared ReadOnly Property Param_FACTURAR_CON_STOCK_NEGATIVO As Boolean
         Get
-            Return EsSi(parametro.GetValor("FACTURAR CON STOCK NEGATIVO", "1", "Permite facturar con stock negativo."))
+            Return EsSi(parametro.GetValor("FACTURAR CON STOCK NEGATIVO", "SI", "SI: para facturar con stock negativo, NO: para facturar solamente los productos para los cuales hay productos en stock"))
         End Get
     End Property
 
