@@ -69,7 +69,7 @@ Partial Class FrmConfigurarGiftCard
         Me.lstEstado.IntegralHeight = False
         Me.lstEstado.Location = New System.Drawing.Point(3, 16)
         Me.lstEstado.Name = "lstEstado"
-        Me.lstEstado.SelectionMode = System.Windows.Forms.SelectionMode.None
+        Me.lstEstado.SelectionMode = System.Windows.Forms.SelectionMode.One
         Me.lstEstado.Size = New System.Drawing.Size(554, 131)
         Me.lstEstado.TabIndex = 0
         '
