@@ -20,7 +20,7 @@ Public Class ClsFacturaVtaTests
         cli.Insert(conn, Nothing)
 
         Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1,
-                                     .usuario_id = 1, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+                                     .usuario_id = 1, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy, .vRealAdic = True}
         fac.lst_FacturaLinea = New List(Of factura_linea) From {
             New factura_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D, .iva = 21D, .deposito_id = 1}}
         fac.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 242D}}
@@ -57,6 +57,7 @@ Public Class ClsFacturaVtaTests
 
         Dim cls As New ClsFacturaVta
         cls.NotaFromFactura("CREDITO", fac, True)
+        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
         cls.IniciarTrn()
         cls.PersistirNotaCredito()
         cls.gettrn.Commit()

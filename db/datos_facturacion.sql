@@ -1,0 +1,14 @@
+-- Facturación: las cuentas contables de caja, deudores, ventas e IVA débito, las formas de pago con su cuenta,
+-- el impuesto IVA 21% y el depósito de reservados de la sucursal 1.
+INSERT INTO cuenta (id, descripcion, ingreso, acobrar, moneda_id) VALUES
+  (1001, 'CAJA', 0, 0, 1), (1002, 'DEUDORES POR VENTAS', 0, 0, 1),
+  (1003, 'VENTAS', 1003, 0, 1), (1004, 'IVA DEBITO FISCAL', 0, 0, 1);
+UPDATE forma_pago SET cuenta_id = IF(tipo = 'CTA CTE', 1002, 1001) WHERE id BETWEEN 1 AND 5;
+INSERT INTO rubro (id, descripcion, cuenta_id) VALUES (1001, 'GENERAL', 1003);
+INSERT INTO impuesto (id, nombre, descripcion, tipo, porcentaje, valor, cuenta_id) VALUES
+  (1001, 'IVA', 'IVA 21%', 'DEBITO', 21, 21, 1004);
+INSERT INTO deposito (id, sucursal_id, nombre) VALUES (1001, 1, 'RESERVADOS');
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+  ('DEPOSITO RESERVADOS', '1001', 'Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.', 1, 1, 'VENTA');
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+  ('DEPOSITO RECEPCION PRODUCTOS', '1', 'Depósito para ingreso de productos.', 0, 0, '');
