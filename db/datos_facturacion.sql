@@ -12,3 +12,5 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
   ('DEPOSITO RESERVADOS', '1001', 'Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.', 1, 1, 'VENTA');
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('DEPOSITO RECEPCION PRODUCTOS', '1', 'Depósito para ingreso de productos.', 0, 0, '');
+-- El controlador del punto de venta 1, electrónico (TIPO_FACTURA=E): lo autoriza el servicio de ARCA.
+INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (1001, 'ELECTRONICA', 1, 'FACTURA ELECTRONICA ARCA', 0);

@@ -101,7 +101,7 @@ Partial Public Class FrmAdmFacturasVta
 
     Private Sub dgvFacturaLineas_SelectionChanged(sender As Object, e As EventArgs) Handles dgvFacturaLineas.SelectionChanged
         If dgvFacturaLineas.CurrentRow IsNot Nothing Then
-            ClsFV.FacturaLinea = dgvFacturaLineas.CurrentRow.Cells(colLinFacturaLinea.Index).Value
+            ClsFV.FacturaLinea = TryCast(dgvFacturaLineas.CurrentRow.Cells(colLinFacturaLinea.Index).Value, factura_linea)
         Else
             ClsFV.FacturaLinea = Nothing
         End If

@@ -386,7 +386,7 @@ Public Class FrmAdmPrefacturas
     Private Sub dgvPreFacturaLineas_SelectionChanged(sender As Object, e As EventArgs) Handles dgvPreFacturaLineas.SelectionChanged
         If dgvPreFacturaLineas.CurrentRow IsNot Nothing Then
             ' The line object comes from the hidden column bound to "PrefacturaLinea".
-            ClsFV.PrefacturaLinea = dgvPreFacturaLineas.CurrentRow.Cells(colLinPrefacturaLinea.Index).Value
+            ClsFV.PrefacturaLinea = TryCast(dgvPreFacturaLineas.CurrentRow.Cells(colLinPrefacturaLinea.Index).Value, prefactura_linea)
         Else
             ClsFV.PrefacturaLinea = Nothing
         End If

@@ -510,6 +510,13 @@ Partial Public Class factura_linea
         End Get
     End Property
 
+    ''' <summary>La línea misma: la columna FacturaLinea de las grillas de líneas la guarda para leerla de la fila.</summary>
+    Public ReadOnly Property FacturaLinea As factura_linea
+        Get
+            Return Me
+        End Get
+    End Property
+
     ''' <summary>Para una línea de nota: la línea de la factura de origen (por su crédito/débito); nueva si no tiene.</summary>
     Public ReadOnly Property vFacturaLinea As factura_linea
         Get

@@ -4,6 +4,12 @@ Partial Public Class prefactura_linea
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property producto_cantidad_id As Integer
+    ''' <summary>La línea misma: la columna PrefacturaLinea de las grillas de líneas la guarda para leerla de la fila.</summary>
+    Public ReadOnly Property PrefacturaLinea As prefactura_linea
+        Get
+            Return Me
+        End Get
+    End Property
     Public Property Deposito As deposito
         Get
             Return Ref(Of deposito)(NameOf(deposito_id))

@@ -4,13 +4,13 @@ Imports Xunit
 ''' <summary>Los trabajos de ClsFacturaVta como los llaman las pantallas: factura, nota de crédito, anulación y prefactura.</summary>
 Public Class ClsFacturaVtaTests
 
-    Private Shared Function Existencia(productoId As Integer) As Decimal
+    Friend Shared Function Existencia(productoId As Integer) As Decimal
         Dim pc = TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(Nothing, "producto_id", productoId, "deposito_id", 1).FirstOrDefault
         Return If(pc Is Nothing, 0D, pc.cantidad)
     End Function
 
     ''' <summary>Un producto con 10 unidades en el depósito 1 y un cliente, como los que elige la pantalla de venta.</summary>
-    Private Shared Function NuevaVenta(ByRef prod As producto) As factura
+    Friend Shared Function NuevaVenta(ByRef prod As producto) As factura
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         prod = New producto With {.descripcion = "PRUEBA VENTA", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
@@ -27,7 +27,7 @@ Public Class ClsFacturaVtaTests
         Return fac
     End Function
 
-    Private Shared Function Facturar(fac As factura) As ClsFacturaVta
+    Friend Shared Function Facturar(fac As factura) As ClsFacturaVta
         Dim cls As New ClsFacturaVta With {.Factura = fac}
         cls.IniciarTrn()
         cls.PersistirFacturaVenta(False)

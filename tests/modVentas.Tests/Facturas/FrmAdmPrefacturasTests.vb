@@ -1,0 +1,33 @@
+Imports Xunit
+Imports modEntities
+Imports modVentas
+
+''' <summary>La lista de prefacturas pendientes de un cliente, con las líneas de la elegida.</summary>
+<Collection("BaseDatos")>
+Public Class FrmAdmPrefacturasTests
+    <Fact>
+    Public Sub LaListaDelClienteMuestraSuPrefacturaPendiente()
+        Dim prod As producto = Nothing
+        Dim pre As New ClsFacturaVta With {.Factura = ClsFacturaVtaTests.NuevaVenta(prod)}
+        With pre.Prefactura
+            .entidad_id = pre.Factura.entidad_id
+            .sucursal_id = 1
+            .usuario_id = 1
+            .fecha = ClsMain.FechaHoy
+            .tipo_factura = "VENTA"
+        End With
+        pre.IniciarTrn()
+        pre.PersistirPrefactura()
+        pre.gettrn.Commit()
+        Dim cli As New cliente
+        cli.Fill(pre.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Using frm As New FrmAdmPrefacturas(cli)
+            frm.Show()
+            Dim lista = CType(frm.Controls.Find("dgvPreFacturas", True).First, DataGridView)
+            Dim lineas = CType(frm.Controls.Find("dgvPreFacturaLineas", True).First, DataGridView)
+            Assert.Equal(pre.Prefactura.id, CType(lista.Rows.Cast(Of DataGridViewRow).Single.DataBoundItem, prefactura).id)
+            Assert.Equal(1, lineas.Rows.Count)
+            Assert.Equal(pre.Prefactura.id, frm.PrefacturaSeleccionada.id)
+        End Using
+    End Sub
+End Class

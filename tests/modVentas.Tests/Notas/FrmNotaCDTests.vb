@@ -1,0 +1,35 @@
+Imports Xunit
+Imports modEntities
+Imports modVentas
+
+''' <summary>La nota de crédito de una factura, como la guarda FrmNotaCD: nota, vínculo con la línea y CAE del servicio de ARCA.</summary>
+<Collection("BaseDatos")>
+Public Class FrmNotaCDTests
+    <Fact>
+    Public Sub LaNotaDeCreditoDeUnaFacturaSeGuardaConSuCAE()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Using frm As New FrmNotaCD("CREDITO", fac, True, ClsVariablesSesion.Instancia)
+            frm.Show()
+            Dim cls = CType(GetType(FrmNotaCD).GetField("Cls", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), ClsFacturaVta)
+            Assert.Equal(-242D, cls.Factura.lst_FacturaLinea.Sum(Function(l) l.v_Subtotal))
+            cls.Factura.lst_Pago.Add(New pago With {.forma_pago_id = 1, .importe = -242D, .Factura = cls.Factura})
+            cls.Factura.nro_factura = cls.Factura.Pto_vta.vNro & "-" & modFunciones.FuncUtiles.CerosAIzq(cls.Factura.ReturnLastNro(1, "B", True, 1), 8)
+            Assert.False(cls.Factura.get_nroRepetido(0))
+            cls.IniciarTrn()
+            cls.PersistirNotaCredDeb(Nothing, "")
+            Dim fiscal As New modFiscal.ClsFiscal
+            Assert.True(fiscal.ControlarSiTieneFiscal(cls.Factura.Pto_vta.PtoVtaFiscal), fiscal.oFiscalElectronica.Errmensaje)
+            cls.Factura.nro_factura = fiscal.FacturaFiscal(cls.Factura)
+            Assert.Null(fiscal.oFiscalElectronica.Errmensaje)
+            cls.Factura.Update(cls.getConn, cls.gettrn)
+            cls.gettrn.Commit()
+
+            Dim nota As New factura
+            nota.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
+            Assert.Equal("NOTA DE CREDITO", nota.tipo_factura)
+            Assert.Equal(fac.lst_FacturaLinea.First.id, nota.lst_FacturaLinea.First.CredDeb.factura_linea_id)
+            Assert.False(String.IsNullOrEmpty(nota.v_CAE))
+        End Using
+    End Sub
+End Class
