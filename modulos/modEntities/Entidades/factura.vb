@@ -593,10 +593,10 @@ Partial Public Class factura
     <TablaDB.NoColumna>
     Public Property v_CAE As String
         Get
-            Return getAdicional("cae")
+            Return getAdicional("fe_cae")
         End Get
         Set(value As String)
-            setAdicional("cae", value)
+            setAdicional("fe_cae", value)
         End Set
     End Property
 

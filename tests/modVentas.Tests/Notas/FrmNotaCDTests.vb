@@ -14,7 +14,9 @@ Public Class FrmNotaCDTests
             Dim cls = CType(GetType(FrmNotaCD).GetField("Cls", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm), ClsFacturaVta)
             Assert.Equal(-242D, cls.Factura.lst_FacturaLinea.Sum(Function(l) l.v_Subtotal))
             cls.Factura.lst_Pago.Add(New pago With {.forma_pago_id = 1, .importe = -242D, .Factura = cls.Factura})
-            cls.Factura.nro_factura = cls.Factura.Pto_vta.vNro & "-" & modFunciones.FuncUtiles.CerosAIzq(cls.Factura.ReturnLastNro(1, "B", True, 1), 8)
+            ' Lo que btnGuardar toma de la pantalla: tipo, punto de venta y número sugerido.
+            cls.Factura.tipo = frm.Controls.Find("cbxTipo", True).First.Text
+            cls.Factura.nro_factura = frm.Controls.Find("cbxPtoVta", True).First.Text & "-" & modFunciones.FuncUtiles.CerosAIzq(CInt(frm.Controls.Find("txtNroFact", True).First.Text), 8, 0, True)
             Assert.False(cls.Factura.get_nroRepetido(0))
             cls.IniciarTrn()
             cls.PersistirNotaCredDeb(Nothing, "")
@@ -30,6 +32,10 @@ Public Class FrmNotaCDTests
             Assert.Equal("NOTA DE CREDITO", nota.tipo_factura)
             Assert.Equal(fac.lst_FacturaLinea.First.id, nota.lst_FacturaLinea.First.CredDeb.factura_linea_id)
             Assert.False(String.IsNullOrEmpty(nota.v_CAE))
+            ' Otra nota con el número ya usado se rechaza antes de guardar.
+            Dim otra = nota.Clone
+            otra.id = 0
+            Assert.True(otra.get_nroRepetido(0))
         End Using
     End Sub
 End Class
