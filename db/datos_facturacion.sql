@@ -16,3 +16,6 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (1001, 'ELECTRONICA', 1, 'FACTURA ELECTRONICA ARCA', 0);
 -- Las pantallas de notas ofrecen los puntos de venta cuyo COMPROBANTE incluye "NOTA DE DEBITO".
 UPDATE pto_vta SET adicionales = REPLACE(adicionales, 'NOTA DEBITO', 'NOTA DE DEBITO') WHERE id = 1;
+-- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
+INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
+  (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');

@@ -4,6 +4,34 @@ Partial Public Class prefactura_linea
     Inherits TablaDB.ClsEntidadAbstract
 
     Public Property producto_cantidad_id As Integer
+    ''' <summary>La cantidad, para la columna de la grilla de líneas.</summary>
+    Public ReadOnly Property cant As Decimal
+        Get
+            Return cantidad
+        End Get
+    End Property
+
+    ''' <summary>La descripción, para la columna de la grilla de líneas.</summary>
+    Public ReadOnly Property descrip As String
+        Get
+            Return descripcion
+        End Get
+    End Property
+
+    ''' <summary>La bonificación de cada unidad (bonificacion es el importe de la línea).</summary>
+    Public ReadOnly Property vBonificacionUnitaria As Decimal
+        Get
+            Return If(cantidad = 0, 0D, bonificacion / cantidad)
+        End Get
+    End Property
+
+    ''' <summary>El subtotal de la línea: cantidad por precio menos la bonificación.</summary>
+    Public ReadOnly Property v_Subtotal As Decimal
+        Get
+            Return cantidad * precio - bonificacion
+        End Get
+    End Property
+
     ''' <summary>La línea misma: la columna PrefacturaLinea de las grillas de líneas la guarda para leerla de la fila.</summary>
     Public ReadOnly Property PrefacturaLinea As prefactura_linea
         Get

@@ -26,7 +26,7 @@ Public Class FrmAdmPrefacturasTests
             Dim lista = CType(frm.Controls.Find("dgvPreFacturas", True).First, DataGridView)
             Dim lineas = CType(frm.Controls.Find("dgvPreFacturaLineas", True).First, DataGridView)
             Assert.Equal(pre.Prefactura.id, CType(lista.Rows.Cast(Of DataGridViewRow).Single.DataBoundItem, prefactura).id)
-            Assert.Equal(1, lineas.Rows.Count)
+            Assert.Equal(242D, CDec(lineas.Rows(0).Cells("SubTotal").Value))
             Assert.Equal(pre.Prefactura.id, frm.PrefacturaSeleccionada.id)
         End Using
     End Sub
