@@ -19,3 +19,6 @@ UPDATE pto_vta SET adicionales = REPLACE(adicionales, 'NOTA DEBITO', 'NOTA DE DE
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
+-- El sector de ventas del depósito central: las anulaciones ofrecen los depósitos de sector VENTA para devolver la mercadería.
+INSERT INTO sector (id, sucursal_id, nombre, tipo) VALUES (1001, 1, 'VENTAS', 'VENTA');
+UPDATE deposito SET sector_id = 1001 WHERE id = 1;

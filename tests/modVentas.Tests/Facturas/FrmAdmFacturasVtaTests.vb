@@ -20,3 +20,34 @@ Public Class FrmAdmFacturasVtaTests
         End Using
     End Sub
 End Class
+
+''' <summary>Anular desde la lista: el usuario confirma y escribe el motivo; la factura queda anulada y el stock vuelve.</summary>
+<Collection("BaseDatos")>
+Public Class FrmAdmFacturasVtaAnularTests
+    <Fact>
+    Public Sub AnularLaFacturaElegidaReponeElStock()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim cli As New cliente
+        cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Using frm As New FrmAdmFacturasVta(cli), responder As New Timer With {.Interval = 200}
+            ' Cada diálogo se contesta como lo haría el usuario: sí a la pregunta, un motivo, el primer depósito y Aceptar.
+            AddHandler responder.Tick, Sub()
+                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                               Dim aceptar = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Aceptar")
+                                               If aceptar Is Nothing Then f.DialogResult = DialogResult.Yes : Continue For
+                                               For Each t In f.Controls.OfType(Of TextBox) : t.Text = "PRUEBA" : Next
+                                               For Each c In f.Controls.OfType(Of ComboBox).Where(Function(x) x.Items.Count > 0) : c.SelectedIndex = 0 : Next
+                                               aceptar.PerformClick()
+                                           Next
+                                       End Sub
+            frm.Show()
+            responder.Start()
+            GetType(FrmAdmFacturasVta).GetMethod("btnAnularFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+        End Using
+        Dim anulada As New factura
+        anulada.FillByfactura(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.True(anulada.anulado > 0)
+        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+    End Sub
+End Class

@@ -20,6 +20,7 @@ Public Class FrmNotaCDTests
             Assert.False(cls.Factura.get_nroRepetido(0))
             cls.IniciarTrn()
             cls.PersistirNotaCredDeb(Nothing, "")
+            modFiscal.AFIP_Fe_Param.Url = Nothing ' la dirección del parámetro, la del servicio de esta máquina
             Dim fiscal As New modFiscal.ClsFiscal
             Assert.True(fiscal.ControlarSiTieneFiscal(cls.Factura.Pto_vta.PtoVtaFiscal), fiscal.oFiscalElectronica.Errmensaje)
             cls.Factura.nro_factura = fiscal.FacturaFiscal(cls.Factura)
