@@ -30,19 +30,8 @@ Public Class FrmAdmFacturasVtaAnularTests
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
-        Using frm As New FrmAdmFacturasVta(cli), responder As New Timer With {.Interval = 200}
-            ' Cada diálogo se contesta como lo haría el usuario: sí a la pregunta, un motivo, el primer depósito y Aceptar.
-            AddHandler responder.Tick, Sub()
-                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                               Dim aceptar = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Aceptar")
-                                               If aceptar Is Nothing Then f.DialogResult = DialogResult.Yes : Continue For
-                                               For Each t In f.Controls.OfType(Of TextBox) : t.Text = "PRUEBA" : Next
-                                               For Each c In f.Controls.OfType(Of ComboBox).Where(Function(x) x.Items.Count > 0) : c.SelectedIndex = 0 : Next
-                                               aceptar.PerformClick()
-                                           Next
-                                       End Sub
+        Using frm As New FrmAdmFacturasVta(cli), responder = Dialogos.Responder()
             frm.Show()
-            responder.Start()
             GetType(FrmAdmFacturasVta).GetMethod("btnAnularFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
         End Using
         Dim anulada As New factura
@@ -51,3 +40,21 @@ Public Class FrmAdmFacturasVtaAnularTests
         Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
     End Sub
 End Class
+
+Friend Module Dialogos
+    ''' <summary>Contesta cada diálogo como lo haría el usuario: sí a la pregunta, un texto, el primer elemento de la lista y Aceptar.</summary>
+    Function Responder() As Timer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                   Dim aceptar = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Aceptar")
+                                   If aceptar Is Nothing Then f.DialogResult = DialogResult.Yes : Continue For
+                                   For Each x In f.Controls.OfType(Of TextBox) : x.Text = "PRUEBA" : Next
+                                   For Each c In f.Controls.OfType(Of ComboBox).Where(Function(x) x.Items.Count > 0) : c.SelectedIndex = 0 : Next
+                                   aceptar.PerformClick()
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+End Module

@@ -28,6 +28,14 @@ Public Class FrmAdmPrefacturasTests
             Assert.Equal(pre.Prefactura.id, CType(lista.Rows.Cast(Of DataGridViewRow).Single.DataBoundItem, prefactura).id)
             Assert.Equal(242D, CDec(lineas.Rows(0).Cells("SubTotal").Value))
             Assert.Equal(pre.Prefactura.id, frm.PrefacturaSeleccionada.id)
+            ' Anularla: el usuario confirma y elige el depósito de devolución; la mercadería vuelve.
+            Using Dialogos.Responder()
+                GetType(FrmAdmPrefacturas).GetMethod("btnAnularPrefactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            End Using
+            Dim anulada As New prefactura
+            anulada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+            Assert.True(anulada.anulada > New Date(1900, 1, 2), CStr(anulada.anulada))
+            Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
         End Using
     End Sub
 End Class
