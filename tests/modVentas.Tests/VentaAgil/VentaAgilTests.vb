@@ -1,0 +1,62 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>La venta rápida como la hace FrmVentaAgilProdCant: código, cantidad, pagos con cambio, guardar.</summary>
+Public Class VentaAgilTests
+    Private Shared ReadOnly _azar As New Random
+
+    Private Shared Function Llamar(obj As Object, metodo As String, ParamArray args() As Object) As Object
+        Return obj.GetType.GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).
+            First(Function(m) m.Name = metodo AndAlso m.GetParameters.Length = args.Length).Invoke(obj, args)
+    End Function
+
+    Private Shared Function Campo(obj As Object, nombre As String) As Object
+        Const f = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+        Dim p = obj.GetType.GetProperty(nombre, f)
+        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, f).GetValue(obj))
+    End Function
+
+    Private Shared Function ProductoConStock(precio As Decimal, stock As Decimal) As producto
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim p As New producto With {.cod_bar = "VA" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO AGIL", .precio_vta = precio, .rubro_id = 1001}
+        p.Insert(conn, Nothing)
+        Call New producto_cantidad With {.producto_id = p.id, .deposito_id = 1, .cantidad = stock}.Insert(conn, Nothing)
+        Return p
+    End Function
+
+    Private Shared Function Pantalla() As FrmVentaAgilProdCant
+        Dim frm As New FrmVentaAgilProdCant
+        frm.Show()
+        For i = 1 To 50
+            Application.DoEvents()
+        Next
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub VenderPorCodigoConCantidadYCambioGuardaYDescuentaStock()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(100D, 10D)
+        Using frm = Pantalla()
+            Assert.False(String.IsNullOrEmpty(CType(Campo(frm, "txtNro"), TextBox).Text))
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
+            Assert.Equal(2D, fl.cantidad)
+
+            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 500D, .Factura = cls.Factura})
+            Assert.True(CBool(Llamar(cls, "PagosValidos")))
+            Llamar(cls, "CargarVuelto")
+            cls.IniciarTrn()
+            Llamar(cls, "PersistirFacturaVenta", Campo(frm, "cbxTipo").Text, Campo(frm, "cbxPtoVta").SelectedItem, "")
+            cls.gettrn.Commit()
+
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+            Assert.Equal(-(500D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
+            Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+        End Using
+    End Sub
+End Class
