@@ -132,10 +132,10 @@ Public Class ClsFiscalElectronica
         Return r.ResultGet
     End Function
 
-    ''' <summary>The request of the invoice for the given number: totals, customer document and date.</summary>
+    ''' <summary>The request of the invoice for the given number: totals (a credit note's, which carry negative prices, as positive amounts), customer document and date.</summary>
     Public Shared Function ArmarRequest(f As factura, ptoVta As Integer, cbteTipo As Integer, nro As Long) As FECAERequest
         Dim det As New FECAEDetRequest With {.CbteDesde = nro, .CbteHasta = nro, .CbteFch = f.fecha.ToString("yyyyMMdd"),
-                                            .ImpTotal = Math.Round(CDec(f.v_TotalFactura), 2), .ImpIVA = Math.Round(CDec(f.v_TotalIva), 2)}
+                                            .ImpTotal = Math.Abs(Math.Round(CDec(f.v_TotalFactura), 2)), .ImpIVA = Math.Abs(Math.Round(CDec(f.v_TotalIva), 2))}
         det.ImpNeto = det.ImpTotal - det.ImpIVA
         If f.vencimiento > f.fecha Then det.FchVtoPago = f.vencimiento.ToString("yyyyMMdd")
         Dim cuit = New String(CStr(f.Cliente.cuil).Where(AddressOf Char.IsDigit).ToArray)
