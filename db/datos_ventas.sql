@@ -1,3 +1,8 @@
 -- Filas de la venta rápida y de las pantallas de factura: la forma de pago con la que se da el cambio.
 INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, signo, idioma_pais_id, operacion_conciliada) VALUES
   (2000, 'EFECTIVO ($) VUELTO', 'FACTURA', 'vuelto', 1, 20, -1, 1, 'NO');
+-- El cliente CONSUMIDOR FINAL con el que empiezan las ventas sin cliente.
+INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES (2000, 'CONSUMIDOR FINAL', '', 'CONSUMIDOR FINAL', 'CONSUMIDOR FINAL');
+INSERT INTO cliente (id, AyNCliente) VALUES (2000, 'CONSUMIDOR FINAL');
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+  ('ID CLIENTE CONSUMIDOR FINAL', '2000', 'ID del cliente CONSUMIDOR FINAL.', 0, 0, 'VENTA');

@@ -1,0 +1,67 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>La pantalla de venta como la abren las listas de facturas y presupuestos: cargar, cobrar y guardar.</summary>
+Public Class FacturaExistenciaTests
+    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+    Private Shared ReadOnly _azar As New Random
+
+    Private Shared Function Campo(obj As Object, nombre As String) As Object
+        Dim p = obj.GetType.GetProperty(nombre, Flags)
+        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
+    End Function
+
+    ''' <summary>Ejecuta la acción respondiendo Sí a cada diálogo que abre; devuelve los textos de los avisos.</summary>
+    Friend Shared Function Respondiendo(accion As Action) As List(Of String)
+        Dim avisos As New List(Of String)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
+                                       f.DialogResult = DialogResult.Yes
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+        Return avisos
+    End Function
+
+    Private Shared Function LineaDeProducto(fac As factura, precio As Decimal) As factura_linea
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cuenta With {.descripcion = "VENTAS RUBRO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO FACTURA", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        Dim p As New producto With {.cod_bar = "FE" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO FACTURA", .precio_vta = precio, .rubro_id = r.id}
+        p.Insert(conn, Nothing)
+        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = fac, .moneda_id = 1, .Producto = p, .producto_id = p.id, .descripcion = p.descripcion,
+                                          .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 2, .precio = precio, .iva = 21}
+        fac.lst_FacturaLinea.Add(fl)
+        Return fl
+    End Function
+
+    <Fact>
+    Public Sub FacturarAlConsumidorFinalConPagoEnEfectivo()
+        BaseDatos.AbrirSesion()
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, Nothing)
+        Dim avisos = Respondiendo(Sub() frm.Show())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        LineaDeProducto(cls.Factura, 100D)
+        Dim guardar = Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+
+        avisos = Respondiendo(guardar)
+        Assert.Equal(0, cls.Factura.id)
+        Assert.Equal("Faltan pagos.", CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")))
+
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+        avisos = Respondiendo(guardar)
+        Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(cls.Factura.v_TotalFactura, guardada.vTotalPagos)
+        frm.Dispose()
+    End Sub
+End Class
