@@ -116,7 +116,7 @@ Partial Public Class ClsFacturaVta
                     Factura.Insert(getConn, gettrn)
                     lstFactura.Add(Factura)
                     ' Agrego las Lineas
-                    For Each det In oPedido.v_lstPedidoLineaPendiente.FindAll(Function(x) VerificarTipoLineaDePedido(x, DepositoId)).OrderBy(Function(x) x.vOrdenAdic).ThenBy(Function(x) (x.promocion_linea_id > 0 And x.producto_id = 0)).ToList 'Permite que se agreguen primero, los registros de la promo que no posean abiertos
+                    For Each det In oPedido.v_lstPedidoLineaPendiente.FindAll(Function(x) FacturarConStockNegativo OrElse VerificarTipoLineaDePedido(x, DepositoId)).OrderBy(Function(x) x.vOrdenAdic).ThenBy(Function(x) (x.promocion_linea_id > 0 And x.producto_id = 0)).ToList 'Permite que se agreguen primero, los registros de la promo que no posean abiertos
                         If Not FacturarConStockNegativo Then
                             If det.producto_id > 0 Then
                                 If det.cantidad > det.Producto.v_ProductoCantidadSucursalDeposito(DepositoId).cantidad Then

@@ -92,6 +92,7 @@ Public Class PedidosTests
 
     <Fact>
     Public Sub LasUnidadesPromocionadasSeCuentanPorCadaN()
+        BaseDatos.AbrirSesion()
         Dim promo As New promocion_linea With {.vPLCantCadaAdic = "6", .vPLCantPromocionAdic = "1"}
         Assert.Equal(2D, New ClsPedido().CantidadAgregar(promo, 14D))
     End Sub
