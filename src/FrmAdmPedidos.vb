@@ -226,7 +226,7 @@ Public Class FrmAdmPedidos
 
     Private Sub dgvPedidos_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles dgvPedidos.SelectionChanged
         If dgvPedidos.RowCount > 0 Then
-            If Not dgvPedidos.CurrentRow.DataBoundItem Is Nothing Then
+            If dgvPedidos.CurrentRow IsNot Nothing AndAlso Not dgvPedidos.CurrentRow.DataBoundItem Is Nothing Then
                 Cls.Pedido = CType(dgvPedidos.CurrentRow.DataBoundItem, pedido)
             Else
                 Cls.Pedido = New pedido
