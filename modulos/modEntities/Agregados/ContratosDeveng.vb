@@ -308,9 +308,9 @@ Partial Public Class cliente_usuario_sucursal
         End Set
     End Property
 
-    ''' <summary>Si alguno de los roles del usuario tiene el permiso dado (adicional PERMISOS del rol).</summary>
+    ''' <summary>Si el usuario tiene el rol dado con el cliente (el mismo adicional roles que getPermisoRol).</summary>
     Public Function get_vTienePermisoRol(permiso As String) As Boolean
-        Return Usuario.lst_UsuarioRol.Exists(Function(x) x.Rol.hasAdicional("PERMISOS", permiso))
+        Return getPermisoRol(permiso) = 1
     End Function
 
 End Class

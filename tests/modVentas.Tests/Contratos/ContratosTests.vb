@@ -1,0 +1,98 @@
+Imports System.Windows.Forms
+Imports modEntities
+Imports modVentas
+Imports Xunit
+
+''' <summary>Los trabajos de contratos como los unen FrmContrato, FrmFacturarContratos y FrmServicios.</summary>
+<Collection("BaseDatos")>
+Public Class ContratosTests
+
+    Private Const ServicioAbono As Integer = 4000
+
+    ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
+    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D) As ClsContrato
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "CONTRATO", .ApeyNom = "CLIENTE CONTRATO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim cls As New ClsContrato With {.Cliente = cli}
+        With cls.Contrato
+            .Cliente = cli
+            .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
+            .pto_vta_id = 1
+            .conciliado = True
+            .fecha_inicio = ClsMain.FechaHoy
+            .forma_de_pago_id = 2
+            .numero = "0001-" & Now.ToString("HHmmssff")
+            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = 1, .importe = importe, .iva = 21})
+        End With
+        Assert.True(cls.PersistirContrato())
+        Return cls
+    End Function
+
+    ''' <summary>El control de la pantalla (los diseñadores no siempre le dan Name).</summary>
+    Friend Shared Function Control(Of T)(frm As Form, nombre As String) As T
+        Return DirectCast(frm.GetType.GetProperty(nombre, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(frm), T)
+    End Function
+
+    <Fact>
+    Public Sub ElContratoNuevoSeListaEntreLosVigentesYAlFinalizarloPasaANoVigentes()
+        Dim cls = ContratoGuardado()
+        Using frm As New FrmContrato(cls.Cliente)
+            frm.Iniciar()
+            Dim fila = Assert.Single(Control(Of DataGridView)(frm, "dgvContratos").Rows.Cast(Of DataGridViewRow))
+            Assert.Equal(cls.Contrato.id, DirectCast(fila.DataBoundItem, contrato).id)
+        End Using
+
+        cls.Contrato.fecha_baja = ClsMain.FechaHoy
+        Assert.True(cls.PersistirContrato(True))
+        Dim suc = ClsVariablesSesion.Instancia.Sucursal.id
+        Assert.Empty(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, False))
+        Assert.Single(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, True))
+    End Sub
+
+    <Fact>
+    Public Sub FacturarContratosArmaUnaFacturaPorContratoConSusServicios()
+        Dim cls = ContratoGuardado(1500D)
+        Using frm As New FrmFacturarContratos
+            frm.Show()
+            Control(Of TextBox)(frm, "txtNroFact").Text = "1"
+            Control(Of Button)(frm, "btnBuscar").PerformClick()
+            Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
+            Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
+            Assert.Equal(cls.Cliente.id, f.entidad_id)
+            Assert.Equal(1500D, Assert.Single(f.lst_FacturaLinea).precio)
+            Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElVendedorDelClienteEsElUsuarioConElRolVendedor()
+        Dim cus As New cliente_usuario_sucursal
+        Assert.False(cus.get_vTienePermisoRol("VENDEDOR"))
+        cus.setPermisoRol("COBRADOR")
+        cus.setPermisoRol("VENDEDOR")
+        Assert.True(cus.get_vTienePermisoRol("VENDEDOR"))
+        Assert.Equal(1, cus.getPermisoRol("COBRADOR"))
+    End Sub
+
+    <Fact>
+    Public Sub CambiarElPrecioDeUnServicioLoLlevaALosContratosVigentes()
+        Dim cls = ContratoGuardado()
+        Dim serv As New ClsServicios
+        serv.Servicio.Fill(ServicioAbono, ClsVariablesSesion.Instancia.getConn)
+        Dim precio = serv.Servicio.importe
+        Try
+            serv.Servicio.importe = 1234D
+            serv.IniciarTrn()
+            serv.PersistirServicio(True)
+            serv.gettrn.Commit()
+            Dim cs = Assert.Single(contrato_servicio.FillListByServicio(ServicioAbono, ClsVariablesSesion.Instancia.getConn), Function(x) x.contrato_id = cls.Contrato.id)
+            Assert.Equal(1234D, cs.importe)
+        Finally
+            serv.Servicio.importe = precio
+            serv.IniciarTrn()
+            serv.PersistirServicio()
+            serv.gettrn.Commit()
+        End Try
+    End Sub
+End Class
