@@ -1,0 +1,45 @@
+Imports modEntities
+Imports modVentas
+Imports Xunit
+
+''' <summary>El devengamiento de intereses punitorios como lo hace FrmDevengamientoIntPunitorios: buscar deudores y emitir las notas de débito.</summary>
+<Collection("BaseDatos")>
+Public Class DevengamientosTests
+
+    ''' <summary>Un cliente que devenga punitorios (característica de datos_contratos.sql), con una deuda vencida en cuenta corriente.</summary>
+    Private Shared Function DeudorVencido(deuda As Decimal, devengaPunitorios As Boolean) As cliente
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "DEUDOR", .ApeyNom = "CLIENTE DEUDOR", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        If devengaPunitorios Then
+            Call New entidad_caracteristica With {.caracteristica_id = 4000, .cliente_id = cli.id, .valor = "SI"}.Insert(conn, Nothing)
+        End If
+        Dim venc = ClsMain.FechaHoy.AddDays(-40)
+        Call New libro_diario With {.cuenta_id = 4001, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .proceso_id = 900000 + cli.id}.Insert(conn, Nothing)
+        Return cli
+    End Function
+
+    <Fact>
+    Public Sub LasNotasDeDebitoCobranElInteresYElClienteYaDevengadoNoSeVuelveABuscar()
+        Dim deudor = DeudorVencido(10000D, True)
+        Dim sinCaracteristica = DeudorVencido(5000D, False)
+        Dim hoy = ClsMain.FechaHoy
+        Dim cls As New ClsDevengamientosPunitorios
+        Dim encontrados = cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, cls.getClientesDevengados(hoy).Select(Function(x) x.id).ToList)
+        Assert.DoesNotContain(encontrados, Function(x) x.entidad_id = sinCaracteristica.id)
+        cls.lstLibroDiario = encontrados.FindAll(Function(x) x.entidad_id = deudor.id)
+        Assert.Equal(10000D, Assert.Single(cls.lstLibroDiario).v_ImportePeso)
+
+        Dim concepto = ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = 4001)
+        Dim ptoVta = ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(x) x.id = 4000)
+        cls.GenerarNDebitoDevengamiento(hoy, concepto, ptoVta, True)
+
+        Dim nd = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", deudor.id))
+        Assert.Equal("NOTA DE DEBITO", nd.tipo_factura)
+        Assert.Equal(300D, Assert.Single(nd.lst_FacturaLinea).precio)
+        Dim yaDevengados = cls.getClientesDevengados(hoy).Select(Function(x) x.id).ToList
+        Assert.Contains(deudor.id, yaDevengados)
+        Assert.DoesNotContain(cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, yaDevengados), Function(x) x.entidad_id = deudor.id)
+    End Sub
+End Class
