@@ -14,3 +14,7 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
 INSERT INTO caracteristica (id, descripcion, activo, tipo) VALUES (4000, 'SI', 1, 'CLIENTE.DEVENGA PUNITORIOS');
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (4000, 1, 40, 'NOTAS DE DEBITO', 0, 0, 40, 'COMPROBANTE=NOTA DE DEBITO');
+-- Convenio con el banco: la cuenta donde se acredita la rendición.
+INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (4004, 'BANCO NBCH', 0, 1, 0, 0);
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
+  ('CTA_CREDITO_NBCH', '4004', 'CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION', 0);

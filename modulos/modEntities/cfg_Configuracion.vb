@@ -79,7 +79,7 @@ Partial Public Class cfg_Configuracion
 
     Public Shared ReadOnly Property Param_CTA_CREDITO_NBCH As Integer
         Get
-            Return CInt(Val(parametro.GetValor("CTA CREDITO NBCH", "0", "Cuenta de crédito del banco para débito directo.")))
+            Return CInt(Val(parametro.GetValor("CTA_CREDITO_NBCH", "", "CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION")))
         End Get
     End Property
 

@@ -1,0 +1,83 @@
+Imports System.Windows.Forms
+Imports modEntities
+Imports modVentas
+Imports Xunit
+
+''' <summary>El convenio de débito con el banco como lo llevan FrmGenerarArchivoConvenio y FrmProcesarArchivoConvenio.</summary>
+<Collection("BaseDatos")>
+Public Class ConveniosTests
+
+    Private Shared ReadOnly _azar As New Random
+
+    ''' <summary>Un asociado con deuda vencida en cuenta corriente y, si se da, su cuenta del banco (CBU que empieza con 311).</summary>
+    Private Shared Function Asociado(deuda As Decimal, cbu As String) As cliente
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim dni = _azar.Next(10000000, 99999999)
+        Dim cli As New cliente With {.nombre = "ASOCIADO", .ApeyNom = "ASOCIADO CONVENIO", .iva = "CONSUMIDOR FINAL", .nro_documento = dni, .cuitOdni = "20" & dni & "9", .cuil = "20" & dni & "9"}
+        cli.Insert(conn, Nothing)
+        If cbu <> "" Then Call New entidad_cuenta With {.entidad_id = cli.id, .cbu = cbu}.Insert(conn, Nothing)
+        Dim venc = ClsMain.FechaHoy.AddDays(-5)
+        Call New libro_diario With {.cuenta_id = 4001, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .cuota = 1, .cuotas = 1, .conciliado = True, .reg_real = True}.Insert(conn, Nothing)
+        Return cli
+    End Function
+
+    <Fact>
+    Public Sub ElArchivoDeDebitoLlevaALosAsociadosConCuentaDelBancoYMarcaAlQueNoLaTiene()
+        Dim conCuenta = Asociado(800D, "3110001211000012345678")
+        Dim sinCuenta = Asociado(500D, "")
+        Dim cls As New ClConvenios
+        Dim socios = cls.BuscarSociosConDeuda(ClsMain.FechaHoy, "NBCH")
+        Dim ok = Assert.Single(socios, Function(s) s.Entidad.id = conCuenta.id)
+        Assert.False(ok.hasError)
+        Assert.Equal(800D, ok.importe)
+        Dim mal = Assert.Single(socios, Function(s) s.Entidad.id = sinCuenta.id)
+        Assert.True(mal.hasError)
+        Assert.Equal("El asociado no posee cuenta NBCH.", mal.detalle)
+
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "DD" & Now.Ticks & ".TXT")
+        Dim lineas As Integer
+        Using aceptar As New Timer With {.Interval = 300}
+            AddHandler aceptar.Tick, Sub()
+                                         For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                             ' El diálogo de guardar: el archivo en la carpeta temporal; el aviso final se acepta.
+                                             Dim hijos = f.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control).Concat({c})).ToList
+                                             Dim nombre = hijos.OfType(Of ComboBox).FirstOrDefault(Function(c) c.Text.EndsWith(".TXT"))
+                                             If nombre Is Nothing Then f.DialogResult = DialogResult.OK : Continue For
+                                             nombre.Text = archivo
+                                             hijos.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+                                         Next
+                                     End Sub
+            aceptar.Start()
+            lineas = cls.ArchNBCHDD(ClsMain.FechaHoy, New List(Of ClConvenios.ConvenioSocio) From {ok, mal})
+        End Using
+        Assert.Equal(1, lineas)
+        Dim texto = IO.File.ReadAllLines(archivo)
+        Assert.Equal(3, texto.Length)
+        Assert.StartsWith("2000001", texto(1))
+        Assert.Contains("3110001211000012345678", texto(1))
+        Assert.StartsWith("3000001000000080000", texto(2))
+        IO.File.Delete(archivo)
+    End Sub
+
+    <Fact>
+    Public Sub LaRespuestaDelBancoCancelaLaDeudaYElExcedenteQuedaAFavor()
+        Dim socio = Asociado(800D, "3110001211000012345678")
+        Dim cls As New ClConvenios
+        ' Una línea de la respuesta del débito automático: CUIL en 80, resultado 001 en 95, importe en centavos en 98, fecha en 113, P (pagado) en 121.
+        Dim linea = New String("0"c, 80) & ("20" & socio.nro_documento & "9").PadLeft(15, "0"c) & "001" & "100000".PadLeft(15, "0"c) &
+                    ClsMain.FechaHoy.ToString("yyyyMMdd") & "P" & "DEBITO REALIZADO".PadRight(30)
+        Dim importar = GetType(ClConvenios).GetMethod("ImportarArchivoNbch", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.True(CBool(importar.Invoke(cls, {linea, True, "RESPUESTA.TXT"})))
+        Dim leida = Assert.Single(cls.lstArchivoRespBco)
+        Assert.Equal(1000D, leida.Importe)
+        Assert.Equal("SI", leida.Confirmado)
+
+        cls.IniciarTrn()
+        cls.ProcesarRptaBco(ClsMain.FechaHoy)
+        cls.gettrn.Commit()
+        Dim movimientos = libro_diario.FillListWhere(Of libro_diario)(Nothing, "entidad_id = @p0 AND haber > 0", socio.id)
+        Assert.Equal({800D, 200D}, movimientos.Select(Function(x) x.haber).OrderByDescending(Function(x) x).ToArray)
+        Assert.Equal(1000D, libro_diario.FillListWhere(Of libro_diario)(Nothing, "proceso_id = @p0 AND cuenta_id = 4004", movimientos.First.proceso_id).Single.debe)
+    End Sub
+End Class
