@@ -42,4 +42,14 @@ Public Class DevengamientosTests
         Assert.Contains(deudor.id, yaDevengados)
         Assert.DoesNotContain(cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, yaDevengados), Function(x) x.entidad_id = deudor.id)
     End Sub
+
+    <Fact>
+    Public Sub ElDevengamientoGuardaSusProcesos()
+        BaseDatos.AbrirSesion()
+        Dim cls As New ClsDevengamientos
+        cls.PersistirDevengamiento("FACTURAR PEDIDOS", New List(Of Integer) From {910001, 910002})
+        Assert.True(cls.Devengamiento.id > 0)
+        Dim procesos = devengamiento_proceso.FillListByDevengamientoIds(New List(Of Integer) From {cls.Devengamiento.id}, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal({910001, 910002}, procesos.Select(Function(x) x.proceso_id).OrderBy(Function(x) x).ToArray)
+    End Sub
 End Class
