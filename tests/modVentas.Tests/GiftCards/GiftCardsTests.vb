@@ -1,0 +1,108 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>Las gift cards desde sus pantallas: la lista con sus movimientos, la reimpresión, la anulación y la configuración.</summary>
+Public Class GiftCardsTests
+    Private Shared Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
+        Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
+    End Function
+
+    ''' <summary>Hace la acción cerrando cada diálogo que se abre, como el usuario, después de pasárselo a ver.</summary>
+    Private Shared Sub ConDialogos(accion As Action, ver As Action(Of Form))
+        Using t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       ver(f)
+                                       f.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+    End Sub
+
+    Private Shared Function Buscar(frm As Form, codigo As String) As DataTable
+        Control(Of TextBox)(frm, "txtCodigo").Text = codigo
+        Control(Of Button)(frm, "btnBuscar").PerformClick()
+        Return DirectCast(Control(Of DataGridView)(frm, "dgvGiftCards").DataSource, DataTable)
+    End Function
+
+    <Fact>
+    Public Sub ListaLaGiftCardConSusMovimientosYLaReimprime()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim gc = gift_card.Emitir(1000D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing)
+        Assert.True(gc.Consumir(600D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing))
+        Assert.False(gc.Consumir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing))
+
+        Using frm As New modVentas.FrmAdmGiftCards
+            frm.Show()
+            Assert.Equal(1, Buscar(frm, gc.codigo).Rows.Count)
+            Assert.Contains("Pendiente de usar: " & 400D.ToString("C2"), Control(Of Label)(frm, "lblTotales").Text)
+            Dim movs = DirectCast(Control(Of DataGridView)(frm, "dgvMovimientos").DataSource, DataTable)
+            Assert.Equal({"EMISION", "CONSUMO"}, movs.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("tipo"))))
+            Assert.Equal(400D, CDec(movs.Rows(1)("saldo")))
+
+            Dim codigos As New List(Of Object)
+            ConDialogos(Sub() Control(Of Button)(frm, "btnImprimir").PerformClick(),
+                        Sub(d) codigos.AddRange(Control(Of DataGridView)(d, "dgvTarjetas").Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value)))
+            Assert.Equal({gc.codigo}, codigos)
+        End Using
+    End Sub
+
+    ''' <summary>La anulación deja la tarjeta sin saldo y fuera de la lista de las que tienen saldo; una anulada no se vuelve a anular.</summary>
+    <Fact>
+    Public Sub LaGiftCardAnuladaPierdeSuSaldo()
+        BaseDatos.AbrirSesion()
+        Dim gc = gift_card.Emitir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim cls As New modVentas.ClsFacturaVta
+        cls.IniciarTrn()
+        gc.Anular("EXTRAVIADA", ClsVariablesSesion.Instancia.FechaHora, cls.getConn, cls.gettrn)
+        cls.gettrn.Commit()
+
+        Using frm As New modVentas.FrmAdmGiftCards
+            frm.Show()
+            Assert.Equal(0, Buscar(frm, gc.codigo).Rows.Count)
+            Control(Of CheckBox)(frm, "chkSoloConSaldo").Checked = False
+            Control(Of ComboBox)(frm, "cbxEstado").SelectedItem = "ANULADA"
+            Dim fila = Buscar(frm, gc.codigo).Rows.Cast(Of DataRow).Single
+            Assert.Equal(0D, CDec(fila("saldo")))
+            Dim movs = DirectCast(Control(Of DataGridView)(frm, "dgvMovimientos").DataSource, DataTable)
+            Assert.Equal("ANULACION", movs.Rows(1)("tipo"))
+            Assert.Equal(500D, CDec(movs.Rows(1)("importe")))
+            Assert.Equal("EXTRAVIADA", movs.Rows(1)("observacion"))
+
+            Dim titulos As New List(Of String)
+            ConDialogos(Sub() Control(Of Button)(frm, "btnAnular").PerformClick(), Sub(d) titulos.Add(d.Text))
+            Assert.Equal({"Gift Card"}, titulos)
+        End Using
+    End Sub
+
+    ''' <summary>Configurar asigna la cuenta al servicio de emisión y activa las gift cards; sin cuenta, pide confirmación y no guarda si no se confirma.</summary>
+    <Fact>
+    Public Sub LaConfiguracionDejaOperativasLasGiftCards()
+        BaseDatos.AbrirSesion()
+        Dim cta As New cuenta With {.descripcion = "GIFT CARDS A CANJEAR"}
+        cta.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.Cuentas = Nothing
+
+        Using frm As New modVentas.FrmConfigurarGiftCard
+            frm.Show()
+            Dim diagnostico = ClsGiftCard.Diagnostico
+            Control(Of Button)(frm, "btnQuitarCuenta").PerformClick()
+            Dim titulos As New List(Of String)
+            ConDialogos(Sub() Control(Of Button)(frm, "btnConfigurar").PerformClick(), Sub(d) titulos.Add(d.Text))
+            Assert.Equal({"Configuración de Gift Cards"}, titulos)
+            Assert.Equal(diagnostico, ClsGiftCard.Diagnostico)
+
+            frm.GetType.GetField("cuentaElegida", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, cta)
+            ConDialogos(Sub() Control(Of Button)(frm, "btnConfigurar").PerformClick(), Sub(d) titulos.Add(d.Text))
+            Assert.Equal("Configuración aplicada", titulos.Last)
+            Assert.Equal(cta.id, ClsGiftCard.ServicioEmision.cuenta_id)
+            Assert.True(ClsGiftCard.Operativo)
+            Assert.Equal(cta.v_IdDescripcion, Control(Of TextBox)(frm, "txtCuenta").Text)
+            Assert.Contains("Estado: OPERATIVO", Control(Of ListBox)(frm, "lstEstado").Items.Cast(Of String))
+        End Using
+    End Sub
+End Class
