@@ -123,6 +123,7 @@ Public Class FrmPromocionNueva
             If Cls.Promocion.empresa_id > 0 Then cbxEmpresa.SelectedValue = Cls.Promocion.empresa_id
 
             If Cls.Promocion.cliente_categoria_id > 0 Then
+                chkCatCliente.Checked = True
                 Try
                     cbxCatCliente.SelectedValue = Cls.Promocion.cliente_categoria_id
                 Catch ex As Exception
@@ -143,9 +144,10 @@ Public Class FrmPromocionNueva
             End If
         End If
 
-        ' The grid gets a new SortList built over lstPromocionLinea. This is its only DataSource
-        ' assignment in this form.
-        dgvPromocionLinea.DataSource = New SortList(Of promocion_linea)(Cls.Promocion.lstPromocionLinea)
+        ' The grid shows lstPromocionLinea through bgsPromocionLinea, so ResetBindings shows the
+        ' lines added, changed or reloaded.
+        bgsPromocionLinea.DataSource = Cls.Promocion.lstPromocionLinea
+        dgvPromocionLinea.DataSource = bgsPromocionLinea
 
     End Sub
 
@@ -342,6 +344,7 @@ Public Class FrmPromocionNueva
                     ' The line list is cleared only after a successful commit. On failure the
                     ' in-memory list stays as it was.
                     Cls.Promocion.lstPromocionLinea = Nothing
+                    bgsPromocionLinea.DataSource = Cls.Promocion.lstPromocionLinea
                     bgsPromocionLinea.ResetBindings(False)
 
                 Catch ex As Exception
@@ -374,15 +377,11 @@ Public Class FrmPromocionNueva
     End Sub
 
     Private Sub btnNuevaPromocionLinea_Click(sender As Object, e As EventArgs) Handles btnNuevaPromocionLinea.Click
-        If Cls.Promocion_linea IsNot Nothing Then
-            If Cls.Promocion_linea.id > 0 Then
                 Dim f As New FrmPromocionLineasNuevas
                 If f.ShowDialog = DialogResult.OK Then
                     Cls.Promocion.lstPromocionLinea.Add(f.Tag)
                     bgsPromocionLinea.ResetBindings(False)
                 End If
-            End If
-        End If
     End Sub
 
     Private Sub btnBuscarMarketing_Click(sender As Object, e As EventArgs) Handles btnBuscarMarketing.Click
@@ -427,6 +426,29 @@ Public Class FrmPromocionNueva
     End Sub
 
     Private Sub btnGuardar_Click(sender As Object, e As EventArgs) Handles btnGuardar.Click
+        If Not Me.ValidateChildren Then Exit Sub
+
+        With Cls.Promocion
+            .descripcion = txtDescripcion.Text.Trim()
+            .fecha_inicio = dtpFechaInicio.Value.Date
+            .fecha_fin = If(chkFin.Checked, dtpFechaFin.Value.Date, dbCOLUMNS.getDefaultValue(.fecha_fin.GetType()))
+            .tipo = cbxTipoPromocion.Text
+            .empresa_id = CInt(cbxEmpresa.SelectedValue)
+            .cliente_categoria_id = If(chkCatCliente.Checked, CInt(cbxCatCliente.SelectedValue), 0)
+        End With
+
+        Cls.IniciarTrn()
+        Try
+            Cls.PersistirPromocion()
+            Cls.gettrn.Commit()
+        Catch ex As Exception
+            Cls.gettrn.Rollback()
+            MessageBox.Show(My.Resources.Resources.ERROR_GUARDAR & vbCrLf & ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End Try
+        ClsEnumerados.Instancia.lstPromocion = Nothing
+        Me.DialogResult = DialogResult.OK
+        Me.Close()
     End Sub
 
 End Class

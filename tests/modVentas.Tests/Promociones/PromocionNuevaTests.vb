@@ -1,0 +1,63 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>La promoción con sus líneas desde FrmPromocionNueva: sin descripción no se guarda; guardada, se vuelve a abrir y se modifica.</summary>
+Public Class PromocionNuevaTests
+    Private Const Privado = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Private Shared Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
+        Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
+    End Function
+
+    Private Shared Sub Clic(frm As Form, metodo As String)
+        frm.GetType.GetMethod(metodo, Privado).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub GuardaLaPromocionConSuPrimeraLineaYLaModifica()
+        BaseDatos.AbrirSesion()
+        Dim cta As New cuenta With {.descripcion = "DESCUENTOS PROMOCION"}
+        cta.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim desc = "PROMO " & Guid.NewGuid.ToString("N").Substring(0, 8)
+
+        Dim frm As New modVentas.FrmPromocionNueva
+        frm.Show()
+        Using t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   For Each d In Application.OpenForms.OfType(Of modStock.FrmPromocionLineasNuevas).ToList
+                                       DirectCast(d.GetType.GetField("txtDescripcion", Privado).GetValue(d), TextBox).Text = "10% EN TODO"
+                                       DirectCast(d.GetType.GetField("nudValor", Privado).GetValue(d), NumericUpDown).Value = 10
+                                       Clic(d, "btnAceptar_Click")
+                                   Next
+                               End Sub
+            t.Start()
+            Clic(frm, "btnNuevaPromocionLinea_Click")
+        End Using
+        Assert.Equal(1, Control(Of DataGridView)(frm, "dgvPromocionLinea").Rows.Count)
+        Control(Of CheckBox)(frm, "chkDescuento").Checked = True
+        DirectCast(frm.GetType.GetField("Cls", Privado).GetValue(frm), modStock.ClsPromocion).Promocion.cuenta_id = cta.id
+
+        Clic(frm, "btnGuardar_Click")
+        Assert.False(frm.IsDisposed)
+        Control(Of TextBox)(frm, "txtDescripcion").Text = desc
+        Clic(frm, "btnGuardar_Click")
+        Assert.True(frm.IsDisposed)
+
+        Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(ClsVariablesSesion.Instancia.getConn, "descripcion", desc).Single
+        Assert.Equal(cta.id, prom.cuenta_id)
+        Assert.Equal("NORMAL", prom.tipo)
+        Assert.Equal(10D, prom.lstPromocionLinea.Single.descuento)
+
+        Using editar As New modVentas.FrmPromocionNueva(prom)
+            editar.Show()
+            Control(Of TextBox)(editar, "txtDescripcion").Text = desc & " MOD"
+            Clic(editar, "btnGuardar_Click")
+        End Using
+        Dim leida As New promocion
+        leida.Fill(prom.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(desc & " MOD", leida.descripcion)
+        Assert.Equal(cta.id, leida.cuenta_id)
+        Assert.Equal("10% EN TODO", leida.lstPromocionLinea.Single.descripcion)
+    End Sub
+End Class
