@@ -1,19 +1,8 @@
-Imports System.Reflection
 Imports modEntities
 Imports Xunit
 
 ''' <summary>La promoción con sus líneas desde FrmPromocionNueva: sin descripción no se guarda; guardada, se vuelve a abrir y se modifica.</summary>
 Public Class PromocionNuevaTests
-    Private Const Privado = BindingFlags.NonPublic Or BindingFlags.Instance
-
-    Private Shared Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
-        Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
-    End Function
-
-    Private Shared Sub Clic(frm As Form, metodo As String)
-        frm.GetType.GetMethod(metodo, Privado).Invoke(frm, {Nothing, EventArgs.Empty})
-    End Sub
-
     <Fact>
     Public Sub GuardaLaPromocionConSuPrimeraLineaYLaModifica()
         BaseDatos.AbrirSesion()
@@ -23,20 +12,14 @@ Public Class PromocionNuevaTests
 
         Dim frm As New modVentas.FrmPromocionNueva
         frm.Show()
-        Using t As New Timer With {.Interval = 300}
-            AddHandler t.Tick, Sub()
-                                   For Each d In Application.OpenForms.OfType(Of modStock.FrmPromocionLineasNuevas).ToList
-                                       DirectCast(d.GetType.GetField("txtDescripcion", Privado).GetValue(d), TextBox).Text = "10% EN TODO"
-                                       DirectCast(d.GetType.GetField("nudValor", Privado).GetValue(d), NumericUpDown).Value = 10
-                                       Clic(d, "btnAceptar_Click")
-                                   Next
-                               End Sub
-            t.Start()
-            Clic(frm, "btnNuevaPromocionLinea_Click")
-        End Using
+        ConDialogos(Sub() Clic(frm, "btnNuevaPromocionLinea_Click"), Sub(d)
+                                                                        Campo(Of TextBox)(d, "txtDescripcion").Text = "10% EN TODO"
+                                                                        Campo(Of NumericUpDown)(d, "nudValor").Value = 10
+                                                                        Clic(d, "btnAceptar_Click")
+                                                                    End Sub)
         Assert.Equal(1, Control(Of DataGridView)(frm, "dgvPromocionLinea").Rows.Count)
         Control(Of CheckBox)(frm, "chkDescuento").Checked = True
-        DirectCast(frm.GetType.GetField("Cls", Privado).GetValue(frm), modStock.ClsPromocion).Promocion.cuenta_id = cta.id
+        Campo(Of modStock.ClsPromocion)(frm, "Cls").Promocion.cuenta_id = cta.id
 
         Clic(frm, "btnGuardar_Click")
         Assert.False(frm.IsDisposed)

@@ -1,0 +1,41 @@
+Imports System.Reflection
+
+''' <summary>Manejo de las pantallas desde las pruebas: sus controles, sus manejadores y los diálogos que abren.</summary>
+Public Module Pantalla
+    Private Const Privado = BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Public Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
+        Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
+    End Function
+
+    Public Sub Clic(frm As Form, metodo As String)
+        frm.GetType.GetMethod(metodo, Privado).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Public Function Campo(Of T)(obj As Object, nombre As String) As T
+        Dim f = obj.GetType.GetField(nombre, Privado)
+        Return DirectCast(If(f IsNot Nothing, f.GetValue(obj), obj.GetType.GetProperty(nombre, Privado).GetValue(obj)), T)
+    End Function
+
+    Public Sub Elegir(grilla As DataGridView, fila As DataGridViewRow)
+        grilla.CurrentCell = fila.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+    End Sub
+
+    ''' <summary>Hace la acción contestando cada diálogo que se abre: llenar los del programa, y "Sí" o cerrar los avisos.</summary>
+    Public Sub ConDialogos(accion As Action, llenar As Action(Of Form))
+        Using t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       If d.GetType.Assembly.GetName.Name <> "System.Windows.Forms" Then
+                                           llenar(d)
+                                       Else
+                                           Dim si = d.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Yes")
+                                           If si IsNot Nothing Then si.PerformClick() Else d.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+    End Sub
+End Module

@@ -1,0 +1,55 @@
+Imports modEntities
+Imports Xunit
+
+''' <summary>Los lotes del depósito de vencidos desde su pantalla: la lista, el cambio de vencimiento de una parte y el pase a un depósito de venta.</summary>
+Public Class VencimientoProductosTests
+    ''' <summary>Contesta los FrmIngresar de la pantalla: la fecha, la cantidad y el depósito destino.</summary>
+    Private Shared Sub Ingresar(d As Form, fecha As Date, cantidad As String, deposito_id As Integer)
+        Select Case Campo(Of Char)(d, "_tipoDato")
+            Case "F"c : Campo(Of DateTimePicker)(d, "dtpDato").Value = fecha
+            Case "D"c : Campo(Of TextBox)(d, "txtDato").Text = cantidad
+            Case Else : Campo(Of ComboBox)(d, "cbxDato").SelectedValue = deposito_id
+        End Select
+        Campo(Of Button)(d, "btnAceptar").PerformClick()
+    End Sub
+
+    Private Shared Function Lotes(producto_id As Integer) As List(Of producto_lote)
+        Return TablaDB.ClsEntidadAbstract.FillListBy(Of producto_lote)(ClsVariablesSesion.Instancia.getConn, "producto_id", producto_id).OrderBy(Function(l) l.id).ToList
+    End Function
+
+    <Fact>
+    Public Sub CambiaElVencimientoDeParteDelLoteYLoPasaAlDepositoDeVenta()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim hoy = ClsVariablesSesion.Instancia.FechaHoy
+        Dim prod As New producto With {.descripcion = "QUESO", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        Call New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 10D, .vencimiento = hoy.AddDays(-2)}.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 5000)
+
+        Using frm As New modVentas.FrmAdmVencimientoProductos
+            frm.Show()
+            Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
+            Dim elegirLote = Sub(i As Integer)
+                                 Clic(frm, "btnBuscar_Click")
+                                 Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = Lotes(prod.id)(i).id))
+                             End Sub
+            Assert.Equal(5000, Control(Of ComboBox)(frm, "cbxDeposito").SelectedValue)
+            elegirLote(0)
+            ConDialogos(Sub() Clic(frm, "btnModificarFechaVencimiento_Click"), Sub(d) Ingresar(d, hoy.AddDays(30), "4", 0))
+            Assert.Equal({6D, 4D}, Lotes(prod.id).Select(Function(l) l.cantidad))
+            Assert.Equal(hoy.AddDays(30), Lotes(prod.id)(1).vencimiento)
+
+            elegirLote(1)
+            ConDialogos(Sub() Clic(frm, "btnQuitarDeDepositoVencidos_Click"), Sub(d) Ingresar(d, hoy, "4", 5001))
+            Assert.Equal({5000, 5001}, Lotes(prod.id).Select(Function(l) l.deposito_id))
+            Assert.Equal(4D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(conn, "producto_id", prod.id, "deposito_id", 5001).Single.cantidad)
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, producto_lote).deposito_id = 5001)
+
+            ' Without a deposit there is nothing to search.
+            Control(Of ComboBox)(frm, "cbxDeposito").SelectedIndex = -1
+            Clic(frm, "btnBuscar_Click")
+            Assert.Equal("Seleccione un Depósito", Campo(Of ErrorProvider)(frm, "erpError").GetError(Control(Of ComboBox)(frm, "cbxDeposito")))
+        End Using
+    End Sub
+End Class
