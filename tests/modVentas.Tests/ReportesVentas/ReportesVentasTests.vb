@@ -1,0 +1,45 @@
+Imports modEntities
+Imports Telerik.WinControls.UI
+Imports Xunit
+
+''' <summary>Los informes de ventas: el ranking de vendedores, las comisiones por vendedor y categoría, y las retenciones.</summary>
+Public Class ReportesVentasTests
+
+    ''' <summary>Un vendedor nuevo (usuario con el rol VENDEDOR) con una factura de 242 de hoy.</summary>
+    Private Shared Function VendedorConFactura() As usuario
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim rol = TablaDB.ClsEntidadAbstract.FillListBy(Of rol)(conn, "nombre", "VENDEDOR").FirstOrDefault
+        If rol Is Nothing Then
+            rol = New rol With {.nombre = "VENDEDOR"}
+            rol.Insert(conn, Nothing)
+        End If
+        Dim usu As New usuario With {.usuario = "VENDEDOR " & Guid.NewGuid.ToString("N").Substring(0, 6), .activo = True}
+        usu.Insert(conn, Nothing)
+        Call New usuario_rol With {.usuario_id = usu.id, .rol_id = rol.id}.Insert(conn, Nothing)
+        Dim cli As New cliente With {.nombre = "CLIENTE RANKING", .ApeyNom = "CLIENTE RANKING", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .ApeyNomV = cli.ApeyNom,
+                                     .usuario_id = usu.id, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = fac.id, .descripcion = "VENTA", .cantidad = 2D, .precio = 121D, .iva = 21D, .deposito_id = 1}.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+        Return usu
+    End Function
+
+    <Fact>
+    Public Sub ElRankingSumaLasFacturasDelVendedorElegido()
+        Dim usu = VendedorConFactura()
+        Using frm As New FrmReporteRanking
+            frm.Show()
+            Dim vendedores = CType(frm.Controls.Find("cbxRadVendedores", True).First, RadCheckedDropDownList)
+            vendedores.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = usu.id).Checked = True
+            CType(frm.Controls.Find("txtImporte", True).First, TextBox).Text = "100"
+            Dim msjs = Dialogos.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+            Assert.Empty(msjs)
+            Dim fila = Assert.Single(CType(Ctl(frm, "dgvFacturas"), DataGridView).Rows.Cast(Of DataGridViewRow))
+            Assert.Equal(242D, CDec(fila.Cells(Ctl(frm, "colImporte").Index).Value))
+            Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
+        End Using
+    End Sub
+End Class
