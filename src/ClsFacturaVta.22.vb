@@ -211,7 +211,10 @@ Partial Public Class ClsFacturaVta
                                 importe_iva_liquidado = If(cargarImportes, a.a.f.importe_iva_liquidado, 0),
                                 importe_total = If(cargarImportes, a.a.f.importe_total, 0),
                                 a.a.f.tipo_comprobante, a.c.CanalVentaEntidadSucursalId, a.a.f.lst_FacturaLinea,
-                                a.a.f.usuario).OrderBy(Function(x) x.vFecha).ToList()
+                                a.a.f.usuario, forma_pago_id = pagosGrp.Select(Function(p) p.forma_pago_id).FirstOrDefault,
+                                vComprobante = a.a.f.v_PrefijoTipoNro, vCliente = a.a.e.ApeyNom, a.a.f.v_TotalFactura,
+                                vDetalleFormaPago = String.Join(", ", pagosGrp.Select(Function(p) p.Forma_pago.nombre)),
+                                vVendedor = a.a.f.Usuario.ApeyNom).OrderBy(Function(x) x.vFecha).ToList()
             ' The progress window is closed on both return paths.
             formEspera.Close()
             Return query

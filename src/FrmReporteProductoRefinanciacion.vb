@@ -101,6 +101,7 @@ Public Class FrmReporteProductoRefinanciacion
     End Sub
 
     Private Function Validaciones() As Boolean
+        ErrorProvider1.Clear()
         ' Equal dates pass, covering a single day.
         If dtpDesde.Value > dtpHasta.Value Then
             MessageBox.Show("La fecha Desde debe ser menor a la fecha Hasta.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)

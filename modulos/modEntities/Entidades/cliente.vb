@@ -66,7 +66,12 @@ Partial Public Class cliente
     Public Property profesion_id As Integer
     Public Property sucursal_id As Integer
     Public Property CanalVentaEntidadSucursalId As Integer
-    Public Property ClienteCatB As String
+    ''' <summary>Las categorías del cliente, como las tiene en caché ClsEnumerados.</summary>
+    Public ReadOnly Property ClienteCatB As List(Of cliente_categoria)
+        Get
+            Return ClsEnumerados.Instancia.lstClienteCategoria.FindAll(Function(cc) lst_ClienteClienteCat.Exists(Function(x) x.cliente_categoria_id = cc.id))
+        End Get
+    End Property
     Public Property EstadoFila_cliente As String
     Public Property cobrador As Boolean
     Public Property identificador_fiscal_codigo As String

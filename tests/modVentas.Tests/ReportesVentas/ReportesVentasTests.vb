@@ -6,7 +6,7 @@ Imports Xunit
 Public Class ReportesVentasTests
 
     ''' <summary>Un vendedor nuevo (usuario con el rol VENDEDOR) con una factura de 242 de hoy.</summary>
-    Private Shared Function VendedorConFactura() As usuario
+    Friend Shared Function VendedorConFactura() As usuario
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim rol = TablaDB.ClsEntidadAbstract.FillListBy(Of rol)(conn, "nombre", "VENDEDOR").FirstOrDefault
@@ -41,5 +41,43 @@ Public Class ReportesVentasTests
             Assert.Equal(242D, CDec(fila.Cells(Ctl(frm, "colImporte").Index).Value))
             Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
         End Using
+    End Sub
+End Class
+
+Public Class ReporteComisionesTests
+
+    Private Shared Sub Marcar(frm As Form, combo As String, valor As Integer)
+        Dim cbx = CType(frm.Controls.Find(combo, True).First, RadCheckedDropDownList)
+        cbx.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = valor).Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub LasVentasDelVendedorSeFiltranPorCategoriaDelCliente()
+        Dim usu = ReportesVentasTests.VendedorConFactura()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cat As New cliente_categoria With {.categoria = "CAT " & usu.id}
+        cat.Insert(conn, Nothing)
+        Dim fac = factura.FillListByParameters(conn, "", Date.MinValue, Date.MinValue, 0, True, "CLIENTE", 0, "AMBOS", True, 0, vendedores:=New List(Of Integer) From {usu.id}).Single
+        Call New cliente_cliente_cat With {.cliente_id = fac.entidad_id, .entidad_id = fac.entidad_id, .cliente_categoria_id = cat.id}.Insert(conn, Nothing)
+        Dim otra As New cliente_categoria With {.categoria = "OTRA " & usu.id}
+        otra.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+
+        For Each c In {cat, otra}
+            Using frm As New FrmReporteProductoRefinanciacion
+                frm.Show()
+                Marcar(frm, "cbxRadVendedores", usu.id)
+                Marcar(frm, "cbxRadCategoria", c.id)
+                Dim msjs = Dialogos.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+                Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
+                If c Is cat Then
+                    Assert.Empty(msjs)
+                    Assert.Equal(1, grilla.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                    Assert.Contains("242", CType(Ctl(frm, "lblTotalFacturado"), Label).Text)
+                Else
+                    Assert.Single(msjs)
+                End If
+            End Using
+        Next
     End Sub
 End Class
