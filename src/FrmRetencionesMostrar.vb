@@ -162,7 +162,7 @@ Public Class FrmRetencionesMostrar
     Private Sub dgvRetenciones_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvRetenciones.CellDoubleClick
         ' Only a double-click on the Nro.Retención column asks to mark or unmark.
         If dgvRetenciones.CurrentCell.ColumnIndex = colMarcado.Index Then
-            If MessageBox.Show(DirectCast(ClsVariablesSesion.Instancia.Usuario, entidad).ApeyNom & " quieres " & btnMarcar.Text & " el comprobante Nro.: " & DirectCast(dgvRetenciones.CurrentRow.DataBoundItem, factura).nro_factura, btnMarcar.Text & "Comprobante", MessageBoxButtons.YesNo, MessageBoxIcon.Information) <> Windows.Forms.DialogResult.Yes Then Return
+            If MessageBox.Show(DirectCast(ClsVariablesSesion.Instancia.Usuario, entidad).ApeyNom & " quieres " & btnMarcar.Text & " el comprobante Nro.: " & DirectCast(dgvRetenciones.CurrentRow.DataBoundItem, pago_retencion).Factura.nro_factura, btnMarcar.Text & "Comprobante", MessageBoxButtons.YesNo, MessageBoxIcon.Information) <> Windows.Forms.DialogResult.Yes Then Return
             btnMarcar_Click(Nothing, Nothing)
         End If
     End Sub

@@ -213,8 +213,8 @@ Partial Public Class parametro
 End Class
 
 Partial Public Class sucursal
-    ''' <summary>Llena el combo con las sucursales de la empresa de la sesión y deja elegida la actual.</summary>
-    Public Shared Sub SetComboBox(cbx As ComboBox, agregarTodas As Boolean, soloActivas As Boolean, soloDeLaSucursal As Boolean)
+    ''' <summary>Llena el combo con las sucursales de la empresa de la sesión, con "(Todas)" (id 0) primero si se pide, y deja elegida la actual.</summary>
+    Public Shared Sub SetComboBox(cbx As ComboBox, soloActivas As Boolean, agregarTodas As Boolean, soloDeLaSucursal As Boolean)
         Dim ses = ClsVariablesSesion.Instancia
         Dim lst = ClsEnumerados.Instancia.lst_Sucursal.Where(Function(s) s.empresa_id = ses.Empresa.id AndAlso (Not soloActivas OrElse s.activo) AndAlso (Not soloDeLaSucursal OrElse s.id = ses.Sucursal.id)).ToList
         If agregarTodas Then lst.Insert(0, New sucursal With {.nombre = "(Todas)"})

@@ -81,3 +81,38 @@ Public Class ReporteComisionesTests
         Next
     End Sub
 End Class
+
+Public Class RetencionesTests
+
+    <Fact>
+    Public Sub LaRetencionSeBuscaSeMarcaYSeDesmarca()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                     .nro_factura = "RET-" & Guid.NewGuid.ToString("N").Substring(0, 6), .fecha = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Dim pr As New pago_retencion With {.factura_id = fac.id, .fecha = ClsMain.FechaHoy, .importe_neto = 30D, .nro_retencion = fac.nro_factura}
+        pr.Insert(conn, Nothing)
+        Using frm As New FrmRetencionesMostrar(ClsVariablesSesion.Instancia)
+            frm.Show()
+            frm.UbicarPagoRetencion(pr)
+            Dim grilla = CType(Ctl(frm, "dgvRetenciones"), DataGridView)
+            Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Selected)
+            grilla.CurrentCell = fila.Cells(Ctl(frm, "colMarcado").Index)
+            fila.Selected = True
+            Dim marcado = Function()
+                              Dim leido As New pago_retencion
+                              leido.Fill(pr.id, conn)
+                              Return leido.getAdicional("marcado")
+                          End Function
+            ' El doble clic en la columna del número pregunta y marca.
+            Dim msjs = Dialogos.Responder(Sub() frm.GetType.GetMethod("dgvRetenciones_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                                              Invoke(frm, {grilla, New DataGridViewCellEventArgs(fila.Cells(Ctl(frm, "colMarcado").Index).ColumnIndex, fila.Index)}))
+            Assert.Single(msjs)
+            Assert.NotEqual("", marcado())
+            frm.UbicarPagoRetencion(pr)
+            CType(Ctl(frm, "btnMarcar"), ToolStripItem).PerformClick()
+            Assert.Equal("", marcado())
+        End Using
+    End Sub
+End Class
