@@ -29,7 +29,7 @@ Partial Public Class FrmAdmFacturasVta
     ''' has just run is not repeated the first time.
     ''' </summary>
     Public Sub tbcPestanias_SelectedIndexChanged(sender As Object, e As EventArgs) Handles tbcPestanias.SelectedIndexChanged
-        If CType(tbpFacturas.Parent, TabControl).SelectedTab Is tbpFacturas Then
+        If TryCast(tbpFacturas.Parent, TabControl)?.SelectedTab Is tbpFacturas Then
             If omitirBusquedaAlSeleccionarPestania Then
                 omitirBusquedaAlSeleccionarPestania = False
             Else

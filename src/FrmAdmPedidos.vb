@@ -459,7 +459,7 @@ Public Class FrmAdmPedidos
     Public Sub tbcPestanias_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbcPestanias.SelectedIndexChanged
         ' This uses tbpPedidos.Parent rather than tbcPestanias, so it still works if the page
         ' returned by Pestaña is placed in another TabControl.
-        If CType(tbpPedidos.Parent, TabControl).SelectedTab Is tbpPedidos Then
+        If TryCast(tbpPedidos.Parent, TabControl)?.SelectedTab Is tbpPedidos Then
             RefrescarPedidos()
             ColocarHotKeys(True)
         Else

@@ -465,7 +465,7 @@ Public Class FrmAdmPresupuestos
     ''' reloads the list and adds the hot keys; leaving it removes them.
     ''' </summary>
     Public Sub tbcPestanias_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles tbcPestanias.SelectedIndexChanged
-        If (DirectCast(tbpPresupuestos.Parent, TabControl)).SelectedTab Is tbpPresupuestos Then
+        If TryCast(tbpPresupuestos.Parent, TabControl)?.SelectedTab Is tbpPresupuestos Then
             RefrescarPresupuestos()
             ColocarHotKeys(True)
         Else

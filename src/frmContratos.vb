@@ -171,7 +171,7 @@ Partial Public Class FrmContrato
     Public Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
         ' Selecting the tab reruns the contract search and installs the hotkeys. Leaving the tab
         ' turns key handling off again.
-        If CType(tbpContratos.Parent, TabControl).SelectedTab Is tbpContratos Then
+        If TryCast(tbpContratos.Parent, TabControl)?.SelectedTab Is tbpContratos Then
             btnContrBuscar_Click(Nothing, Nothing)
             ColocarHotKeys()
         Else
