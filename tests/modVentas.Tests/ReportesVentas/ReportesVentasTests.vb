@@ -1,0 +1,118 @@
+Imports modEntities
+Imports Telerik.WinControls.UI
+Imports Xunit
+
+''' <summary>Los informes de ventas: el ranking de vendedores, las comisiones por vendedor y categoría, y las retenciones.</summary>
+Public Class ReportesVentasTests
+
+    ''' <summary>Un vendedor nuevo (usuario con el rol VENDEDOR) con una factura de 242 de hoy.</summary>
+    Friend Shared Function VendedorConFactura() As usuario
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim rol = TablaDB.ClsEntidadAbstract.FillListBy(Of rol)(conn, "nombre", "VENDEDOR").FirstOrDefault
+        If rol Is Nothing Then
+            rol = New rol With {.nombre = "VENDEDOR"}
+            rol.Insert(conn, Nothing)
+        End If
+        Dim usu As New usuario With {.usuario = "VENDEDOR " & Guid.NewGuid.ToString("N").Substring(0, 6), .activo = True}
+        usu.Insert(conn, Nothing)
+        Call New usuario_rol With {.usuario_id = usu.id, .rol_id = rol.id}.Insert(conn, Nothing)
+        Dim cli As New cliente With {.nombre = "CLIENTE RANKING", .ApeyNom = "CLIENTE RANKING", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .ApeyNomV = cli.ApeyNom,
+                                     .usuario_id = usu.id, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = fac.id, .descripcion = "VENTA", .cantidad = 2D, .precio = 121D, .iva = 21D, .deposito_id = 1}.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+        Return usu
+    End Function
+
+    <Fact>
+    Public Sub ElRankingSumaLasFacturasDelVendedorElegido()
+        Dim usu = VendedorConFactura()
+        Using frm As New FrmReporteRanking
+            frm.Show()
+            Dim vendedores = CType(frm.Controls.Find("cbxRadVendedores", True).First, RadCheckedDropDownList)
+            vendedores.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = usu.id).Checked = True
+            CType(frm.Controls.Find("txtImporte", True).First, TextBox).Text = "100"
+            Dim msjs = Dialogos.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+            Assert.Empty(msjs)
+            Dim fila = Assert.Single(CType(Ctl(frm, "dgvFacturas"), DataGridView).Rows.Cast(Of DataGridViewRow))
+            Assert.Equal(242D, CDec(fila.Cells(Ctl(frm, "colImporte").Index).Value))
+            Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
+        End Using
+    End Sub
+End Class
+
+Public Class ReporteComisionesTests
+
+    Private Shared Sub Marcar(frm As Form, combo As String, valor As Integer)
+        Dim cbx = CType(frm.Controls.Find(combo, True).First, RadCheckedDropDownList)
+        cbx.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = valor).Checked = True
+    End Sub
+
+    <Fact>
+    Public Sub LasVentasDelVendedorSeFiltranPorCategoriaDelCliente()
+        Dim usu = ReportesVentasTests.VendedorConFactura()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cat As New cliente_categoria With {.categoria = "CAT " & usu.id}
+        cat.Insert(conn, Nothing)
+        Dim fac = factura.FillListByParameters(conn, "", Date.MinValue, Date.MinValue, 0, True, "CLIENTE", 0, "AMBOS", True, 0, vendedores:=New List(Of Integer) From {usu.id}).Single
+        Call New cliente_cliente_cat With {.cliente_id = fac.entidad_id, .entidad_id = fac.entidad_id, .cliente_categoria_id = cat.id}.Insert(conn, Nothing)
+        Dim otra As New cliente_categoria With {.categoria = "OTRA " & usu.id}
+        otra.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+
+        For Each c In {cat, otra}
+            Using frm As New FrmReporteProductoRefinanciacion
+                frm.Show()
+                Marcar(frm, "cbxRadVendedores", usu.id)
+                Marcar(frm, "cbxRadCategoria", c.id)
+                Dim msjs = Dialogos.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+                Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
+                If c Is cat Then
+                    Assert.Empty(msjs)
+                    Assert.Equal(1, grilla.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                    Assert.Contains("242", CType(Ctl(frm, "lblTotalFacturado"), Label).Text)
+                Else
+                    Assert.Single(msjs)
+                End If
+            End Using
+        Next
+    End Sub
+End Class
+
+Public Class RetencionesTests
+
+    <Fact>
+    Public Sub LaRetencionSeBuscaSeMarcaYSeDesmarca()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                     .nro_factura = "RET-" & Guid.NewGuid.ToString("N").Substring(0, 6), .fecha = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Dim pr As New pago_retencion With {.factura_id = fac.id, .fecha = ClsMain.FechaHoy, .importe_neto = 30D, .nro_retencion = fac.nro_factura}
+        pr.Insert(conn, Nothing)
+        Using frm As New FrmRetencionesMostrar(ClsVariablesSesion.Instancia)
+            frm.Show()
+            frm.UbicarPagoRetencion(pr)
+            Dim grilla = CType(Ctl(frm, "dgvRetenciones"), DataGridView)
+            Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Selected)
+            grilla.CurrentCell = fila.Cells(Ctl(frm, "colMarcado").Index)
+            fila.Selected = True
+            Dim marcado = Function()
+                              Dim leido As New pago_retencion
+                              leido.Fill(pr.id, conn)
+                              Return leido.getAdicional("marcado")
+                          End Function
+            ' El doble clic en la columna del número pregunta y marca.
+            Dim msjs = Dialogos.Responder(Sub() frm.GetType.GetMethod("dgvRetenciones_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                                              Invoke(frm, {grilla, New DataGridViewCellEventArgs(fila.Cells(Ctl(frm, "colMarcado").Index).ColumnIndex, fila.Index)}))
+            Assert.Single(msjs)
+            Assert.NotEqual("", marcado())
+            frm.UbicarPagoRetencion(pr)
+            CType(Ctl(frm, "btnMarcar"), ToolStripItem).PerformClick()
+            Assert.Equal("", marcado())
+        End Using
+    End Sub
+End Class
