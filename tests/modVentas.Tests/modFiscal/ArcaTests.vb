@@ -1,6 +1,7 @@
 Imports Xunit
 Imports modFiscal
 Imports modFiscal.wsfev1
+Imports modEntities
 
 ''' <summary>The ARCA client of modFiscal against the stand-in server (stubs/arca), which the test starts on a free port.</summary>
 Public Class ArcaTests
@@ -36,6 +37,8 @@ Public Class ArcaTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not servidor.HasExited Then servidor.Kill()
+        AFIP_Fe_Param.Url = Nothing
+        AFIP_Fe_Param.Cuit = 0
         IO.File.Delete(datos)
     End Sub
 
@@ -81,5 +84,37 @@ Public Class ArcaTests
         Assert.Equal(1, fe.UltimoAutorizado(3, 6))
         Assert.Null(fe.Consultar(3, 6, 3))
         Assert.Contains("602", fe.Errmensaje)
+    End Sub
+
+    ''' <summary>Una venta guardada como la guarda la pantalla de venta por cantidad, en el punto de venta dado.</summary>
+    Private Shared Function VentaGuardada(ptoVtaId As Integer) As factura
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "CLIENTE FE", .ApeyNom = "CLIENTE FE", .iva = "CONSUMIDOR FINAL", .nro_documento = "20111222"}
+        cli.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRUEBA FE", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 1)
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = ptoVtaId, .sucursal_id = 1,
+                                     .usuario_id = 1, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+        fac.lst_FacturaLinea = New List(Of factura_linea) From {
+            New factura_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 1D, .precio = 121D, .iva = 21D, .deposito_id = 1}}
+        fac.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 121D}}
+        Dim cls As New modVentas.ClsFacturaVta With {.Factura = fac}
+        cls.IniciarTrn()
+        cls.PersistirFacturaVentaCantidad(False, False)
+        cls.gettrn.Commit()
+        Return fac
+    End Function
+
+    <Fact>
+    Public Sub LaVentaElectronicaRecibeCAEYElNumeroSiguiente()
+        Dim f1 = VentaGuardada(1)
+        Dim f2 = VentaGuardada(1)
+        Assert.Equal("0001-00000001", f1.nro_factura)
+        Assert.Equal("0001-00000002", f2.nro_factura)
+        Dim guardada As New factura
+        guardada.Fill(f2.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(New ClsFiscalElectronica().Consultar(1, 6, 2).CodAutorizacion, guardada.getAdicional("fe_cae"))
     End Sub
 End Class

@@ -1,0 +1,7 @@
+-- El controlador fiscal del punto de venta 1: el servicio de factura electrónica.
+INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES
+  (7000, 'ARCA', 1, 'FACTURA ELECTRONICA', 0);
+-- Plantillas de mail con que se envían los comprobantes de venta.
+INSERT INTO salutacion (id, activo, tipo, asunto, texto) VALUES
+  (7000, 1, 'FACTURA CLIENTE', 'Comprobante {COMPROBANTE}', 'Estimado {CLIENTE}: adjuntamos su comprobante {COMPROBANTE} por $ {IMPORTE}, vencimiento {VENCIMIENTO}.'),
+  (7001, 1, 'FACTURA PRUEBA CLIENTE', 'Comprobante {COMPROBANTE}', 'Estimado {CLIENTE}: adjuntamos su comprobante {COMPROBANTE} por $ {IMPORTE}.');
