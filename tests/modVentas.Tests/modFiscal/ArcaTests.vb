@@ -86,8 +86,8 @@ Public Class ArcaTests
         Assert.Contains("602", fe.Errmensaje)
     End Sub
 
-    ''' <summary>Una venta guardada como la guarda la pantalla de venta por cantidad, en el punto de venta dado.</summary>
-    Private Shared Function VentaGuardada(ptoVtaId As Integer) As factura
+    ''' <summary>Una venta guardada como la guarda la pantalla de venta por cantidad (FrmFacturaClienteCantidad), en el punto de venta dado.</summary>
+    Friend Shared Function VentaGuardada(ptoVtaId As Integer) As factura
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New cliente With {.nombre = "CLIENTE FE", .ApeyNom = "CLIENTE FE", .iva = "CONSUMIDOR FINAL", .nro_documento = "20111222"}
@@ -100,6 +100,7 @@ Public Class ArcaTests
         fac.lst_FacturaLinea = New List(Of factura_linea) From {
             New factura_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 1D, .precio = 121D, .iva = 21D, .deposito_id = 1}}
         fac.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 121D}}
+        fac.nro_factura = fac.Pto_vta.vNro & "-" & modFunciones.FuncUtiles.CerosAIzq(fac.ReturnLastNro(1, "B", True, ptoVtaId), 8, "0", True)
         Dim cls As New modVentas.ClsFacturaVta With {.Factura = fac}
         cls.IniciarTrn()
         cls.PersistirFacturaVentaCantidad(False, False)
