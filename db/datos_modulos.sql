@@ -5,3 +5,5 @@ INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES
 INSERT INTO salutacion (id, activo, tipo, asunto, texto) VALUES
   (7000, 1, 'FACTURA CLIENTE', 'Comprobante {COMPROBANTE}', 'Estimado {CLIENTE}: adjuntamos su comprobante {COMPROBANTE} por $ {IMPORTE}, vencimiento {VENCIMIENTO}.'),
   (7001, 1, 'FACTURA PRUEBA CLIENTE', 'Comprobante {COMPROBANTE}', 'Estimado {CLIENTE}: adjuntamos su comprobante {COMPROBANTE} por $ {IMPORTE}.');
+-- El formato con que el punto de venta 1 imprime sus comprobantes electrónicos.
+UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',TIPO_REPORTE=FE A4') WHERE id = 1;

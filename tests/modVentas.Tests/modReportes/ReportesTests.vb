@@ -24,4 +24,20 @@ Public Class ReportesTests
         Assert.Contains("ARANDELA", texto)
         Assert.Contains(f.v_TotalFactura.ToString("N2"), texto)
     End Sub
+
+    <Fact>
+    Public Sub ImprimirDesdeLaListaDeFacturasMuestraElComprobante()
+        Dim f = ArcaTests.VentaGuardada(1)
+        Dim fac As New factura
+        fac.Fill(f.id, ClsVariablesSesion.Instancia.getConn)
+        Dim cls As New modVentas.ClsFacturaVta With {.Factura = fac}
+        cls.ImprimirReporteComprobanteVenta(False, True, False, True)
+
+        Using frm = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Dim texto = String.Join(vbLf, PdfDocument.Open(modReportes.ClsReportes.DocumentoToPDFBytes(frm.ReportViewer1.Report, "", False)).GetPages().Select(Function(p) p.Text))
+            Assert.Contains(fac.nro_factura, texto)
+            Assert.Contains("PRUEBA FE", texto)
+            Assert.Contains(fac.v_TotalFactura.ToString("N2"), texto)
+        End Using
+    End Sub
 End Class

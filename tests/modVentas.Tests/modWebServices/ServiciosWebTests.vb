@@ -145,4 +145,15 @@ Public Class ServiciosWebTests
                                                    New Dictionary(Of String, Byte()) From {{"factura.pdf", {37, 80, 68, 70}}}, msj), msj)
         Assert.Contains(Directory.GetFiles(carpeta, "*.eml"), Function(f) File.ReadAllText(f).Contains(asunto))
     End Sub
+
+    <Fact>
+    Public Sub ElComprobanteEnviadoDesdeLaListaDeFacturasLlegaALaCarpeta()
+        Dim f = ArcaTests.VentaGuardada(1)
+        Call New mail With {.entidad_id = f.entidad_id, .mail = "cliente@prueba.local"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim cls As New modVentas.ClsFacturaVta With {.Factura = New factura}
+        cls.Factura.Fill(f.id, ClsVariablesSesion.Instancia.getConn)
+        cls.ImprimirReporteComprobanteVenta(True, False, False, True, permitirSeleccionarMailDest:=False)
+        Assert.Contains(Directory.GetFiles(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""), "*.eml").Select(AddressOf File.ReadAllText),
+                        Function(t) t.Contains("Subject: Comprobante " & f.v_PrefijoTipoNro & vbCrLf) AndAlso t.Contains("filename="))
+    End Sub
 End Class
