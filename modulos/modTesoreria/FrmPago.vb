@@ -204,7 +204,7 @@ Public Class FrmPago
             If .tarjeta_cobro_id <> 0 AndAlso cbxPlanTarjeta.DataSource IsNot Nothing Then
                 cbxPlanTarjeta.SelectedItem = CType(cbxPlanTarjeta.DataSource, List(Of tarjeta_cobro)).Find(Function(x) x.id = .tarjeta_cobro_id)
             End If
-            txtCupon.Text = If(.cupon = 0, "", .cupon.ToString)
+            txtCupon.Text = If(Val(.cupon) = 0, "", .cupon)
             txtLote.Text = If(.Lote_ Is Nothing OrElse .Lote_.nro_lote = 0, "", .Lote_.nro_lote.ToString)
         End With
         With Pago.ChequeMovimiento.Cheque

@@ -35,4 +35,27 @@ Public Class FrmPagosTests
             Assert.Single(CType(frm.Tag, List(Of pago)))
         End Using
     End Sub
+
+    ''' <summary>El pago nuevo por la diferencia, como lo abre el botón Agregar pago de la venta.</summary>
+    Private Class PagoNuevo
+        Inherits modTesoreria.FrmPago
+        Public Sub New(total As Decimal)
+            MyBase.New(ClsVariablesSesion.Instancia, False, total, New List(Of pago), Date.Today, True, New cliente, 1)
+        End Sub
+        Public Function Aceptar() As pago
+            Show()
+            btnAceptar.PerformClick()
+            Return TryCast(Tag, pago)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub ElPagoNuevoSeAceptaPorLaDiferencia()
+        BaseDatos.AbrirSesion()
+        Using frm As New PagoNuevo(100D)
+            Dim p = frm.Aceptar()
+            Assert.Equal(100D, p.importe)
+            Assert.NotEqual(0, p.forma_pago_id)
+        End Using
+    End Sub
 End Class
