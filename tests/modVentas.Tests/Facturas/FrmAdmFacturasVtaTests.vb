@@ -30,7 +30,7 @@ Public Class FrmAdmFacturasVtaAnularTests
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
-        Using frm As New FrmAdmFacturasVta(cli), responder = Dialogos.Responder()
+        Using frm As New FrmAdmFacturasVta(cli), responder = DialogosFacturas.ResponderTodo()
             frm.Show()
             GetType(FrmAdmFacturasVta).GetMethod("btnAnularFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
         End Using
@@ -41,9 +41,9 @@ Public Class FrmAdmFacturasVtaAnularTests
     End Sub
 End Class
 
-Friend Module Dialogos
+Friend Module DialogosFacturas
     ''' <summary>Contesta cada diálogo como lo haría el usuario: sí a la pregunta, un texto, el primer elemento de la lista y Aceptar.</summary>
-    Function Responder() As Timer
+    Function ResponderTodo() As Timer
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList

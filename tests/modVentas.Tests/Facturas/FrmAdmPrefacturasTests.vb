@@ -29,7 +29,7 @@ Public Class FrmAdmPrefacturasTests
             Assert.Equal(242D, CDec(lineas.Rows(0).Cells("SubTotal").Value))
             Assert.Equal(pre.Prefactura.id, frm.PrefacturaSeleccionada.id)
             ' Anularla: el usuario confirma y elige el depósito de devolución; la mercadería vuelve.
-            Using Dialogos.Responder()
+            Using DialogosFacturas.ResponderTodo()
                 GetType(FrmAdmPrefacturas).GetMethod("btnAnularPrefactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
             End Using
             Dim anulada As New prefactura
