@@ -4,7 +4,7 @@ INSERT INTO empresa (id, nombre, razonsocial, cuit, condicion_iva, marca) VALUES
   (1, 'EMPRESA', 'EMPRESA S.A.', '30-00000000-7', 'RESPONSABLE INSCRIPTO', 'EMPRESA');
 INSERT INTO sucursal (id, empresa_id, nombre, nro, activo) VALUES (1, 1, 'CASA CENTRAL', 1, 1);
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
-  (1, 1, 1, 'PUNTO DE VENTA 1', 1, 0, 1, 'COMPROBANTE=FACTURA|NOTA CREDITO|NOTA DEBITO|PREFACTURA|CONTRATO,TIPO_FACTURA=E');
+  (1, 1, 1, 'PUNTO DE VENTA 1', 1, 0, 1, 'COMPROBANTE=FACTURA|NOTA DE CREDITO|NOTA DE DEBITO|PREFACTURA|CONTRATO,TIPO_FACTURA=E');
 INSERT INTO deposito (id, sucursal_id, nombre) VALUES (1, 1, 'DEPOSITO CENTRAL');
 INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES
   (1, 'ADMINISTRADOR', '', 'ADMINISTRADOR', 'CONSUMIDOR FINAL'),

@@ -14,8 +14,6 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
   ('DEPOSITO RECEPCION PRODUCTOS', '1', 'Depósito para ingreso de productos.', 0, 0, '');
 -- El controlador del punto de venta 1, electrónico (TIPO_FACTURA=E): lo autoriza el servicio de ARCA.
 INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (1001, 'ELECTRONICA', 1, 'FACTURA ELECTRONICA ARCA', 0);
--- Las pantallas de notas ofrecen los puntos de venta cuyo COMPROBANTE incluye "NOTA DE DEBITO".
-UPDATE pto_vta SET adicionales = REPLACE(adicionales, 'NOTA DEBITO', 'NOTA DE DEBITO') WHERE id = 1;
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
