@@ -4,7 +4,6 @@ INSERT INTO cuenta (id, descripcion, ingreso, acobrar, moneda_id) VALUES
   (1001, 'CAJA', 0, 0, 1), (1002, 'DEUDORES POR VENTAS', 0, 0, 1),
   (1003, 'VENTAS', 1003, 0, 1), (1004, 'IVA DEBITO FISCAL', 0, 0, 1);
 UPDATE forma_pago SET cuenta_id = IF(tipo = 'CTA CTE', 1002, 1001) WHERE id BETWEEN 1 AND 5;
-INSERT INTO rubro (id, descripcion, cuenta_id) VALUES (1001, 'GENERAL', 1003);
 INSERT INTO impuesto (id, nombre, descripcion, tipo, porcentaje, valor, cuenta_id) VALUES
   (1001, 'IVA', 'IVA 21%', 'DEBITO', 21, 21, 1004);
 INSERT INTO deposito (id, sucursal_id, nombre) VALUES (1001, 1, 'RESERVADOS');
