@@ -32,7 +32,10 @@ Public Class FrmAdmFacturasVtaAnularTests
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
         Using frm As New FrmAdmFacturasVta(cli), responder = Dialogos.Responder()
             frm.Show()
-            GetType(FrmAdmFacturasVta).GetMethod("btnAnularFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Dim anular = GetType(FrmAdmFacturasVta).GetMethod("btnAnularFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            anular.Invoke(frm, {Nothing, EventArgs.Empty})
+            ' Anularla otra vez sólo avisa que ya está anulada: el stock no vuelve dos veces.
+            anular.Invoke(frm, {Nothing, EventArgs.Empty})
         End Using
         Dim anulada As New factura
         anulada.FillByfactura(fac.id, ClsVariablesSesion.Instancia.getConn)
