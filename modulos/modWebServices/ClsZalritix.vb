@@ -73,7 +73,7 @@ Public Class ClsZalritix
             mensajes &= $"Cliente existente: {cli.ApeyNom} (id {cli.id})." & vbCrLf
             Return cli
         End If
-        cli = New cliente With {.apellido = u.lastName, .nombre = u.firstName, .ApeyNom = $"{u.lastName} {u.firstName}".Trim, .nro_documento = u.documentNumber, .id_web = CInt(u.Id)}
+        cli = New cliente With {.apellido = u.lastName, .nombre = u.firstName, .ApeyNom = $"{u.lastName} {u.firstName}".Trim, .nro_documento = CLng(Val(u.documentNumber)), .id_web = CInt(u.Id)}
         cli.Insert(conn, ClsVariablesSesion.Instancia.getTrnActiva)
         If Not String.IsNullOrWhiteSpace(u.email) Then
             Dim m As New mail With {.entidad_id = cli.id, .cliente_id = cli.id, .mail = u.email}

@@ -156,4 +156,21 @@ Public Class ServiciosWebTests
         Assert.Contains(Directory.GetFiles(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""), "*.eml").Select(AddressOf File.ReadAllText),
                         Function(t) t.Contains("Subject: Comprobante " & f.v_PrefijoTipoNro & vbCrLf) AndAlso t.Contains("filename="))
     End Sub
+
+    <Fact>
+    Public Sub LaOrdenWebSeFacturaYQuedaFacturadaEnLaTienda()
+        Dim idWeb = New Random().Next(100000, 999999)
+        Call New producto With {.descripcion = "PRODUCTO WEB", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12), .adicionales = $"id_web={idWeb}"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim usuario = CInt(Cargar("URL API ZALRITIX", "/users", New With {.firstName = "Ana", .lastName = "Web"})("Id"))
+        Dim dir = New With {.districtId = 1, .street = "CALLE 1"}
+        Dim id = CInt(Cargar("URL API ZALRITIX", "/orders", New With {.CustomerId = usuario, .CustomerName = "Ana Web", .orderStatus = "30", .orderDate = Date.Today,
+            .orderTotal = 121, .fechaEnvioSeleccionada = Date.Today.ToString("yyyy-MM-dd"), .franjaHoraria = "09 - 13 hs", .shippingAddress = dir, .billingAddress = dir,
+            .orderItems = {New With {.productId = idWeb, .productName = "PRODUCTO WEB", .productPrice = 121, .quantity = 1}}})("Id"))
+        Dim cls As New ClsZalritix
+        cls.BuscarOrders("30", Date.Today, Date.Today)
+
+        Assert.True(modVentas.ClsZalritix.FacturarCarrito(cls.lstOrder.Single(Function(o) o.Id = id), False, "", True, False))
+        Assert.Equal(ClsZalritix.ESTADO_FACTURADA, api_zalritix.getOrder(id).orderStatus)
+        Assert.NotEqual("", factura.FillListbyIdWeb(id, ClsVariablesSesion.Instancia.getConn).Single.getAdicional("fe_cae"))
+    End Sub
 End Class
