@@ -110,12 +110,12 @@ Public Class ArcaTests
 
     <Fact>
     Public Sub LaVentaElectronicaRecibeCAEYElNumeroSiguiente()
-        Dim f1 = VentaGuardada(1)
-        Dim f2 = VentaGuardada(1)
-        Assert.Equal("0001-00000001", f1.nro_factura)
-        Assert.Equal("0001-00000002", f2.nro_factura)
+        Dim f1 = VentaGuardada(7000)
+        Dim f2 = VentaGuardada(7000)
+        Assert.Equal("0003-00000001", f1.nro_factura)
+        Assert.Equal("0003-00000002", f2.nro_factura)
         Dim guardada As New factura
         guardada.Fill(f2.id, ClsVariablesSesion.Instancia.getConn)
-        Assert.Equal(New ClsFiscalElectronica().Consultar(1, 6, 2).CodAutorizacion, guardada.getAdicional("fe_cae"))
+        Assert.Equal(New ClsFiscalElectronica().Consultar(3, 6, 2).CodAutorizacion, guardada.getAdicional("fe_cae"))
     End Sub
 End Class

@@ -27,10 +27,12 @@ Public Class ReportesTests
 
     <Fact>
     Public Sub ImprimirDesdeLaListaDeFacturasMuestraElComprobante()
-        Dim f = ArcaTests.VentaGuardada(1)
+        modFiscal.AFIP_Fe_Param.Url = Nothing
+        Dim f = ArcaTests.VentaGuardada(7000)
         Dim fac As New factura
         fac.Fill(f.id, ClsVariablesSesion.Instancia.getConn)
         Dim cls As New modVentas.ClsFacturaVta With {.Factura = fac}
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         cls.ImprimirReporteComprobanteVenta(False, True, False, True)
 
         Using frm = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last

@@ -11,6 +11,7 @@ Public Class ServiciosWebTests
 
     Public Sub New()
         BaseDatos.AbrirSesion()
+        modFiscal.AFIP_Fe_Param.Url = Nothing
     End Sub
 
     ''' <summary>Carga datos en el servicio (lo que haría la otra parte) en la dirección del parámetro.</summary>
@@ -148,7 +149,7 @@ Public Class ServiciosWebTests
 
     <Fact>
     Public Sub ElComprobanteEnviadoDesdeLaListaDeFacturasLlegaALaCarpeta()
-        Dim f = ArcaTests.VentaGuardada(1)
+        Dim f = ArcaTests.VentaGuardada(7000)
         Call New mail With {.entidad_id = f.entidad_id, .mail = "cliente@prueba.local"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim cls As New modVentas.ClsFacturaVta With {.Factura = New factura}
         cls.Factura.Fill(f.id, ClsVariablesSesion.Instancia.getConn)
