@@ -11,11 +11,6 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
   ('DEPOSITO RESERVADOS', '1001', 'Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.', 1, 1, 'VENTA');
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('DEPOSITO RECEPCION PRODUCTOS', '1', 'Depósito para ingreso de productos.', 0, 0, '');
--- El controlador del punto de venta 1, electrónico (TIPO_FACTURA=E): lo autoriza el servicio de ARCA.
-INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (1001, 'ELECTRONICA', 1, 'FACTURA ELECTRONICA ARCA', 0);
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
--- El sector de ventas del depósito central: las anulaciones ofrecen los depósitos de sector VENTA para devolver la mercadería.
-INSERT INTO sector (id, sucursal_id, nombre, tipo) VALUES (1001, 1, 'VENTAS', 'VENTA');
-UPDATE deposito SET sector_id = 1001 WHERE id = 1;

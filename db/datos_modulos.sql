@@ -15,5 +15,5 @@ UPDATE sucursal SET localidad_id = 7000, adicionales = CONCAT_WS(',', NULLIF(adi
 INSERT INTO sector (id, sucursal_id, nombre, tipo) VALUES (7000, 1, 'VENTAS', 'VENTA');
 UPDATE deposito SET sector_id = 7000, adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'es_web=1') WHERE id = 1;
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
-  (7000, 1, 3, 'TIENDA WEB', 1, 1, 9, 'COMPROBANTE=FACTURA|NOTA CREDITO|NOTA DEBITO,TIPO_FACTURA=E,TIPO_REPORTE=FE A4');
+  (7000, 1, 3, 'TIENDA WEB', 1, 1, 9, 'COMPROBANTE=FACTURA|NOTA DE CREDITO|NOTA DE DEBITO,TIPO_FACTURA=E,TIPO_REPORTE=FE A4');
 INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (7001, 'ARCA', 7000, 'FACTURA ELECTRONICA WEB', 0);
