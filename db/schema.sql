@@ -1509,7 +1509,7 @@ CREATE TABLE `orden_entrega` (
   `fechahora` DATETIME NULL,
   `horario` DATETIME NULL,
   `log_cambios` VARCHAR(255) NULL,
-  `nro_factura` INT NOT NULL DEFAULT 0,
+  `nro_factura` VARCHAR(255) NULL,
   `nro_orden` VARCHAR(255) NULL,
   `observacion` TEXT NULL,
   `retira_orden` VARCHAR(255) NULL,

@@ -39,6 +39,7 @@ Public Class FrmFECompConsultarTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not servidor.HasExited Then servidor.Kill()
         IO.File.Delete(datos)
+        AFIP_Fe_Param.Url = Nothing
     End Sub
 
     Private Shared Function Control(Of T As Control)(f As Form, nombre As String) As T
