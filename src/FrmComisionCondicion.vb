@@ -113,6 +113,7 @@ Public Class FrmComisionCondicion
         If bgsCondicion.Count > 0 Then
             Cls.Condicion = bgsCondicion.Item(bgsCondicion.Position)
             txtNombre.Text = Cls.Condicion.descripcion
+            cbxTipo.SelectedItem = Cls.Condicion.tipo
             txtLimiteInferior.Text = String.Format("{0:0.00}", Cls.Condicion.limite_inf)
             txtLimiteSuperior.Text = ""
             If Cls.Condicion.limite_sup > 0 Then

@@ -112,6 +112,7 @@ Public Class FrmComisionObjetivoVentas
             Cls.Condicion = bgsCondicion.Item(bgsCondicion.Position)
 
             txtNombre.Text = Cls.Condicion.descripcion
+            cbxTipo.SelectedItem = Cls.Condicion.tipo
             txtObjVenta.Text = String.Format("{0:0.00}", Cls.Condicion.objetivo)
 
         End If
