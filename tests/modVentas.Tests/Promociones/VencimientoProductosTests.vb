@@ -52,4 +52,42 @@ Public Class VencimientoProductosTests
             Assert.Equal("Seleccione un Depósito", Campo(Of ErrorProvider)(frm, "erpError").GetError(Control(Of ComboBox)(frm, "cbxDeposito")))
         End Using
     End Sub
+    ''' <summary>Facturar los lotes elegidos: el cliente elegido y una línea por lote en la factura que se abre.</summary>
+    <Fact>
+    Public Sub FacturaLosLotesElegidos()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod As New producto With {.descripcion = "MANTECA", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        Dim lote As New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 3D, .vencimiento = ClsVariablesSesion.Instancia.FechaHoy}
+        lote.Insert(conn, Nothing)
+        Dim cli As New cliente With {.nombre = "ANA", .apellido = "LOTES", .ApeyNom = "LOTES, ANA"}
+        cli.Insert(conn, Nothing)
+
+        Dim lineas As List(Of factura_linea) = Nothing
+        Dim entidad As entidad = Nothing
+        Using frm As New modVentas.FrmAdmVencimientoProductos
+            frm.Show()
+            Clic(frm, "btnBuscar_Click")
+            Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
+            ConDialogos(Sub() frm.GetType.GetMethod("btnFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Campo(Of ToolStripMenuItem)(frm, "btnFacturaPrueba"), EventArgs.Empty}),
+                        Sub(d)
+                            If TypeOf d Is modEntidad.DlgCliente Then
+                                d.Tag = cli
+                                d.DialogResult = DialogResult.OK
+                            Else
+                                Dim cls = Campo(Of modVentas.ClsFacturaVta)(d, "Cls")
+                                lineas = cls.Factura.lst_FacturaLinea.ToList
+                                entidad = cls.Factura.Entidad
+                                d.Dispose()
+                            End If
+                        End Sub)
+        End Using
+        Assert.Equal(cli.id, entidad.id)
+        Dim linea = lineas.Single
+        Assert.Equal(prod.id, linea.producto_id)
+        Assert.Equal(3D, linea.cantidad)
+        Assert.Equal(5000, linea.deposito_id)
+    End Sub
 End Class
