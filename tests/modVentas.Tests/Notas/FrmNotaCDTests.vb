@@ -16,7 +16,7 @@ Public Class FrmNotaCDTests
             frm.Show()
             cls = CType(GetType(FrmNotaCD).GetField("Cls", privado).GetValue(frm), ClsFacturaVta)
             Assert.Equal(-242D, cls.Factura.lst_Pago.Sum(Function(p) p.v_total)) ' la devolución que propone la pantalla
-            Using Dialogos.Responder()
+            Using DialogosFacturas.ResponderTodo()
                 GetType(FrmNotaCD).GetMethod("btnGuardar_Click", privado).Invoke(frm, {Nothing, EventArgs.Empty})
             End Using
         End Using
