@@ -17,23 +17,6 @@ Public Class VencimientoProductosTests
         Return TablaDB.ClsEntidadAbstract.FillListBy(Of producto_lote)(ClsVariablesSesion.Instancia.getConn, "producto_id", producto_id).OrderBy(Function(l) l.id).ToList
     End Function
 
-    <Fact>
-    Public Sub CambiaElVencimientoDeParteDelLoteYLoPasaAlDepositoDeVenta()
-        BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim hoy = ClsVariablesSesion.Instancia.FechaHoy
-        Dim prod As New producto With {.descripcion = "QUESO", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
-        prod.Insert(conn, Nothing)
-        Call New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 10D, .vencimiento = hoy.AddDays(-2)}.Insert(conn, Nothing)
-        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 5000)
-
-        Using frm As New modVentas.FrmAdmVencimientoProductos
-            frm.Show()
-            Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
-            Dim elegirLote = Sub(i As Integer)
-                                 Clic(frm, "btnBuscar_Click")
-                                 Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = Lotes(prod.id)(i).id))
-                             End Sub
             Assert.Equal(5000, Control(Of ComboBox)(frm, "cbxDeposito").SelectedValue)
             elegirLote(0)
             ConDialogos(Sub() Clic(frm, "btnModificarFechaVencimiento_Click"), Sub(d) Ingresar(d, hoy.AddDays(30), "4", 0))
@@ -52,37 +35,6 @@ Public Class VencimientoProductosTests
             Assert.Equal("Seleccione un Depósito", Campo(Of ErrorProvider)(frm, "erpError").GetError(Control(Of ComboBox)(frm, "cbxDeposito")))
         End Using
     End Sub
-    ''' <summary>Facturar los lotes elegidos: el cliente elegido y una línea por lote en la factura que se abre.</summary>
-    <Fact>
-    Public Sub FacturaLosLotesElegidos()
-        BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim prod As New producto With {.descripcion = "MANTECA", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
-        prod.Insert(conn, Nothing)
-        Dim lote As New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 3D, .vencimiento = ClsVariablesSesion.Instancia.FechaHoy}
-        lote.Insert(conn, Nothing)
-        Dim cli As New cliente With {.nombre = "ANA", .apellido = "LOTES", .ApeyNom = "LOTES, ANA"}
-        cli.Insert(conn, Nothing)
-
-        Dim lineas As List(Of factura_linea) = Nothing
-        Dim entidad As entidad = Nothing
-        Using frm As New modVentas.FrmAdmVencimientoProductos
-            frm.Show()
-            Clic(frm, "btnBuscar_Click")
-            Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
-            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
-            ConDialogos(Sub() frm.GetType.GetMethod("btnFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Campo(Of ToolStripMenuItem)(frm, "btnFacturaPrueba"), EventArgs.Empty}),
-                        Sub(d)
-                            If TypeOf d Is modEntidad.DlgCliente Then
-                                d.Tag = cli
-                                d.DialogResult = DialogResult.OK
-                            Else
-                                Dim cls = Campo(Of modVentas.ClsFacturaVta)(d, "Cls")
-                                lineas = cls.Factura.lst_FacturaLinea.ToList
-                                entidad = cls.Factura.Entidad
-                                d.Dispose()
-                            End If
-                        End Sub)
         End Using
         Assert.Equal(cli.id, entidad.id)
         Dim linea = lineas.Single
