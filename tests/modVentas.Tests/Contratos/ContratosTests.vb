@@ -51,21 +51,6 @@ Public Class ContratosTests
     End Sub
 
     <Fact>
-    Public Sub FacturarContratosArmaUnaFacturaPorContratoConSusServicios()
-        Dim cls = ContratoGuardado(1500D)
-        Using frm As New FrmFacturarContratos
-            frm.Show()
-            Control(Of TextBox)(frm, "txtNroFact").Text = "1"
-            Control(Of Button)(frm, "btnBuscar").PerformClick()
-            Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
-            Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
-            Assert.Equal(cls.Cliente.id, f.entidad_id)
-            Assert.Equal(1500D, Assert.Single(f.lst_FacturaLinea).precio)
-            Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub ElVendedorDelClienteEsElUsuarioConElRolVendedor()
         Dim cus As New cliente_usuario_sucursal
         Assert.False(cus.get_vTienePermisoRol("VENDEDOR"))

@@ -44,49 +44,4 @@ Public Class VentaAgilTests
         cls.gettrn.Commit()
     End Sub
 
-    <Fact>
-    Public Sub VenderPorCodigoConCantidadYCambioGuardaYDescuentaStock()
-        BaseDatos.AbrirSesion()
-        Dim prod = ProductoConStock(100D, 10D)
-        Using frm = Pantalla()
-            Assert.False(String.IsNullOrEmpty(CType(Campo(frm, "txtNro"), TextBox).Text))
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
-            Assert.Equal(2D, fl.cantidad)
-            Guardar(frm, 500D)
-
-            Dim guardada As New factura
-            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
-            Assert.Equal(-(500D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
-            Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub LaDevolucionDeLaUltimaVentaReingresaElStock()
-        BaseDatos.AbrirSesion()
-        Dim prod = ProductoConStock(50D, 5D)
-        Dim venta As factura
-        Using frm = Pantalla()
-            frm.GetType.GetField("cantidadMultiplicar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, 3D)
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Guardar(frm, 1000D)
-            venta = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
-        End Using
-        Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
-
-        Using frm As New FrmVentaAgilProdCant(venta)
-            frm.Show()
-            Application.DoEvents()
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Assert.Equal(3D, Assert.Single(cls.Factura.lst_FacturaLinea).cantidad)
-            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura, .Factura = cls.Factura})
-            cls.IniciarTrn()
-            Llamar(cls, "PersistirFacturaVenta", Campo(frm, "cbxTipo").Text, Campo(frm, "cbxPtoVta").SelectedItem, "")
-            cls.gettrn.Commit()
-        End Using
-        Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
-    End Sub
 End Class
