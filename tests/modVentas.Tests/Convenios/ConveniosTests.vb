@@ -22,18 +22,6 @@ Public Class ConveniosTests
         Return cli
     End Function
 
-            aceptar.Start()
-            lineas = cls.ArchNBCHDD(ClsMain.FechaHoy, New List(Of ClConvenios.ConvenioSocio) From {ok, mal})
-        End Using
-        Assert.Equal(1, lineas)
-        Dim texto = IO.File.ReadAllLines(archivo)
-        Assert.Equal(3, texto.Length)
-        Assert.StartsWith("2000001", texto(1))
-        Assert.Contains("3110001211000012345678", texto(1))
-        Assert.StartsWith("3000001000000080000", texto(2))
-        IO.File.Delete(archivo)
-    End Sub
-
     <Fact>
     Public Sub LaRespuestaDelBancoCancelaLaDeudaYElExcedenteQuedaAFavor()
         Dim socio = Asociado(800D, "3110001211000012345678")

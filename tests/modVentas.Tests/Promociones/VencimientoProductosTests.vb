@@ -17,29 +17,4 @@ Public Class VencimientoProductosTests
         Return TablaDB.ClsEntidadAbstract.FillListBy(Of producto_lote)(ClsVariablesSesion.Instancia.getConn, "producto_id", producto_id).OrderBy(Function(l) l.id).ToList
     End Function
 
-            Assert.Equal(5000, Control(Of ComboBox)(frm, "cbxDeposito").SelectedValue)
-            elegirLote(0)
-            ConDialogos(Sub() Clic(frm, "btnModificarFechaVencimiento_Click"), Sub(d) Ingresar(d, hoy.AddDays(30), "4", 0))
-            Assert.Equal({6D, 4D}, Lotes(prod.id).Select(Function(l) l.cantidad))
-            Assert.Equal(hoy.AddDays(30), Lotes(prod.id)(1).vencimiento)
-
-            elegirLote(1)
-            ConDialogos(Sub() Clic(frm, "btnQuitarDeDepositoVencidos_Click"), Sub(d) Ingresar(d, hoy, "4", 5001))
-            Assert.Equal({5000, 5001}, Lotes(prod.id).Select(Function(l) l.deposito_id))
-            Assert.Equal(4D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(conn, "producto_id", prod.id, "deposito_id", 5001).Single.cantidad)
-            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, producto_lote).deposito_id = 5001)
-
-            ' Without a deposit there is nothing to search.
-            Control(Of ComboBox)(frm, "cbxDeposito").SelectedIndex = -1
-            Clic(frm, "btnBuscar_Click")
-            Assert.Equal("Seleccione un Depósito", Campo(Of ErrorProvider)(frm, "erpError").GetError(Control(Of ComboBox)(frm, "cbxDeposito")))
-        End Using
-    End Sub
-        End Using
-        Assert.Equal(cli.id, entidad.id)
-        Dim linea = lineas.Single
-        Assert.Equal(prod.id, linea.producto_id)
-        Assert.Equal(3D, linea.cantidad)
-        Assert.Equal(5000, linea.deposito_id)
-    End Sub
 End Class
