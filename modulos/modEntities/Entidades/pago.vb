@@ -37,7 +37,12 @@ Partial Public Class pago
             SetRef(NameOf(forma_pago_id), value)
         End Set
     End Property
-    Public Property ImportePesos As Decimal
+    ''' <summary>El importe del pago en pesos, a la cotización de su moneda.</summary>
+    Public ReadOnly Property ImportePesos As Decimal
+        Get
+            Return vImportePeso
+        End Get
+    End Property
     Public Property NombreFormaPago As String
     Public Property PagoCtaCte As pago_ctacte
         Get
