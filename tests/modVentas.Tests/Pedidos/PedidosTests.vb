@@ -69,7 +69,7 @@ Public Class PedidosTests
 
         Dim fact As New ClsFacturarPedidos
         fact.IniciarTrn()
-        fact.FacturarPedidos(New List(Of pedido) From {pedido}, ptoVta, ClsMain.FechaHoy, ClsEnumerados.Instancia.Formas_Pago.First, "ENTREGA", 1, False, New List(Of Integer), "")
+        fact.FacturarPedidos(New List(Of pedido) From {pedido}, ptoVta, ClsMain.FechaHoy, ClsEnumerados.Instancia.Formas_Pago.First(Function(f) f.nombre = "CTA CTE"), "ENTREGA", 1, False, New List(Of Integer), "")
         fact.gettrn.Commit()
 
         Assert.Single(fact.lstFactura)
