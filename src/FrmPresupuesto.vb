@@ -348,7 +348,7 @@ Public Sub New()
 
     Private Sub dgvPresupuestoLinea_SelectionChanged(sender As Object, e As EventArgs) Handles dgvPresupuestoLinea.SelectionChanged
         ' Position is -1 when the grid is empty, which leaves no current line.
-        If Me.bgsLineas.Position > -1 Then
+        If Me.bgsLineas.Position > -1 AndAlso Me.bgsLineas.Position < Me.bgsLineas.Count Then
             Cls.PresupuestoLinea = Me.bgsLineas.Item(Me.bgsLineas.Position)
         Else
             Cls.PresupuestoLinea = Nothing
