@@ -96,4 +96,18 @@ Public Class PedidosTests
         Dim promo As New promocion_linea With {.vPLCantCadaAdic = "6", .vPLCantPromocionAdic = "1"}
         Assert.Equal(2D, New ClsPedido().CantidadAgregar(promo, 14D))
     End Sub
+    <Fact>
+    Public Sub LaListaBuscaOtraVezLosPedidosDelCliente()
+        Dim cs As cliente_sucursal = Nothing
+        PedidoGuardado(cs)
+        Using adm As New FrmAdmPedidos(cs.Cliente)
+            adm.Show()
+            For Each estado In CType(adm.Controls.Find("cbxRadEstado", True)(0), Telerik.WinControls.UI.RadCheckedDropDownList).Items.OfType(Of Telerik.WinControls.UI.RadCheckedListDataItem)
+                estado.Checked = True
+            Next
+            adm.btnBuscar_Click(Nothing, Nothing)
+            adm.btnBuscar_Click(Nothing, Nothing)
+            Assert.Equal(1, CType(adm.Controls.Find("dgvPedidos", True)(0), DataGridView).Rows.Count)
+        End Using
+    End Sub
 End Class

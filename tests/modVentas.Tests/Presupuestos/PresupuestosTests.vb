@@ -78,4 +78,32 @@ Public Class PresupuestosTests
         Assert.False(New ClsPresupuesto().SePuedeEliminar(motivo))
         Assert.Equal("No hay un presupuesto seleccionado.", motivo)
     End Sub
+    <Fact>
+    Public Sub LaPantallaGuardaElPresupuestoYQuedaLibreParaOtro()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "PANTALLA", .ApeyNom = "CLIENTE PANTALLA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRODUCTO PRESUPUESTO", .precio_vta = 121D, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        ' La cantidad que pide la pantalla se contesta 2; el aviso de éxito se cierra.
+        Using dialogos As New Timer With {.Interval = 300}
+            AddHandler dialogos.Tick, Sub()
+                                          For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                              If f.GetType.Name = "FrmIngresar" Then f.Tag = 2D : f.DialogResult = DialogResult.OK Else f.Close()
+                                          Next
+                                      End Sub
+            dialogos.Start()
+            Using frm As New FrmPresupuesto(cli)
+                frm.Show()
+                Dim txt = CType(frm.Controls.Find("txtProducto", True)(0), TextBox)
+                txt.Text = prod.cod_bar
+                Dim metodo = Function(n As String) GetType(FrmPresupuesto).GetMethod(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                metodo("txtProducto_KeyDown").Invoke(frm, {txt, New KeyEventArgs(Keys.Enter)})
+                metodo("btnConfirmar_Click").Invoke(frm, {Nothing, EventArgs.Empty})
+                Assert.Equal(0, CType(frm.Controls.Find("dgvPresupuestoLinea", True)(0), DataGridView).Rows.Count)
+            End Using
+        End Using
+        Assert.Equal(242D, Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id)).vPrecioTotal)
+    End Sub
 End Class
