@@ -10,3 +10,6 @@ INSERT INTO carrito_estado_tipo (id, tipo, efecto) VALUES
   (6008, 'Cancelado', 'CANCELADO'),
   (6009, 'En proceso', 'EN_PROCESO'),
   (6010, 'Sin Stock', 'CANCELADO');
+-- El nombre con que la gestión del cliente lo titula.
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
+  ('NOMBRE CARACTER', 'Cliente', 'Nombre del caracter.', 0);

@@ -40,7 +40,7 @@ Public Class FrmAdmCuenta
     Public Sub Iniciar()
         Dim lst As New List(Of Movimiento)
         If Cliente IsNot Nothing AndAlso Cliente.id <> 0 Then
-            For Each f In TablaDB.ClsEntidadAbstract.FillListWhere(Of factura)(Nothing, "entidad_id = @p0 AND anulada = 0", Cliente.id)
+            For Each f In TablaDB.ClsEntidadAbstract.FillListWhere(Of factura)(Nothing, "entidad_id = @p0 AND anulado = 0", Cliente.id)
                 Dim ctaCte = f.lst_Pago.Where(Function(p) p.Forma_pago.tipo.ToUpper = "CTA CTE").Sum(Function(p) p.importe)
                 If ctaCte = 0 Then Continue For
                 Dim signo = If(f.tipo_factura = "NOTA DE CREDITO", -1, 1)

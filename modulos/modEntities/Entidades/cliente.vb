@@ -3,7 +3,12 @@ Imports MySql.Data.MySqlClient
 Partial Public Class cliente
     Inherits entidad
 
-    Public Property AyNCliente As String
+    ''' <summary>El apellido y nombre del cliente: el de su entidad.</summary>
+    Public ReadOnly Property AyNCliente As String
+        Get
+            Return ApeyNom
+        End Get
+    End Property
     Public Property baja_cliente As String
     Public Property cupo As String
     Public Property lstMail As List(Of mail)
