@@ -29,3 +29,33 @@ Public Class GestionClienteTests
         End Using
     End Sub
 End Class
+
+Public Class OrdenesBeneficioTests
+
+    <Fact>
+    Public Sub LaOrdenDelClienteSeListaYCambiaSuObservacion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO BENEFICIO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim orden As New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                       .entidad_id = cli.id, .nro_factura = "OB-1", .fecha = ClsMain.FechaHoy, .observacion = "ANTES"}
+        orden.Insert(conn, Nothing)
+
+        Using frm As New FrmOrdenesBeneficio(cli)
+            frm.Iniciar()
+            Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+            Dim fila = Assert.Single(grilla.Rows.Cast(Of DataGridViewRow))
+            Assert.Equal("OB-1", fila.Cells("colNro").Value)
+            grilla.CurrentCell = fila.Cells(0)
+            Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
+            frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
+            ' El mismo texto no cambia nada; uno nuevo se guarda y se avisa.
+            Assert.Empty(Dialogos.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ANTES"))
+            Assert.Single(Dialogos.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ENTREGADA"))
+        End Using
+        Dim leida As New factura
+        leida.Fill(orden.id, conn)
+        Assert.Equal("ENTREGADA", leida.observacion)
+    End Sub
+End Class

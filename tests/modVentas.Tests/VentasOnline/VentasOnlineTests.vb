@@ -52,8 +52,11 @@ Public Class VentasOnlineTests
         Return c
     End Function
 
+    Private Shared ReadOnly _azar As New Random
+
+    ''' <summary>Un nombre de cliente nuevo, sólo de letras como los que acepta la búsqueda.</summary>
     Private Shared Function Nombre() As String
-        Return "CLI" & Chr(65 + New Random().Next(26)) & Guid.NewGuid.ToString("N").Substring(0, 8).Where(AddressOf Char.IsLetter).Aggregate("", Function(a, ch) a & ch)
+        Return New String(Enumerable.Range(0, 12).Select(Function(i) ChrW(65 + _azar.Next(26))).ToArray)
     End Function
 
     Private Shared Function Abrir(nombre As String, estado As String) As FrmGestionVentasOnline
