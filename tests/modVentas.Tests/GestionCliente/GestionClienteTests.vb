@@ -18,7 +18,7 @@ Public Class GestionClienteTests
             tareas.Show()
             Dim grilla = CType(Ctl(tareas, "dgvTareas"), DataGridView)
             grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, tarea).id = t.id).Cells(0)
-            Dim msjs = Dialogos.Responder(Sub() CType(Ctl(tareas, "btnGestionCliente"), Button).PerformClick())
+            Dim msjs = Respuestas.Responder(Sub() CType(Ctl(tareas, "btnGestionCliente"), Button).PerformClick())
             Assert.Empty(msjs)
             Application.DoEvents()
             Using gestion = Application.OpenForms.OfType(Of FrmGestionCliente).Single
@@ -51,8 +51,8 @@ Public Class OrdenesBeneficioTests
             Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
             frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
             ' El mismo texto no cambia nada; uno nuevo se guarda y se avisa.
-            Assert.Empty(Dialogos.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ANTES"))
-            Assert.Single(Dialogos.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ENTREGADA"))
+            Assert.Empty(Respuestas.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ANTES"))
+            Assert.Single(Respuestas.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ENTREGADA"))
         End Using
         Dim leida As New factura
         leida.Fill(orden.id, conn)

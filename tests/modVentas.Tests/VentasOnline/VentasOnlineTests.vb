@@ -2,7 +2,7 @@ Imports modEntities
 Imports Xunit
 
 ''' <summary>Responde los diálogos modales que abre una pantalla como lo haría el usuario.</summary>
-Public Module Dialogos
+Public Module Respuestas
     ''' <summary>
     ''' Ejecuta la acción y, mientras dura, acepta cada mensaje con Sí (o Aceptar) y completa cada
     ''' FrmIngresar con el texto dado (o el elemento de la lista cuyo texto es ese). Devuelve los textos de los mensajes.
@@ -92,7 +92,7 @@ Public Class VentasOnlineTests
         Dim n = Nombre()
         Dim c = CarritoEn("PENDIENTE_PAGO", n)
         Using frm = Abrir(n, "Todos")
-            Responder(Sub() Ctl(frm, "btnRechazar").PerformClick(), "SIN STOCK")
+            Respuestas.Responder(Sub() Ctl(frm, "btnRechazar").PerformClick(), "SIN STOCK")
         End Using
         Dim leido As New carrito
         leido.Fill(c.id, ClsVariablesSesion.Instancia.getConn)
@@ -107,10 +107,10 @@ Public Class VentasOnlineTests
         c.factura_id = 1
         c.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
         Using frm = Abrir(n, "Facturado")
-            Dim msjs = Responder(Sub() Ctl(frm, "btnRechazar").PerformClick())
+            Dim msjs = Respuestas.Responder(Sub() Ctl(frm, "btnRechazar").PerformClick())
             Assert.Single(msjs)
             Assert.Equal("FACTURADO", EfectoActual(c))
-            Responder(Sub() Ctl(frm, "btnCambiarEstado").PerformClick(), "Finalizado")
+            Respuestas.Responder(Sub() Ctl(frm, "btnCambiarEstado").PerformClick(), "Finalizado")
         End Using
         Assert.Equal("FINALIZADO", EfectoActual(c))
     End Sub
@@ -120,8 +120,27 @@ Public Class VentasOnlineTests
         Dim n = Nombre()
         Dim c = CarritoEn("PENDIENTE_PAGO", n)
         Using frm = Abrir(n, "Pendiente Pago")
-            Responder(Sub() Ctl(frm, "btnCambiarEstado").PerformClick(), "Pagado")
+            Respuestas.Responder(Sub() Ctl(frm, "btnCambiarEstado").PerformClick(), "Pagado")
         End Using
         Assert.Equal("PAGADO", EfectoActual(c))
+    End Sub
+    <Fact>
+    Public Sub LaFacturaDelCarritoSeEnviaPorMail()
+        Dim n = Nombre()
+        Dim c = CarritoEn("FACTURADO", n)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Call New mail With {.entidad_id = c.entidad_id, .cliente_id = c.entidad_id, .mail = n.ToLower & "@prueba.com"}.Insert(conn, Nothing)
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                     .entidad_id = c.entidad_id, .nro_factura = "0001-00000001", .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = fac.id, .descripcion = "VENTA WEB", .cantidad = 1D, .precio = 150D, .iva = 21D, .deposito_id = 1}.Insert(conn, Nothing)
+        c.factura_id = fac.id
+        c.Update(conn, Nothing)
+        Dim carpeta = parametro.GetValor("MAIL CARPETA RECOGIDA", "", "")
+        Dim antes = If(IO.Directory.Exists(carpeta), IO.Directory.GetFiles(carpeta).Length, 0)
+        Using frm = Abrir(n, "Facturado")
+            Respuestas.Responder(Sub() CType(Ctl(frm, "btnEnviarMail"), ToolStripItem).PerformClick(), n.ToLower & "@prueba.com")
+        End Using
+        Assert.Equal(antes + 1, IO.Directory.GetFiles(carpeta).Length)
     End Sub
 End Class
