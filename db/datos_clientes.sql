@@ -13,3 +13,12 @@ INSERT INTO carrito_estado_tipo (id, tipo, efecto) VALUES
 -- El nombre con que la gestión del cliente lo titula.
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
   ('NOMBRE CARACTER', 'Cliente', 'Nombre del caracter.', 0);
+-- La tienda web: la casa central, en la localidad de id web 1, hace sus ventas desde el depósito central.
+INSERT INTO provincia (id, nombre) VALUES (6001, 'CIUDAD AUTONOMA DE BUENOS AIRES');
+INSERT INTO localidad (id, nombre, provincia_id, adicionales) VALUES (6001, 'CAPITAL FEDERAL', 6001, 'id_web=1');
+UPDATE sucursal SET localidad_id = 6001, adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'ventas=1') WHERE id = 1;
+UPDATE deposito SET adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'es_web=1') WHERE id = 1;
+-- El punto de venta electrónico con que se facturan las órdenes de la tienda web, autorizado por ARCA.
+INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
+  (6001, 1, 60, 'VENTAS WEB', 1, 1, 60, 'COMPROBANTE=FACTURA,TIPO_FACTURA=E');
+INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (6001, 'ELECTRONICA', 6001, 'FACTURA ELECTRONICA WEB', 0);
