@@ -366,10 +366,10 @@ Partial Public Class factura
     <TablaDB.NoColumna>
     Public Property vIdWebAdic As String
         Get
-            Return getAdicional("id_web")
+            Return id_web
         End Get
         Set(value As String)
-            setAdicional("id_web", value)
+            id_web = value
         End Set
     End Property
     Public Const vNombreAdicCaracteristicaPie As String = "caracteristica_pie"
