@@ -18,7 +18,8 @@ INSERT INTO provincia (id, nombre) VALUES (6001, 'CIUDAD AUTONOMA DE BUENOS AIRE
 INSERT INTO localidad (id, nombre, provincia_id, adicionales) VALUES (6001, 'CAPITAL FEDERAL', 6001, 'id_web=1');
 UPDATE sucursal SET localidad_id = 6001, adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'ventas=1') WHERE id = 1;
 UPDATE deposito SET adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'es_web=1') WHERE id = 1;
--- El punto de venta electrónico con que se facturan las órdenes de la tienda web, autorizado por ARCA.
+-- La sucursal de la misma localidad cuyo punto de venta electrónico factura las órdenes de la tienda web, autorizado por ARCA.
+INSERT INTO sucursal (id, empresa_id, nombre, nro, activo, localidad_id) VALUES (6001, 1, 'VENTAS WEB', 60, 1, 6001);
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
-  (6001, 1, 60, 'VENTAS WEB', 1, 1, 60, 'COMPROBANTE=FACTURA,TIPO_FACTURA=E');
+  (6001, 6001, 60, 'VENTAS WEB', 1, 1, 60, 'COMPROBANTE=FACTURA,TIPO_FACTURA=E');
 INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (6001, 'ELECTRONICA', 6001, 'FACTURA ELECTRONICA WEB', 0);
