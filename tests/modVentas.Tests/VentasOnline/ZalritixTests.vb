@@ -28,16 +28,32 @@ Public Class ZalritixTests
                                                 .datosAdicionales = New With {.cartId = 1, .pagoEnLaEntrega = True},
                                                 .orderItems = {New With {.productId = idWeb, .productName = "PRODUCTO WEB", .productPrice = 150, .quantity = 2}}})
 
-        Dim errores = ""
-        Assert.True(ClsZalritix.FacturarCarrito(api_zalritix.getOrder(orden), False, errores, True))
+        ' La pantalla de carritos busca las órdenes pendientes de pago y factura la elegida.
+        Using frm As New FrmAdmCarritosZalritix
+            frm.Show()
+            CType(Ctl(frm, "cbxEstado"), ComboBox).SelectedValue = "20"
+            CType(Ctl(frm, "btnBuscar"), Button).PerformClick()
+            Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+            grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells(0).Value) = orden).Cells(0)
+            Respuestas.Responder(Sub() CType(Ctl(frm, "btnFacturar"), Button).PerformClick())
+        End Using
         BaseDatos.AbrirSesion()
         Dim fac = Assert.Single(factura.FillListbyIdWeb(orden, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(300D, fac.v_TotalFactura)
         Assert.Equal("CTA CTE", fac.lst_Pago.Single.Forma_pago.tipo)
         Assert.Equal(modWebServices.ClsZalritix.ESTADO_FACTURADA, api_zalritix.getOrder(orden).orderStatus)
         ' Facturarla otra vez reusa la factura que ya tiene.
+        Dim errores = ""
         Assert.True(ClsZalritix.FacturarCarrito(api_zalritix.getOrder(orden), False, errores, True))
         BaseDatos.AbrirSesion()
         Assert.Single(factura.FillListbyIdWeb(orden, ClsVariablesSesion.Instancia.getConn))
+
+        ' Una orden con un producto que no existe no se factura y queda pendiente.
+        Dim mala = Cargar("/orders", New With {.CustomerId = usuario, .CustomerName = "ANA WEB", .orderStatus = "20", .orderTotal = 10, .billingAddress = dir, .shippingAddress = dir,
+                                               .datosAdicionales = New With {.cartId = 2}, .orderItems = {New With {.productId = -1, .productName = "NO EXISTE", .productPrice = 10, .quantity = 1}}})
+        Assert.False(ClsZalritix.FacturarCarrito(api_zalritix.getOrder(mala), False, errores, True))
+        BaseDatos.AbrirSesion()
+        Assert.Empty(factura.FillListbyIdWeb(mala, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal("20", api_zalritix.getOrder(mala).orderStatus)
     End Sub
 End Class
