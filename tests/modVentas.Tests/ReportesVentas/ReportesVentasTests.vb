@@ -35,7 +35,7 @@ Public Class ReportesVentasTests
             Dim vendedores = CType(frm.Controls.Find("cbxRadVendedores", True).First, RadCheckedDropDownList)
             vendedores.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = usu.id).Checked = True
             CType(frm.Controls.Find("txtImporte", True).First, TextBox).Text = "100"
-            Dim msjs = Dialogos.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+            Dim msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
             Assert.Empty(msjs)
             Dim fila = Assert.Single(CType(Ctl(frm, "dgvFacturas"), DataGridView).Rows.Cast(Of DataGridViewRow))
             Assert.Equal(242D, CDec(fila.Cells(Ctl(frm, "colImporte").Index).Value))
@@ -68,7 +68,7 @@ Public Class ReporteComisionesTests
                 frm.Show()
                 Marcar(frm, "cbxRadVendedores", usu.id)
                 Marcar(frm, "cbxRadCategoria", c.id)
-                Dim msjs = Dialogos.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+                Dim msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
                 Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
                 If c Is cat Then
                     Assert.Empty(msjs)
@@ -106,7 +106,7 @@ Public Class RetencionesTests
                               Return leido.getAdicional("marcado")
                           End Function
             ' El doble clic en la columna del número pregunta y marca.
-            Dim msjs = Dialogos.Responder(Sub() frm.GetType.GetMethod("dgvRetenciones_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Dim msjs = Respuestas.Responder(Sub() frm.GetType.GetMethod("dgvRetenciones_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                                               Invoke(frm, {grilla, New DataGridViewCellEventArgs(fila.Cells(Ctl(frm, "colMarcado").Index).ColumnIndex, fila.Index)}))
             Assert.Single(msjs)
             Assert.NotEqual("", marcado())
