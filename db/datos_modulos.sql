@@ -7,13 +7,9 @@ INSERT INTO salutacion (id, activo, tipo, asunto, texto) VALUES
   (7001, 1, 'FACTURA PRUEBA CLIENTE', 'Comprobante {COMPROBANTE}', 'Estimado {CLIENTE}: adjuntamos su comprobante {COMPROBANTE} por $ {IMPORTE}.');
 -- El formato con que el punto de venta 1 imprime sus comprobantes electrónicos.
 UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',TIPO_REPORTE=FE A4') WHERE id = 1;
--- Ventas de la tienda web: la sucursal 1 las hace desde su localidad (id 1 en la tienda), las entrega su depósito
--- del sector de ventas y las factura electrónicamente su punto de venta web.
-INSERT INTO provincia (id, nombre) VALUES (7000, 'CIUDAD DE BUENOS AIRES');
-INSERT INTO localidad (id, nombre, vIdWebAdic, provincia_id, adicionales) VALUES (7000, 'CAPITAL FEDERAL', 1, 7000, 'id_web=1');
-UPDATE sucursal SET localidad_id = 7000, adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'ventas=1') WHERE id = 1;
+-- El sector de ventas del depósito central, y un punto de venta electrónico más de la sucursal 1.
 INSERT INTO sector (id, sucursal_id, nombre, tipo) VALUES (7000, 1, 'VENTAS', 'VENTA');
-UPDATE deposito SET sector_id = 7000, adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'es_web=1') WHERE id = 1;
+UPDATE deposito SET sector_id = 7000 WHERE id = 1;
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
-  (7000, 1, 3, 'TIENDA WEB', 1, 1, 9, 'COMPROBANTE=FACTURA|NOTA DE CREDITO|NOTA DE DEBITO,TIPO_FACTURA=E,TIPO_REPORTE=FE A4');
+  (7000, 1, 3, 'TIENDA WEB', 1, 1, 9, 'COMPROBANTE=FACTURA|NOTA DE CREDITO|NOTA DE DEBITO|CONTRATO,TIPO_FACTURA=E,TIPO_REPORTE=FE A4');
 INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (7001, 'ARCA', 7000, 'FACTURA ELECTRONICA WEB', 0);
