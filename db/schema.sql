@@ -221,7 +221,6 @@ CREATE TABLE `cheque_movimiento` (
 
 CREATE TABLE `cliente` (
   `id` INT NOT NULL,
-  `AyNCliente` VARCHAR(255) NULL,
   `baja_cliente` VARCHAR(255) NULL,
   `cupo` VARCHAR(255) NULL,
   `ocupacion_id` INT NOT NULL DEFAULT 0,
