@@ -3,6 +3,6 @@ INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, signo, id
   (2000, 'EFECTIVO ($) VUELTO', 'FACTURA', 'vuelto', 1, 20, -1, 1, 'NO');
 -- El cliente CONSUMIDOR FINAL con el que empiezan las ventas sin cliente.
 INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES (2000, 'CONSUMIDOR FINAL', '', 'CONSUMIDOR FINAL', 'CONSUMIDOR FINAL');
-INSERT INTO cliente (id, AyNCliente) VALUES (2000, 'CONSUMIDOR FINAL');
+INSERT INTO cliente (id) VALUES (2000);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('ID CLIENTE CONSUMIDOR FINAL', '2000', 'ID del cliente CONSUMIDOR FINAL.', 0, 0, 'VENTA');
