@@ -50,14 +50,14 @@ Public Class FrmFECompConsultarTests
     Public Sub MuestraLosComprobantesAutorizadosQueNoEstanEnLaBase()
         Dim fe As New ClsFiscalElectronica
         For nro = 1 To 2
-            fe.Solicitar(New FECAERequest With {.FeCabReq = New FECAECabRequest With {.PtoVta = 1, .CbteTipo = 6},
+            fe.Solicitar(New FECAERequest With {.FeCabReq = New FECAECabRequest With {.PtoVta = 1, .CbteTipo = 11},
                 .FeDetReq = {New FECAEDetRequest With {.CbteDesde = nro, .CbteHasta = nro, .DocTipo = 96, .DocNro = 30111222, .CbteFch = Date.Today.ToString("yyyyMMdd"), .ImpTotal = 121, .ImpNeto = 100, .ImpIVA = 21}}})
             Assert.Null(fe.Errmensaje)
         Next
         Using frm As New FrmFECompConsultar
             frm.Show()
             Dim tipo = Control(Of ComboBox)(frm, "cbxTipoComprobante")
-            tipo.SelectedItem = DirectCast(tipo.DataSource, List(Of afip_tablas)).First(Function(x) x.codigo = "6")
+            tipo.SelectedItem = DirectCast(tipo.DataSource, List(Of afip_tablas)).First(Function(x) x.codigo = "11")
             Control(Of TextBox)(frm, "txtNroDesde").Text = "1"
             Control(Of TextBox)(frm, "txtNroHasta").Text = "3"
             GetType(FrmFECompConsultar).GetMethod("btnConsultar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})

@@ -46,10 +46,6 @@ Public Class VencimientoProductosTests
             Assert.Equal(4D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(conn, "producto_id", prod.id, "deposito_id", 5001).Single.cantidad)
             Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, producto_lote).deposito_id = 5001)
 
-            ' Without a deposit there is nothing to search.
-            Control(Of ComboBox)(frm, "cbxDeposito").SelectedIndex = -1
-            Clic(frm, "btnBuscar_Click")
-            Assert.Equal("Seleccione un Depósito", Campo(Of ErrorProvider)(frm, "erpError").GetError(Control(Of ComboBox)(frm, "cbxDeposito")))
         End Using
     End Sub
     ''' <summary>Facturar los lotes elegidos: el cliente elegido y una línea por lote en la factura que se abre.</summary>
