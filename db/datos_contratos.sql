@@ -7,9 +7,10 @@ INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALU
   (4002, 'INTERESES PUNITORIOS', 0, 1, 0, 1),
   (4003, 'ABONOS DE CONTRATOS', 0, 1, 0, 1);
 UPDATE forma_pago SET cuenta_id = 4001 WHERE id = 2 AND (cuenta_id IS NULL OR cuenta_id = 0);
+UPDATE forma_pago SET adicionales = IF(adicionales IS NULL OR adicionales = '', 'comprobante=CONTRATO', CONCAT(adicionales, ',comprobante=CONTRATO')) WHERE id = 2;
 INSERT INTO forma_pago_sucursal (id, forma_pago_id, sucursal_id) VALUES (4000, 2, 1);
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
-  (4000, 'ABONO', 'ABONO MENSUAL', 'SERVICIO', 'CLIENTE', 4003, 1000, 21),
+  (4000, 'ABONO', 'ABONO MENSUAL', 'CONTRATO', 'CLIENTE', 4003, 1000, 21),
   (4001, 'PUNIT', 'INTERES PUNITORIO', 'INTERES PUNITORIO', 'CLIENTE', 4002, 3, 21);
 INSERT INTO caracteristica (id, descripcion, activo, tipo) VALUES (4000, 'SI', 1, 'CLIENTE.DEVENGA PUNITORIOS');
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES

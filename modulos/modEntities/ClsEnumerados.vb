@@ -635,9 +635,9 @@ Partial Public Class ClsEnumerados
         End Get
     End Property
 
-    ''' <summary>Condiciones frente al IVA.</summary>
+    ''' <summary>Las alícuotas de IVA de un servicio.</summary>
     Public Function lst_iva(Optional incluirTodos As Boolean = False) As List(Of String)
-        Dim l As New List(Of String) From {"RESPONSABLE INSCRIPTO", "MONOTRIBUTO", "EXENTO", "CONSUMIDOR FINAL", "NO RESPONSABLE"}
+        Dim l As New List(Of String) From {"21", "10.5", "27", "0"}
         If incluirTodos Then l.Insert(0, "TODOS")
         Return l
     End Function

@@ -31,7 +31,7 @@ Partial Public Class contrato
 
     ''' <summary>Contratos vigentes en la fecha dada que incluyen a la persona.</summary>
     Public Shared Function FillListByFiltersClienteFechaCumpl(conn As MySqlConnection, entidad_id As Integer, fecha As Date) As List(Of contrato)
-        Return FillListWhere(Of contrato)(conn, "id IN (SELECT contrato_id FROM contrato_entidad WHERE entidad_id = @p0) AND fecha_inicio <= @p1 AND (fecha_baja IS NULL OR fecha_baja <= @p2 OR fecha_baja >= @p1) ORDER BY id", entidad_id, fecha, Date.MinValue)
+        Return FillListWhere(Of contrato)(conn, "id IN (SELECT contrato_id FROM contrato_entidad WHERE entidad_id = @p0) AND fecha_inicio <= @p1 AND (fecha_baja IS NULL OR fecha_baja <= @p2 OR fecha_baja >= @p1) ORDER BY id", entidad_id, fecha, #1/1/1900#)
     End Function
 
     Private Shared Function Dia(fecha As Date) As Date
@@ -41,7 +41,7 @@ Partial Public Class contrato
     ''' <summary>True si el contrato tiene fecha de baja y esta ya llegó a la fecha dada (Nothing = hoy).</summary>
     Public ReadOnly Property vBaja(Optional fecha As Date = Nothing) As Boolean
         Get
-            Return fecha_baja <> Date.MinValue AndAlso fecha_baja.Date <= Dia(fecha)
+            Return fecha_baja > #1/1/1900# AndAlso fecha_baja.Date <= Dia(fecha)
         End Get
     End Property
 
@@ -49,7 +49,7 @@ Partial Public Class contrato
     Public ReadOnly Property vProximoAVencer As Boolean
         Get
             Dim dias As Integer = Val(parametro.GetValor("DIAS AVISO VENCIMIENTO CONTRATO", "0", "Dias antes del vencimiento de un contrato en que se avisa."))
-            Return Not vBaja AndAlso fecha_baja <> Date.MinValue AndAlso fecha_baja.Date <= Dia(Nothing).AddDays(dias)
+            Return Not vBaja AndAlso fecha_baja > #1/1/1900# AndAlso fecha_baja.Date <= Dia(Nothing).AddDays(dias)
         End Get
     End Property
 
@@ -57,7 +57,7 @@ Partial Public Class contrato
     Public ReadOnly Property vCantCuotasHoy(Optional fecha As Date = Nothing) As Integer
         Get
             Dim hasta As Date = Dia(fecha)
-            If fecha_baja <> Date.MinValue AndAlso fecha_baja.Date < hasta Then hasta = fecha_baja.Date
+            If fecha_baja > #1/1/1900# AndAlso fecha_baja.Date < hasta Then hasta = fecha_baja.Date
             If fecha_inicio = Date.MinValue OrElse fecha_inicio.Date > hasta Then Return 0
             Dim meses As Integer = (hasta.Year - fecha_inicio.Year) * 12 + hasta.Month - fecha_inicio.Month
             If hasta.Day < fecha_inicio.Day Then meses -= 1

@@ -23,7 +23,7 @@ Partial Public Class contrato
     Public Property conciliado As Boolean
     Public Property fecha_a_pagar As Integer
     Public Property fecha_baja As Date
-    Public Property fecha_inicio As Date
+    Public Property fecha_inicio As Date = #1/1/1900#
     Public Property forma_de_pago_id As Integer
     Public Property lstContratoEntidad As List(Of contrato_entidad)
         Get
@@ -108,7 +108,7 @@ Partial Public Class contrato
     ''' <summary>Si el contrato está dado de baja (fecha de baja cumplida).</summary>
     Public ReadOnly Property vBaja As Boolean
         Get
-            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= ClsVariablesSesion.Instancia.FechaHoy
+            Return fecha_baja > #1/1/1900# AndAlso fecha_baja <= ClsVariablesSesion.Instancia.FechaHoy
         End Get
     End Property
 
@@ -118,7 +118,7 @@ Partial Public Class contrato
     ''' </summary>
     Public Shared Function FillListByActivos(conn As MySqlConnection, Optional conciliado As Boolean? = Nothing, Optional entidad_id As Integer = 0, Optional sucursal_id As Integer = 0,
                                              Optional desde As Date = Nothing, Optional hasta As Date = Nothing) As List(Of contrato)
-        Return FillListWhere(Of contrato)(conn, "(fecha_baja IS NULL OR fecha_baja > @p0) AND (@p1 < 0 OR conciliado = @p1) AND (@p2 = 0 OR cliente_id = @p2) AND (@p3 = 0 OR sucursal_id = @p3)" &
+        Return FillListWhere(Of contrato)(conn, "(fecha_baja IS NULL OR fecha_baja <= '1900-01-01' OR fecha_baja > @p0) AND (@p1 < 0 OR conciliado = @p1) AND (@p2 = 0 OR cliente_id = @p2) AND (@p3 = 0 OR sucursal_id = @p3)" &
                                           " AND (@p4 IS NULL OR fecha_inicio >= @p4) AND (@p5 IS NULL OR fecha_inicio < @p5) ORDER BY id",
                                           ClsVariablesSesion.Instancia.FechaHoy, If(conciliado.HasValue, If(conciliado.Value, 1, 0), -1), entidad_id, sucursal_id,
                                           desde.Date, If(hasta = Date.MinValue, hasta, hasta.Date.AddDays(1)))
@@ -137,7 +137,7 @@ Partial Public Class contrato
 
     ''' <summary>Los contratos con la baja ya cumplida.</summary>
     Public Shared Function FillListByVencidos(conn As MySqlConnection) As List(Of contrato)
-        Return FillListWhere(Of contrato)(conn, "fecha_baja IS NOT NULL AND fecha_baja < @p0 ORDER BY fecha_baja, id", ClsVariablesSesion.Instancia.FechaHoy)
+        Return FillListWhere(Of contrato)(conn, "fecha_baja > '1900-01-01' AND fecha_baja < @p0 ORDER BY fecha_baja, id", ClsVariablesSesion.Instancia.FechaHoy)
     End Function
 
     ''' <summary>Deja cargados en los contratos sus servicios (leídos juntos). Los demás parámetros no se usan.</summary>

@@ -95,4 +95,42 @@ Public Class ContratosTests
             serv.gettrn.Commit()
         End Try
     End Sub
+
+    ''' <summary>Acepta (Sí) cada diálogo que la acción abre, como lo haría el usuario.</summary>
+    Friend Shared Sub Aceptando(accion As Action)
+        Using aceptar As New Timer With {.Interval = 300}
+            AddHandler aceptar.Tick, Sub()
+                                         For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                             f.DialogResult = DialogResult.Yes
+                                         Next
+                                     End Sub
+            aceptar.Start()
+            accion()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElContratoNuevoDeLaPantallaQuedaVigenteYUnNumeroRepetidoNoSeGuarda()
+        Dim previo = ContratoGuardado()
+        Dim cli As New cliente With {.nombre = "NUEVO", .ApeyNom = "CLIENTE CONTRATO NUEVO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Using frm As New FrmContratoServicio(cli, ClsVariablesSesion.Instancia)
+            frm.Show()
+            Dim servicios = Control(Of ComboBox)(frm, "cbxTipoServicio")
+            servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = ServicioAbono)
+            Control(Of Button)(frm, "btnAgregarServicio").PerformClick()
+            Dim nro = Control(Of TextBox)(frm, "txtNroComprobante")
+            nro.Text = previo.Contrato.numero.Split("-"c).Last
+            Control(Of ComboBox)(frm, "cbxPtoVta").Text = previo.Contrato.numero.Split("-"c).First
+            Aceptando(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick())
+            Assert.Null(frm.Tag)
+
+            nro.Text = "7" & Now.ToString("HHmmss")
+            Aceptando(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick())
+            Dim nuevo = DirectCast(frm.Tag, contrato)
+            Assert.Equal(ClsMain.FechaHoy, nuevo.fecha_inicio.Date)
+            Assert.Contains(contrato.FillListByActivos(ClsVariablesSesion.Instancia.getConn), Function(x) x.id = nuevo.id)
+            Assert.Equal(1000D, Assert.Single(contrato_servicio.FillListByServicio(ServicioAbono, ClsVariablesSesion.Instancia.getConn), Function(x) x.contrato_id = nuevo.id).importe)
+        End Using
+    End Sub
 End Class
