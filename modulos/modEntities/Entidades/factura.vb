@@ -766,11 +766,11 @@ Partial Public Class factura
         End Get
     End Property
 
-    ''' <summary>La siguiente numeración del punto de venta para la letra, el tipo de comprobante y su conciliación.</summary>
+    ''' <summary>La siguiente numeración del punto de venta para la letra, el tipo de comprobante (sin tipo: VENTA) y su conciliación.</summary>
     Public Function ReturnLastNro(sucursal_id As Integer, tipo As String, conciliado As Boolean, pto_vta_id As Integer) As Integer
         Using cmd = Comando("SELECT COALESCE(MAX(CAST(SUBSTRING_INDEX(nro_factura, '-', -1) AS UNSIGNED)), 0) FROM factura " &
                             "WHERE pto_vta_id = @p0 AND tipo = @p1 AND tipo_factura = @p2 AND conciliado = @p3 AND id <> @p4",
-                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {pto_vta_id, tipo, If(tipo_factura, ""), conciliado, id})
+                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {pto_vta_id, tipo, If(String.IsNullOrEmpty(tipo_factura), "VENTA", tipo_factura), conciliado, id})
             Return CInt(cmd.ExecuteScalar) + 1
         End Using
     End Function

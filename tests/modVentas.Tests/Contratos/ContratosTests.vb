@@ -55,13 +55,17 @@ Public Class ContratosTests
         Dim cls = ContratoGuardado(1500D)
         Using frm As New FrmFacturarContratos
             frm.Show()
-            Control(Of TextBox)(frm, "txtNroFact").Text = "1"
             Control(Of Button)(frm, "btnBuscar").PerformClick()
             Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
             Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
             Assert.Equal(cls.Cliente.id, f.entidad_id)
             Assert.Equal(1500D, Assert.Single(f.lst_FacturaLinea).precio)
             Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+
+            Aceptando(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick())
+            Dim guardada = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
+            Assert.Equal(f.nro_factura, guardada.nro_factura)
+            Assert.Equal(1500D, Assert.Single(guardada.lst_FacturaLinea).precio)
         End Using
     End Sub
 
