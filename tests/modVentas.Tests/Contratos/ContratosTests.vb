@@ -137,4 +137,31 @@ Public Class ContratosTests
             Assert.Equal(1000D, Assert.Single(contrato_servicio.FillListByServicio(ServicioAbono, ClsVariablesSesion.Instancia.getConn), Function(x) x.contrato_id = nuevo.id).importe)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ElServicioNuevoSeGuardaYSuCambioDePrecioQuedaEnElHistorial()
+        BaseDatos.AbrirSesion()
+        Dim descripcion = "SERVICIO " & Now.ToString("HHmmssfff")
+        Using frm As New FrmServicios
+            frm.Show()
+            Control(Of ToolStripButton)(frm, "btnNuevo").PerformClick()
+            Control(Of TextBox)(frm, "txtDescripcion").Text = descripcion
+            Dim tipos = Control(Of CheckedListBox)(frm, "clbTipo")
+            tipos.SetItemChecked(tipos.Items.IndexOf("CONTRATO"), True)
+            Control(Of ComboBox)(frm, "cbxAplicable").Text = "CLIENTE"
+            Control(Of TextBox)(frm, "txtImporte").Text = "500"
+            Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+            Dim s = Assert.Single(ClsEnumerados.Instancia.lstServicio, Function(x) x.descripcion = descripcion)
+            Assert.Equal(500D, s.importe)
+            Assert.True(s.vEsTipo("CONTRATO"))
+
+            Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = descripcion
+            Control(Of ToolStripButton)(frm, "btnBuscar").PerformClick()
+            Control(Of ToolStripButton)(frm, "btnModificar").PerformClick()
+            Control(Of TextBox)(frm, "txtImporte").Text = "650"
+            Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+            Assert.Equal(650D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = s.id).importe)
+            Assert.Equal(500D, Assert.Single(servicio_precio_historico.FillListWhere(Of servicio_precio_historico)(Nothing, "servicio_id = @p0", s.id)).importe)
+        End Using
+    End Sub
 End Class
