@@ -226,7 +226,7 @@ Public Class FrmAdmPedidos
 
     Private Sub dgvPedidos_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles dgvPedidos.SelectionChanged
         If dgvPedidos.RowCount > 0 Then
-            If Not dgvPedidos.CurrentRow.DataBoundItem Is Nothing Then
+            If dgvPedidos.CurrentRow IsNot Nothing AndAlso Not dgvPedidos.CurrentRow.DataBoundItem Is Nothing Then
                 Cls.Pedido = CType(dgvPedidos.CurrentRow.DataBoundItem, pedido)
             Else
                 Cls.Pedido = New pedido
@@ -459,7 +459,7 @@ Public Class FrmAdmPedidos
     Public Sub tbcPestanias_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbcPestanias.SelectedIndexChanged
         ' This uses tbpPedidos.Parent rather than tbcPestanias, so it still works if the page
         ' returned by Pestaña is placed in another TabControl.
-        If CType(tbpPedidos.Parent, TabControl).SelectedTab Is tbpPedidos Then
+        If TryCast(tbpPedidos.Parent, TabControl)?.SelectedTab Is tbpPedidos Then
             RefrescarPedidos()
             ColocarHotKeys(True)
         Else

@@ -4,13 +4,13 @@ Imports Xunit
 ''' <summary>Los trabajos de ClsFacturaVta como los llaman las pantallas: factura, nota de crédito, anulación y prefactura.</summary>
 Public Class ClsFacturaVtaTests
 
-    Private Shared Function Existencia(productoId As Integer) As Decimal
+    Friend Shared Function Existencia(productoId As Integer) As Decimal
         Dim pc = TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(Nothing, "producto_id", productoId, "deposito_id", 1).FirstOrDefault
         Return If(pc Is Nothing, 0D, pc.cantidad)
     End Function
 
     ''' <summary>Un producto con 10 unidades en el depósito 1 y un cliente, como los que elige la pantalla de venta.</summary>
-    Private Shared Function NuevaVenta(ByRef prod As producto) As factura
+    Friend Shared Function NuevaVenta(ByRef prod As producto) As factura
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         prod = New producto With {.descripcion = "PRUEBA VENTA", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
@@ -20,14 +20,14 @@ Public Class ClsFacturaVtaTests
         cli.Insert(conn, Nothing)
 
         Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1,
-                                     .usuario_id = 1, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+                                     .usuario_id = 1, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy, .vRealAdic = True}
         fac.lst_FacturaLinea = New List(Of factura_linea) From {
             New factura_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D, .iva = 21D, .deposito_id = 1}}
         fac.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 242D}}
         Return fac
     End Function
 
-    Private Shared Function Facturar(fac As factura) As ClsFacturaVta
+    Friend Shared Function Facturar(fac As factura) As ClsFacturaVta
         Dim cls As New ClsFacturaVta With {.Factura = fac}
         cls.IniciarTrn()
         cls.PersistirFacturaVenta(False)
@@ -57,6 +57,7 @@ Public Class ClsFacturaVtaTests
 
         Dim cls As New ClsFacturaVta
         cls.NotaFromFactura("CREDITO", fac, True)
+        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
         cls.IniciarTrn()
         cls.PersistirNotaCredito()
         cls.gettrn.Commit()
