@@ -18,7 +18,7 @@ Public Class ConveniosTests
         cli.Insert(conn, Nothing)
         If cbu <> "" Then Call New entidad_cuenta With {.entidad_id = cli.id, .cbu = cbu}.Insert(conn, Nothing)
         Dim venc = ClsMain.FechaHoy.AddDays(-5)
-        Call New libro_diario With {.cuenta_id = 4001, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .cuota = 1, .cuotas = 1, .conciliado = True, .reg_real = True}.Insert(conn, Nothing)
+        Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .cuota = 1, .cuotas = 1, .conciliado = True, .reg_real = True}.Insert(conn, Nothing)
         Return cli
     End Function
 

@@ -16,7 +16,7 @@ Public Class DevengamientosTests
             Call New entidad_caracteristica With {.caracteristica_id = 4000, .cliente_id = cli.id, .valor = "SI"}.Insert(conn, Nothing)
         End If
         Dim venc = ClsMain.FechaHoy.AddDays(-40)
-        Call New libro_diario With {.cuenta_id = 4001, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .proceso_id = 900000 + cli.id}.Insert(conn, Nothing)
+        Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .proceso_id = 900000 + cli.id}.Insert(conn, Nothing)
         Return cli
     End Function
 
