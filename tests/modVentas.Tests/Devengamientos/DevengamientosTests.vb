@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports modEntities
 Imports modVentas
 Imports Xunit
@@ -51,5 +52,20 @@ Public Class DevengamientosTests
         Assert.True(cls.Devengamiento.id > 0)
         Dim procesos = devengamiento_proceso.FillListByDevengamientoIds(New List(Of Integer) From {cls.Devengamiento.id}, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal({910001, 910002}, procesos.Select(Function(x) x.proceso_id).OrderBy(Function(x) x).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub LaPantallaListaALosDeudoresYQuitarSacaAlSeleccionado()
+        Dim deudor = DeudorVencido(2000D, True)
+        Using frm As New FrmDevengamientoIntPunitorios
+            frm.Show()
+            ContratosTests.Aceptando(Sub() ContratosTests.Control(Of Button)(frm, "btnBuscar").PerformClick())
+            Dim grilla = ContratosTests.Control(Of DataGridView)(frm, "dgvClientes")
+            Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
+            grilla.ClearSelection()
+            fila.Selected = True
+            ContratosTests.Control(Of ToolStripMenuItem)(frm, "btnQuitar").PerformClick()
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
+        End Using
     End Sub
 End Class
