@@ -159,7 +159,8 @@ Public Class FrmFacturarContratos
     ''' Handles both combos, so changing either recomputes the number.
     ''' </summary>
     Private Sub cbxTipo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbxTipo.SelectedIndexChanged, cbxPtoVta.SelectedIndexChanged
-        If cbxPtoVta.SelectedItem Is Nothing Then Exit Sub
+        ' Load picks the point of sale before the invoice types are listed: there is no type to number yet.
+        If cbxPtoVta.SelectedItem Is Nothing OrElse cbxTipo.Text = "" Then Exit Sub
         With CType(cbxPtoVta.SelectedItem, pto_vta)
             If .vEsFiscal AndAlso .PtoVtaFiscal.pto_vta_id > 0 Then
                 ' Controlar si tiene conexion con la controladora

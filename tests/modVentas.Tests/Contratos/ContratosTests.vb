@@ -55,6 +55,7 @@ Public Class ContratosTests
         Dim cls = ContratoGuardado(1500D)
         Using frm As New FrmFacturarContratos
             frm.Show()
+            Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
             Control(Of Button)(frm, "btnBuscar").PerformClick()
             Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
             Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
