@@ -1,12 +1,9 @@
--- Contratos, devengamiento de intereses punitorios y convenios: las cuentas de la cuenta corriente de clientes,
+-- Contratos, devengamiento de intereses punitorios y convenios: la cuenta corriente de clientes admitida en contratos,
 -- el servicio de abono de contrato, el concepto de interés punitorio, la característica que marca a los clientes
 -- que devengan punitorios y un punto de venta no conciliado para las notas de débito.
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES
-  (4000, 'DEUDORES POR VENTAS', 0, 1, 1, 0),
-  (4001, 'CUENTA CORRIENTE CLIENTES', 4000, 1, 1, 0),
   (4002, 'INTERESES PUNITORIOS', 0, 1, 0, 1),
   (4003, 'ABONOS DE CONTRATOS', 0, 1, 0, 1);
-UPDATE forma_pago SET cuenta_id = 4001 WHERE id = 2 AND (cuenta_id IS NULL OR cuenta_id = 0);
 UPDATE forma_pago SET adicionales = IF(adicionales IS NULL OR adicionales = '', 'comprobante=CONTRATO', CONCAT(adicionales, ',comprobante=CONTRATO')) WHERE id = 2;
 INSERT INTO forma_pago_sucursal (id, forma_pago_id, sucursal_id) VALUES (4000, 2, 1);
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
