@@ -66,6 +66,10 @@ Public Class DevengamientosTests
             fila.Selected = True
             ContratosTests.Control(Of ToolStripMenuItem)(frm, "btnQuitar").PerformClick()
             Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
+
+            GetType(FrmDevengamientoIntPunitorios).GetMethod("pbxInfoDevengamiento_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Dim ayuda = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = "Ayuda")
+            ayuda.Close()
         End Using
     End Sub
 End Class
