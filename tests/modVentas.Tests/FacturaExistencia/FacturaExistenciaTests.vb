@@ -64,4 +64,26 @@ Public Class FacturaExistenciaTests
         Assert.Equal(cls.Factura.v_TotalFactura, guardada.vTotalPagos)
         frm.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub PresupuestarAUnClienteGuardaElPresupuestoConSusLineas()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "PRESUPUESTO", .ApeyNom = "CLIENTE PRESUPUESTADO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As FrmFacturaExistencia = Nothing
+        Respondiendo(Sub()
+                         frm = New FrmFacturaExistencia(cli, False, "PRESUPUESTO")
+                         frm.Show()
+                     End Sub)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        LineaDeProducto(cls.Factura, 80D)
+
+        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+        Dim guardado As New presupuesto
+        Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(cli.id, guardado.entidad_id)
+        Assert.Equal(2D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
+        frm.Dispose()
+    End Sub
 End Class
