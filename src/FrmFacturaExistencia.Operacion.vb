@@ -143,7 +143,7 @@ Partial Public Class FrmFacturaExistencia
         Try
             If Cls.Factura.conciliado AndAlso tipoComprobanteSeleccionado <> "PRESUPUESTO" Then
                 cbxTipo.DataSource = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva,
-                                                              Cls.Factura.Entidad.iva, False,
+                                                              Cls.Factura.Entidad.iva, Cls.Factura.tipo_factura = "VENTA",
                                                               False, True, True, True)
             Else
                 cbxTipo.DataSource = Nothing

@@ -122,7 +122,7 @@ Partial Public Class FrmVentaAgilProdCant
     End Sub
 
     Private Sub CargarTipos()
-        cbxTipo.DataSource = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva, Cls.Factura.Entidad.iva, False, False, True, True, True)
+        cbxTipo.DataSource = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva, Cls.Factura.Entidad.iva, True, False, True, True, True)
         ' Final consumers take type B when it is offered.
         If cbxTipo.Items.Contains("B") AndAlso Cls.Factura.Entidad.condicion_iva_id <> condicion_iva.CondicionIVAResponsableInscripto Then cbxTipo.SelectedItem = "B"
     End Sub

@@ -790,13 +790,14 @@ Partial Public Class factura
     ''' <summary>
     ''' Las letras de comprobante que corresponden: un punto de venta no conciliado emite X; un emisor no inscripto, C;
     ''' un inscripto, A a un cliente inscripto (o monotributista) y B a los demás (T por impresora fiscal).
+    ''' Con exportacion (una factura, no una nota), un cliente del exterior lleva E.
     ''' </summary>
     Public Shared Function getTipoDeFactura(condicionEmpresa As String, condicionCliente As String, exportacion As Boolean, esImpresoraFiscal As Boolean,
                                             incluirB As Boolean, conciliado As Boolean, Optional incluirM As Boolean = False) As List(Of String)
         Dim emp = If(condicionEmpresa, "").ToUpper
         Dim cli = If(condicionCliente, "").ToUpper
         If Not conciliado Then Return New List(Of String) From {"X"}
-        If exportacion Then Return New List(Of String) From {"E"}
+        If exportacion AndAlso cli.Contains("EXTERIOR") Then Return New List(Of String) From {"E"}
         If Not emp.Contains("INSCRIPTO") Then Return New List(Of String) From {"C"}
         Dim r As New List(Of String)
         If cli.Contains("INSCRIPTO") OrElse cli.Contains("MONOTRIBUT") Then
