@@ -705,7 +705,7 @@ Partial Public Class FrmFacturaClienteCantidad
             Select Case Cls.Factura.tipo_factura
                 Case "NOTA DE CREDITO" : Cls.PersistirNotaCreditoCantidad()
                 Case "NOTA DE DEBITO" : Cls.PersistirNotaDebitoCantidad()
-                Case Else : Cls.PersistirFacturaVentaCantidad(FacturarOrden OrElse Not NoHacerOE AndAlso Cls.Prefactura.id = 0, False)
+                Case Else : Cls.PersistirFacturaVentaCantidad(FacturarOrden OrElse Not NoHacerOE AndAlso Cls.Prefactura.id > 0, False)
             End Select
             Cls.gettrn.Commit()
             ok = True

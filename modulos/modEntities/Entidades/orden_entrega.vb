@@ -45,7 +45,7 @@ Partial Public Class orden_entrega
             SetCache(value)
         End Set
     End Property
-    Public Property nro_factura As Integer
+    Public Property nro_factura As String
     Public Property nro_orden As String
     Public Property observacion As String
     Public Property retira_orden As String
