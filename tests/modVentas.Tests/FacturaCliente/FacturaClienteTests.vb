@@ -40,6 +40,34 @@ Public Class FacturaClienteTests
     End Sub
 
     <Fact>
+    Public Sub FacturarAlClienteGuardaLaFacturaConSuNumero()
+        BaseDatos.AbrirSesion()
+        Dim cli = Cliente()
+        Dim frm As New FrmFacturaCliente(cli, True)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        AgregarLinea(cls.Factura, 25D)
+        Pagar(cls.Factura)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+
+        Dim guardar = Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)
+        FacturaExistenciaTests.Respondiendo(guardar)
+        Assert.Equal(0, cls.Factura.id)
+        Assert.StartsWith("Verifique que el cliente tenga cargado el CUIT", CType(Campo(frm, "erpError"), ErrorProvider).GetError(Campo(frm, "chkConsumidorFinal")))
+
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+        ' Guardada la factura, la descripción de compra va a la impresora: sin impresora instalada, Mono lo rechaza.
+        Dim avisos As List(Of String) = Nothing
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(guardar))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Assert.True(cls.Factura.id > 0)
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.StartsWith(Campo(frm, "cbxPtoVta").Text & "-", guardada.nro_factura)
+    End Sub
+
+    <Fact>
     Public Sub FacturarPorCantidadesSoloConLaDiferenciaEnCero()
         BaseDatos.AbrirSesion()
         Dim cli = Cliente()
