@@ -6,3 +6,7 @@ INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES (2000, 'CONSUMID
 INSERT INTO cliente (id, AyNCliente) VALUES (2000, 'CONSUMIDOR FINAL');
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('ID CLIENTE CONSUMIDOR FINAL', '2000', 'ID del cliente CONSUMIDOR FINAL.', 0, 0, 'VENTA');
+-- Un rubro del acceso rápido de la venta rápida, con un producto con precio y existencia.
+INSERT INTO rubro (id, descripcion, orden, adicionales) VALUES (2000, 'BEBIDAS', 1, 'acceso_rapido=1');
+INSERT INTO producto (id, cod_bar, descripcion, rubro_id, precio_vta) VALUES (2000, '7790000002000', 'AGUA MINERAL 500 ML', 2000, 150);
+INSERT INTO producto_cantidad (id, producto_id, deposito_id, cantidad) VALUES (2000, 2000, 1, 1000);

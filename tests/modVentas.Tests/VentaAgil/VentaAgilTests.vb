@@ -89,4 +89,18 @@ Public Class VentaAgilTests
         End Using
         Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
     End Sub
+
+    <Fact>
+    Public Sub ElAccesoRapidoAgregaElProductoDelRubro()
+        BaseDatos.AbrirSesion()
+        Using frm = Pantalla()
+            Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
+            Dim acceso = Sub(c As Control) Llamar(frm, "Acceso_Click", c, EventArgs.Empty)
+            acceso(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
+            acceso(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
+            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Assert.Equal(2000, fl.producto_id)
+            Assert.Equal(150D, fl.precio)
+        End Using
+    End Sub
 End Class
