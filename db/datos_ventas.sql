@@ -10,3 +10,6 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 INSERT INTO rubro (id, descripcion, orden, adicionales) VALUES (2000, 'BEBIDAS', 1, 'acceso_rapido=1');
 INSERT INTO producto (id, cod_bar, descripcion, rubro_id, precio_vta) VALUES (2000, '7790000002000', 'AGUA MINERAL 500 ML', 2000, 150);
 INSERT INTO producto_cantidad (id, producto_id, deposito_id, cantidad) VALUES (2000, 2000, 1, 1000);
+-- Un punto de venta interno (no conciliado) para prefacturas, presupuestos y ventas de prueba.
+INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
+  (2000, 1, 2, 'PUNTO DE VENTA 2 INTERNO', 0, 0, 2, 'COMPROBANTE=PREFACTURA|PRESUPUESTO|FACTURA');

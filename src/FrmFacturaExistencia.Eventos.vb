@@ -213,7 +213,7 @@ Partial Public Class FrmFacturaExistencia
     End Sub
 
     Private Sub cbxCondicionVenta_Validating(sender As Object, e As CancelEventArgs) Handles cbxCondicionVenta.Validating
-        ValidarCombo(cbxCondicionVenta, cbxCondicionVenta.Visible, "Debe indicar la condición de venta", e)
+        ValidarCombo(cbxCondicionVenta, cbxCondicionVenta.Visible AndAlso cbxCondicionVenta.Items.Count > 0, "Debe indicar la condición de venta", e)
     End Sub
 
     Private Sub cbxSucursalCliente_Validating(sender As Object, e As CancelEventArgs) Handles cbxSucursalCliente.Validating

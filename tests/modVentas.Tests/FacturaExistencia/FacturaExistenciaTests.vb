@@ -15,6 +15,8 @@ Public Class FacturaExistenciaTests
     ''' <summary>Ejecuta la acción respondiendo Sí a cada diálogo que abre; devuelve los textos de los avisos.</summary>
     Friend Shared Function Respondiendo(accion As Action) As List(Of String)
         Dim avisos As New List(Of String)
+        ' Sin la ventana principal (la de otra prueba ya se cerró), los diálogos se abren sueltos.
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
@@ -84,6 +86,28 @@ Public Class FacturaExistenciaTests
         Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardado.entidad_id)
         Assert.Equal(2D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LaPrefacturaCobradaSeGuardaConSusLineas()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "PREFACTURA", .ApeyNom = "CLIENTE PREFACTURADO", .iva = "CONSUMIDOR FINAL", .cuil = "20-12345678-6"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False)
+        Respondiendo(Sub() frm.Show())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        LineaDeProducto(cls.Factura, 60D)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+
+        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Assert.True(cls.Prefactura.id > 0, String.Join(" | ", avisos))
+        Dim guardada As New prefactura
+        Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.Equal(2D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
         frm.Dispose()
     End Sub
 End Class
