@@ -91,6 +91,25 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
+    Public Sub LaVentaDePruebaSeGuardaSinConciliarEnElPuntoDeVentaInterno()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(30D, 4D)
+        Using frm = Pantalla()
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 30D, .Factura = cls.Factura})
+            cls.IniciarTrn()
+            Llamar(cls, "PersistirFacturaVentaPrueba")
+            cls.gettrn.Commit()
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+            Assert.False(guardada.conciliado)
+            Assert.False(guardada.Pto_vta.conciliado)
+        End Using
+        Assert.Equal(3D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+    End Sub
+
+    <Fact>
     Public Sub ElAccesoRapidoAgregaElProductoDelRubro()
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
