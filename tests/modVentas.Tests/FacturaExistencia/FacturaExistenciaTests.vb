@@ -110,4 +110,19 @@ Public Class FacturaExistenciaTests
         Assert.Equal(2D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
         frm.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub LasUtilidadesAgrupanLasLineasDelMismoProducto()
+        BaseDatos.AbrirSesion()
+        Dim fac As New factura
+        Dim fl = LineaDeProducto(fac, 50D)
+        fac.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = fac, .Producto = fl.Producto, .producto_id = fl.producto_id,
+                                                         .descripcion = fl.descripcion, .cod_bar = fl.cod_bar, .cantidad = 1, .precio = 50D})
+        Using frm As New FrmUtilidadesPresupuesto(fac.lst_FacturaLinea)
+            frm.Show()
+            Dim fila = Assert.Single(CType(Campo(frm, "dgvLineas"), DataGridView).Rows.Cast(Of DataGridViewRow))
+            Assert.Equal(3D, CType(fila.DataBoundItem, ClsUtilidades.utilidades_presupuesto).cant)
+            Assert.Contains("150", CType(Campo(frm, "lblUtilidad"), Label).Text)
+        End Using
+    End Sub
 End Class
