@@ -21,7 +21,14 @@ Public Class FacturaExistenciaTests
             AddHandler t.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
                                        avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
-                                       f.DialogResult = DialogResult.Yes
+                                       If f.GetType.Name = "FrmIngresar" Then
+                                           ' Lo que se pide (un motivo) se contesta con un texto.
+                                           Dim txt As TextBox = Campo(f, "txtDato")
+                                           If txt.Text = "" Then txt.Text = "PRUEBA"
+                                           CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                       Else
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
                                    Next
                                End Sub
             t.Start()

@@ -110,6 +110,20 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
+    Public Sub AnularLaUltimaVentaLaMarcaAnulada()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(40D, 6D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Guardar(frm, 100D)
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(cls, "AnularUltimaFactura"))
+            Dim ultima As factura = Llamar(cls, "getUltimaFactura")
+            Assert.True(ultima.anulado > 0, String.Join(" | ", avisos))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ElAccesoRapidoAgregaElProductoDelRubro()
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
