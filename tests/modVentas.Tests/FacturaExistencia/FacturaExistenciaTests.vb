@@ -15,11 +15,20 @@ Public Class FacturaExistenciaTests
     ''' <summary>Ejecuta la acción respondiendo Sí a cada diálogo que abre; devuelve los textos de los avisos.</summary>
     Friend Shared Function Respondiendo(accion As Action) As List(Of String)
         Dim avisos As New List(Of String)
+        ' Sin la ventana principal (la de otra prueba ya se cerró), los diálogos se abren sueltos.
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
                                        avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
-                                       f.DialogResult = DialogResult.Yes
+                                       If f.GetType.Name = "FrmIngresar" Then
+                                           ' Lo que se pide (un motivo) se contesta con un texto.
+                                           Dim txt As TextBox = Campo(f, "txtDato")
+                                           If txt.Text = "" Then txt.Text = "PRUEBA"
+                                           CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                       Else
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
                                    Next
                                End Sub
             t.Start()
@@ -63,5 +72,64 @@ Public Class FacturaExistenciaTests
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cls.Factura.v_TotalFactura, guardada.vTotalPagos)
         frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub PresupuestarAUnClienteGuardaElPresupuestoConSusLineas()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "PRESUPUESTO", .ApeyNom = "CLIENTE PRESUPUESTADO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As FrmFacturaExistencia = Nothing
+        Respondiendo(Sub()
+                         frm = New FrmFacturaExistencia(cli, False, "PRESUPUESTO")
+                         frm.Show()
+                     End Sub)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        LineaDeProducto(cls.Factura, 80D)
+
+        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+        Dim guardado As New presupuesto
+        Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(cli.id, guardado.entidad_id)
+        Assert.Equal(2D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LaPrefacturaCobradaSeGuardaConSusLineas()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "PREFACTURA", .ApeyNom = "CLIENTE PREFACTURADO", .iva = "CONSUMIDOR FINAL", .cuil = "20-12345678-6"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False)
+        Respondiendo(Sub() frm.Show())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        LineaDeProducto(cls.Factura, 60D)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+
+        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Assert.True(cls.Prefactura.id > 0, String.Join(" | ", avisos))
+        Dim guardada As New prefactura
+        Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.Equal(2D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LasUtilidadesAgrupanLasLineasDelMismoProducto()
+        BaseDatos.AbrirSesion()
+        Dim fac As New factura
+        Dim fl = LineaDeProducto(fac, 50D)
+        fac.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = fac, .Producto = fl.Producto, .producto_id = fl.producto_id,
+                                                         .descripcion = fl.descripcion, .cod_bar = fl.cod_bar, .cantidad = 1, .precio = 50D})
+        Using frm As New FrmUtilidadesPresupuesto(fac.lst_FacturaLinea)
+            frm.Show()
+            Dim fila = Assert.Single(CType(Campo(frm, "dgvLineas"), DataGridView).Rows.Cast(Of DataGridViewRow))
+            Assert.Equal(3D, CType(fila.DataBoundItem, ClsUtilidades.utilidades_presupuesto).cant)
+            Assert.Contains("150", CType(Campo(frm, "lblUtilidad"), Label).Text)
+        End Using
     End Sub
 End Class

@@ -89,4 +89,51 @@ Public Class VentaAgilTests
         End Using
         Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
     End Sub
+
+    <Fact>
+    Public Sub LaVentaDePruebaSeGuardaSinConciliarEnElPuntoDeVentaInterno()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(30D, 4D)
+        Using frm = Pantalla()
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 30D, .Factura = cls.Factura})
+            cls.IniciarTrn()
+            Llamar(cls, "PersistirFacturaVentaPrueba")
+            cls.gettrn.Commit()
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+            Assert.False(guardada.conciliado)
+            Assert.False(guardada.Pto_vta.conciliado)
+        End Using
+        Assert.Equal(3D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+    End Sub
+
+    <Fact>
+    Public Sub AnularLaUltimaVentaLaMarcaAnulada()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(40D, 6D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Guardar(frm, 100D)
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(cls, "AnularUltimaFactura"))
+            Dim ultima As factura = Llamar(cls, "getUltimaFactura")
+            Assert.True(ultima.anulado > 0, String.Join(" | ", avisos))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElAccesoRapidoAgregaElProductoDelRubro()
+        BaseDatos.AbrirSesion()
+        Using frm = Pantalla()
+            Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
+            Dim acceso = Sub(c As Control) Llamar(frm, "Acceso_Click", c, EventArgs.Empty)
+            acceso(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
+            acceso(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
+            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Assert.Equal(2000, fl.producto_id)
+            Assert.Equal(150D, fl.precio)
+        End Using
+    End Sub
 End Class
