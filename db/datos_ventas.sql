@@ -3,6 +3,13 @@ INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, signo, id
   (2000, 'EFECTIVO ($) VUELTO', 'FACTURA', 'vuelto', 1, 20, -1, 1, 'NO');
 -- El cliente CONSUMIDOR FINAL con el que empiezan las ventas sin cliente.
 INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES (2000, 'CONSUMIDOR FINAL', '', 'CONSUMIDOR FINAL', 'CONSUMIDOR FINAL');
-INSERT INTO cliente (id, AyNCliente) VALUES (2000, 'CONSUMIDOR FINAL');
+INSERT INTO cliente (id) VALUES (2000);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('ID CLIENTE CONSUMIDOR FINAL', '2000', 'ID del cliente CONSUMIDOR FINAL.', 0, 0, 'VENTA');
+-- Un rubro del acceso rápido de la venta rápida, con un producto con precio y existencia.
+INSERT INTO rubro (id, descripcion, orden, adicionales) VALUES (2000, 'BEBIDAS', 1, 'acceso_rapido=1');
+INSERT INTO producto (id, cod_bar, descripcion, rubro_id, precio_vta) VALUES (2000, '7790000002000', 'AGUA MINERAL 500 ML', 2000, 150);
+INSERT INTO producto_cantidad (id, producto_id, deposito_id, cantidad) VALUES (2000, 2000, 1, 1000);
+-- Un punto de venta interno (no conciliado) para prefacturas, presupuestos y ventas de prueba.
+INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
+  (2000, 1, 2, 'PUNTO DE VENTA 2 INTERNO', 0, 0, 2, 'COMPROBANTE=PREFACTURA|PRESUPUESTO|FACTURA');

@@ -51,6 +51,26 @@ Public Class ContratosTests
     End Sub
 
     <Fact>
+    Public Sub FacturarContratosArmaUnaFacturaPorContratoConSusServicios()
+        Dim cls = ContratoGuardado(1500D)
+        Using frm As New FrmFacturarContratos
+            frm.Show()
+            Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+            Control(Of Button)(frm, "btnBuscar").PerformClick()
+            Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
+            Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
+            Assert.Equal(cls.Cliente.id, f.entidad_id)
+            Assert.Equal(1500D, Assert.Single(f.lst_FacturaLinea).precio)
+            Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+
+            Aceptando(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick())
+            Dim guardada = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
+            Assert.Equal(f.nro_factura, guardada.nro_factura)
+            Assert.Equal(1500D, Assert.Single(guardada.lst_FacturaLinea).precio)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ElVendedorDelClienteEsElUsuarioConElRolVendedor()
         Dim cus As New cliente_usuario_sucursal
         Assert.False(cus.get_vTienePermisoRol("VENDEDOR"))
@@ -79,5 +99,70 @@ Public Class ContratosTests
             serv.PersistirServicio()
             serv.gettrn.Commit()
         End Try
+    End Sub
+
+    ''' <summary>Acepta (Sí) cada diálogo que la acción abre, como lo haría el usuario.</summary>
+    Friend Shared Sub Aceptando(accion As Action)
+        Using aceptar As New Timer With {.Interval = 300}
+            AddHandler aceptar.Tick, Sub()
+                                         For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                             f.DialogResult = DialogResult.Yes
+                                         Next
+                                     End Sub
+            aceptar.Start()
+            accion()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElContratoNuevoDeLaPantallaQuedaVigenteYUnNumeroRepetidoNoSeGuarda()
+        Dim previo = ContratoGuardado()
+        Dim cli As New cliente With {.nombre = "NUEVO", .ApeyNom = "CLIENTE CONTRATO NUEVO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Using frm As New FrmContratoServicio(cli, ClsVariablesSesion.Instancia)
+            frm.Show()
+            Dim servicios = Control(Of ComboBox)(frm, "cbxTipoServicio")
+            servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = ServicioAbono)
+            Control(Of Button)(frm, "btnAgregarServicio").PerformClick()
+            Dim nro = Control(Of TextBox)(frm, "txtNroComprobante")
+            nro.Text = previo.Contrato.numero.Split("-"c).Last
+            Control(Of ComboBox)(frm, "cbxPtoVta").Text = previo.Contrato.numero.Split("-"c).First
+            Aceptando(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick())
+            Assert.Null(frm.Tag)
+
+            nro.Text = "7" & Now.ToString("HHmmss")
+            Aceptando(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick())
+            Dim nuevo = DirectCast(frm.Tag, contrato)
+            Assert.Equal(ClsMain.FechaHoy, nuevo.fecha_inicio.Date)
+            Assert.Contains(contrato.FillListByActivos(ClsVariablesSesion.Instancia.getConn), Function(x) x.id = nuevo.id)
+            Assert.Equal(1000D, Assert.Single(contrato_servicio.FillListByServicio(ServicioAbono, ClsVariablesSesion.Instancia.getConn), Function(x) x.contrato_id = nuevo.id).importe)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElServicioNuevoSeGuardaYSuCambioDePrecioQuedaEnElHistorial()
+        BaseDatos.AbrirSesion()
+        Dim descripcion = "SERVICIO " & Now.ToString("HHmmssfff")
+        Using frm As New FrmServicios
+            frm.Show()
+            Control(Of ToolStripButton)(frm, "btnNuevo").PerformClick()
+            Control(Of TextBox)(frm, "txtDescripcion").Text = descripcion
+            Dim tipos = Control(Of CheckedListBox)(frm, "clbTipo")
+            tipos.SetItemChecked(tipos.Items.IndexOf("CONTRATO"), True)
+            Control(Of ComboBox)(frm, "cbxAplicable").Text = "CLIENTE"
+            Control(Of TextBox)(frm, "txtImporte").Text = "500"
+            Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+            Dim s = Assert.Single(ClsEnumerados.Instancia.lstServicio, Function(x) x.descripcion = descripcion)
+            Assert.Equal(500D, s.importe)
+            Assert.True(s.vEsTipo("CONTRATO"))
+
+            Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = descripcion
+            Control(Of ToolStripButton)(frm, "btnBuscar").PerformClick()
+            Control(Of ToolStripButton)(frm, "btnModificar").PerformClick()
+            Control(Of TextBox)(frm, "txtImporte").Text = "650"
+            Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+            Assert.Equal(650D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = s.id).importe)
+            Assert.Equal(500D, Assert.Single(servicio_precio_historico.FillListWhere(Of servicio_precio_historico)(Nothing, "servicio_id = @p0", s.id)).importe)
+        End Using
     End Sub
 End Class

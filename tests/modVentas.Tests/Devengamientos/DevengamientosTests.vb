@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports modEntities
 Imports modVentas
 Imports Xunit
@@ -16,7 +17,7 @@ Public Class DevengamientosTests
             Call New entidad_caracteristica With {.caracteristica_id = 4000, .cliente_id = cli.id, .valor = "SI"}.Insert(conn, Nothing)
         End If
         Dim venc = ClsMain.FechaHoy.AddDays(-40)
-        Call New libro_diario With {.cuenta_id = 4001, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .proceso_id = 900000 + cli.id}.Insert(conn, Nothing)
+        Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .proceso_id = 900000 + cli.id}.Insert(conn, Nothing)
         Return cli
     End Function
 
@@ -28,5 +29,24 @@ Public Class DevengamientosTests
         Assert.True(cls.Devengamiento.id > 0)
         Dim procesos = devengamiento_proceso.FillListByDevengamientoIds(New List(Of Integer) From {cls.Devengamiento.id}, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal({910001, 910002}, procesos.Select(Function(x) x.proceso_id).OrderBy(Function(x) x).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub LaPantallaListaALosDeudoresYQuitarSacaAlSeleccionado()
+        Dim deudor = DeudorVencido(2000D, True)
+        Using frm As New FrmDevengamientoIntPunitorios
+            frm.Show()
+            ContratosTests.Aceptando(Sub() ContratosTests.Control(Of Button)(frm, "btnBuscar").PerformClick())
+            Dim grilla = ContratosTests.Control(Of DataGridView)(frm, "dgvClientes")
+            Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
+            grilla.ClearSelection()
+            fila.Selected = True
+            ContratosTests.Control(Of ToolStripMenuItem)(frm, "btnQuitar").PerformClick()
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
+
+            GetType(FrmDevengamientoIntPunitorios).GetMethod("pbxInfoDevengamiento_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Dim ayuda = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = "Ayuda")
+            ayuda.Close()
+        End Using
     End Sub
 End Class

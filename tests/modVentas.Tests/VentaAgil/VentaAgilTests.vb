@@ -44,4 +44,96 @@ Public Class VentaAgilTests
         cls.gettrn.Commit()
     End Sub
 
+    <Fact>
+    Public Sub VenderPorCodigoConCantidadYCambioGuardaYDescuentaStock()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(100D, 10D)
+        Using frm = Pantalla()
+            Assert.False(String.IsNullOrEmpty(CType(Campo(frm, "txtNro"), TextBox).Text))
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
+            Assert.Equal(2D, fl.cantidad)
+            Guardar(frm, 500D)
+
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+            Assert.Equal(-(500D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
+            Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaDevolucionDeLaUltimaVentaReingresaElStock()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(50D, 5D)
+        Dim venta As factura
+        Using frm = Pantalla()
+            frm.GetType.GetField("cantidadMultiplicar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, 3D)
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Guardar(frm, 1000D)
+            venta = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
+        End Using
+        Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+
+        Using frm As New FrmVentaAgilProdCant(venta)
+            frm.Show()
+            Application.DoEvents()
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Assert.Equal(3D, Assert.Single(cls.Factura.lst_FacturaLinea).cantidad)
+            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura, .Factura = cls.Factura})
+            cls.IniciarTrn()
+            Llamar(cls, "PersistirFacturaVenta", Campo(frm, "cbxTipo").Text, Campo(frm, "cbxPtoVta").SelectedItem, "")
+            cls.gettrn.Commit()
+        End Using
+        Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+    End Sub
+
+    <Fact>
+    Public Sub LaVentaDePruebaSeGuardaSinConciliarEnElPuntoDeVentaInterno()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(30D, 4D)
+        Using frm = Pantalla()
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 30D, .Factura = cls.Factura})
+            cls.IniciarTrn()
+            Llamar(cls, "PersistirFacturaVentaPrueba")
+            cls.gettrn.Commit()
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
+            Assert.False(guardada.conciliado)
+            Assert.False(guardada.Pto_vta.conciliado)
+        End Using
+        Assert.Equal(3D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+    End Sub
+
+    <Fact>
+    Public Sub AnularLaUltimaVentaLaMarcaAnulada()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(40D, 6D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Guardar(frm, 100D)
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(cls, "AnularUltimaFactura"))
+            Dim ultima As factura = Llamar(cls, "getUltimaFactura")
+            Assert.True(ultima.anulado > 0, String.Join(" | ", avisos))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElAccesoRapidoAgregaElProductoDelRubro()
+        BaseDatos.AbrirSesion()
+        Using frm = Pantalla()
+            Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
+            Dim acceso = Sub(c As Control) Llamar(frm, "Acceso_Click", c, EventArgs.Empty)
+            acceso(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
+            acceso(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
+            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Assert.Equal(2000, fl.producto_id)
+            Assert.Equal(150D, fl.precio)
+        End Using
+    End Sub
 End Class
