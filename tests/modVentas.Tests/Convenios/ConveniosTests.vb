@@ -23,6 +23,44 @@ Public Class ConveniosTests
     End Function
 
     <Fact>
+    Public Sub ElArchivoDeDebitoLlevaALosAsociadosConCuentaDelBancoYMarcaAlQueNoLaTiene()
+        Dim conCuenta = Asociado(800D, "3110001211000012345678")
+        Dim sinCuenta = Asociado(500D, "")
+        Dim cls As New ClConvenios
+        Dim socios = cls.BuscarSociosConDeuda(ClsMain.FechaHoy, "NBCH")
+        Dim ok = Assert.Single(socios, Function(s) s.Entidad.id = conCuenta.id)
+        Assert.False(ok.hasError)
+        Assert.Equal(800D, ok.importe)
+        Dim mal = Assert.Single(socios, Function(s) s.Entidad.id = sinCuenta.id)
+        Assert.True(mal.hasError)
+        Assert.Equal("El asociado no posee cuenta NBCH.", mal.detalle)
+
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "DD" & Now.Ticks & ".TXT")
+        Dim lineas As Integer
+        Using aceptar As New Timer With {.Interval = 300}
+            AddHandler aceptar.Tick, Sub()
+                                         For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                             ' El diálogo de guardar: el archivo en la carpeta temporal; el aviso final se acepta.
+                                             Dim hijos = f.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control).Concat({c})).ToList
+                                             Dim nombre = hijos.OfType(Of ComboBox).FirstOrDefault(Function(c) c.Text.EndsWith(".TXT"))
+                                             If nombre Is Nothing Then f.DialogResult = DialogResult.OK : Continue For
+                                             nombre.Text = archivo
+                                             hijos.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+                                         Next
+                                     End Sub
+            aceptar.Start()
+            lineas = cls.ArchNBCHDD(ClsMain.FechaHoy, New List(Of ClConvenios.ConvenioSocio) From {ok, mal})
+        End Using
+        Assert.Equal(1, lineas)
+        Dim texto = IO.File.ReadAllLines(archivo)
+        Assert.Equal(3, texto.Length)
+        Assert.StartsWith("2000001", texto(1))
+        Assert.Contains("3110001211000012345678", texto(1))
+        Assert.StartsWith("3000001000000080000", texto(2))
+        IO.File.Delete(archivo)
+    End Sub
+
+    <Fact>
     Public Sub LaRespuestaDelBancoCancelaLaDeudaYElExcedenteQuedaAFavor()
         Dim socio = Asociado(800D, "3110001211000012345678")
         Dim cls As New ClConvenios

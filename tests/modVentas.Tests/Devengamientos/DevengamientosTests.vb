@@ -22,6 +22,29 @@ Public Class DevengamientosTests
     End Function
 
     <Fact>
+    Public Sub LasNotasDeDebitoCobranElInteresYElClienteYaDevengadoNoSeVuelveABuscar()
+        Dim deudor = DeudorVencido(10000D, True)
+        Dim sinCaracteristica = DeudorVencido(5000D, False)
+        Dim hoy = ClsMain.FechaHoy
+        Dim cls As New ClsDevengamientosPunitorios
+        Dim encontrados = cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, cls.getClientesDevengados(hoy).Select(Function(x) x.id).ToList)
+        Assert.DoesNotContain(encontrados, Function(x) x.entidad_id = sinCaracteristica.id)
+        cls.lstLibroDiario = encontrados.FindAll(Function(x) x.entidad_id = deudor.id)
+        Assert.Equal(10000D, Assert.Single(cls.lstLibroDiario).v_ImportePeso)
+
+        Dim concepto = ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = 4001)
+        Dim ptoVta = ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(x) x.id = 4000)
+        cls.GenerarNDebitoDevengamiento(hoy, concepto, ptoVta, True)
+
+        Dim nd = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", deudor.id))
+        Assert.Equal("NOTA DE DEBITO", nd.tipo_factura)
+        Assert.Equal(300D, Assert.Single(nd.lst_FacturaLinea).precio)
+        Dim yaDevengados = cls.getClientesDevengados(hoy).Select(Function(x) x.id).ToList
+        Assert.Contains(deudor.id, yaDevengados)
+        Assert.DoesNotContain(cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, yaDevengados), Function(x) x.entidad_id = deudor.id)
+    End Sub
+
+    <Fact>
     Public Sub ElDevengamientoGuardaSusProcesos()
         BaseDatos.AbrirSesion()
         Dim cls As New ClsDevengamientos
