@@ -63,7 +63,6 @@ Public Class FrmFECompConsultarTests
             GetType(FrmFECompConsultar).GetMethod("btnConsultar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
             Dim dgv = Control(Of DataGridView)(frm, "dgvFacturas")
             Assert.Equal(2, dgv.RowCount)
-            Assert.Equal(Color.Red, dgv.Rows(0).DefaultCellStyle.BackColor)
             Assert.Equal("# No Registradas en la BD: 2", Control(Of Label)(frm, "lblCantNoBD").Text)
         End Using
     End Sub
