@@ -27,10 +27,12 @@ Public Class ClsFacturaElectronica
         lstFe = New List(Of FECompConsResponse)
         Dim fe As New ClsFiscalElectronica
         Dim nroPtoVta = CInt(Val(ptoVta.vNro))
+        ' La letra del tipo de ARCA (1-5 A, 6-10 B, 11-13 C; los de crédito 201-213 igual): el número solo no basta.
+        Dim letra = If(codigoComprobante Mod 200 <= 5, "A", If(codigoComprobante Mod 200 <= 10, "B", "C"))
         For Each nro In nros
             Dim r = fe.Consultar(nroPtoVta, codigoComprobante, nro)
             If r Is Nothing Then Continue For
-            r.Factura = factura.FillListByComprobantes(New List(Of String) From {r.v_CbteDesde}, getConn, 0, "").FirstOrDefault
+            r.Factura = factura.FillListByComprobantes(New List(Of String) From {r.v_CbteDesde}, getConn, 0, "").FirstOrDefault(Function(x) x.tipo = letra)
             r.vClientes = If(r.Factura Is Nothing, r.DocNro.ToString, r.Factura.Cliente.AyN)
             lstFe.Add(r)
         Next

@@ -11,7 +11,7 @@ Public Class ArcaTests
     Private ReadOnly datos As String = IO.Path.GetTempFileName
 
     Public Sub New()
-        Dim dir = AppDomain.CurrentDomain.BaseDirectory
+        Dim dir = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location)
         Dim exe As String = Nothing
         While dir IsNot Nothing AndAlso exe Is Nothing
             Dim c = IO.Path.Combine(dir, "stubs", "arca", "bin", "Debug", "net48", "arca.exe")
