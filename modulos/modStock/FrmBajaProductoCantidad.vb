@@ -22,24 +22,7 @@ Public Class FrmBajaProductoCantidad
         _gastoTipo = If(gastoTipo, New gasto_tipo)
         _lotes = If(lstLotes, New List(Of producto_lote))
         Text = "Baja de stock" & If(oficial, "", " (prueba)") & If(_gastoTipo.id > 0, " - " & _gastoTipo.descripcion, "")
-        Size = New Size(700, 400)
-        StartPosition = FormStartPosition.CenterScreen
-        Dim pnl As New Panel With {.Dock = DockStyle.Bottom, .Height = 30}
-        pnl.Controls.Add(btnAceptar)
-        pnl.Controls.Add(btnCancelar)
-        Controls.Add(dgvLotes)
-        Controls.Add(pnl)
-        CancelButton = btnCancelar
-        dgvLotes.Columns.Add("colProducto", "Producto")
-        dgvLotes.Columns.Add("colLote", "Lote")
-        dgvLotes.Columns.Add("colDeposito", "Depósito")
-        dgvLotes.Columns.Add("colCantidad", "Cantidad")
-        For Each l In _lotes
-            dgvLotes.Rows.Add(l.vStrDescripcion, l.nro_lote, l.vStrNombDeposito, l.cantidad)
-        Next
-        For Each c As DataGridViewColumn In dgvLotes.Columns
-            c.ReadOnly = c.Name <> "colCantidad"
-        Next
+        LotesEnGrilla.Armar(Me, dgvLotes, btnAceptar, btnCancelar, _lotes, False)
     End Sub
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
@@ -47,19 +30,8 @@ Public Class FrmBajaProductoCantidad
             MessageBox.Show("Indique el tipo de gasto a imputar.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End If
-        Dim cantidades As New List(Of Decimal)
-        For i = 0 To _lotes.Count - 1
-            Dim v = dgvLotes.Rows(i).Cells("colCantidad").Value
-            If Not IsNumeric(v) OrElse CDec(v) < 0 OrElse CDec(v) > _lotes(i).cantidad Then
-                MessageBox.Show("La cantidad de " & _lotes(i).vStrDescripcion & " debe estar entre 0 y " & _lotes(i).cantidad & ".", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Return
-            End If
-            cantidades.Add(CDec(v))
-        Next
-        If cantidades.Sum = 0 Then
-            MessageBox.Show("Indique alguna cantidad a dar de baja.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Return
-        End If
+        Dim cantidades = LotesEnGrilla.Cantidades(dgvLotes, _lotes, "dar de baja")
+        If cantidades Is Nothing Then Return
         Cls.IniciarTrn()
         Try
             Dim egresos As New List(Of producto_cantidad)

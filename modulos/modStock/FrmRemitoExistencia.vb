@@ -25,41 +25,13 @@ Public Class FrmRemitoExistencia
         Cls.Proveedor = proveedor
         Cls.Remito = If(remito, New remito)
         Text = "Remito a " & If(esCliente, "cliente", "proveedor") & ": " & If(esCliente, If(cliente Is Nothing, "", cliente.ToString), If(proveedor Is Nothing, "", proveedor.razon_social))
-        Size = New Size(700, 400)
-        StartPosition = FormStartPosition.CenterScreen
-        Dim pnl As New Panel With {.Dock = DockStyle.Bottom, .Height = 30}
-        pnl.Controls.Add(btnAceptar)
-        pnl.Controls.Add(btnCancelar)
-        Controls.Add(dgvLotes)
-        Controls.Add(pnl)
-        CancelButton = btnCancelar
-        dgvLotes.Columns.Add("colProducto", "Producto")
-        dgvLotes.Columns.Add("colLote", "Lote")
-        dgvLotes.Columns.Add("colDeposito", "Depósito")
-        dgvLotes.Columns.Add("colCantidad", "Cantidad")
-        For Each l In _lotes
-            dgvLotes.Rows.Add(l.vStrDescripcion, l.nro_lote, l.vStrNombDeposito, l.cantidad)
-        Next
-        For Each c As DataGridViewColumn In dgvLotes.Columns
-            c.ReadOnly = soloLectura OrElse c.Name <> "colCantidad"
-        Next
+        LotesEnGrilla.Armar(Me, dgvLotes, btnAceptar, btnCancelar, _lotes, soloLectura)
         btnAceptar.Enabled = Not soloLectura
     End Sub
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
-        Dim cantidades As New List(Of Decimal)
-        For i = 0 To _lotes.Count - 1
-            Dim v = dgvLotes.Rows(i).Cells("colCantidad").Value
-            If Not IsNumeric(v) OrElse CDec(v) < 0 OrElse CDec(v) > _lotes(i).cantidad Then
-                MessageBox.Show("La cantidad de " & _lotes(i).vStrDescripcion & " debe estar entre 0 y " & _lotes(i).cantidad & ".", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Return
-            End If
-            cantidades.Add(CDec(v))
-        Next
-        If cantidades.Sum = 0 Then
-            MessageBox.Show("Indique alguna cantidad a remitir.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Return
-        End If
+        Dim cantidades = LotesEnGrilla.Cantidades(dgvLotes, _lotes, "remitir")
+        If cantidades Is Nothing Then Return
         Cls.IniciarTrn()
         Try
             With Cls.Remito
