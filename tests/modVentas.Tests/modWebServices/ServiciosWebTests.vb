@@ -24,7 +24,7 @@ Public Class ServiciosWebTests
 
     ''' <summary>Corre la prueba con el parámetro en el valor dado, dentro de una transacción que después se deshace.</summary>
     Private Shared Sub ConParametro(nombre As String, valor As String, prueba As Action)
-        parametro.GetValor(nombre, "", "")
+        parametro.GetValor(nombre, "0", "")
         Dim trn = ClsVariablesSesion.Instancia.IniciarTrn
         Try
             Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = @n", trn.Connection, trn)
