@@ -20,9 +20,10 @@ End Class
 
 ''' <summary>Las columnas de la base de datos y sus valores por defecto.</summary>
 Public Class dbCOLUMNS
-    ''' <summary>El valor que tiene una columna sin dato del tipo dado (Date.MinValue, 0, "", False).</summary>
+    ''' <summary>El valor que tiene una columna sin dato del tipo dado (1900-01-01, 0, "", False).</summary>
     Public Shared Function getDefaultValue(tipo As Type) As Object
         If tipo Is GetType(String) Then Return ""
+        If tipo Is GetType(Date) Then Return #1/1/1900#
         If tipo.IsValueType Then Return Activator.CreateInstance(tipo)
         Return Nothing
     End Function

@@ -109,8 +109,8 @@ Partial Public Class factura_linea
     Public Shared Function FillListByAnalisisCobertura(conn As MySqlConnection, desde As Date?, hasta As Date?, lstUsuarioId As List(Of Integer), lstMarcaId As List(Of Integer),
                                                        lstEntidadId As List(Of Integer), soloClientes As Boolean, sinAnuladas As Boolean, soloFacturas As Boolean) As List(Of factura_linea)
         Dim wf As New List(Of String) From {"f.usuario_id IN (@p0)"}
-        If desde.HasValue AndAlso desde.Value <> Date.MinValue Then wf.Add("f.fecha >= @p1")
-        If hasta.HasValue AndAlso hasta.Value <> Date.MinValue Then wf.Add("f.fecha < @p2")
+        If desde.HasValue AndAlso desde.Value > #1/1/1900# Then wf.Add("f.fecha >= @p1")
+        If hasta.HasValue AndAlso hasta.Value > #1/1/1900# Then wf.Add("f.fecha < @p2")
         If lstEntidadId IsNot Nothing Then wf.Add("f.entidad_id IN (@p3)")
         If soloClientes Then wf.Add("f.proveedor_id = 0")
         If sinAnuladas Then wf.Add("f.anulado = 0")
@@ -375,7 +375,7 @@ End Class
 Partial Public Class reserva
     Public ReadOnly Property vHaveCheckOut As Boolean
         Get
-            Return checkout <> Date.MinValue
+            Return checkout > #1/1/1900#
         End Get
     End Property
 End Class

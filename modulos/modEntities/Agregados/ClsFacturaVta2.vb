@@ -225,8 +225,8 @@ Partial Public Class libro_diario
                           w.Add(cond.Replace("@p", "@p" & v.Count))
                           v.Add(valor)
                       End Sub
-        If desde <> Date.MinValue Then agregar("fecha >= @p", desde.Date)
-        If hasta <> Date.MinValue Then agregar("fecha < @p", hasta.Date.AddDays(1))
+        If desde > #1/1/1900# Then agregar("fecha >= @p", desde.Date)
+        If hasta > #1/1/1900# Then agregar("fecha < @p", hasta.Date.AddDays(1))
         If entidad_id > 0 Then agregar("entidad_id = @p", entidad_id)
         If sucursal_id > 0 Then agregar("sucursal_id = @p", sucursal_id)
         If Not ambosConciliados Then agregar("conciliado = @p", conciliado)
@@ -284,7 +284,7 @@ End Class
 Partial Public Class proceso
     ''' <summary>Guarda el proceso con su fecha y hora (y la fecha de operación de hoy si no tiene).</summary>
     Public Sub UpdateConFecha(conn As MySqlConnection, trn As MySqlTransaction)
-        If fecha_operacion = Date.MinValue Then fecha_operacion = ClsVariablesSesion.Instancia.FechaHoy
+        If fecha_operacion <= #1/1/1900# Then fecha_operacion = ClsVariablesSesion.Instancia.FechaHoy
         Update(conn, trn)
     End Sub
 End Class

@@ -13,11 +13,11 @@ Partial Public Class contrato
             where.Add("cliente_id = @p" & vals.Count)
             vals.Add(cliente_id)
         End If
-        If desde <> Date.MinValue Then
+        If desde > #1/1/1900# Then
             where.Add("fecha_inicio >= @p" & vals.Count)
             vals.Add(desde.Date)
         End If
-        If hasta <> Date.MinValue Then
+        If hasta > #1/1/1900# Then
             where.Add("fecha_inicio < @p" & vals.Count)
             vals.Add(hasta.Date.AddDays(1))
         End If
@@ -35,7 +35,7 @@ Partial Public Class contrato
     End Function
 
     Private Shared Function Dia(fecha As Date) As Date
-        Return If(fecha = Date.MinValue, ClsVariablesSesion.Instancia.FechaHoy.Date, fecha.Date)
+        Return If(fecha <= #1/1/1900#, ClsVariablesSesion.Instancia.FechaHoy.Date, fecha.Date)
     End Function
 
     ''' <summary>True si el contrato tiene fecha de baja y esta ya llegó a la fecha dada (Nothing = hoy).</summary>
@@ -58,7 +58,7 @@ Partial Public Class contrato
         Get
             Dim hasta As Date = Dia(fecha)
             If fecha_baja > #1/1/1900# AndAlso fecha_baja.Date < hasta Then hasta = fecha_baja.Date
-            If fecha_inicio = Date.MinValue OrElse fecha_inicio.Date > hasta Then Return 0
+            If fecha_inicio <= #1/1/1900# OrElse fecha_inicio.Date > hasta Then Return 0
             Dim meses As Integer = (hasta.Year - fecha_inicio.Year) * 12 + hasta.Month - fecha_inicio.Month
             If hasta.Day < fecha_inicio.Day Then meses -= 1
             Return meses + 1

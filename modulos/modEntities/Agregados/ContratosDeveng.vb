@@ -100,11 +100,11 @@ Partial Public Class libro_diario
             "AND (@p5 = 0 OR sucursal_id IN (@p6)) AND (@p7 IS NULL OR fecha <= @p7) AND (@p8 = 0 OR conciliado = 1) " &
             "AND (debe = 0 OR vencimiento IS NULL OR ((@p9 IS NULL OR vencimiento >= @p9) AND vencimiento <= @p10)) ORDER BY entidad_id, vencimiento, id",
             Nulo(Of Integer)(cuentasMadre), Nulo(Of Integer)(cuentas), Excluidos(entidadesExcluidas), caracteristica_id, Nulo(Of Integer)(serviciosExcluidos),
-            If(sucursales Is Nothing OrElse sucursales.Count = 0, 0, 1), Nulo(Of Integer)(sucursales), If(fechaImputacion = Date.MinValue, Nothing, CObj(fechaImputacion.Date.AddDays(1).AddSeconds(-1))),
-            If(soloConciliados, 1, 0), If(desde = Date.MinValue, Nothing, CObj(desde.Date)), hasta.Date)
+            If(sucursales Is Nothing OrElse sucursales.Count = 0, 0, 1), Nulo(Of Integer)(sucursales), If(fechaImputacion <= #1/1/1900#, Nothing, CObj(fechaImputacion.Date.AddDays(1).AddSeconds(-1))),
+            If(soloConciliados, 1, 0), If(desde <= #1/1/1900#, Nothing, CObj(desde.Date)), hasta.Date)
         Dim r As New List(Of libro_diario)
         For Each g In filas.GroupBy(Function(x) x.entidad_id)
-            Dim deudas = g.Where(Function(x) x.debe > 0 AndAlso x.vencimiento <> Date.MinValue).ToList
+            Dim deudas = g.Where(Function(x) x.debe > 0 AndAlso x.vencimiento > #1/1/1900#).ToList
             If Not deudas.Any Then Continue For
             Dim l = DirectCast(g.First.Clone, libro_diario)
             l.id = 0

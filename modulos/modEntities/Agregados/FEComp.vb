@@ -32,8 +32,8 @@ Partial Public Class factura
                                                 Optional pto_vta_id As Integer = 0, Optional fiscal As String = "AMBOS", Optional incluirAnulados As Boolean = True) As List(Of factura)
         Dim w As New List(Of String) From {"1 = 1"}
         If nro_factura <> "" Then w.Add("nro_factura = @p0")
-        If desde > Date.MinValue Then w.Add("fecha >= @p1")
-        If hasta > Date.MinValue Then w.Add("fecha < @p2")
+        If desde > #1/1/1900# Then w.Add("fecha >= @p1")
+        If hasta > #1/1/1900# Then w.Add("fecha < @p2")
         If entidad_id > 0 Then w.Add("entidad_id = @p3")
         If Not todasLasSucursales Then w.Add("sucursal_id = @p4")
         If tipoEntidad = "PROVEEDOR" Then w.Add("proveedor_id <> 0")
@@ -42,6 +42,6 @@ Partial Public Class factura
         If fiscal = "SI" Then w.Add("pto_vta_id IN (SELECT id FROM pto_vta WHERE fiscal <> 0)")
         If fiscal = "NO" Then w.Add("pto_vta_id NOT IN (SELECT id FROM pto_vta WHERE fiscal <> 0)")
         If Not incluirAnulados Then w.Add("anulado = 0")
-        Return FillListWhere(Of factura)(conn, String.Join(" AND ", w) & " ORDER BY fecha, id", nro_factura, desde, If(hasta > Date.MinValue AndAlso hasta < Date.MaxValue.Date, hasta.Date.AddDays(1), hasta), entidad_id, ClsVariablesSesion.Instancia.Sucursal.id, pto_vta_id)
+        Return FillListWhere(Of factura)(conn, String.Join(" AND ", w) & " ORDER BY fecha, id", nro_factura, desde, If(hasta > #1/1/1900# AndAlso hasta < Date.MaxValue.Date, hasta.Date.AddDays(1), hasta), entidad_id, ClsVariablesSesion.Instancia.Sucursal.id, pto_vta_id)
     End Function
 End Class

@@ -457,7 +457,7 @@ End Class
 Partial Public Class cliente_vehiculo
     Public ReadOnly Property vDadoDeBaja As Boolean
         Get
-            Return baja <> Date.MinValue AndAlso baja <= Date.Now
+            Return baja > #1/1/1900# AndAlso baja <= Date.Now
         End Get
     End Property
 End Class

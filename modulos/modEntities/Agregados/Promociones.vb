@@ -44,7 +44,7 @@ Partial Public Class promocion
     ''' <summary>Vigente hoy: no dada de baja, ya empezada y sin fin o con fin desde hoy.</summary>
     Public ReadOnly Property vPromocionActiva As Boolean
         Get
-            Return Not vDadaDeBaja AndAlso fecha_inicio <= ClsMain.FechaHora AndAlso (fecha_fin = Date.MinValue OrElse fecha_fin >= ClsMain.FechaHoy)
+            Return Not vDadaDeBaja AndAlso fecha_inicio <= ClsMain.FechaHora AndAlso (fecha_fin <= #1/1/1900# OrElse fecha_fin >= ClsMain.FechaHoy)
         End Get
     End Property
 

@@ -6,7 +6,7 @@ Partial Public Class promocion
     ''' <summary>La fecha de fin, o vacío si la promoción no tiene fin.</summary>
     Public ReadOnly Property finPromo As String
         Get
-            Return If(fecha_fin = Date.MinValue, "", fecha_fin.ToShortDateString)
+            Return If(fecha_fin <= #1/1/1900#, "", fecha_fin.ToShortDateString)
         End Get
     End Property
 
@@ -108,7 +108,7 @@ Partial Public Class promocion_linea
 
     Public ReadOnly Property vDadaDeBaja As Boolean
         Get
-            Return fecha_baja <> Date.MinValue
+            Return fecha_baja > #1/1/1900#
         End Get
     End Property
 
@@ -128,7 +128,7 @@ Partial Public Class promocion_linea
     Public ReadOnly Property v_finPromo As String
         Get
             If Not String.IsNullOrEmpty(finPromo) Then Return finPromo
-            Return If(Promocion.fecha_fin = Date.MinValue, "", Promocion.fecha_fin.ToShortDateString)
+            Return If(Promocion.fecha_fin <= #1/1/1900#, "", Promocion.fecha_fin.ToShortDateString)
         End Get
     End Property
 
@@ -238,7 +238,7 @@ Partial Public Class producto_lote
     Public Shared Function FillListByParameters(conn As MySqlConnection, desde As Date, hasta As Date, producto_id As Integer, deposito_id As Integer) As List(Of producto_lote)
         Return FillListWhere(Of producto_lote)(conn, "cantidad > 0 AND (@p0 = 0 OR producto_id = @p0) AND (@p1 = 0 OR deposito_id = @p1) AND " &
                                                "(@p2 = 0 OR vencimiento >= @p3) AND (@p4 = 0 OR vencimiento <= @p5) ORDER BY vencimiento, id",
-                                               producto_id, deposito_id, If(desde = Date.MinValue, 0, 1), desde.Date, If(hasta = Date.MinValue, 0, 1), hasta.Date.AddDays(1).AddSeconds(-1))
+                                               producto_id, deposito_id, If(desde <= #1/1/1900#, 0, 1), desde.Date, If(hasta <= #1/1/1900#, 0, 1), hasta.Date.AddDays(1).AddSeconds(-1))
     End Function
 
     ''' <summary>Lee el producto y el depósito de cada lote.</summary>
@@ -257,7 +257,7 @@ Partial Public Class producto_lote
 
     Public ReadOnly Property vStrEstadoVencimiento As String
         Get
-            If vencimiento = Date.MinValue Then Return ""
+            If vencimiento <= #1/1/1900# Then Return ""
             Return If(vencimiento.Date < ClsVariablesSesion.Instancia.FechaHoy.Date, "VENCIDO", "POR VENCER")
         End Get
     End Property

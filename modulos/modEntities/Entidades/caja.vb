@@ -17,7 +17,7 @@ Partial Public Class caja
 
     Public ReadOnly Property vDadaDeBaja As Boolean
         Get
-            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
+            Return fecha_baja > #1/1/1900# AndAlso fecha_baja <= Date.Today
         End Get
     End Property
 

@@ -33,7 +33,7 @@ Partial Public Class caja_operacion
     ''' <summary>Si la operación de caja ya se cerró.</summary>
     Public ReadOnly Property vCerrada As Boolean
         Get
-            Return cierre <> Date.MinValue
+            Return cierre > #1/1/1900#
         End Get
     End Property
 

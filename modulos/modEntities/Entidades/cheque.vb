@@ -34,7 +34,7 @@ Partial Public Class cheque
     ''' <summary>Si el cheque ya tiene sus datos (número, banco y vencimiento).</summary>
     Public ReadOnly Property vDatosCargados As Boolean
         Get
-            Return nro_cheque > 0 AndAlso If(banco, "").Trim <> "" AndAlso vencimiento <> Date.MinValue
+            Return nro_cheque > 0 AndAlso If(banco, "").Trim <> "" AndAlso vencimiento > #1/1/1900#
         End Get
     End Property
 

@@ -141,8 +141,8 @@ Partial Public Class cliente
     Public Function Saldo(Optional hasta As Date = Nothing, Optional conciliado As Boolean? = Nothing, Optional lstSucursalId As List(Of Integer) = Nothing,
                           Optional desde As Date = Nothing) As Decimal
         Dim where = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE entidad_id = @p0"
-        If hasta <> Date.MinValue AndAlso hasta <> Date.MaxValue Then where &= " AND fecha <= @p1"
-        If desde <> Date.MinValue Then where &= " AND fecha >= @p2"
+        If hasta > #1/1/1900# AndAlso hasta <> Date.MaxValue Then where &= " AND fecha <= @p1"
+        If desde > #1/1/1900# Then where &= " AND fecha >= @p2"
         If conciliado.HasValue Then where &= " AND conciliado = @p3"
         If lstSucursalId IsNot Nothing Then where &= " AND sucursal_id IN (@p4)"
         Using cmd = Comando(where, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva,

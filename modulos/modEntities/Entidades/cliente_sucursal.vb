@@ -59,7 +59,7 @@ Partial Public Class cliente_sucursal
 
     Public ReadOnly Property vBaja As Boolean
         Get
-            Return baja <> Date.MinValue AndAlso baja <= Date.Now
+            Return baja > #1/1/1900# AndAlso baja <= Date.Now
         End Get
     End Property
 

@@ -121,7 +121,7 @@ Partial Public Class contrato
         Return FillListWhere(Of contrato)(conn, "(fecha_baja IS NULL OR fecha_baja <= '1900-01-01' OR fecha_baja > @p0) AND (@p1 < 0 OR conciliado = @p1) AND (@p2 = 0 OR cliente_id = @p2) AND (@p3 = 0 OR sucursal_id = @p3)" &
                                           " AND (@p4 IS NULL OR fecha_inicio >= @p4) AND (@p5 IS NULL OR fecha_inicio < @p5) ORDER BY id",
                                           ClsVariablesSesion.Instancia.FechaHoy, If(conciliado.HasValue, If(conciliado.Value, 1, 0), -1), entidad_id, sucursal_id,
-                                          desde.Date, If(hasta = Date.MinValue, hasta, hasta.Date.AddDays(1)))
+                                          desde.Date, If(hasta <= #1/1/1900#, hasta, hasta.Date.AddDays(1)))
     End Function
 
     ''' <summary>Los contratos del cliente (0: todos) iniciados entre las fechas.</summary>

@@ -703,7 +703,7 @@ Partial Public Class factura
     Public ReadOnly Property vVencimientoCtaCte As String
         Get
             Dim p = vPrimerPagoCtaCte
-            Return If(p Is Nothing OrElse p.vencimiento = Date.MinValue, "", p.vencimiento.ToString("dd/MM/yyyy"))
+            Return If(p Is Nothing OrElse p.vencimiento <= #1/1/1900#, "", p.vencimiento.ToString("dd/MM/yyyy"))
         End Get
     End Property
 
@@ -711,7 +711,7 @@ Partial Public Class factura
     Public ReadOnly Property vVencimientoFact As Date
         Get
             Dim p = vPrimerPagoCtaCte
-            Return If(p Is Nothing OrElse p.vencimiento = Date.MinValue, fecha, p.vencimiento)
+            Return If(p Is Nothing OrElse p.vencimiento <= #1/1/1900#, fecha, p.vencimiento)
         End Get
     End Property
 
@@ -865,8 +865,8 @@ Partial Public Class factura
                           v.Add(valor)
                       End Sub
         If Not String.IsNullOrEmpty(nroFactura) Then agregar("nro_factura = @p", nroFactura)
-        If desde <> Date.MinValue Then agregar(fechaCol & " >= @p", desde.Date)
-        If hasta <> Date.MinValue Then agregar(fechaCol & " < @p", hasta.Date.AddDays(1))
+        If desde > #1/1/1900# Then agregar(fechaCol & " >= @p", desde.Date)
+        If hasta > #1/1/1900# Then agregar(fechaCol & " < @p", hasta.Date.AddDays(1))
         If entidad_id > 0 Then agregar("entidad_id = @p", entidad_id)
         If Not todasLasSucursales AndAlso sucursal_id > 0 Then agregar("sucursal_id = @p", sucursal_id)
         If pto_vta_id > 0 Then agregar("pto_vta_id = @p", pto_vta_id)

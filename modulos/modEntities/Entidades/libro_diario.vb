@@ -143,7 +143,7 @@ Partial Public Class libro_diario
                                           soloConciliados As Boolean?, sucursales_id As List(Of Integer), moneda_id As Object) As Decimal
         Dim sucs = If(todasLasSucursales, Nothing, If(sucursales_id IsNot Nothing AndAlso sucursales_id.Count > 0, sucursales_id, New List(Of Integer) From {ClsVariablesSesion.Instancia.Sucursal.id}))
         Dim sql = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE cuenta_id = @p0 AND (@p1 = 0 OR entidad_id = @p1) AND (@p2 = 0 OR conciliado = 1)" &
-                  If(fecha = Date.MinValue, "", " AND fecha < @p3") & If(sucs Is Nothing, "", " AND sucursal_id IN (@p4)")
+                  If(fecha <= #1/1/1900#, "", " AND fecha < @p3") & If(sucs Is Nothing, "", " AND sucursal_id IN (@p4)")
         Using cmd = Comando(sql, conn, ClsVariablesSesion.Instancia.getTrnActiva, {cuenta_id, entidad_id, If(soloConciliados.GetValueOrDefault, 1, 0), fecha.Date.AddDays(1), If(sucs, New List(Of Integer) From {0})})
             Return CDec(cmd.ExecuteScalar)
         End Using
@@ -160,7 +160,7 @@ Partial Public Class libro_diario
             Throw New Exception("El asiento contable no balancea: debe " & lineas.Sum(Function(l) l.debe).ToString("0.00") & ", haber " & lineas.Sum(Function(l) l.haber).ToString("0.00") & ".")
         End If
         For Each l In lineas
-            If l.fecha = Date.MinValue Then l.fecha = ClsVariablesSesion.Instancia.FechaHoy
+            If l.fecha <= #1/1/1900# Then l.fecha = ClsVariablesSesion.Instancia.FechaHoy
             l.InsertUpdate(conn, trn)
         Next
     End Sub

@@ -76,7 +76,7 @@ Partial Public Class orden_entrega
 
     Public ReadOnly Property vEstaAnulada As Boolean
         Get
-            Return anulada <> Date.MinValue
+            Return anulada > #1/1/1900#
         End Get
     End Property
 End Class

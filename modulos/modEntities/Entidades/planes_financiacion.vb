@@ -18,7 +18,7 @@ Partial Public Class planes_financiacion
 
     ''' <summary>El vencimiento de la primera cuota: un mes después de la fecha (sin fecha, de hoy).</summary>
     Public Function CalcularVencimiento(fecha As Date) As Date
-        If fecha = Date.MinValue Then fecha = ClsVariablesSesion.Instancia.FechaHoy
+        If fecha <= #1/1/1900# Then fecha = ClsVariablesSesion.Instancia.FechaHoy
         Return fecha.AddMonths(1)
     End Function
 

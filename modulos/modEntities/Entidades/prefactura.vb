@@ -168,7 +168,7 @@ Partial Public Class prefactura
 
     Public ReadOnly Property v_estaAnulada As Boolean
         Get
-            Return anulada <> Date.MinValue OrElse baja
+            Return anulada > #1/1/1900# OrElse baja
         End Get
     End Property
 
@@ -215,7 +215,7 @@ Partial Public Class prefactura
                                                 conn As MySqlConnection) As List(Of prefactura)
         Return FillListWhere(Of prefactura)(conn, "(@p0 = @p7 OR fecha >= @p0) AND (@p1 = @p7 OR fecha < @p1) AND (@p2 = '' OR nro_prefactura = @p2) AND (@p3 < 0 OR (anulada IS NOT NULL) = @p3) " &
                                             "AND (@p4 = 0 OR usuario_id = @p4) AND (@p5 = 0 OR sucursal_id = @p5) AND (@p6 = 0 OR entidad_id = @p6) ORDER BY fecha, id",
-                                            desde.Date, If(hasta = Date.MinValue, hasta, hasta.Date.AddDays(1)), If(nro, ""), If(anulada.HasValue, If(anulada.Value, 1, 0), -1),
+                                            desde.Date, If(hasta <= #1/1/1900#, hasta, hasta.Date.AddDays(1)), If(nro, ""), If(anulada.HasValue, If(anulada.Value, 1, 0), -1),
                                             usuario_id, sucursal_id, entidad_id, Date.MinValue)
     End Function
 

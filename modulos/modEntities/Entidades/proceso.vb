@@ -76,7 +76,7 @@ Partial Public Class proceso
     Public Sub New(categoria As String, comprobante As String, Optional fecha_operacion As Date = Nothing, Optional observacion As String = "")
         Me.categoria = If(categoria, "")
         Me.comprobante = If(comprobante, "")
-        Me.fecha_operacion = If(fecha_operacion = Date.MinValue, ClsVariablesSesion.Instancia.FechaHoy, fecha_operacion)
+        Me.fecha_operacion = If(fecha_operacion <= #1/1/1900#, ClsVariablesSesion.Instancia.FechaHoy, fecha_operacion)
         Me.observacion = If(observacion, "")
         Me.fechahora = ClsVariablesSesion.Instancia.FechaHora
         Me.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
@@ -91,7 +91,7 @@ Partial Public Class proceso
     ''' <summary>Guarda el proceso con la fecha y hora actuales (y la fecha de operación de hoy si no tiene); devuelve su id.</summary>
     Public Function InsertConFecha(conn As MySqlConnection, trn As MySqlTransaction) As Integer
         fechahora = ClsVariablesSesion.Instancia.FechaHora
-        If fecha_operacion = Date.MinValue Then fecha_operacion = ClsVariablesSesion.Instancia.FechaHoy
+        If fecha_operacion <= #1/1/1900# Then fecha_operacion = ClsVariablesSesion.Instancia.FechaHoy
         Return Insert(conn, trn)
     End Function
 

@@ -82,7 +82,7 @@ Partial Public Class producto
 
     Public ReadOnly Property vDadoDeBajo As Boolean
         Get
-            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Now
+            Return fecha_baja > #1/1/1900# AndAlso fecha_baja <= Date.Now
         End Get
     End Property
 

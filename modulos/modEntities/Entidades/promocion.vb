@@ -22,7 +22,7 @@ Partial Public Class promocion
 
     Public ReadOnly Property vDadaDeBaja As Boolean
         Get
-            Return fecha_baja <> Date.MinValue
+            Return fecha_baja > #1/1/1900#
         End Get
     End Property
 End Class

@@ -96,7 +96,7 @@ Partial Public Class pto_vta
 
     Public ReadOnly Property v_Baja As Boolean
         Get
-            Return fecha_baja <> Date.MinValue AndAlso fecha_baja <= Date.Today
+            Return fecha_baja > #1/1/1900# AndAlso fecha_baja <= Date.Today
         End Get
     End Property
 

@@ -34,7 +34,7 @@ Partial Public Class remito_linea
 
     Public ReadOnly Property vEstaAnulada As Boolean
         Get
-            Return anulada <> Date.MinValue
+            Return anulada > #1/1/1900#
         End Get
     End Property
 End Class
