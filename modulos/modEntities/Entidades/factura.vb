@@ -385,10 +385,11 @@ Partial Public Class factura
             setAdicional("pie", value)
         End Set
     End Property
+    ''' <summary>Si el comprobante es real: lo es salvo que se lo marque "0" (comprobante azul).</summary>
     <TablaDB.NoColumna>
     Public Property vRealAdic As Boolean
         Get
-            Return getAdicional("real") = "1"
+            Return getAdicional("real") <> "0"
         End Get
         Set(value As Boolean)
             setAdicional("real", If(value, "1", "0"))

@@ -16,6 +16,12 @@ Public Class FacturaClienteTests
         frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
     End Sub
 
+    ''' <summary>Muestra la pantalla en el punto de venta 1: el primero de la lista puede ser el fiscal que dejó otra prueba.</summary>
+    Private Shared Sub Mostrar(frm As Form)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
+    End Sub
+
     Private Shared Function Cliente() As cliente
         Dim cli As New cliente With {.nombre = "FACTURA", .ApeyNom = "CLIENTE FACTURADO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
@@ -44,7 +50,7 @@ Public Class FacturaClienteTests
         BaseDatos.AbrirSesion()
         Dim cli = Cliente()
         Dim frm As New FrmFacturaCliente(cli, True)
-        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         AgregarLinea(cls.Factura, 25D)
         Pagar(cls.Factura)
@@ -72,7 +78,7 @@ Public Class FacturaClienteTests
         BaseDatos.AbrirSesion()
         Dim cli = Cliente()
         Dim frm As New FrmFacturaClienteCantidad(cli, "VENTA", True, ClsVariablesSesion.Instancia)
-        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         AgregarLinea(cls.Factura, 40D)
 

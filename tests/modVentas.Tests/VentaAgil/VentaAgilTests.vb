@@ -25,11 +25,19 @@ Public Class VentaAgilTests
         Return p
     End Function
 
-    Private Shared Function Pantalla() As FrmVentaAgilProdCant
-        Dim frm As New FrmVentaAgilProdCant
+    ''' <summary>La pantalla en el punto de venta 1 (el primero de la lista puede ser el fiscal que dejó otra prueba).</summary>
+    Private Shared Function Pantalla(Optional venta As factura = Nothing) As FrmVentaAgilProdCant
+        Dim frm = If(venta Is Nothing, New FrmVentaAgilProdCant, New FrmVentaAgilProdCant(venta))
         frm.Show()
         For i = 1 To 50
             Application.DoEvents()
+        Next
+        CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
+        Dim nro As TextBox = Campo(frm, "txtNro")
+        For i = 1 To 100
+            Application.DoEvents()
+            If nro.Text <> "…" Then Exit For
+            Threading.Thread.Sleep(20)
         Next
         Return frm
     End Function
@@ -77,9 +85,7 @@ Public Class VentaAgilTests
         End Using
         Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
 
-        Using frm As New FrmVentaAgilProdCant(venta)
-            frm.Show()
-            Application.DoEvents()
+        Using frm = Pantalla(venta)
             Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
             Assert.Equal(3D, Assert.Single(cls.Factura.lst_FacturaLinea).cantidad)
             cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura, .Factura = cls.Factura})
@@ -110,7 +116,7 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
-    Public Sub AnularLaUltimaVentaLaMarcaAnulada()
+    Public Sub AnularLaUltimaVentaLaMarcaAnuladaYReingresaElStock()
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(40D, 6D)
         Using frm = Pantalla()
@@ -121,6 +127,7 @@ Public Class VentaAgilTests
             Dim ultima As factura = Llamar(cls, "getUltimaFactura")
             Assert.True(ultima.anulado > 0, String.Join(" | ", avisos))
         End Using
+        Assert.Equal(6D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
     End Sub
 
     <Fact>
