@@ -62,6 +62,7 @@ Partial Public Class ClsFiscal
 
     ''' <summary>Throws when the controller of the invoice's point of sale cannot take it.</summary>
     Public Sub puedeImprimir(factura As factura)
+        If Not factura.Pto_vta.vEsFiscal Then Exit Sub
         If Not ControlarSiTieneFiscal(factura.Pto_vta.PtoVtaFiscal) Then Throw New Exception(oFiscalElectronica.Errmensaje)
     End Sub
 

@@ -5,10 +5,18 @@ Imports modVentas
 ''' <summary>La lista de prefacturas pendientes de un cliente, con las líneas de la elegida.</summary>
 <Collection("BaseDatos")>
 Public Class FrmAdmPrefacturasTests
-    <Fact>
-    Public Sub LaListaDelClienteMuestraSuPrefacturaPendiente()
-        Dim prod As producto = Nothing
+    Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+
+    Private Shared Function PrefacturaGuardada(ByRef prod As producto) As ClsFacturaVta
         Dim pre As New ClsFacturaVta With {.Factura = ClsFacturaVtaTests.NuevaVenta(prod)}
+        ' El rubro del producto con la cuenta contable que pide la factura.
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cuenta With {.descripcion = "VENTAS PREFACTURA", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO PREFACTURA", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        prod.rubro_id = r.id
+        prod.Update(conn, Nothing)
         With pre.Prefactura
             .entidad_id = pre.Factura.entidad_id
             .sucursal_id = 1
@@ -19,9 +27,46 @@ Public Class FrmAdmPrefacturasTests
         pre.IniciarTrn()
         pre.PersistirPrefactura()
         pre.gettrn.Commit()
+        Return pre
+    End Function
+
+    Private Shared Function Cliente(pre As ClsFacturaVta) As cliente
         Dim cli As New cliente
         cli.Fill(pre.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
-        Using frm As New FrmAdmPrefacturas(cli)
+        Return cli
+    End Function
+
+    ''' <summary>Guarda la pantalla de venta que se abre como diálogo y contesta Sí a lo demás; devuelve los avisos.</summary>
+    Friend Shared Function GuardandoLaVenta(accion As Action, Optional elegido As cliente = Nothing) As List(Of String)
+        Dim avisos As New List(Of String)
+        Using t As New Timer With {.Interval = 250}
+            AddHandler t.Tick, Sub()
+                                   IO.File.AppendAllText("/tmp/h5c_dbg.txt", String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType.Name & ":" & x.Modal & ":" & x.Text & ":" & CStr(x.GetType.GetField("msgbox_text", Flags)?.GetValue(x)))) & vbLf)
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Tag IsNot "visto").ToList
+                                       If TypeOf f Is FrmFacturaExistencia Then
+                                           f.Tag = "visto"
+                                           Dim venta = f
+                                           f.BeginInvoke(Sub() venta.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(venta, {Nothing, EventArgs.Empty}))
+                                       ElseIf f.GetType.Name = "DlgCliente" Then
+                                           f.Tag = elegido
+                                           f.DialogResult = DialogResult.OK
+                                       Else
+                                           avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+        Return avisos
+    End Function
+
+    <Fact>
+    Public Sub LaListaDelClienteMuestraSuPrefacturaPendiente()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Using frm As New FrmAdmPrefacturas(Cliente(pre))
             frm.Show()
             Dim lista = CType(frm.Controls.Find("dgvPreFacturas", True).First, DataGridView)
             Dim lineas = CType(frm.Controls.Find("dgvPreFacturaLineas", True).First, DataGridView)
@@ -36,6 +81,51 @@ Public Class FrmAdmPrefacturasTests
             anulada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
             Assert.True(anulada.anulada > New Date(1900, 1, 2), CStr(anulada.anulada))
             Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+        End Using
+    End Sub
+
+    Private Shared Function Facturar(pre As ClsFacturaVta, metodo As String, boton As String, Optional elegido As cliente = Nothing) As List(Of String)
+        Using frm As New FrmAdmPrefacturas(Cliente(pre))
+            frm.Show()
+            Dim btn = frm.Controls.Find(boton, True).FirstOrDefault
+            Return GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod(metodo, Flags).Invoke(frm, {btn, EventArgs.Empty}), elegido)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub FacturarLaPrefacturaAOtroClienteLaFacturaAEse()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Dim otro As New cliente With {.nombre = "OTRO", .ApeyNom = "OTRO CLIENTE", .iva = "CONSUMIDOR FINAL"}
+        otro.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim avisos = Facturar(pre, "btnFacturarAOtroCliente_Click", "btnFacturarPruebaAOtroCliente", otro)
+        Dim fac = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", otro.id))
+        Assert.Equal(pre.Prefactura.id, fac.prefactura_id)
+    End Sub
+
+    <Fact>
+    Public Sub FacturarConGarantiaSeparadaGuardaLaFacturaDeProductos()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Dim avisos = Facturar(pre, "btnFacturarConGarantiaSeparada_Click", "btnFacturarConGarantiaSeparadaPrueba")
+        Dim facs = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Factura.entidad_id)
+        Assert.True(facs.Count = 2, String.Join(" | ", avisos))
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaPrefacturaDePruebaGuardaLaFacturaYLaSacaDeLaLista()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Dim cli = Cliente(pre)
+        Using frm As New FrmAdmPrefacturas(cli)
+            frm.Show()
+            Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnCargarFactura_Click", Flags).Invoke(frm, {frm.Controls.Find("btnCargarFacturaPrueba", True).FirstOrDefault, EventArgs.Empty}))
+            Dim fac = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", cli.id)
+            Assert.True(fac.Count = 1, String.Join(" | ", avisos))
+            Assert.Equal(242D, fac(0).v_TotalFactura)
+            Dim facturada As New prefactura
+            facturada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+            Assert.Equal(fac(0).id, facturada.factura_id)
         End Using
     End Sub
 End Class
