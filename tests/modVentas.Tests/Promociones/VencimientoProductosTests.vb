@@ -86,4 +86,58 @@ Public Class VencimientoProductosTests
         Assert.Equal(3D, linea.cantidad)
         Assert.Equal(5000, linea.deposito_id)
     End Sub
+    ''' <summary>Remito al proveedor y baja de stock de parte de un lote vencido: el lote y la existencia bajan; una cantidad mayor que la del lote se rechaza.</summary>
+    <Fact>
+    Public Sub RemiteAlProveedorYDaDeBajaParteDelLote()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod As New producto With {.descripcion = "YOGUR", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        Dim lote As New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 10D, .vencimiento = ClsVariablesSesion.Instancia.FechaHoy.AddDays(-1)}
+        lote.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 5000)
+        Dim prov As New proveedor With {.razon_social = "LACTEOS SA"}
+        prov.Insert(conn, Nothing)
+        ' El remito sale de la existencia por cantidad: el parámetro que la activa, mientras dura la prueba.
+        Dim antes = parametro.GetValor("USA PRODUCTO_CANTIDAD", "0", "")
+        Dim usa = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(conn, "nombre", "USA PRODUCTO_CANTIDAD", "sucursal_id", 0).Single
+        usa.valor = "1" : usa.Update(conn, Nothing)
+        Dim vueltas As New Dictionary(Of Form, Integer)
+        ' Cada pantalla de lotes primero recibe una cantidad mayor que la del lote (se avisa y sigue abierta), después la buena.
+        Dim sacar = Sub(d As Form, cantidad As String)
+                        If vueltas.ContainsKey(d) AndAlso vueltas(d) > 1 OrElse Application.OpenForms.Cast(Of Form).Last(Function(x) x.Modal) IsNot d Then Return
+                        vueltas(d) = If(vueltas.ContainsKey(d), 2, 1)
+                        d.Controls.OfType(Of DataGridView).Single.Rows(0).Cells("colCantidad").Value = If(vueltas(d) = 1, "99", cantidad)
+                        d.BeginInvoke(New Action(Sub() Campo(Of Button)(d, "btnAceptar").PerformClick()))
+                    End Sub
+        Try
+            Using frm As New modVentas.FrmAdmVencimientoProductos
+                frm.Show()
+                Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
+                Clic(frm, "btnBuscar_Click")
+                Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
+                ConDialogos(Sub() Clic(frm, "btnGenerarRemitoProveedor_Click"),
+                            Sub(d)
+                                If TypeOf d Is modEntidad.DlgProveedor Then d.Tag = prov : d.DialogResult = DialogResult.OK Else sacar(d, "3")
+                            End Sub)
+                Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
+                ConDialogos(Sub() frm.GetType.GetMethod("btnBajaDeStock_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Campo(Of ToolStripMenuItem)(frm, "btnBajaDeStock"), EventArgs.Empty}),
+                            Sub(d)
+                                        If TypeOf d Is modFunciones.FrmIngresar Then
+                                    Campo(Of ComboBox)(d, "cbxDato").SelectedIndex = 0
+                                    Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                Else
+                                    sacar(d, "2")
+                                End If
+                            End Sub)
+            End Using
+        Finally
+            usa.valor = antes : usa.Update(conn, Nothing)
+        End Try
+        lote.Fill(lote.id, conn)
+        Assert.Equal(5D, lote.cantidad)
+        Assert.Equal(5D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(conn, "producto_id", prod.id, "deposito_id", 5000).Single.cantidad)
+        Dim remito = TablaDB.ClsEntidadAbstract.FillListBy(Of remito)(conn, "proveedor_id", prov.id).Single
+        Assert.Equal(3D, TablaDB.ClsEntidadAbstract.FillListBy(Of remito_linea)(conn, "remito_id", remito.id).Single.cantidad)
+    End Sub
 End Class
