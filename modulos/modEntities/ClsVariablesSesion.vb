@@ -3,13 +3,19 @@ Imports MySql.Data.MySqlClient
 ''' <summary>Sesión de trabajo: la conexión, la transacción en curso, la ventana principal y los datos del usuario.</summary>
 Public Class ClsVariablesSesion
     Private Shared _instancia As ClsVariablesSesion
+    Private Shared _cadenaUltima As String
+    Private Shared _usuarioUltimo As Integer
     Private _conn As MySqlConnection
     Private _trn As MySqlTransaction
     Private _mdi As Form
 
     Public Shared Property Instancia As ClsVariablesSesion
         Get
-            If _instancia Is Nothing Then _instancia = New ClsVariablesSesion
+            If _instancia Is Nothing Then
+                _instancia = New ClsVariablesSesion
+                ' Una sesión dejada en Nothing se abre de nuevo para el mismo usuario y la misma base, sin sucursal.
+                If _cadenaUltima IsNot Nothing Then _instancia.Iniciar(_cadenaUltima, _usuarioUltimo, 0)
+            End If
             Return _instancia
         End Get
         Set(value As ClsVariablesSesion)
@@ -26,6 +32,8 @@ Public Class ClsVariablesSesion
 
     ''' <summary>Abre la conexión de la sesión y lee el usuario, la sucursal, su empresa y la caja abierta.</summary>
     Public Sub Iniciar(cadenaConexion As String, usuarioId As Integer, sucursalId As Integer)
+        _cadenaUltima = cadenaConexion
+        _usuarioUltimo = usuarioId
         If _conn IsNot Nothing Then _conn.Dispose()
         _conn = New MySqlConnection(cadenaConexion)
         _conn.Open()

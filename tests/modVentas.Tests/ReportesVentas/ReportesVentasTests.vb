@@ -82,6 +82,79 @@ Public Class ReporteComisionesTests
     End Sub
 End Class
 
+Public Class ComisionesExportarTests
+
+    ''' <summary>La pantalla de comisiones con la venta de un vendedor nuevo ya consultada.</summary>
+    Private Shared Function Consultada() As FrmReporteProductoRefinanciacion
+        Dim usu = ReportesVentasTests.VendedorConFactura()
+        Dim frm As New FrmReporteProductoRefinanciacion
+        frm.Show()
+        Dim cbx = CType(frm.Controls.Find("cbxRadVendedores", True).First, RadCheckedDropDownList)
+        cbx.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = usu.id).Checked = True
+        cbx = CType(frm.Controls.Find("cbxRadCategoria", True).First, RadCheckedDropDownList)
+        cbx.Items.OfType(Of RadCheckedListDataItem).First(Function(i) CInt(i.Value) = 0).Checked = True
+        Respuestas.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub LaComisionCambiadaSeVeEnElPdf()
+        BaseDatos.AbrirSesion()
+        Dim com As New comision With {.nombre = "SEMANAL " & Guid.NewGuid.ToString("N").Substring(0, 6), .periodo = "SEMANAL", .porcentaje = 5D}
+        com.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
+        Using frm = Consultada()
+            Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
+            grilla.CurrentCell = grilla.Rows(0).Cells(Ctl(frm, "vComprobante").Index)
+            ' En la lista de comisiones se busca la nueva por su nombre y se acepta.
+            Using t As New Timer With {.Interval = 200}
+                AddHandler t.Tick, Sub()
+                                       For Each f In Application.OpenForms.OfType(Of modFunciones.FrmGrillaConBuscador).Where(Function(x) x.Visible).ToList
+                                           Controles(f).OfType(Of TextBox).First.Text = com.nombre
+                                           CType(f.AcceptButton, Button).PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                CType(Ctl(frm, "btnModificarComision"), ToolStripItem).PerformClick()
+            End Using
+            Assert.Equal((242D * 5 / 100).ToString("C2"), grilla.Rows(0).Cells(Ctl(frm, "vValorComision").Index).Value)
+            CType(Ctl(frm, "btnExportarPDF"), Object).PerformClick()
+            Using rep = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+                Dim texto = String.Join(vbLf, UglyToad.PdfPig.PdfDocument.Open(modReportes.ClsReportes.DocumentoToPDFBytes(rep.ReportViewer1.Report, "", False)).GetPages().Select(Function(p) p.Text))
+                Assert.Contains((242D * 5 / 100).ToString("C2"), texto)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaGrillaSeExportaAExcel()
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "comisiones_" & Guid.NewGuid.ToString("N") & ".xlsx")
+        Using frm = Consultada()
+            ' El diálogo de guardar de Mono: nombre del archivo y Save.
+            Using t As New Timer With {.Interval = 300}
+                AddHandler t.Tick, Sub()
+                                       For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Visible).ToList
+                                           Controles(f).OfType(Of ComboBox).Last(Function(c) c.Text.EndsWith(".xlsx") AndAlso Not c.Text.Contains("*")).Text = archivo
+                                           Controles(f).OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                CType(Ctl(frm, "btnExportar"), Object).PerformClick()
+            End Using
+        End Using
+        Using paquete As New OfficeOpenXml.ExcelPackage(New IO.FileInfo(archivo))
+            Dim hoja = paquete.Workbook.Worksheets(1)
+            Assert.Equal("CLIENTE RANKING", Enumerable.Range(1, hoja.Dimension.Columns).Select(Function(col) hoja.Cells(2, col).Text).First(Function(x) x = "CLIENTE RANKING"))
+        End Using
+        IO.File.Delete(archivo)
+    End Sub
+
+    Private Shared Function Controles(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controles(x)))
+    End Function
+End Class
+
 Public Class RetencionesTests
 
     <Fact>

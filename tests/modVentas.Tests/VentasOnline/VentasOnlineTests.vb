@@ -125,6 +125,34 @@ Public Class VentasOnlineTests
         Assert.Equal("PAGADO", EfectoActual(c))
     End Sub
     <Fact>
+    Public Sub LaFacturaDelCarritoSeImprimeYSinFacturaSeAvisa()
+        Dim n = Nombre()
+        Dim c = CarritoEn("FACTURADO", n)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 7000, .sucursal_id = 1, .usuario_id = 1,
+                                     .entidad_id = c.entidad_id, .nro_factura = "0003-" & n.Substring(0, 8), .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = fac.id, .descripcion = "VENTA WEB", .cantidad = 1D, .precio = 150D, .iva = 21D, .deposito_id = 1}.Insert(conn, Nothing)
+        c.factura_id = fac.id
+        c.Update(conn, Nothing)
+        Dim sinFactura = CarritoEn("FACTURADO", n)
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
+        Using frm = Abrir(n, "Facturado")
+            Dim grilla = CType(Ctl(frm, "dgvCarritos"), DataGridView)
+            Dim elegir = Sub(id As Integer) grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells(Ctl(frm, "id").Index).Value) = id).Cells(Ctl(frm, "id").Index)
+            elegir(c.id)
+            Assert.Empty(Respuestas.Responder(Sub() CType(Ctl(frm, "btnImprimirComprobante"), ToolStripItem).PerformClick()))
+            Using rep = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+                Dim texto = String.Join(vbLf, UglyToad.PdfPig.PdfDocument.Open(modReportes.ClsReportes.DocumentoToPDFBytes(rep.ReportViewer1.Report, "", False)).GetPages().Select(Function(p) p.Text))
+                Assert.Contains(fac.nro_factura, texto)
+            End Using
+            elegir(sinFactura.id)
+            Assert.Single(Respuestas.Responder(Sub() CType(Ctl(frm, "btnImprimirComprobante"), ToolStripItem).PerformClick()))
+            Assert.Equal(1, Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LaFacturaDelCarritoSeEnviaPorMail()
         Dim n = Nombre()
         Dim c = CarritoEn("FACTURADO", n)

@@ -56,4 +56,27 @@ Public Class ZalritixTests
         Assert.Empty(factura.FillListbyIdWeb(mala, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal("20", api_zalritix.getOrder(mala).orderStatus)
     End Sub
+
+    <Fact>
+    Public Sub LasOrdenesPendientesSeFacturanTodasJuntas()
+        BaseDatos.AbrirSesion()
+        Dim idWeb = New Random().Next(100000, 999999)
+        Dim prod As New producto With {.descripcion = "PRODUCTO WEB", .cod_bar = "W" & idWeb}
+        prod.setAdicional("id_web", idWeb.ToString)
+        prod.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim usuario = Cargar("/users", New With {.firstName = "EVA", .lastName = "WEB", .documentNumber = "30111333", .email = "eva@prueba.com"})
+        Dim dir = New With {.userAddressId = usuario, .districtId = 1, .districtName = "CAPITAL", .street = "CALLE 2"}
+        ' Pendiente de pago va a cuenta corriente; la pagada con un medio que no es una forma de pago no se factura.
+        Dim ordenes = {"20", "30"}.Select(Function(est) Cargar("/orders", New With {.CustomerId = usuario, .CustomerName = "EVA WEB", .orderStatus = est, .orderDate = Date.Today,
+                                                .orderTotal = 150, .paymentMethod = "QR", .billingAddress = dir, .shippingAddress = dir, .fechaEnvioSeleccionada = Date.Today.ToString("yyyy-MM-dd"),
+                                                .franjaHoraria = "09-13 hs", .datosAdicionales = New With {.cartId = 3, .pagoEnLaEntrega = True, .medioDePagoEnLaEntrega = "BilleteraVirtual"},
+                                                .orderItems = {New With {.productId = idWeb, .productName = "PRODUCTO WEB", .productPrice = 150, .quantity = 1}}})).ToList
+
+        ClsZalritix.FacturarCarritosPendientes("")
+        BaseDatos.AbrirSesion()
+        Assert.Equal(150D, Assert.Single(factura.FillListbyIdWeb(ordenes(0), ClsVariablesSesion.Instancia.getConn)).v_TotalFactura)
+        Assert.Equal(modWebServices.ClsZalritix.ESTADO_FACTURADA, api_zalritix.getOrder(ordenes(0)).orderStatus)
+        Assert.Empty(factura.FillListbyIdWeb(ordenes(1), ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal("30", api_zalritix.getOrder(ordenes(1)).orderStatus)
+    End Sub
 End Class
