@@ -147,8 +147,9 @@ Public Class VentasOnlineTests
                 Assert.Contains(fac.nro_factura, texto)
             End Using
             elegir(sinFactura.id)
+            Dim reportes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
             Assert.Single(Respuestas.Responder(Sub() CType(Ctl(frm, "btnImprimirComprobante"), ToolStripItem).PerformClick()))
-            Assert.Equal(1, Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count)
+            Assert.Equal(reportes, Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count)
         End Using
     End Sub
 
