@@ -42,6 +42,33 @@ Public Class ReportesVentasTests
             Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SinImporteNoConsultaYElEncabezadoOrdenaLasFilas()
+        Dim usuarios = {VendedorConFactura(), VendedorConFactura()}
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim fac = factura.FillListByParameters(conn, "", Date.MinValue, Date.MinValue, 0, True, vendedores:=New List(Of Integer) From {usuarios(1).id}).Single
+        Call New factura_linea With {.factura_id = fac.id, .descripcion = "OTRA", .cantidad = 1D, .precio = 100D, .iva = 21D, .deposito_id = 1}.Insert(conn, Nothing)
+        Using frm As New FrmReporteRanking
+            frm.Show()
+            Dim vendedores = CType(frm.Controls.Find("cbxRadVendedores", True).First, RadCheckedDropDownList)
+            vendedores.Items.OfType(Of RadCheckedListDataItem).Where(Function(i) usuarios.Any(Function(u) u.id = CInt(i.Value))).ToList.ForEach(Sub(i) i.Checked = True)
+            Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
+            Ctl(frm, "btnConsultar").PerformClick()
+            Assert.NotEqual("", CType(Ctl(frm, "ErrorProvider1"), ErrorProvider).GetError(Ctl(frm, "txtImporte")))
+            Assert.Equal(0, grilla.Rows.Count)
+
+            CType(Ctl(frm, "txtImporte"), TextBox).Text = "100"
+            Respuestas.Responder(Sub() Ctl(frm, "btnConsultar").PerformClick())
+            Dim importes = Function() grilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) CDec(r.Cells(Ctl(frm, "colImporte").Index).Value)).ToList
+            Dim clic = Sub() frm.GetType.GetMethod("dgv_ColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                           Invoke(frm, {grilla, New DataGridViewCellMouseEventArgs(Ctl(frm, "colImporte").Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+            clic()
+            Assert.Equal({242D, 342D}, importes())
+            clic()
+            Assert.Equal({342D, 242D}, importes())
+        End Using
+    End Sub
 End Class
 
 Public Class ReporteComisionesTests
