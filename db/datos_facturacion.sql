@@ -14,3 +14,6 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
+-- El rol de los vendedores, que tiene el usuario 2: la lista de vendedores de la factura.
+INSERT INTO rol (id, nombre, adicionales) VALUES (10000, 'VENDEDOR', 'PERMISOS=VENDEDOR');
+INSERT INTO usuario_rol (id, usuario_id, rol_id) VALUES (10000, 2, 10000);

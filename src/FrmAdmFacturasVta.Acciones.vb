@@ -458,7 +458,7 @@ Partial Public Class FrmAdmFacturasVta
         If fac Is Nothing Then Exit Sub
         Dim ids = If(sender Is btnVerVencimientosFL, New List(Of Integer) From {ClsFV.FacturaLinea.producto_id},
                      fac.lst_FacturaLinea.Where(Function(l) l.producto_id > 0).Select(Function(l) l.producto_id).Distinct.ToList)
-        Dim lotes = ids.SelectMany(Function(id) producto_lote.FillListByParameters(Instancia.getConn, Date.MinValue, Date.MaxValue, id, 0)).ToList
+        Dim lotes = ids.SelectMany(Function(id) producto_lote.FillListByParameters(Instancia.getConn, Date.MinValue, Date.MinValue, id, 0)).ToList
         If lotes.Count = 0 Then
             MessageBox.Show("No hay lotes con vencimiento para los productos de la factura.", "Vencimientos")
         Else
