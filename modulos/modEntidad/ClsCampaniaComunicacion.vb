@@ -85,7 +85,10 @@ Public Class ClsCampaniaComunicacion
         Dim para = ent.v_FirstMail
         If permitirSeleccionarMailDest Then
             para = InputBox("Mail de destino:", "Enviar " & tipo, para)
-            If String.IsNullOrWhiteSpace(para) Then Return False
+            If String.IsNullOrWhiteSpace(para) Then
+                msjError &= "No se indicó el mail de destino." & vbCrLf
+                Return False
+            End If
         End If
         valores("{CLIENTE}") = ent.ApeyNom
         Dim asunto = plantilla.asunto, texto = plantilla.texto

@@ -61,12 +61,13 @@ Partial Public Class factura
             vIdFacturaGarantiaAdic = If(value Is Nothing, 0, value.id)
         End Set
     End Property
+    ''' <summary>La línea de lote fiscal que asocia la factura a su lote (la última, si se asoció más de una vez); sin ella, una nueva que apunta aquí.</summary>
     Public Property FiscalLoteLinea As fiscal_lote_linea
         Get
-            Return Ref(Of fiscal_lote_linea)(NameOf(fiscal_lote_linea_id))
+            Return Cache(Function() If(FillListWhere(Of fiscal_lote_linea)(Nothing, "factura_id = @p0 AND @p0 > 0 ORDER BY id DESC", id).FirstOrDefault, New fiscal_lote_linea With {.factura_id = id}))
         End Get
         Set(value As fiscal_lote_linea)
-            SetRef(NameOf(fiscal_lote_linea_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property Prefactura As prefactura

@@ -44,7 +44,173 @@ Public Class FrmAdmFacturasVtaAnularTests
     End Sub
 End Class
 
+''' <summary>Los ítems del menú de la lista: imprimir, enviar por mail, enviar a la fiscal y modificar la factura elegida.</summary>
+<Collection("BaseDatos")>
+Public Class FrmAdmFacturasVtaMenuTests
+    Private Shared Function ListaDe(fac As factura) As FrmAdmFacturasVta
+        Dim cli As New cliente
+        cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Dim frm As New FrmAdmFacturasVta(cli)
+        frm.Show()
+        Return frm
+    End Function
+
+    Friend Shared Sub Clic(frm As Form, handler As String)
+        frm.GetType.GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Private Shared Function Guardada(fac As factura) As factura
+        Dim g As New factura
+        g.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Return g
+    End Function
+
+    <Theory>
+    <InlineData("btnImprimirFactura_Click", "REIMPRESIÓN", "242.00")>
+    <InlineData("btnFacImprimirCopia_Click", "COPIA", "242.00")>
+    <InlineData("btnImprimirSinGarantia_Click", "COMPROBANTE DE PRUEBA", "242.00")>
+    <InlineData("btnComanda_Click", "COMANDA DE PRUEBA", "242.00")>
+    <InlineData("btnImprimirSinPrecios_Click", "REMITO", "PRUEBA VENTA")>
+    Public Sub ImprimirMuestraElComprobanteDeLaFactura(handler As String, titulo As String, dato As String)
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
+        Using frm = ListaDe(fac)
+            Clic(frm, handler)
+        End Using
+        Using rep = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Dim texto = String.Join(vbLf, UglyToad.PdfPig.PdfDocument.Open(modReportes.ClsReportes.DocumentoToPDFBytes(rep.ReportViewer1.Report, "", False)).GetPages().Select(Function(p) p.Text))
+            Assert.Contains(titulo, texto)
+            Assert.Contains(fac.nro_factura, texto)
+            Assert.Contains(dato, texto)
+            If handler = "btnImprimirSinPrecios_Click" Then Assert.DoesNotContain("242.00", texto)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnviarPorMailDejaElMailConElComprobanteParaElCliente()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim dir = Guid.NewGuid.ToString("N").Substring(0, 10) & "@cliente.local"
+        Dim m As New mail With {.entidad_id = fac.entidad_id, .mail = dir}
+        m.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
+        IO.Directory.CreateDirectory(carpeta)
+        Dim antes = IO.Directory.GetFiles(carpeta).Length
+        ' Sin destino no se envía nada; con el mail del cliente que propone, sí.
+        For Each destino In {"", Nothing}
+            Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f)
+                                                                         Dim txt = f.Controls.OfType(Of TextBox).FirstOrDefault
+                                                                         If txt Is Nothing OrElse TypeOf f Is modFunciones.FrmIngresar Then Return False
+                                                                         If destino IsNot Nothing Then txt.Text = destino
+                                                                         f.DialogResult = DialogResult.OK
+                                                                         Return True
+                                                                     End Function)
+                Clic(frm, "btnEnviarMailFactura_Click")
+            End Using
+            Assert.Equal(antes + If(destino Is Nothing, 1, 0), IO.Directory.GetFiles(carpeta).Length)
+        Next
+        Dim eml = IO.File.ReadAllText(IO.Directory.GetFiles(carpeta).OrderBy(Function(x) IO.File.GetLastWriteTimeUtc(x)).Last)
+        Assert.Contains(dir, eml)
+        Assert.Contains("application/pdf", eml)
+    End Sub
+
+    <Fact>
+    Public Sub EnviarALaFiscalImprimeLaFacturaEnLaImpresora()
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = "FISCAL HASAR", .conciliado = True, .fiscal = True}
+        pv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim fis As New fiscal With {.marca = "HASAR", .pto_vta_id = pv.id, .nombre = "HASAR P-330"}
+        fis.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ' El lote abierto que sigue al último cierre Z: la factura se asocia a él.
+        Dim lote As New fiscal_lote With {.fiscal_id = fis.id, .nro_lote = 1, .usuario_id = 1, .fecha_apertura = ClsMain.FechaHora}
+        lote.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        venta.pto_vta_id = pv.id
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar()
+            Clic(frm, "btnEnviarFiscal_Click")
+        End Using
+        Assert.Equal(1, New modFiscal.ClsFiscal().getUltimoNroFactura(Guardada(fac)))
+        Assert.Equal(lote.id, Guardada(fac).FiscalLoteLinea.fiscal_lote_id)
+    End Sub
+
+    <Fact>
+    Public Sub ModificarNroRechazaUnoUsadoYGuardaUnoLibre()
+        Dim prod As producto = Nothing
+        Dim otra = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim libre = "0001-" & New Random().Next(10000000, 99999999)
+        For Each nro In {otra.nro_factura, libre}
+            Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f) Ingresar(f, nro))
+                Clic(frm, "btnModificarNro_Click")
+            End Using
+            Assert.Equal(If(nro = libre, libre, fac.nro_factura), Guardada(fac).nro_factura)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ModificarObservacionVencimientoVendedorYLegajoLosGuarda()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim vto = ClsMain.FechaHoy.AddDays(30)
+        For Each p In {"btnModificarObservacion_Click|NO SE ENTREGA", "btnModificarVencimiento_Click|" & vto.ToString("d"),
+                       "btnFacModificarVendedor_Click|", "btnCzModificarLegajo_Click|L-77"}
+            Dim h = p.Split("|"c)
+            Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f) Ingresar(f, h(1)))
+                Clic(frm, h(0))
+            End Using
+        Next
+        Dim g = Guardada(fac)
+        Assert.Equal("NO SE ENTREGA", g.observacion)
+        Assert.Equal(vto, g.vencimiento)
+        Assert.Equal(2, g.usuario_id)
+        Assert.Equal("L-77", g.ticket_proforma)
+    End Sub
+
+    <Fact>
+    Public Sub ModificarFormaDePagoAbreLosPagosDeLaFactura()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim filas = -1
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f)
+                                                                     If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
+                                                                     filas = f.Controls.OfType(Of DataGridView).First.Rows.Count
+                                                                     f.DialogResult = DialogResult.Cancel
+                                                                     Return True
+                                                                 End Function)
+            Clic(frm, "btnModifFormaPago_Click")
+        End Using
+        Assert.Equal(1, filas)
+    End Sub
+
+    ''' <summary>Completa el dato de FrmIngresar (texto, fecha o el primer elemento de la lista) y acepta.</summary>
+    Friend Shared Function Ingresar(f As Form, dato As String) As Boolean
+        If TypeOf f IsNot modFunciones.FrmIngresar Then Return False
+        For Each c As Control In f.Controls
+            If TypeOf c Is TextBox Then c.Text = dato
+            If TypeOf c Is DateTimePicker AndAlso IsDate(dato) Then CType(c, DateTimePicker).Value = CDate(dato)
+            If TypeOf c Is ComboBox AndAlso CType(c, ComboBox).Items.Count > 0 Then CType(c, ComboBox).SelectedIndex = 0
+        Next
+        f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
+        Return True
+    End Function
+End Class
+
 Friend Module DialogosFacturas
+    ''' <summary>El diálogo que responder devuelve True queda contestado por él; los demás, con Sí.</summary>
+    Function Contestar(Optional responder As Func(Of Form, Boolean) = Nothing) As Timer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                   If responder Is Nothing OrElse Not responder(f) Then f.DialogResult = DialogResult.Yes
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
     ''' <summary>Contesta cada diálogo como lo haría el usuario: sí a la pregunta, un texto, el primer elemento de la lista y Aceptar.</summary>
     Function ResponderTodo() As Timer
         Dim t As New Timer With {.Interval = 200}
