@@ -598,7 +598,7 @@ Partial Public Class FrmFacturaClienteCantidad
     Private Sub btnFacturaImpuesto_Click(sender As Object, e As EventArgs) Handles btnFacturaImpuesto.Click
         Dim frm As New FrmIngresar("Indique el recargo o bonificación general:", "Impuesto", ClsEnumerados.Instancia.lst_impuesto, "id", "descripcion")
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
-        Dim imp As impuesto = ClsEnumerados.Instancia.lst_impuesto.Find(Function(i) i.id = CInt(frm.Tag))
+        Dim imp As impuesto = frm.Tag
         Dim frmImporte As New FrmIngresar("Importe de: " & imp.descripcion, "Importe", 0, "D"c, 0, True, False)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
         Cls.Factura.lst_FacturaImpuesto.Add(New factura_impuesto With {.EstadoFila = "N", .impuesto_id = imp.id, .importe = CDec(frmImporte.Tag)})
@@ -705,7 +705,13 @@ Partial Public Class FrmFacturaClienteCantidad
             Select Case Cls.Factura.tipo_factura
                 Case "NOTA DE CREDITO" : Cls.PersistirNotaCreditoCantidad()
                 Case "NOTA DE DEBITO" : Cls.PersistirNotaDebitoCantidad()
-                Case Else : Cls.PersistirFacturaVentaCantidad(FacturarOrden OrElse Not NoHacerOE AndAlso Cls.Prefactura.id > 0, False)
+                Case Else
+                    Cls.PersistirFacturaVentaCantidad(FacturarOrden OrElse Not NoHacerOE AndAlso Cls.Prefactura.id > 0, False)
+                    ' Los impuestos que se agregaron en pantalla van con la factura, como en la nota de crédito.
+                    For Each fi In Cls.Factura.lst_FacturaImpuesto.FindAll(Function(x) x.EstadoFila <> "D")
+                        fi.factura_id = Cls.Factura.id
+                        fi.Insert(Cls.getConn, Cls.gettrn)
+                    Next
             End Select
             Cls.gettrn.Commit()
             ok = True

@@ -30,6 +30,11 @@ Partial Public Class parametro
         Return GetValor(nombre, valorDefecto, descripcion, 0, acceso, modulo)
     End Function
 
+    ''' <summary>El valor del parámetro general, con su valor por defecto.</summary>
+    Public Shared Function GetValor(nombre As String, valorDefecto As String) As String
+        Return GetValor(nombre, valorDefecto, "")
+    End Function
+
     ''' <summary>El valor guardado del parámetro, de la sucursal de la sesión o general; "" si no existe. No lo crea.</summary>
     Public Shared Function GetValor(nombre As String, porSucursal As Boolean) As String
         Dim p As New parametro

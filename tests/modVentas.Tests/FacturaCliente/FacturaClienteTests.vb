@@ -93,4 +93,89 @@ Public Class FacturaClienteTests
         Assert.Equal(cli.id, guardada.entidad_id)
         Assert.Equal(3D, Assert.Single(guardada.lst_FacturaLinea).cantidad)
     End Sub
+
+    <Fact>
+    Public Sub ElAnticipoDelClienteSeDescuentaComoLineaNegativa()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli = Cliente()
+        Dim senia As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                       .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .nro_factura = "0001-9" & _azar.Next(1000000, 9999999)}
+        senia.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 100, .iva = 21, .moneda_id = 1}.Insert(conn, Nothing)
+        Dim frm As New FrmFacturaCliente(cli, True)
+        Mostrar(frm)
+
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of DlgAnticiposCliente).Where(Function(x) x.Modal).ToList
+                                       Llamar(dlg, "btnAceptar_Click")
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnAgregarAnticipo_Click")
+        End Using
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim anticipo = Assert.Single(cls.Factura.lst_FacturaLinea)
+        Assert.Equal(11000, anticipo.servicio_id)
+        Assert.Equal(-100D, anticipo.precio)
+    End Sub
+
+    <Fact>
+    Public Sub ElPagoConChequeGuardaElChequeConLaFactura()
+        BaseDatos.AbrirSesion()
+        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Mostrar(frm)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+        AgregarLinea(cls.Factura, 50D)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        Dim nro = _azar.Next(100000, 999999)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modTesoreria.FrmPagos).Where(Function(x) x.Modal).ToList
+                                       Dim ch As New cheque With {.nro_cheque = nro, .banco = "BANCO", .importe = cls.Factura.v_TotalFactura, .fecha_emision = Today, .vencimiento = Today}
+                                       dlg.Pagos.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 4),
+                                                                    .forma_pago_id = 4, .importe = ch.importe, .ChequeMovimiento = New cheque_movimiento With {.Cheque = ch}})
+                                       dlg.Aceptar()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnCheques_Click")
+        End Using
+
+        Dim avisos As New List(Of String)
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal(nro, Assert.Single(guardada.lst_Pago).ChequeMovimiento.Cheque.nro_cheque)
+    End Sub
+
+    <Fact>
+    Public Sub ElImpuestoAgregadoALaFacturaPorCantidadesSeCobraYSeGuarda()
+        BaseDatos.AbrirSesion()
+        Dim frm As New FrmFacturaClienteCantidad(Cliente(), "VENTA", True, ClsVariablesSesion.Instancia)
+        Mostrar(frm)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        AgregarLinea(cls.Factura, 40D)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modFunciones.FrmIngresar).Where(Function(x) x.Modal).ToList
+                                       CType(Campo(dlg, "txtDato"), TextBox).Text = "15"
+                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnFacturaImpuesto_Click")
+        End Using
+        Pagar(cls.Factura)
+
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnGuardar_Click"))
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Dim fi = Assert.Single(guardada.lst_FacturaImpuesto)
+        Assert.Equal(1001, fi.impuesto_id)
+        Assert.Equal(15D, fi.importe)
+    End Sub
 End Class

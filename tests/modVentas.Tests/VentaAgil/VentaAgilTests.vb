@@ -143,4 +143,24 @@ Public Class VentaAgilTests
             Assert.Equal(150D, fl.precio)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LaVentaParaElLocalNumeraSuComandaYLaReimprime()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(20D, 5D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Llamar(frm, "btnLocal_Click", Nothing, EventArgs.Empty)
+            Guardar(frm, 20D)
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Dim ultima As factura = Llamar(cls, "getUltimaFactura")
+            Assert.Equal("LOCAL", ultima.vTipoComandaAdic)
+            Assert.Matches("^L \d{8}$", ultima.ticket_proforma)
+
+            FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnReimprimirComanda_Click", Nothing, EventArgs.Empty))
+            Using vista = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+                Assert.IsType(Of modReportes.rptComanda)(vista.ReportViewer1.Report)
+            End Using
+        End Using
+    End Sub
 End Class
