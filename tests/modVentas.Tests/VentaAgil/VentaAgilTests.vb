@@ -163,4 +163,62 @@ Public Class VentaAgilTests
             End Using
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DescartarLaVentaLaRegistraYEmpiezaOtra()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(10D, 5D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnCancelar_Click", Nothing, EventArgs.Empty))
+            Assert.Empty(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Using cmd As New MySql.Data.MySqlClient.MySqlCommand("SELECT log FROM log WHERE Log_categoria = 'DESCARTAR FACTURA' ORDER BY id DESC LIMIT 1", ClsVariablesSesion.Instancia.getConn)
+                Assert.EndsWith("Cant. Productos: 1 | Importe Total: 10.00", CStr(cmd.ExecuteScalar))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LasFacturasDelTurnoMuestranLaVentaGuardada()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(10D, 5D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Guardar(frm, 10D)
+            Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
+            Llamar(frm, "btnVerFacturas_Click", Nothing, EventArgs.Empty)
+            Using lista = Application.OpenForms.OfType(Of FrmAdmFacturasVta).Last
+                Dim dgv As DataGridView = Campo(lista, "dgvFacturas")
+                Assert.Contains(dgv.Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, factura).id = venta.id)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaPromocionElegidaBonificaLaVenta()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod = ProductoConStock(100D, 5D)
+        Dim desc = "PROMO AGIL " & _azar.Next(1000000, 9999999)
+        Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "IMPORTE", .descuento = 15D}
+        lin.Insert(conn, Nothing)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Using t As New Timer With {.Interval = 200}
+                AddHandler t.Tick, Sub()
+                                       For Each dlg In Application.OpenForms.OfType(Of modStock.DlgPromocion).Where(Function(x) x.Modal).ToList
+                                           CType(Campo(dlg, "txtBuscar"), TextBox).Text = desc
+                                           CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                Llamar(frm, "btnAgregarPromocion_Click", Nothing, EventArgs.Empty)
+            End Using
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Assert.Equal(15D, cls.Factura.lst_FacturaLinea.Single(Function(l) l.promocion_linea_id = lin.id).bonificacion)
+            Assert.Equal(85D, cls.Factura.v_TotalFactura)
+        End Using
+    End Sub
 End Class
