@@ -5,3 +5,8 @@ UPDATE pto_vta SET adicionales = REPLACE(adicionales, 'COMPROBANTE=FACTURA|', 'C
 INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, adicionales) VALUES (3000, 'CTA CTE', 'CTA CTE', 'cliente', 1, 6, 'comprobante=PRESUPUESTO');
 INSERT INTO forma_pago_sucursal (id, forma_pago_id, sucursal_id) VALUES (3000, 3000, 1);
 INSERT INTO parametro (id, nombre, valor, descripcion) VALUES (3000, 'FORMA DE PAGO ID FACTURACION PEDIDOS', '3000', 'ID de la forma de pago a utilizar para la facturación de pedidos');
+-- Los puntos de venta de factura (nomComp) donde se emite la factura de productos al facturar una prefactura con garantía separada.
+UPDATE pto_vta SET nomComp = 'FACTURA' WHERE id IN (1, 1001);
+-- La cuenta corriente con la que se paga la factura de productos de una facturación con garantía separada, y su plan.
+INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, operacion_conciliada) VALUES (12000, 'CTA CTE FACTURA DE PRODUCTOS', 'CTA CTE', 'cliente', 1, 12, 'OTRO');
+INSERT INTO planes_financiacion (id, empresa_id, cuota, forma_pago_id) VALUES (12000, 1, 1, 12000);

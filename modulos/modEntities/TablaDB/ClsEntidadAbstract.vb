@@ -380,16 +380,24 @@ Namespace TablaDB
 
         ''' <summary>Copia profunda: también copia las entidades y listas relacionadas ya leídas.</summary>
         Public Function CloneAll() As Object
+            Return CloneAll(New Dictionary(Of Object, Object))
+        End Function
+
+        ''' <summary>Una entidad que se alcanza de nuevo (la línea que apunta a su factura) toma la copia ya hecha.</summary>
+        Private Function CloneAll(copias As Dictionary(Of Object, Object)) As Object
+            Dim hecha As Object = Nothing
+            If copias.TryGetValue(Me, hecha) Then Return hecha
             Dim c = DirectCast(MemberwiseClone(), ClsEntidadAbstract)
+            copias(Me) = c
             c._relaciones = New Dictionary(Of String, Object)
             For Each kv In _relaciones
                 Dim v = kv.Value
                 If TypeOf v Is ClsEntidadAbstract Then
-                    v = DirectCast(v, ClsEntidadAbstract).CloneAll
+                    v = DirectCast(v, ClsEntidadAbstract).CloneAll(copias)
                 ElseIf TypeOf v Is IList AndAlso v.GetType.IsGenericType Then
                     Dim nueva = DirectCast(Activator.CreateInstance(v.GetType), IList)
                     For Each elem In DirectCast(v, IList)
-                        nueva.Add(If(TypeOf elem Is ClsEntidadAbstract, DirectCast(elem, ClsEntidadAbstract).CloneAll, elem))
+                        nueva.Add(If(TypeOf elem Is ClsEntidadAbstract, DirectCast(elem, ClsEntidadAbstract).CloneAll(copias), elem))
                     Next
                     v = nueva
                 End If
