@@ -170,7 +170,13 @@ Partial Public Class FrmFacturaExistencia
             Cls.Factura.pto_vta_id = Cls.Factura.Pto_vta.id
         End If
         Cls.Factura.tipo = cbxTipo.Text
-        If Cls.Factura.EstadoFila = "N" Then ObtenerUltimoNro()
+        If Cls.Factura.EstadoFila = "N" Then
+            ObtenerUltimoNro()
+        ElseIf ModificarDuplicar Then
+            ' Al modificar queda el número del comprobante guardado ("0002-00000016").
+            Dim nro As String = If(tipoComprobanteSeleccionado = "PREFACTURA", Cls.Prefactura.nro_prefactura, If(tipoComprobanteSeleccionado = "PRESUPUESTO", Cls.Presupuesto.nro_presupuesto, Cls.Factura.nro_factura))
+            txtNroFact.Text = nro.Substring(nro.IndexOf("-") + 1)
+        End If
         adecuarConsumidorFinal()
     End Sub
 

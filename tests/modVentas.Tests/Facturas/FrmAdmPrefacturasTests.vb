@@ -37,7 +37,7 @@ Public Class FrmAdmPrefacturasTests
     End Function
 
     ''' <summary>Guarda la pantalla de venta que se abre como diálogo y contesta Sí a lo demás; devuelve los avisos.</summary>
-    Friend Shared Function GuardandoLaVenta(accion As Action, Optional elegido As cliente = Nothing) As List(Of String)
+    Friend Shared Function GuardandoLaVenta(accion As Action, Optional elegido As cliente = Nothing, Optional observacion As String = Nothing) As List(Of String)
         Dim avisos As New List(Of String)
         Using t As New Timer With {.Interval = 250}
             AddHandler t.Tick, Sub()
@@ -46,7 +46,14 @@ Public Class FrmAdmPrefacturasTests
                                        If TypeOf f Is FrmFacturaExistencia Then
                                            f.Tag = "visto"
                                            Dim venta = f
+                                           If observacion IsNot Nothing Then f.Controls.Find("txtObservacion", True).First.Text = observacion
                                            f.BeginInvoke(Sub() venta.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(venta, {Nothing, EventArgs.Empty}))
+                                       ElseIf f.GetType.Name = "FrmAutorizar" Then
+                                           avisos.Add(f.Text)
+                                           f.Controls.OfType(Of TextBox).First.Text = "admin"
+                                           f.Controls.OfType(Of TextBox).Last.Text = "admin"
+                                           f.Tag = "visto"
+                                           f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
                                        ElseIf f.GetType.Name = "DlgCliente" Then
                                            f.Tag = elegido
                                            f.DialogResult = DialogResult.OK
@@ -110,6 +117,26 @@ Public Class FrmAdmPrefacturasTests
         Dim avisos = Facturar(pre, "btnFacturarConGarantiaSeparada_Click", "btnFacturarConGarantiaSeparadaPrueba")
         Dim facs = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Factura.entidad_id)
         Assert.True(facs.Count = 2, String.Join(" | ", avisos))
+    End Sub
+
+    <Fact>
+    Public Sub ModificarLaPrefacturaDeOtroVendedorPideAutorizacionYLaGuarda()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        ' El vendedor de la sesión no es quien la registró ni tiene el permiso: la autoriza el administrador.
+        ClsVariablesSesion.Instancia.Iniciar(BaseDatos.CadenaConexion(), 2, 1)
+        Try
+            Using frm As New FrmAdmPrefacturas(Cliente(pre))
+                frm.Show()
+                Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}), Nothing, "MODIFICADA")
+                Assert.Contains("Autorización", avisos)
+            End Using
+            Dim guardada As New prefactura
+            guardada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+            Assert.Equal("MODIFICADA", guardada.observaciones)
+        Finally
+            BaseDatos.AbrirSesion()
+        End Try
     End Sub
 
     <Fact>
