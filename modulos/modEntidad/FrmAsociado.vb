@@ -74,6 +74,7 @@ Public Class FrmAsociado
         With Cliente
             .apellido = txtApellido.Text.Trim.ToUpper
             .nombre = txtNombre.Text.Trim.ToUpper
+            .ApeyNom = (.apellido & " " & .nombre).Trim
             .nro_documento = doc
             .cuil = txtCuil.Text.Trim
             .domicilio = txtDomicilio.Text.Trim

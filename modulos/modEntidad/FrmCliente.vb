@@ -10,10 +10,11 @@ Public Class FrmCliente
         MyBase.New(New cliente)
         pnlRelaciones.Visible = False
         chkBaja.Visible = False
-        cbxZona.DataSource = ClsEnumerados.Instancia.lstZona
         Dim todo = Controls(0)
         todo.Controls.Add(Campo("Zona de entrega", cbxZona))
         todo.Controls.SetChildIndex(todo.Controls(todo.Controls.Count - 1), todo.Controls.IndexOf(lblMensaje))
+        ' La lista se enlaza con el combo ya puesto en el formulario, que es quien la muestra.
+        cbxZona.DataSource = ClsEnumerados.Instancia.lstZona
     End Sub
 
     Protected Overrides Sub GuardarDetalle()

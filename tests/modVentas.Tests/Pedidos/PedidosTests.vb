@@ -5,7 +5,7 @@ Imports Xunit
 Public Class PedidosTests
 
     ''' <summary>Un pedido nuevo de una sucursal de cliente, con una línea de 2 unidades a 121 y otra de cambio, guardado como lo guarda FrmPedido.</summary>
-    Private Shared Function PedidoGuardado(ByRef cs As cliente_sucursal) As ClsPedido
+    Friend Shared Function PedidoGuardado(ByRef cs As cliente_sucursal) As ClsPedido
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New cliente With {.nombre = "PEDIDO", .ApeyNom = "CLIENTE PEDIDO", .iva = "CONSUMIDOR FINAL"}

@@ -1,0 +1,128 @@
+Imports modEntities
+Imports Xunit
+
+''' <summary>Los trabajos de pedidos hechos desde sus pantallas, como el usuario: modificar, buscar, reimprimir, facturar y el alta de cliente.</summary>
+<Collection("BaseDatos")>
+Public Class PedidosPantallaTests
+
+    ''' <summary>La lista de pedidos del cliente, con todos los estados, buscada y con el pedido elegido.</summary>
+    Private Shared Function Lista(cs As cliente_sucursal) As FrmAdmPedidos
+        Dim adm As New FrmAdmPedidos(cs.Cliente)
+        adm.Show()
+        For Each estado In Pantalla.Control(Of Telerik.WinControls.UI.RadCheckedDropDownList)(adm, "cbxRadEstado").Items.OfType(Of Telerik.WinControls.UI.RadCheckedListDataItem)
+            estado.Checked = True
+        Next
+        adm.btnBuscar_Click(Nothing, Nothing)
+        Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
+        grilla.Rows(0).Selected = True
+        Return adm
+    End Function
+
+    <Fact>
+    Public Sub ModificarElPedidoDesdeLaListaGuardaLaNuevaCantidad()
+        Dim cs As cliente_sucursal = Nothing
+        Dim id = PedidosTests.PedidoGuardado(cs).Pedido.id
+        Dim hecho = False
+        Using adm = Lista(cs)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnModificar_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is FrmPedido AndAlso Not hecho Then
+                                         hecho = True
+                                         Dim lineas = Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos")
+                                         lineas.ClearSelection()
+                                         lineas.Rows(0).Selected = True
+                                         Pantalla.ConDialogos(Sub() Pantalla.Clic(d, "btnModificar_Click"),
+                                                              Sub(i)
+                                                                  If Not TypeOf i Is modFunciones.FrmIngresar Then Exit Sub
+                                                                  Pantalla.Campo(Of TextBox)(i, "txtDato").Text = "5"
+                                                                  Pantalla.Campo(Of Button)(i, "btnAceptar").PerformClick()
+                                                              End Sub)
+                                         d.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d, {d, New KeyEventArgs(Keys.F10)})
+                                     End If
+                                 End Sub)
+        End Using
+        Dim guardadas = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", id)
+        Assert.Equal(2, guardadas.Count)
+        Assert.Contains(guardadas, Function(l) l.cantidad = 5D)
+    End Sub
+
+    <Fact>
+    Public Sub ElPedidoPendienteSeEligeEnDlgPedidosDesdeElPedidoNuevo()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pendiente = PedidosTests.PedidoGuardado(cs).Pedido
+        Using frm As New FrmPedido(New cliente, False)
+            frm.Show()
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnBuscarPedido_Click"),
+                                 Sub(d)
+                                     Dim grilla = Pantalla.Control(Of DataGridView)(d, "dgvPedidos")
+                                     Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id))
+                                     Pantalla.Clic(d, "btnAceptar_Click")
+                                 End Sub)
+            Assert.Equal("Nro. " & pendiente.nro, Pantalla.Control(Of Label)(frm, "lblNro").Text)
+            Assert.Equal(2, Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").RowCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReimprimirElPedidoMuestraSuComprobante()
+        Dim cs As cliente_sucursal = Nothing
+        PedidosTests.PedidoGuardado(cs)
+        Dim reporte As Object = Nothing
+        Using adm = Lista(cs)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnReimprimir_Click"),
+                                 Sub(d)
+                                     reporte = DirectCast(d, modReportes.FrmConsultaReports).ReportViewer1.Report
+                                     d.Close()
+                                 End Sub)
+        End Using
+        Assert.IsType(Of modReportes.rptPedidoCliente)(reporte)
+    End Sub
+
+    <Fact>
+    Public Sub ElAltaDeClienteDelPedidoLoCargaSiTieneSucursalEnLaZona()
+        BaseDatos.AbrirSesion()
+        Dim apellido = "ALTA " & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
+        Using frm As New FrmPedidoDalvoRo(ClsVariablesSesion.Instancia)
+            frm.Show()
+            Dim pedido = frm.Controls.OfType(Of FrmPedido).Single
+            Dim zona = Pantalla.Control(Of ComboBox)(pedido, "cbxZona")
+            zona.SelectedItem = zona.Items.Cast(Of zona).Single(Function(z) z.id = 14000)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnAltaDeCliente_Click"),
+                                 Sub(d)
+                                     Pantalla.Campo(Of TextBox)(d, "txtApellido").Text = apellido
+                                     Dim zonaCliente = Pantalla.Campo(Of ComboBox)(d, "cbxZona")
+                                     zonaCliente.SelectedItem = zonaCliente.Items.Cast(Of zona).Single(Function(z) z.id = 14000)
+                                     Assert.True(zonaCliente.SelectedIndex >= 0, String.Join(",", ClsEnumerados.Instancia.lstZona.Select(Function(z) z.id)) & " / " & zonaCliente.Items.Count)
+                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                 End Sub)
+            Assert.Equal(apellido, Pantalla.Control(Of Label)(pedido, "lblCliente").Text)
+            Assert.True(Pantalla.Control(Of GroupBox)(pedido, "gbxPedidoLinea").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FacturarDesdeLaListaRegistraElDevengamientoQueReimprimeElPedidoFacturado()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
+        Dim avisos As New List(Of String)
+        Using adm = Lista(cs)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is FrmElegirPtoVtaDeposito Then
+                                         Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick()
+                                     Else
+                                         avisos.Add(d.Text)
+                                         d.Close()
+                                     End If
+                                 End Sub)
+            Dim fac = factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cs.cliente_id).Single
+            Dim dev = devengamiento.FillListByParameters(ClsVariablesSesion.Instancia.getConn, ClsMain.FechaHoy, ClsMain.FechaHoy, "FACTURAR PEDIDOS").Last
+            Assert.Contains(fac.proceso_id, devengamiento_proceso.FillListByDevengamientoIds(New List(Of Integer) From {dev.id}, Nothing).Select(Function(x) x.proceso_id))
+
+            adm.btnBuscar_Click(Nothing, Nothing)
+            Pantalla.Clic(adm, "btnReimprimir_Click")
+            Dim frmDev = Application.OpenForms.OfType(Of FrmAdmDevengamientos).Single
+            frmDev.Close()
+        End Using
+    End Sub
+End Class
