@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports modEntities
 Imports modVentas
 Imports Xunit
@@ -10,7 +10,7 @@ Public Class ContratosTests
     Private Const ServicioAbono As Integer = 4000
 
     ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
-    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D) As ClsContrato
+    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0) As ClsContrato
         BaseDatos.AbrirSesion()
         Dim cli As New cliente With {.nombre = "CONTRATO", .ApeyNom = "CLIENTE CONTRATO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
@@ -20,7 +20,8 @@ Public Class ContratosTests
             .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
             .pto_vta_id = 1
             .conciliado = True
-            .fecha_inicio = ClsMain.FechaHoy
+            .fecha_inicio = ClsMain.FechaHoy.AddDays(desdeDias)
+            .fecha_baja = dbCOLUMNS.getDefaultValue(GetType(Date))
             .forma_de_pago_id = 2
             .numero = "0001-" & Now.ToString("HHmmssff")
             .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = 1, .importe = importe, .iva = 21})
