@@ -320,6 +320,8 @@ Public Class ClsContrato
                     Serv.Delete(getConn, gettrn)
                 Else
                     Serv.contrato_id = Contrato.id
+                    ' The edit screen leaves a saved line it changed in state "N": it is still the same row.
+                    If Serv.id > 0 AndAlso Serv.EstadoFila = "N" Then Serv.EstadoFila = "U"
                     If Serv.EstadoFila = "N" Then
                         Serv.fecha_alta = ClsVariablesSesion.Instancia.FechaHora
                     End If

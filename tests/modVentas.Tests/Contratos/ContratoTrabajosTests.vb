@@ -14,13 +14,18 @@ Public Class ContratoTrabajosTests
         Return frm
     End Function
 
-    ''' <summary>Hace la acción y, en la pantalla del contrato que se abre, toca una vez lo que pide <paramref name="editar"/> y guarda.</summary>
-    Private Shared Sub EnLaPantallaDelContrato(accion As Action, editar As Action(Of Form))
+    ''' <summary>Hace la acción y, en la pantalla del contrato que se abre, hace una vez <paramref name="editar"/> y guarda;
+    ''' lo que se pida (FrmIngresar) se contesta con <paramref name="dato"/>.</summary>
+    Private Shared Sub EnLaPantallaDelContrato(accion As Action, editar As Action(Of Form), Optional dato As String = "")
         Dim hecho As Boolean = False
         ConDialogos(accion, Sub(d)
+                                ' Fuera del Tick, para que el reloj siga contestando los avisos que abre cada botón.
+                                If TypeOf d Is modFunciones.FrmIngresar Then
+                                    Campo(Of TextBox)(d, "txtDato").Text = dato
+                                    d.BeginInvoke(Sub() Campo(Of Button)(d, "btnAceptar").PerformClick())
+                                End If
                                 If hecho OrElse TypeOf d IsNot FrmContratoServicio Then Return
                                 hecho = True
-                                ' Fuera del Tick, para que el reloj siga contestando los avisos que abre el guardado.
                                 d.BeginInvoke(Sub()
                                                   editar(d)
                                                   Control(Of Button)(d, "btnGuardar").PerformClick()
@@ -28,17 +33,49 @@ Public Class ContratoTrabajosTests
                             End Sub)
     End Sub
 
+    Private Shared Function Leido(cls As ClsContrato) As contrato
+        Dim c As New contrato
+        c.Fill(cls.Contrato.id, ClsVariablesSesion.Instancia.getConn)
+        Return c
+    End Function
+
     <Fact>
     Public Sub RenovarDaDeBajaElContratoYCreaOtroConSusServicios()
         Dim cls = ContratosTests.ContratoGuardado(800D, 1)
         Using frm = Pantalla(cls)
             EnLaPantallaDelContrato(Sub() Clic(frm, "btnRenovar_Click"), Sub(d) Control(Of TextBox)(d, "txtNroComprobante").Text = "8" & Now.ToString("HHmmss"))
         End Using
-        Dim viejo As New contrato
-        viejo.Fill(cls.Contrato.id, ClsVariablesSesion.Instancia.getConn)
+        Dim viejo = Leido(cls)
         Assert.Equal(ClsMain.FechaHoy, viejo.fecha_baja.Date)
         Dim nuevo = Assert.Single(contrato.FillListByActivos(ClsVariablesSesion.Instancia.getConn), Function(x) x.cliente_id = cls.Cliente.id)
         Assert.Equal(cls.Contrato.id.ToString, nuevo.getAdicional("contrato_renovado_id"))
         Assert.Equal(800D, Assert.Single(nuevo.lstContratoServicio).importe)
+    End Sub
+
+    <Fact>
+    Public Sub ModificarCambiaLaCantidadDelServicioSinDuplicarlo()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Using frm = Pantalla(cls)
+            EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
+                                    Sub(d)
+                                        Clic(d, "ModificarToolStripMenuItem_Click")
+                                        Control(Of NumericUpDown)(d, "nudCant").Value = 3
+                                        Control(Of Button)(d, "btnAgregarServicio").PerformClick()
+                                    End Sub)
+        End Using
+        Dim cs = Assert.Single(Leido(cls).lstContratoServicio)
+        Assert.Equal(3D, cs.cantidad)
+        Assert.Equal(700D, cs.importe)
+    End Sub
+
+    <Fact>
+    Public Sub ModificarSoloImportesGuardaElPrecioYSuLog()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Using frm = Pantalla(cls)
+            EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificarImportes_Click"), Sub(d) Clic(d, "btnModificarImporte_Click"), "950")
+        End Using
+        Assert.Equal(950D, Assert.Single(Leido(cls).lstContratoServicio).importe)
+        Dim lg = Assert.Single(log.FillListWhere(Of log)(Nothing, "tabla = 'contrato' AND clave = @p0", cls.Contrato.id.ToString))
+        Assert.Contains("Precio Ant.: $700", lg.log)
     End Sub
 End Class
