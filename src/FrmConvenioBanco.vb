@@ -18,5 +18,9 @@ Public Class FrmConvenioBanco
         FrmProcesarArchivo = New FrmProcesarArchivoConvenio
         tcPrincipal.TabPages.Add(FrmProcesarArchivo.tpProcesarArchivo)
         Call FrmProcesarArchivo.FrmProcesarArchivoConvenio_Load(FrmProcesarArchivo, Nothing)
+        ' The Load adds the "Procesados" page to its own form, which is never shown: it joins the visible tabs too.
+        For Each page In FrmProcesarArchivo.tcProcesarArchivo.TabPages.Cast(Of TabPage).ToList
+            tcPrincipal.TabPages.Add(page)
+        Next
     End Sub
 End Class

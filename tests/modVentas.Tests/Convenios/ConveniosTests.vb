@@ -80,4 +80,55 @@ Public Class ConveniosTests
         Assert.Equal({800D, 200D}, movimientos.Select(Function(x) x.haber).OrderByDescending(Function(x) x).ToArray)
         Assert.Equal(1000D, libro_diario.FillListWhere(Of libro_diario)(Nothing, "proceso_id = @p0 AND cuenta_id = 4004", movimientos.First.proceso_id).Single.debe)
     End Sub
+    ''' <summary>Desde la pantalla del convenio: la respuesta del banco se imputa, queda en la pestaña "Procesados" y el mismo archivo no se imputa de nuevo.</summary>
+    <Fact>
+    Public Sub ElArchivoImputadoSeVeEnProcesadosYNoSeImputaDosVeces()
+        Dim socio = Asociado(300D, "3110001211000012345678")
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "RTA" & Now.Ticks & ".TXT")
+        IO.File.WriteAllText(archivo, New String("0"c, 80) & ("20" & socio.nro_documento & "9").PadLeft(15, "0"c) & "001" & "30000".PadLeft(15, "0"c) &
+                                      ClsMain.FechaHoy.ToString("yyyyMMdd") & "P" & "DEBITO REALIZADO".PadRight(30) & vbCrLf)
+        Dim avisos As New List(Of String)
+        ' El diálogo de abrir recibe el archivo; los mensajes se anotan y se aceptan con Sí.
+        Dim contestar = Sub(f As Form)
+                            Dim hijos As New List(Of Control)
+                            Dim juntar As Action(Of Control) = Sub(c)
+                                                                  hijos.Add(c)
+                                                                  For Each h As Control In c.Controls : juntar(h) : Next
+                                                              End Sub
+                            juntar(f)
+                            Dim nombre = hijos.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                            If nombre IsNot Nothing Then
+                                nombre.Text = archivo
+                                hijos.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                            Else
+                                avisos.Add(String.Join(" ", hijos.Select(Function(c) c.Text)))
+                                f.DialogResult = If(hijos.Any(Function(c) c.Text = "Yes"), DialogResult.Yes, DialogResult.OK)
+                            End If
+                        End Sub
+        Using host As New FrmConvenioBanco
+            host.Show()
+            Dim tabs = CType(host.Controls.Find("tcPrincipal", True).Single, TabControl)
+            Dim frm = Campo(Of FrmProcesarArchivoConvenio)(host, "FrmProcesarArchivo")
+            Dim aceptar = CType(Ctl(frm, "btnAceptar"), Button)
+            tabs.SelectedTab = CType(Ctl(frm, "tpProcesarArchivo"), TabPage)
+            Dim importar = Sub()
+                               CType(Ctl(frm, "cmbFormato"), ComboBox).SelectedIndex = 1
+                               Using t As New Timer With {.Interval = 300}
+                                   AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList.ForEach(contestar)
+                                   t.Start()
+                                   CType(Ctl(frm, "btnSeleArchivo"), Button).PerformClick()
+                                   If aceptar.Enabled Then aceptar.PerformClick()
+                               End Using
+                           End Sub
+            importar()
+            importar()
+            Assert.Contains(avisos, Function(a) a.StartsWith("Archivo ya procesado"))
+            Assert.False(aceptar.Enabled)
+            tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "Procesados")
+            Application.DoEvents()
+            Dim fila = tabs.SelectedTab.Controls(0).Controls.OfType(Of DataGridView).Single.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("Archivo").Value) = IO.Path.GetFileName(archivo))
+            Assert.Equal(300D, CDec(fila.Cells("Cobrado").Value))
+        End Using
+        IO.File.Delete(archivo)
+    End Sub
 End Class
