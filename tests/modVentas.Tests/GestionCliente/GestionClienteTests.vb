@@ -28,6 +28,51 @@ Public Class GestionClienteTests
             End Using
         End Using
     End Sub
+    ''' <summary>Modificar los datos del cliente desde su gestión: sin apellido no se guarda; con los datos, se guardan y la gestión sigue con el cliente guardado.</summary>
+    <Fact>
+    Public Sub ModificaLosDatosDelClienteDesdeSuGestion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "EVA", .apellido = "PRUEBA", .ApeyNom = "PRUEBA, EVA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim aviso = ""
+        Using gestion As New FrmGestionCliente(cli, "", True, Nothing)
+            gestion.Show()
+            ConDialogos(Sub() Clic(gestion, "btnModificarCliente_Click"),
+                        Sub(d)
+                            Campo(Of TextBox)(d, "txtApellido").Text = ""
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                            aviso = Campo(Of Label)(d, "lblMensaje").Text
+                            Campo(Of TextBox)(d, "txtApellido").Text = "gomez"
+                            Campo(Of TextBox)(d, "txtDomicilio").Text = "SAN MARTIN 100"
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        End Sub)
+            Assert.Equal("Ingrese el apellido o la razón social.", aviso)
+            Assert.Equal("SAN MARTIN 100", Campo(Of ClsGestionCliente)(gestion, "Cls").Cliente.domicilio)
+        End Using
+        cli.Fill(cli.id, conn)
+        Assert.Equal("GOMEZ", cli.apellido)
+        Assert.Equal("SAN MARTIN 100", cli.domicilio)
+    End Sub
+
+    ''' <summary>El diálogo de sucursales lista las sucursales menos las excluidas y devuelve la elegida con doble clic.</summary>
+    <Fact>
+    Public Sub ElDialogoDeSucursalesDevuelveLaElegidaYNoMuestraLasExcluidas()
+        BaseDatos.AbrirSesion()
+        Dim ses = ClsVariablesSesion.Instancia
+        Using excluidas As New DlgSucursal(ses, New List(Of sucursal) From {New sucursal With {.id = ses.Sucursal.id}})
+            excluidas.Show()
+            Assert.DoesNotContain(CType(Ctl(excluidas, "dgvSucursal"), DataGridView).Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, sucursal).id = ses.Sucursal.id)
+        End Using
+        Using dlg As New DlgSucursal(ses)
+            dlg.Show()
+            Dim grilla = CType(Ctl(dlg, "dgvSucursal"), DataGridView)
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, sucursal).id = ses.Sucursal.id))
+            dlg.GetType.GetMethod("dgvSucursal_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {grilla, New DataGridViewCellEventArgs(0, grilla.CurrentRow.Index)})
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.Equal(ses.Sucursal.id, CType(dlg.Tag, sucursal).id)
+        End Using
+    End Sub
 End Class
 
 Public Class OrdenesBeneficioTests
