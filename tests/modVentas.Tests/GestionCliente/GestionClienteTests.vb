@@ -103,4 +103,38 @@ Public Class OrdenesBeneficioTests
         leida.Fill(orden.id, conn)
         Assert.Equal("ENTREGADA", leida.observacion)
     End Sub
+
+    ''' <summary>Renumerar una orden: un número de otra orden se rechaza y uno libre se guarda; después se elimina.</summary>
+    <Fact>
+    Public Sub LaOrdenSeRenumeraSinRepetirYSeElimina()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO RENUMERA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim base = New Random().Next(1000000, 9000000)
+        Dim ordenes = {base, base + 1}.Select(Function(n)
+                                                  Dim f As New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                                                             .entidad_id = cli.id, .nro_factura = "0001-" & n.ToString("00000000"), .fecha = ClsMain.FechaHoy}
+                                                  f.Insert(conn, Nothing)
+                                                  Return f
+                                              End Function).ToList
+        Using frm As New FrmOrdenesBeneficio(cli)
+            frm.Iniciar()
+            Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+            Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
+            Dim sobre = Function(accion As String, dato As String)
+                            grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.Tag, factura).id = ordenes(0).id).Cells(0)
+                            frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
+                            Return Respuestas.Responder(Sub() CType(Ctl(frm, accion), ToolStripItem).PerformClick(), dato)
+                        End Function
+            Assert.Single(sobre("btnModificarNro", CStr(base + 1)))
+            Assert.Equal(2, sobre("btnModificarNro", CStr(base + 5)).Count)
+            Dim leida As New factura
+            leida.Fill(ordenes(0).id, conn)
+            Assert.Equal("0001-" & (base + 5).ToString("00000000"), leida.nro_factura)
+            Assert.Equal(2, sobre("btnEliminar", "").Count)
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) CType(r.Tag, factura).id = ordenes(0).id)
+        End Using
+        Assert.Empty(factura.FillListWhere(Of factura)(conn, "id = @p0", ordenes(0).id))
+    End Sub
 End Class
