@@ -27,7 +27,7 @@ Public Class ClsPromocion
     Public Property lstEntidad As New List(Of entidad)
 
     ''' <summary>
-    ''' Promociones cuya descripción contiene el texto, vigentes a la fecha (Date.MinValue = cualquiera), dadas de baja o no
+    ''' Promociones cuya descripción contiene el texto, vigentes a la fecha (Date.MinValue = cualquiera; sin fin: 1900-01-01 o vacía), dadas de baja o no
     ''' (Nothing = todas), con líneas de producto o con cupones si se pide, de la empresa (0 = todas), con líneas del
     ''' Producto elegido si soloProductoSeleccionado, y del tipo (vacío = todos).
     ''' </summary>
@@ -36,7 +36,7 @@ Public Class ClsPromocion
         Dim lst = promocion.FillListWhere(Of promocion)(getConn, "descripcion LIKE @p0 AND (@p1 = '' OR tipo = @p1) AND (@p2 = 0 OR empresa_id = @p2) ORDER BY descripcion",
                                                        "%" & texto & "%", tipo, empresa_id)
         Return lst.FindAll(Function(p) _
-            (fecha = Date.MinValue OrElse (p.fecha_inicio <= fecha AndAlso (p.fecha_fin = Date.MinValue OrElse p.fecha_fin >= fecha.Date))) AndAlso
+            (fecha = Date.MinValue OrElse (p.fecha_inicio <= fecha AndAlso (p.fecha_fin <= #1/1/1900# OrElse p.fecha_fin >= fecha.Date))) AndAlso
             (Not dadaDeBaja.HasValue OrElse p.vDadaDeBaja = dadaDeBaja.Value) AndAlso
             (Not conProductos OrElse p.lstPromocionLinea.Exists(Function(l) l.producto_id > 0)) AndAlso
             (Not conCupones OrElse p.lstPromocionLinea.Exists(Function(l) Not String.IsNullOrWhiteSpace(l.codigo))) AndAlso
@@ -90,7 +90,7 @@ Public Class ClsPromocion
         Dim hoy = FechaHoy
         Return promocion_linea.FillListWhere(Of promocion_linea)(getConn, "codigo = @p0 AND promocion_id <> @p1", codigo, excluida).
             Find(Function(l) Not l.Promocion.vDadaDeBaja AndAlso l.Promocion.fecha_inicio <= hoy AndAlso
-                             (l.Promocion.fecha_fin = Date.MinValue OrElse l.Promocion.fecha_fin >= hoy) AndAlso
+                             (l.Promocion.fecha_fin <= #1/1/1900# OrElse l.Promocion.fecha_fin >= hoy) AndAlso
                              (entidad Is Nothing OrElse l.entidad_id = 0 OrElse l.entidad_id = entidad.id))
     End Function
 

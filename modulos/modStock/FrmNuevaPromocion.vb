@@ -57,7 +57,7 @@ Public Class FrmNuevaPromocion
         Text = "Modificar promoción"
         txtDescripcion.Text = promo.descripcion
         If promo.fecha_inicio <> Date.MinValue Then dtpDesde.Value = promo.fecha_inicio
-        chkSinFin.Checked = promo.fecha_fin = Date.MinValue
+        chkSinFin.Checked = promo.fecha_fin <= #1/1/1900#
         If Not chkSinFin.Checked Then dtpHasta.Value = promo.fecha_fin
     End Sub
 

@@ -64,4 +64,28 @@ Public Class PromocionCuponTests
             Assert.Empty(DirectCast(cls, modStock.ClsPromocion).Promocion.lstPromocionLinea)
         End Using
     End Sub
+
+    ''' <summary>Una promoción sin fecha de fin (la fecha por defecto que escriben las pantallas) sigue vigente: se lista entre las vigentes y su cupón no se puede usar en otra.</summary>
+    <Fact>
+    Public Sub LaPromocionSinFinSigueVigente()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim codigo = "SINFIN" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper
+        Dim prom As New promocion With {.descripcion = "PRUEBA " & codigo, .tipo = "NORMAL", .fecha_inicio = ClsVariablesSesion.Instancia.FechaHoy.AddDays(-3),
+                                        .fecha_fin = dbCOLUMNS.getDefaultValue(GetType(Date))}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .codigo = codigo, .descuento = 10D, .tipo = "PORCENTAJE"}.Insert(conn, Nothing)
+
+        Using frm As New modVentas.FrmPromocionCupon
+            frm.Show()
+            Control(Of TextBox)(frm, "txtBusTexto").Text = codigo
+            Control(Of CheckBox)(frm, "chkVigentes").Checked = True
+            Clic(frm, "btnBuscar_Click")
+            Assert.Equal(prom.id, DirectCast(Control(Of DataGridView)(frm, "dgvPromociones").Rows.Cast(Of DataGridViewRow).Single.DataBoundItem, promocion).id)
+            Clic(frm, "btnPromNueva_Click")
+            CargarCupon(frm, codigo)
+            Dim err = DirectCast(frm.GetType.GetProperty("erpError", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), ErrorProvider)
+            Assert.Contains("ya existe en la promoción: PRUEBA " & codigo, err.GetError(Control(Of TextBox)(frm, "txtCodigo")))
+        End Using
+    End Sub
 End Class
