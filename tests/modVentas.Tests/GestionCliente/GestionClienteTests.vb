@@ -28,6 +28,51 @@ Public Class GestionClienteTests
             End Using
         End Using
     End Sub
+    ''' <summary>Modificar los datos del cliente desde su gestión: sin apellido no se guarda; con los datos, se guardan y la gestión sigue con el cliente guardado.</summary>
+    <Fact>
+    Public Sub ModificaLosDatosDelClienteDesdeSuGestion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "EVA", .apellido = "PRUEBA", .ApeyNom = "PRUEBA, EVA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim aviso = ""
+        Using gestion As New FrmGestionCliente(cli, "", True, Nothing)
+            gestion.Show()
+            ConDialogos(Sub() Clic(gestion, "btnModificarCliente_Click"),
+                        Sub(d)
+                            Campo(Of TextBox)(d, "txtApellido").Text = ""
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                            aviso = Campo(Of Label)(d, "lblMensaje").Text
+                            Campo(Of TextBox)(d, "txtApellido").Text = "gomez"
+                            Campo(Of TextBox)(d, "txtDomicilio").Text = "SAN MARTIN 100"
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        End Sub)
+            Assert.Equal("Ingrese el apellido o la razón social.", aviso)
+            Assert.Equal("SAN MARTIN 100", Campo(Of ClsGestionCliente)(gestion, "Cls").Cliente.domicilio)
+        End Using
+        cli.Fill(cli.id, conn)
+        Assert.Equal("GOMEZ", cli.apellido)
+        Assert.Equal("SAN MARTIN 100", cli.domicilio)
+    End Sub
+
+    ''' <summary>El diálogo de sucursales lista las sucursales menos las excluidas y devuelve la elegida con doble clic.</summary>
+    <Fact>
+    Public Sub ElDialogoDeSucursalesDevuelveLaElegidaYNoMuestraLasExcluidas()
+        BaseDatos.AbrirSesion()
+        Dim ses = ClsVariablesSesion.Instancia
+        Using excluidas As New DlgSucursal(ses, New List(Of sucursal) From {New sucursal With {.id = ses.Sucursal.id}})
+            excluidas.Show()
+            Assert.DoesNotContain(CType(Ctl(excluidas, "dgvSucursal"), DataGridView).Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, sucursal).id = ses.Sucursal.id)
+        End Using
+        Using dlg As New DlgSucursal(ses)
+            dlg.Show()
+            Dim grilla = CType(Ctl(dlg, "dgvSucursal"), DataGridView)
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, sucursal).id = ses.Sucursal.id))
+            dlg.GetType.GetMethod("dgvSucursal_CellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {grilla, New DataGridViewCellEventArgs(0, grilla.CurrentRow.Index)})
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.Equal(ses.Sucursal.id, CType(dlg.Tag, sucursal).id)
+        End Using
+    End Sub
 End Class
 
 Public Class OrdenesBeneficioTests
@@ -57,5 +102,39 @@ Public Class OrdenesBeneficioTests
         Dim leida As New factura
         leida.Fill(orden.id, conn)
         Assert.Equal("ENTREGADA", leida.observacion)
+    End Sub
+
+    ''' <summary>Renumerar una orden: un número de otra orden se rechaza y uno libre se guarda; después se elimina.</summary>
+    <Fact>
+    Public Sub LaOrdenSeRenumeraSinRepetirYSeElimina()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO RENUMERA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim base = New Random().Next(1000000, 9000000)
+        Dim ordenes = {base, base + 1}.Select(Function(n)
+                                                  Dim f As New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                                                             .entidad_id = cli.id, .nro_factura = "0001-" & n.ToString("00000000"), .fecha = ClsMain.FechaHoy}
+                                                  f.Insert(conn, Nothing)
+                                                  Return f
+                                              End Function).ToList
+        Using frm As New FrmOrdenesBeneficio(cli)
+            frm.Iniciar()
+            Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+            Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
+            Dim sobre = Function(accion As String, dato As String)
+                            grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.Tag, factura).id = ordenes(0).id).Cells(0)
+                            frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
+                            Return Respuestas.Responder(Sub() CType(Ctl(frm, accion), ToolStripItem).PerformClick(), dato)
+                        End Function
+            Assert.Single(sobre("btnModificarNro", CStr(base + 1)))
+            Assert.Equal(2, sobre("btnModificarNro", CStr(base + 5)).Count)
+            Dim leida As New factura
+            leida.Fill(ordenes(0).id, conn)
+            Assert.Equal("0001-" & (base + 5).ToString("00000000"), leida.nro_factura)
+            Assert.Equal(2, sobre("btnEliminar", "").Count)
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) CType(r.Tag, factura).id = ordenes(0).id)
+        End Using
+        Assert.Empty(factura.FillListWhere(Of factura)(conn, "id = @p0", ordenes(0).id))
     End Sub
 End Class
