@@ -17,3 +17,10 @@ INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orde
 -- El rol de los vendedores, que tiene el usuario 2: la lista de vendedores de la factura.
 INSERT INTO rol (id, nombre, adicionales) VALUES (10000, 'VENDEDOR', 'PERMISOS=VENDEDOR');
 INSERT INTO usuario_rol (id, usuario_id, rol_id) VALUES (10000, 2, 10000);
+-- Anulación de números vencidos: el concepto de ajuste de facturas de importe cero, con su cuenta, que llevan
+-- las facturas que se generan para anularlas.
+INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (10000, 'AJUSTE FACTURA CERO', 0, 1, 0, 1);
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
+  (10000, 'AJCERO', 'AJUSTE FACTURA CERO', 'AJUSTE', 'CLIENTE', 10000, 0, 21);
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+  ('CUENTA AJUSTE FACTURA CERO', '10000', 'Cuenta que permite identificar el concepto para ajuste de facturas de importe cero.', 0, 0, '');
