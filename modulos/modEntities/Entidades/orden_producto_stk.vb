@@ -33,10 +33,10 @@ Partial Public Class orden_producto_stk
         End Get
     End Property
 
-    ''' <summary>La cantidad por el precio de la línea de presupuesto.</summary>
+    ''' <summary>La cantidad por el precio pactado, menos la bonificación: lo que la línea de factura cobra.</summary>
     Public ReadOnly Property vSubTotal As Decimal
         Get
-            Return cantidad * PresupuestoLinea.precio
+            Return cantidad * precio_pactado - bonificacion
         End Get
     End Property
 

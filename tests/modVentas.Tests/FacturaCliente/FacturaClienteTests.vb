@@ -178,4 +178,26 @@ Public Class FacturaClienteTests
         Assert.Equal(1001, fi.impuesto_id)
         Assert.Equal(15D, fi.importe)
     End Sub
+
+    <Fact>
+    Public Sub LaFacturaDeUnaOrdenDeTrabajoTraeSusProductosYSuPago()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli = Cliente()
+        Dim p As New producto With {.cod_bar = "OT" & _azar.Next(1000000, 9999999), .descripcion = "REPUESTO", .precio_vta = 80D, .rubro_id = 1001}
+        p.Insert(conn, Nothing)
+        Dim o As New orden With {.cliente_id = cli.id, .nro_orden = _azar.Next(100000, 999999), .sucursal_id = 1}
+        o.Insert(conn, Nothing)
+        Call New orden_producto_stk With {.orden_id = o.id, .producto_id = p.id, .descripcion = p.descripcion, .cantidad = 2, .precio_pactado = 80D, .deposito_id = 1, .tipo = "TALLER"}.Insert(conn, Nothing)
+
+        Dim frm As New FrmFacturaCliente(New List(Of orden) From {o}, True)
+        Mostrar(frm)
+        Dim fac = CType(Campo(frm, "Cls"), ClsFacturaVta).Factura
+        Assert.Equal(cli.id, fac.entidad_id)
+        Dim fl = Assert.Single(fac.lst_FacturaLinea)
+        Assert.Equal(o.id, fl.orden_id)
+        Assert.Equal(2D, fl.cantidad)
+        Assert.Equal(Math.Round(fac.v_TotalFactura, 2), Assert.Single(fac.lst_Pago).importe)
+        Assert.Contains("O.T. Nro: " & o.nro_orden, fac.observacion)
+    End Sub
 End Class
