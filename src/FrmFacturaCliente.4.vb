@@ -201,7 +201,7 @@ Partial Public Class FrmFacturaCliente
         Dim frm As New FrmIngresar("Indique el concepto:", "Concepto", lstServ, "id", "descripcion")
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
-        Dim serv As servicio = lstServ.Find(Function(s) s.id = CInt(frm.Tag))
+        Dim serv As servicio = frm.Tag
         Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
         ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub

@@ -517,6 +517,13 @@ Partial Public Class factura_linea
         End Get
     End Property
 
+    ''' <summary>Las líneas que agrupa la fila de la grilla (columna lstLineas): cada fila es una línea.</summary>
+    Public ReadOnly Property lstLineas As List(Of factura_linea)
+        Get
+            Return New List(Of factura_linea) From {Me}
+        End Get
+    End Property
+
     ''' <summary>Para una línea de nota: la línea de la factura de origen (por su crédito/débito); nueva si no tiene.</summary>
     Public ReadOnly Property vFacturaLinea As factura_linea
         Get

@@ -200,4 +200,34 @@ Public Class FacturaClienteTests
         Assert.Equal(Math.Round(fac.v_TotalFactura, 2), Assert.Single(fac.lst_Pago).importe)
         Assert.Contains("O.T. Nro: " & o.nro_orden, fac.observacion)
     End Sub
+
+    <Fact>
+    Public Sub ElConceptoBuscadoSeAgregaConSuImporteYSeQuita()
+        BaseDatos.AbrirSesion()
+        Dim desc = "FLETE " & _azar.Next(1000000, 9999999)
+        Dim serv As New servicio With {.descripcion = desc, .tipo_credeb = "DEBITO", .aplicable = "CLIENTE", .importe = 300D, .iva = 21D, .cuenta_id = 1003}
+        serv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Mostrar(frm)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        CType(Campo(frm, "txtServicio"), TextBox).Text = desc
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modFunciones.FrmIngresar).Where(Function(x) x.Modal).ToList
+                                       CType(Campo(dlg, "txtDato"), TextBox).Text = "250"
+                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnBuscarServicio_Click")
+        End Using
+        Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
+        Assert.Equal(serv.id, fl.servicio_id)
+        Assert.Equal(250D, fl.precio)
+
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        dgv.Rows(0).Selected = True
+        FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnEliminarLinea_Click"))
+        Assert.Empty(cls.Factura.lst_FacturaLinea)
+    End Sub
 End Class
