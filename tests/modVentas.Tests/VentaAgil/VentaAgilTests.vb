@@ -221,4 +221,54 @@ Public Class VentaAgilTests
             Assert.Equal(85D, cls.Factura.v_TotalFactura)
         End Using
     End Sub
+
+    ''' <summary>Corre la acción contestando los diálogos: la cantidad pedida con el valor dado, los demás con Sí.</summary>
+    Private Shared Sub Contestando(valor As String, accion As Action)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       If TypeOf f Is modFunciones.FrmIngresar Then
+                                           CType(Campo(f, "txtDato"), TextBox).Text = valor
+                                           CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                       Else
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CambiarLaCantidadYQuitarParteDeLaLinea()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(10D, 20D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+            dgv.Rows(0).Selected = True
+            Contestando("5", Sub() Llamar(frm, "btnModifCantLinea_Click", Nothing, EventArgs.Empty))
+            Assert.Equal(5D, fl.cantidad)
+            dgv.Rows(0).Selected = True
+            Contestando("2", Sub() Llamar(frm, "btnQuitarLinea_Click", Nothing, EventArgs.Empty))
+            Assert.Equal(3D, fl.cantidad)
+            Assert.Equal($"{30D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElClienteBuscadoPorNombreQuedaEnLaVenta()
+        BaseDatos.AbrirSesion()
+        Dim nombre = "CLIENTE AGIL " & _azar.Next(1000000, 9999999)
+        Dim cli As New cliente With {.nombre = nombre, .ApeyNom = nombre, .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Using frm = Pantalla()
+            CType(Campo(frm, "txtCliente"), TextBox).Text = nombre
+            Llamar(frm, "btnBuscarCliente_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(cli.id, CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.entidad_id)
+            Assert.Equal(nombre, CType(Campo(frm, "lblCliente"), Label).Text)
+        End Using
+    End Sub
 End Class
