@@ -271,4 +271,46 @@ Public Class VentaAgilTests
             Assert.Equal(nombre, CType(Campo(frm, "lblCliente"), Label).Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LaVentaDePruebaSeHaceOficialEnElPuntoDeVenta1()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(30D, 4D)
+        Using frm = Pantalla()
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 30D, .Factura = cls.Factura})
+            cls.IniciarTrn()
+            Llamar(cls, "PersistirFacturaVentaPrueba")
+            cls.gettrn.Commit()
+            Dim prueba = cls.Factura.id
+            Dim avisos As New List(Of String)
+            Using t As New Timer With {.Interval = 200}
+                AddHandler t.Tick, Sub()
+                                       For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           If TypeOf f Is FrmConciliarPrueba Then
+                                               If f.Tag IsNot Nothing Then Continue For
+                                               f.Tag = True
+                                               Dim dlg = f
+                                               dlg.BeginInvoke(New Action(Sub()
+                                                                              CType(Campo(dlg, "cbxPtoVta"), ComboBox).SelectedValue = 1
+                                                                              Llamar(dlg, "btnAceptar_Click", Nothing, EventArgs.Empty)
+                                                                              If dlg.DialogResult <> DialogResult.OK Then dlg.DialogResult = DialogResult.Cancel
+                                                                          End Sub))
+                                           Else
+                                               avisos.Add(If(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), f.Text))
+                                               f.DialogResult = DialogResult.Yes
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                Dim sinImpresora = Record.Exception(Sub() Llamar(frm, "btnImprimirUltFac_Click", Nothing, EventArgs.Empty))
+                If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora.GetBaseException)
+            End Using
+            Dim oficial As New factura
+            oficial.Fill(prueba, ClsVariablesSesion.Instancia.getConn)
+            Assert.True(oficial.conciliado, String.Join(" | ", avisos))
+            Assert.StartsWith("0001-", oficial.nro_factura)
+        End Using
+    End Sub
 End Class
