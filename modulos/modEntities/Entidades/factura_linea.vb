@@ -230,11 +230,11 @@ Partial Public Class factura_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vAdicProductoIDPromocion As String
+    Public Property vAdicProductoIDPromocion As Integer
         Get
-            Return getAdicional("producto_idpromocion")
+            Return CInt(Val(getAdicional("producto_idpromocion")))
         End Get
-        Set(value As String)
+        Set(value As Integer)
             setAdicional("producto_idpromocion", value)
         End Set
     End Property

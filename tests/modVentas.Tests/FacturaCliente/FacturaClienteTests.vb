@@ -230,4 +230,30 @@ Public Class FacturaClienteTests
         FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnEliminarLinea_Click"))
         Assert.Empty(cls.Factura.lst_FacturaLinea)
     End Sub
+
+    <Fact>
+    Public Sub LaPromocionGeneralDescuentaDelTotal()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO CLIENTE " & _azar.Next(1000000, 9999999)
+        Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "PORCENTAJE", .descuento = 10D}.Insert(conn, Nothing)
+        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Mostrar(frm)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        AgregarLinea(cls.Factura, 100D)
+        Dim total = cls.Factura.v_TotalFactura
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modStock.DlgPromocion).Where(Function(x) x.Modal).ToList
+                                       CType(Campo(dlg, "txtBuscar"), TextBox).Text = desc
+                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnPromocion_Click")
+        End Using
+        Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
+    End Sub
 End Class
