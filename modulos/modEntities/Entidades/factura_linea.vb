@@ -230,11 +230,11 @@ Partial Public Class factura_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vAdicProductoIDPromocion As String
+    Public Property vAdicProductoIDPromocion As Integer
         Get
-            Return getAdicional("producto_idpromocion")
+            Return CInt(Val(getAdicional("producto_idpromocion")))
         End Get
-        Set(value As String)
+        Set(value As Integer)
             setAdicional("producto_idpromocion", value)
         End Set
     End Property
@@ -514,6 +514,13 @@ Partial Public Class factura_linea
     Public ReadOnly Property FacturaLinea As factura_linea
         Get
             Return Me
+        End Get
+    End Property
+
+    ''' <summary>Las líneas que agrupa la fila de la grilla (columna lstLineas): cada fila es una línea.</summary>
+    Public ReadOnly Property lstLineas As List(Of factura_linea)
+        Get
+            Return New List(Of factura_linea) From {Me}
         End Get
     End Property
 

@@ -178,4 +178,82 @@ Public Class FacturaClienteTests
         Assert.Equal(1001, fi.impuesto_id)
         Assert.Equal(15D, fi.importe)
     End Sub
+
+    <Fact>
+    Public Sub LaFacturaDeUnaOrdenDeTrabajoTraeSusProductosYSuPago()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli = Cliente()
+        Dim p As New producto With {.cod_bar = "OT" & _azar.Next(1000000, 9999999), .descripcion = "REPUESTO", .precio_vta = 80D, .rubro_id = 1001}
+        p.Insert(conn, Nothing)
+        Dim o As New orden With {.cliente_id = cli.id, .nro_orden = _azar.Next(100000, 999999), .sucursal_id = 1}
+        o.Insert(conn, Nothing)
+        Call New orden_producto_stk With {.orden_id = o.id, .producto_id = p.id, .descripcion = p.descripcion, .cantidad = 2, .precio_pactado = 80D, .deposito_id = 1, .tipo = "TALLER"}.Insert(conn, Nothing)
+
+        Dim frm As New FrmFacturaCliente(New List(Of orden) From {o}, True)
+        Mostrar(frm)
+        Dim fac = CType(Campo(frm, "Cls"), ClsFacturaVta).Factura
+        Assert.Equal(cli.id, fac.entidad_id)
+        Dim fl = Assert.Single(fac.lst_FacturaLinea)
+        Assert.Equal(o.id, fl.orden_id)
+        Assert.Equal(2D, fl.cantidad)
+        Assert.Equal(Math.Round(fac.v_TotalFactura, 2), Assert.Single(fac.lst_Pago).importe)
+        Assert.Contains("O.T. Nro: " & o.nro_orden, fac.observacion)
+    End Sub
+
+    <Fact>
+    Public Sub ElConceptoBuscadoSeAgregaConSuImporteYSeQuita()
+        BaseDatos.AbrirSesion()
+        Dim desc = "FLETE " & _azar.Next(1000000, 9999999)
+        Dim serv As New servicio With {.descripcion = desc, .tipo_credeb = "DEBITO", .aplicable = "CLIENTE", .importe = 300D, .iva = 21D, .cuenta_id = 1003}
+        serv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Mostrar(frm)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        CType(Campo(frm, "txtServicio"), TextBox).Text = desc
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modFunciones.FrmIngresar).Where(Function(x) x.Modal).ToList
+                                       CType(Campo(dlg, "txtDato"), TextBox).Text = "250"
+                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnBuscarServicio_Click")
+        End Using
+        Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
+        Assert.Equal(serv.id, fl.servicio_id)
+        Assert.Equal(250D, fl.precio)
+
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        dgv.Rows(0).Selected = True
+        FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnEliminarLinea_Click"))
+        Assert.Empty(cls.Factura.lst_FacturaLinea)
+    End Sub
+
+    <Fact>
+    Public Sub LaPromocionGeneralDescuentaDelTotal()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO CLIENTE " & _azar.Next(1000000, 9999999)
+        Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "PORCENTAJE", .descuento = 10D}.Insert(conn, Nothing)
+        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Mostrar(frm)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        AgregarLinea(cls.Factura, 100D)
+        Dim total = cls.Factura.v_TotalFactura
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modStock.DlgPromocion).Where(Function(x) x.Modal).ToList
+                                       CType(Campo(dlg, "txtBuscar"), TextBox).Text = desc
+                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnPromocion_Click")
+        End Using
+        Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
+    End Sub
 End Class
