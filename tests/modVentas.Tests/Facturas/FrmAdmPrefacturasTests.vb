@@ -140,6 +140,20 @@ Public Class FrmAdmPrefacturasTests
     End Sub
 
     <Fact>
+    Public Sub ImprimirLaPrefacturaSuContratoYSusRemitosAbreCadaReporte()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Using frm As New FrmAdmPrefacturas(Cliente(pre))
+            frm.Show()
+            For Each metodo In {"btnImprimir_Click", "btnImprimirContrato_Click", "btnPfImprimirRemito_Click", "btnPfImprimirRemitoSinValor_Click"}
+                Dim antes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
+                Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+                Assert.True(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count > antes, metodo & ": " & String.Join(" | ", avisos))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FacturarLaPrefacturaDePruebaGuardaLaFacturaYLaSacaDeLaLista()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
