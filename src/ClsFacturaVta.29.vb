@@ -25,9 +25,9 @@ Partial Public Class ClsFacturaVta
             .EstadoFila = "N"
             .tipo_factura = "VENTA"
             .observacion = Presupuesto.observaciones
-            ' An entity already set on the invoice is kept. Only a zero id is filled from the
-            ' quote's customer.
-            If .entidad_id = 0 Then
+            ' An entity already set on the invoice is kept. A zero id, or the final consumer that a
+            ' new sale starts with, is filled from the quote's customer.
+            If .entidad_id = 0 OrElse .entidad_id = GetClienteDefectoId() Then
                 .Entidad = Presupuesto.Cliente.Entidad
                 .entidad_id = Presupuesto.entidad_id
             End If

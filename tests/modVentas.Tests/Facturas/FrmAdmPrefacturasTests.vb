@@ -37,7 +37,7 @@ Public Class FrmAdmPrefacturasTests
     End Function
 
     ''' <summary>Guarda la pantalla de venta que se abre como diálogo y contesta Sí a lo demás; devuelve los avisos.</summary>
-    Friend Shared Function GuardandoLaVenta(accion As Action, Optional elegido As cliente = Nothing, Optional observacion As String = Nothing) As List(Of String)
+    Friend Shared Function GuardandoLaVenta(accion As Action, Optional elegido As cliente = Nothing, Optional preparar As Action(Of FrmFacturaExistencia) = Nothing, Optional existencias As List(Of npProductoExistencia) = Nothing) As List(Of String)
         Dim avisos As New List(Of String)
         Using t As New Timer With {.Interval = 250}
             AddHandler t.Tick, Sub()
@@ -46,7 +46,7 @@ Public Class FrmAdmPrefacturasTests
                                        If TypeOf f Is FrmFacturaExistencia Then
                                            f.Tag = "visto"
                                            Dim venta = f
-                                           If observacion IsNot Nothing Then f.Controls.Find("txtObservacion", True).First.Text = observacion
+                                           preparar?.Invoke(f)
                                            f.BeginInvoke(Sub() venta.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(venta, {Nothing, EventArgs.Empty}))
                                        ElseIf f.GetType.Name = "FrmAutorizar" Then
                                            avisos.Add(f.Text)
@@ -54,6 +54,9 @@ Public Class FrmAdmPrefacturasTests
                                            f.Controls.OfType(Of TextBox).Last.Text = "admin"
                                            f.Tag = "visto"
                                            f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
+                                       ElseIf f.GetType.Name = "DlgProductoExistencias" AndAlso existencias IsNot Nothing Then
+                                           f.Tag = existencias
+                                           f.DialogResult = DialogResult.OK
                                        ElseIf f.GetType.Name = "DlgCliente" Then
                                            f.Tag = elegido
                                            f.DialogResult = DialogResult.OK
@@ -128,7 +131,7 @@ Public Class FrmAdmPrefacturasTests
         Try
             Using frm As New FrmAdmPrefacturas(Cliente(pre))
                 frm.Show()
-                Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}), Nothing, "MODIFICADA")
+                Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}), Nothing, Sub(f) f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA")
                 Assert.Contains("Autorización", avisos)
             End Using
             Dim guardada As New prefactura

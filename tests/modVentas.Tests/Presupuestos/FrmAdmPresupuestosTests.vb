@@ -1,0 +1,103 @@
+Imports Xunit
+Imports modEntities
+
+''' <summary>Lo que la lista de presupuestos hace con el elegido a través de la pantalla de venta: facturarlo, prefacturarlo, modificarlo, duplicarlo, eliminarlo.</summary>
+<Collection("BaseDatos")>
+Public Class FrmAdmPresupuestosTests
+    Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+
+    ''' <summary>Un presupuesto guardado de un producto con cuenta contable, para un cliente nuevo.</summary>
+    Private Shared Function PresupuestoGuardado() As ClsPresupuesto
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cuenta With {.descripcion = "VENTAS PRESUPUESTO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO PRESUPUESTO", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRODUCTO PRESUPUESTADO", .precio_vta = 121D, .rubro_id = r.id, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 1)
+        Dim cli As New cliente With {.nombre = "PRESUPUESTO", .ApeyNom = "CLIENTE DEL PRESUPUESTO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim cls As New ClsPresupuesto
+        With cls.Presupuesto
+            .Cliente = cli
+            .nro_presupuesto = "0002-" & New Random().Next(10000000, 99999999)
+            .fechahora = ClsMain.FechaHora
+            .sucursal_id = 1
+            .usuario_id = 1
+            .lstPresupuestoLinea.Add(New presupuesto_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D})
+        End With
+        cls.IniciarTrn()
+        cls.PersistirPresupuesto()
+        cls.gettrn.Commit()
+        Return cls
+    End Function
+
+    ''' <summary>Abre la lista del cliente del presupuesto y llama al manejador con el emisor dado; devuelve los avisos.</summary>
+    Private Shared Function Ejecutar(pre As ClsPresupuesto, metodo As String, Optional boton As String = Nothing, Optional preparar As Action(Of FrmFacturaExistencia) = Nothing) As List(Of String)
+        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
+            frm.Show()
+            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
+            Dim emisor = If(boton Is Nothing, Nothing, GetType(FrmAdmPresupuestos).GetField("_" & boton, Flags)?.GetValue(frm))
+            ' Del depósito se toman las unidades presupuestadas.
+            Dim linea = pre.Presupuesto.lstPresupuestoLinea.First
+            Dim stock As New List(Of npProductoExistencia) From {New npProductoExistencia(New producto_cantidad With {.producto_id = linea.producto_id, .Producto = linea.Producto, .deposito_id = 1, .cantidad = linea.cantidad})}
+            Return FrmAdmPrefacturasTests.GuardandoLaVenta(Sub() GetType(FrmAdmPresupuestos).GetMethod(metodo, Flags).Invoke(frm, {emisor, EventArgs.Empty}), Nothing, preparar, stock)
+        End Using
+    End Function
+
+    Private Shared Sub Cobrar(f As FrmFacturaExistencia)
+        Dim cls As ClsFacturaVta = f.GetType.GetField("Cls", Flags).GetValue(f)
+        Dim falta = cls.Factura.v_TotalFactura - cls.Factura.lst_Pago.Sum(Function(x) x.importe)
+        If falta > 0 Then cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = falta})
+    End Sub
+
+    Private Shared Function Releido(pre As ClsPresupuesto) As presupuesto
+        Dim p As New presupuesto
+        p.Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn)
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub FacturarElPresupuestoGuardaLaFacturaDeSuCliente()
+        Dim pre = PresupuestoGuardado()
+        Dim avisos = Ejecutar(pre, "btnCargarFactura_Click", "CargarFacturaPruebaToolStripMenuItem", AddressOf Cobrar)
+        Dim fac = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
+        Assert.True(fac.Count = 1, String.Join(" | ", avisos))
+        Assert.Equal(242D, fac(0).v_TotalFactura)
+    End Sub
+
+    <Fact>
+    Public Sub PrefacturarElPresupuestoGuardaLaPrefacturaYLoMarca()
+        Dim pre = PresupuestoGuardado()
+        Dim avisos = Ejecutar(pre, "btnCargarPrefactura_Click", Nothing, AddressOf Cobrar)
+        Dim pf = TablaDB.ClsEntidadAbstract.FillListBy(Of prefactura)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
+        Assert.True(pf.Count = 1, String.Join(" | ", avisos))
+        Assert.Equal(pf(0).id, Releido(pre).prefactura_id)
+    End Sub
+
+    <Fact>
+    Public Sub ModificarYDuplicarElPresupuesto()
+        Dim pre = PresupuestoGuardado()
+        Dim avisos = Ejecutar(pre, "btnPresupModificar_Click", Nothing, Sub(f) f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADO")
+        Dim lista = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
+        Assert.True(lista.Count = 1, String.Join(" | ", avisos))
+        Assert.Equal("MODIFICADO", lista(0).observaciones)
+        Assert.Equal(pre.Presupuesto.nro_presupuesto, lista(0).nro_presupuesto)
+
+        avisos = Ejecutar(pre, "btnPresupDuplicar_Click")
+        lista = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
+        Assert.True(lista.Count = 2, String.Join(" | ", avisos))
+        Assert.NotEqual(lista(0).nro_presupuesto, lista(1).nro_presupuesto)
+    End Sub
+
+    <Fact>
+    Public Sub EliminarElPresupuestoDesdeLaListaLoBorra()
+        Dim pre = PresupuestoGuardado()
+        Dim avisos = Ejecutar(pre, "btnEliminarPresupuesto_Click")
+        Assert.Contains("El presupuesto se ha eliminado con éxito.", avisos)
+        Assert.False(New presupuesto().Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
+    End Sub
+End Class
