@@ -41,7 +41,6 @@ Public Class FrmAdmPrefacturasTests
         Dim avisos As New List(Of String)
         Using t As New Timer With {.Interval = 250}
             AddHandler t.Tick, Sub()
-                                   IO.File.AppendAllText("/tmp/h5c_dbg.txt", String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType.Name & ":" & x.Modal & ":" & x.Text & ":" & CStr(x.GetType.GetField("msgbox_text", Flags)?.GetValue(x)))) & vbLf)
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Tag IsNot "visto").ToList
                                        If TypeOf f Is FrmFacturaExistencia Then
                                            f.Tag = "visto"
