@@ -37,7 +37,7 @@ Public Class DlgPresupuesto
     Private Sub BuscarPresupuestos()
         Cls.Cliente.lstPresupuesto = Nothing
 
-        Dim listaOrdenada = (From p In Cls.Cliente.lstPresupuesto Where p.fechahora >= dtpDesdePresupuesto.Value And p.fechahora <= dtpHastaPresupuesto.Value Order By p.fechahora Descending).ToList()
+        Dim listaOrdenada = (From p In Cls.Cliente.lstPresupuesto Where p.fechahora >= dtpDesdePresupuesto.Value.Date And p.fechahora < dtpHastaPresupuesto.Value.Date.AddDays(1) Order By p.fechahora Descending).ToList()
         dgvPresupuesto.DataSource = New SortList(Of presupuesto)(listaOrdenada)
     End Sub
 

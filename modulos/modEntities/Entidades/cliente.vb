@@ -21,7 +21,7 @@ Partial Public Class cliente
     End Property
     Public Property lstPresupuesto As List(Of presupuesto)
         Get
-            Return RefList(Of presupuesto)("cliente_id")
+            Return RefList(Of presupuesto)("entidad_id")
         End Get
         Set(value As List(Of presupuesto))
             SetCache(value)

@@ -100,4 +100,21 @@ Public Class FrmAdmPresupuestosTests
         Assert.Contains("El presupuesto se ha eliminado con éxito.", avisos)
         Assert.False(New presupuesto().Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
     End Sub
+
+    <Fact>
+    Public Sub ElegirUnPresupuestoDeHoyDelClienteLoDevuelve()
+        Dim pre = PresupuestoGuardado()
+        Using dlg As New DlgPresupuesto(pre.Presupuesto.Cliente)
+            dlg.Show()
+            GetType(DlgPresupuesto).GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+            Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            Assert.Equal(pre.Presupuesto.id, CType(dlg.Tag, presupuesto).id)
+        End Using
+        ' Sin presupuestos en las fechas no hay qué elegir.
+        Using dlg As New DlgPresupuesto(New cliente)
+            dlg.Show()
+            GetType(DlgPresupuesto).GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+            Assert.Equal(DialogResult.Cancel, dlg.DialogResult)
+        End Using
+    End Sub
 End Class
