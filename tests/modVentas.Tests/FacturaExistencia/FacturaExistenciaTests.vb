@@ -132,4 +132,40 @@ Public Class FacturaExistenciaTests
             Assert.Contains("150", CType(Campo(frm, "lblUtilidad"), Label).Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ElAnticipoDelClienteSeDescuentaDeLaVenta()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        If Not ClsEnumerados.Instancia.lstServicio.Exists(Function(x) x.descripcion = "SENIA") Then
+            Call New servicio With {.descripcion = "SENIA"}.Insert(conn, Nothing)
+            BaseDatos.AbrirSesion()
+            conn = ClsVariablesSesion.Instancia.getConn
+        End If
+        Dim cli As New cliente With {.nombre = "ANTICIPO", .ApeyNom = "CLIENTE CON ANTICIPO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        ' La seña que el cliente pagó antes.
+        Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = True, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy}
+        senia.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = senia.id, .servicio_id = ClsEnumerados.Instancia.lstServicio.First(Function(x) x.descripcion = "SENIA").id,
+                                     .descripcion = "SENIA", .cantidad = 1, .precio = 40D, .iva = 21}.Insert(conn, Nothing)
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        Respondiendo(Sub() frm.Show())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        LineaDeProducto(cls.Factura, 100D)
+
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
+                                   If dlg Is Nothing Then Return
+                                   CType(Campo(dlg, "dgvAnticipos"), DataGridView).Rows(0).Selected = True
+                                   dlg.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+                               End Sub
+            t.Start()
+            frm.GetType.GetMethod("btnAgregarAnticipo_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        End Using
+        Assert.Equal(160D, cls.Factura.v_TotalFactura)
+        Assert.Equal(-40D, cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id > 0).precio)
+        frm.Dispose()
+    End Sub
 End Class
