@@ -10,3 +10,5 @@ UPDATE pto_vta SET nomComp = 'FACTURA' WHERE id IN (1, 1001);
 -- La cuenta corriente con la que se paga la factura de productos de una facturación con garantía separada, y su plan.
 INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, operacion_conciliada) VALUES (12000, 'CTA CTE FACTURA DE PRODUCTOS', 'CTA CTE', 'cliente', 1, 12, 'OTRO');
 INSERT INTO planes_financiacion (id, empresa_id, cuota, forma_pago_id) VALUES (12000, 1, 1, 12000);
+-- El servicio con que la venta toma las señas del cliente (su código es el que busca la pantalla de venta).
+INSERT INTO servicio (id, codigo, descripcion, tipo, iva) VALUES (12000, 'SRVSENIA-CLI', 'SENIA', 'SENIA', 21);

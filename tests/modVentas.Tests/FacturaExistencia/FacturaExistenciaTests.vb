@@ -137,17 +137,12 @@ Public Class FacturaExistenciaTests
     Public Sub ElAnticipoDelClienteSeDescuentaDeLaVenta()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        If Not ClsEnumerados.Instancia.lstServicio.Exists(Function(x) x.descripcion = "SENIA") Then
-            Call New servicio With {.descripcion = "SENIA"}.Insert(conn, Nothing)
-            BaseDatos.AbrirSesion()
-            conn = ClsVariablesSesion.Instancia.getConn
-        End If
         Dim cli As New cliente With {.nombre = "ANTICIPO", .ApeyNom = "CLIENTE CON ANTICIPO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
         ' La seña que el cliente pagó antes.
         Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = True, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy}
         senia.Insert(conn, Nothing)
-        Call New factura_linea With {.factura_id = senia.id, .servicio_id = ClsEnumerados.Instancia.lstServicio.First(Function(x) x.descripcion = "SENIA").id,
+        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 12000,
                                      .descripcion = "SENIA", .cantidad = 1, .precio = 40D, .iva = 21}.Insert(conn, Nothing)
         Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
         Respondiendo(Sub() frm.Show())
