@@ -14,3 +14,7 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
+-- Conceptos de la nota de débito que devuelve al cliente un cheque rechazado o cambiado.
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
+  (13000, 'RECHCH', 'CHEQUE RECHAZADO', 'RECHAZO CHEQUE', 'CLIENTE', 1001, 0, 0),
+  (13001, 'CAMBCH', 'CAMBIO DE CHEQUE', 'CAMBIO CHEQUE', 'CLIENTE', 1001, 0, 0);
