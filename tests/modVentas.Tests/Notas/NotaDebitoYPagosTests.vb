@@ -27,7 +27,8 @@ Public Class NotaDebitoYPagosTests
                                    Else
                                        For Each c In f.Controls.OfType(Of ComboBox).Where(Function(x) x.Items.Count > 0 AndAlso x.SelectedIndex < 0) : c.SelectedIndex = 0 : Next
                                        If TypeOf f Is modTesoreria.FrmPago Then
-                                           CType(f.GetType.GetField("cbxFormaPago", privado).GetValue(f), ComboBox).SelectedIndex = 0 ' efectivo
+                                           Dim fp = CType(f.GetType.GetField("cbxFormaPago", privado).GetValue(f), ComboBox)
+                                           fp.SelectedItem = fp.Items.Cast(Of forma_pago).First(Function(x) x.id = 1)
                                        End If
                                        aceptar.PerformClick()
                                    End If
@@ -51,6 +52,7 @@ Public Class NotaDebitoYPagosTests
         pg.forma_pago_id = 4
         pg.ChequeMovimiento.Cheque = New cheque With {.nro_cheque = 1234, .banco = "BANCO PRUEBA", .importe = 242D, .vencimiento = ClsMain.FechaHoy, .fecha_emision = ClsMain.FechaHoy}
         Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        modFiscal.AFIP_Fe_Param.Url = Nothing ' el servicio de esta máquina
         Dim cls As ClsFacturaVta
         Using frm As New FrmNotaCD(fac, CType(True, Boolean?))
             frm.Show()
@@ -116,6 +118,7 @@ Public Class NotaDebitoYPagosTests
         cls.gettrn.Commit()
         Dim nota As New factura
         nota.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
+        modFiscal.AFIP_Fe_Param.Url = Nothing
         Dim pagosViejos = nota.lst_Pago.Select(Function(p) p.id).ToList
 
         Dim abierta As Boolean
