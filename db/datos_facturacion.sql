@@ -18,3 +18,6 @@ INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orde
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
   (13000, 'RECHCH', 'CHEQUE RECHAZADO', 'RECHAZO CHEQUE', 'CLIENTE', 1001, 0, 0),
   (13001, 'CAMBCH', 'CAMBIO DE CHEQUE', 'CAMBIO CHEQUE', 'CLIENTE', 1001, 0, 0);
+-- Concepto que ofrece la nota de crédito por concepto.
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva, tipo_credeb) VALUES
+  (13002, 'BONIF', 'BONIFICACION', 'NOTA CREDITO', 'CLIENTE', 1003, 0, 21, 'CREDITO');

@@ -12,7 +12,7 @@ Public Class NotaDebitoYPagosTests
     End Function
 
     ''' <summary>Contesta los diálogos: el botón de aceptar del formulario (el pago en efectivo por la diferencia, el primer elemento de la lista) o Sí; la nota abierta como diálogo, con la acción dada.</summary>
-    Private Shared Function Responder(Optional notaAbierta As Action(Of FrmNotaCD) = Nothing) As Timer
+    Private Shared Function Responder(Optional notaAbierta As Action(Of FrmNotaCD) = Nothing, Optional dato As String = Nothing) As Timer
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
@@ -26,6 +26,9 @@ Public Class NotaDebitoYPagosTests
                                        f.DialogResult = DialogResult.Yes
                                    Else
                                        For Each c In f.Controls.OfType(Of ComboBox).Where(Function(x) x.Items.Count > 0 AndAlso x.SelectedIndex < 0) : c.SelectedIndex = 0 : Next
+                                       If dato IsNot Nothing Then
+                                           For Each x In f.Controls.OfType(Of TextBox).Where(Function(c) c.Visible) : x.Text = dato : Next
+                                       End If
                                        If TypeOf f Is modTesoreria.FrmPago Then
                                            Dim fp = CType(f.GetType.GetField("cbxFormaPago", privado).GetValue(f), ComboBox)
                                            fp.SelectedItem = fp.Items.Cast(Of forma_pago).First(Function(x) x.id = 1)
@@ -38,8 +41,8 @@ Public Class NotaDebitoYPagosTests
         Return t
     End Function
 
-    Private Shared Sub Invocar(frm As FrmNotaCD, metodo As String, Optional sender As Object = Nothing)
-        Using Responder()
+    Private Shared Sub Invocar(frm As FrmNotaCD, metodo As String, Optional sender As Object = Nothing, Optional dato As String = Nothing)
+        Using Responder(dato:=dato)
             GetType(FrmNotaCD).GetMethod(metodo, privado).Invoke(frm, {sender, EventArgs.Empty})
         End Using
     End Sub
@@ -139,5 +142,26 @@ Public Class NotaDebitoYPagosTests
         guardada.FillByfactura(nota.id, ClsVariablesSesion.Instancia.getConn)
         Assert.DoesNotContain(guardada.lst_Pago, Function(p) pagosViejos.Contains(p.id))
         Assert.Equal(-242D, guardada.lst_Pago.Sum(Function(p) p.importe))
+    End Sub
+
+    ''' <summary>La nota de crédito por concepto del listado de facturas: agregar un concepto con su importe, cambiar el importe y quitar la línea.</summary>
+    <Fact>
+    Public Sub LaNotaPorConceptoAgregaCambiaYQuitaLineas()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Using frm As New FrmNotaCD("CREDITO", fac.Entidad, False, Nothing, False)
+            frm.Show()
+            Dim cls = ClsDe(frm)
+            Dim grilla = frm.Controls.Find("dgvFacturaLineas", True).Cast(Of DataGridView).First
+            Invocar(frm, "btnServicioFactura_Click", dato:="100")
+            Assert.Equal(-100D, cls.Factura.v_TotalFactura)
+            Assert.True(cls.Factura.lst_FacturaLinea.Single.servicio_id > 0)
+            grilla.Rows(0).Selected = True
+            Invocar(frm, "btnModificarImporte_Click", dato:="40")
+            Assert.Equal(-40D, cls.Factura.v_TotalFactura)
+            grilla.Rows(0).Selected = True
+            Invocar(frm, "btnEliminarLinea_Click", dato:="1")
+            Assert.Empty(cls.Factura.lst_FacturaLinea)
+        End Using
     End Sub
 End Class
