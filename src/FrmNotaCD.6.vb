@@ -20,7 +20,7 @@ Partial Public Class FrmNotaCD
             Dim servicioAnterior As servicio = .Servicio
             Dim servicioSelec As New servicio
             Dim descrStr As String = Cls.FacturaLinea.descripcion
-            Dim precio As Decimal = 0
+            Dim precio As Decimal = .precio
             Dim servicio_id As Int32
             Dim iva As Decimal
             Dim mensaje As String = ""

@@ -144,7 +144,7 @@ Public Class NotaDebitoYPagosTests
         Assert.Equal(-242D, guardada.lst_Pago.Sum(Function(p) p.importe))
     End Sub
 
-    ''' <summary>La nota de crédito por concepto del listado de facturas: agregar un concepto con su importe, cambiar el importe y quitar la línea.</summary>
+    ''' <summary>La nota de crédito por concepto del listado de facturas: agregar un concepto con su importe, cambiar el importe, volver a indicar el concepto y quitar la línea.</summary>
     <Fact>
     Public Sub LaNotaPorConceptoAgregaCambiaYQuitaLineas()
         Dim prod As producto = Nothing
@@ -158,6 +158,9 @@ Public Class NotaDebitoYPagosTests
             Assert.True(cls.Factura.lst_FacturaLinea.Single.servicio_id > 0)
             grilla.Rows(0).Selected = True
             Invocar(frm, "btnModificarImporte_Click", dato:="40")
+            Assert.Equal(-40D, cls.Factura.v_TotalFactura)
+            ' Indicar otra vez el concepto de la línea no pide el importe: lo conserva.
+            Invocar(frm, "btnIndicarServicio_Click", frm)
             Assert.Equal(-40D, cls.Factura.v_TotalFactura)
             grilla.Rows(0).Selected = True
             Invocar(frm, "btnEliminarLinea_Click", dato:="1")
