@@ -32,6 +32,7 @@ Public Class NotaDebitoYPagosTests
                                        If TypeOf f Is modTesoreria.FrmPago Then
                                            Dim fp = CType(f.GetType.GetField("cbxFormaPago", privado).GetValue(f), ComboBox)
                                            fp.SelectedItem = fp.Items.Cast(Of forma_pago).First(Function(x) x.id = 1)
+                                           If dato IsNot Nothing Then CType(f.GetType.GetField("txtImporte", privado).GetValue(f), TextBox).Text = dato
                                        End If
                                        aceptar.PerformClick()
                                    End If
@@ -62,7 +63,10 @@ Public Class NotaDebitoYPagosTests
             cls = ClsDe(frm)
             Invocar(frm, "btnCambiarCheque_Click", frm.Controls.Find("tsCheques", True).Cast(Of ToolStrip).First.Items.OfType(Of ToolStripDropDownButton).First.DropDownItems(0))
             Assert.Equal(242D, cls.Factura.v_TotalFactura)
-            Invocar(frm, "btnAgregarPago_Click")
+            ' Pagada de más, el vuelto en efectivo deja la diferencia en cero.
+            Invocar(frm, "btnAgregarPago_Click", dato:="300")
+            Invocar(frm, "VueltoToolStripMenuItem_Click")
+            Assert.Equal(0D, CDec(GetType(FrmNotaCD).GetMethod("CalcularDiferencia", privado).Invoke(frm, Nothing)))
             Invocar(frm, "btnGuardar_Click")
         End Using
         Dim nota As New factura
@@ -71,7 +75,7 @@ Public Class NotaDebitoYPagosTests
         Dim mov = nota.lst_FacturaLinea.Single.Cheque_Movimiento
         Assert.Equal("EN CARTERA - A DEVOLVER por RECHAZO", mov.Movimiento_estado.nombre)
         Assert.False(String.IsNullOrEmpty(mov.Cheque.rechazado))
-        Assert.Equal(242D, nota.lst_Pago.Sum(Function(p) p.importe))
+        Assert.Equal({300D, -58D}, nota.lst_Pago.Select(Function(p) p.importe))
     End Sub
 
     <Fact>
