@@ -20,4 +20,4 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
   (13001, 'CAMBCH', 'CAMBIO DE CHEQUE', 'CAMBIO CHEQUE', 'CLIENTE', 1001, 0, 0);
 -- Concepto que ofrece la nota de crédito por concepto.
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva, tipo_credeb) VALUES
-  (13002, 'BONIF', 'BONIFICACION', 'NOTA CREDITO', 'CLIENTE', 1003, 0, 21, 'CREDITO');
+  (13002, 'BONIF', 'BONIFICACION', 'NOTA CREDITO', 'CLIENTE', 4013, 0, 21, 'CREDITO');
