@@ -24,3 +24,10 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
   (10000, 'AJCERO', 'AJUSTE FACTURA CERO', 'AJUSTE', 'CLIENTE', 10000, 0, 21);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('CUENTA AJUSTE FACTURA CERO', '10000', 'Cuenta que permite identificar el concepto para ajuste de facturas de importe cero.', 0, 0, '');
+-- Conceptos de la nota de débito que devuelve al cliente un cheque rechazado o cambiado.
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
+  (13000, 'RECHCH', 'CHEQUE RECHAZADO', 'RECHAZO CHEQUE', 'CLIENTE', 1001, 0, 0),
+  (13001, 'CAMBCH', 'CAMBIO DE CHEQUE', 'CAMBIO CHEQUE', 'CLIENTE', 1001, 0, 0);
+-- Concepto que ofrece la nota de crédito por concepto.
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva, tipo_credeb) VALUES
+  (13002, 'BONIF', 'BONIFICACION', 'NOTA CREDITO', 'CLIENTE', 4013, 0, 21, 'CREDITO');
