@@ -72,4 +72,84 @@ Public Class DevengamientosTests
             ayuda.Close()
         End Using
     End Sub
+
+    ''' <summary>Un pedido facturado por FacturarPedidos, con su devengamiento registrado como lo hace la lista de pedidos.</summary>
+    Private Shared Function DevengamientoDePedido() As factura
+        Dim cs As cliente_sucursal = Nothing
+        Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
+        Dim fact As New ClsFacturarPedidos
+        fact.IniciarTrn()
+        fact.FacturarPedidos(New List(Of pedido) From {pedido}, ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(p) p.id = 1), ClsMain.FechaHoy, ClsEnumerados.Instancia.Formas_Pago.First(Function(f) f.nombre = "CTA CTE"), "ENTREGA", 1, False, New List(Of Integer), "")
+        fact.gettrn.Commit()
+        Dim fac = fact.lstFactura.Single
+        Call New ClsDevengamientos().PersistirDevengamiento("FACTURAR PEDIDOS", New List(Of Integer) From {fac.proceso_id})
+        Return fac
+    End Function
+
+    ''' <summary>La pantalla de devengamientos con el último devengamiento de pedidos elegido.</summary>
+    Private Shared Function PantallaDevengamientos() As FrmAdmDevengamientos
+        Dim frm As New FrmAdmDevengamientos(New List(Of String) From {"FACTURAR PEDIDOS"})
+        frm.Show()
+        Pantalla.Campo(Of Button)(frm, "btnBuscar").PerformClick()
+        Dim devs = Pantalla.Campo(Of DataGridView)(frm, "dgvDevengamientos")
+        Pantalla.Elegir(devs, devs.Rows(devs.RowCount - 1))
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub ImprimirTodasLasFacturasDelDevengamiento()
+        Dim fac = DevengamientoDePedido()
+        Dim vistos As New List(Of String)
+        Using frm = PantallaDevengamientos()
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of Button)(frm, "btnImprimirRecOP").PerformClick(),
+                                 Sub(d)
+                                     vistos.Add(d.GetType.FullName & ":" & d.Text)
+                                     d.Close()
+                                 End Sub)
+        End Using
+        Assert.Contains(TablaDB.ClsEntidadAbstract.FillListBy(Of log)(Nothing, "tabla", "factura", "clave", CStr(fac.id)), Function(l) l.log.StartsWith("Reimpresion Factura"))
+        Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Single
+        Assert.NotNull(visor.ReportViewer1.Report)
+        visor.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MuchasFacturasElegidasSeGuardanComoPdf()
+        Dim fac = DevengamientoDePedido()
+        Dim param = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(Nothing, "nombre", "CANTIDAD COMPROBANTES MASIVOS A MOSTRAR", "sucursal_id", 0).Single
+        Dim limite = param.valor
+        param.valor = "0"
+        param.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim carpeta = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N"))).FullName
+        Dim aviso = ""
+        Try
+            Using frm = PantallaDevengamientos()
+                Pantalla.Campo(Of DataGridView)(frm, "dgvImpresion").Rows(0).Selected = True
+                ' La carpeta se elige en el diálogo; el aviso final dice cuántos archivos se guardaron.
+                Using t As New Timer With {.Interval = 300}
+                    AddHandler t.Tick, Sub()
+                                           For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                               Dim carpetas = TryCast(d.GetType.GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(d), FolderBrowserDialog)
+                                               If carpetas IsNot Nothing Then
+                                                   carpetas.SelectedPath = carpeta
+                                                   d.DialogResult = DialogResult.OK
+                                               Else
+                                                   aviso = Pantalla.Campo(Of String)(d, "msgbox_text")
+                                                   d.Close()
+                                               End If
+                                           Next
+                                       End Sub
+                    t.Start()
+                    Pantalla.Campo(Of Button)(frm, "btnImprimir").PerformClick()
+                End Using
+            End Using
+        Finally
+            param.valor = limite
+            param.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        End Try
+        Dim pdf = Assert.Single(IO.Directory.GetFiles(carpeta))
+        Assert.EndsWith("_" & fac.vNroComprobanteContable & ".pdf", pdf)
+        Assert.Equal("Se guardaron 1 archivos en la ruta indicada: " & carpeta & ".", aviso)
+        IO.Directory.Delete(carpeta, True)
+    End Sub
 End Class
