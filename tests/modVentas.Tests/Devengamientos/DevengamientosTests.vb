@@ -152,4 +152,33 @@ Public Class DevengamientosTests
         Assert.Equal("Se guardaron 1 archivos en la ruta indicada: " & carpeta & ".", aviso)
         IO.Directory.Delete(carpeta, True)
     End Sub
+
+    <Fact>
+    Public Sub ExportarLaListaDeDeudoresAExcel()
+        Dim deudor = DeudorVencido(3000D, True)
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N") & ".xlsx")
+        Using frm As New FrmDevengamientoIntPunitorios
+            frm.Show()
+            ContratosTests.Aceptando(Sub() ContratosTests.Control(Of Button)(frm, "btnBuscar").PerformClick())
+            Using t As New Timer With {.Interval = 300}
+                ' En el diálogo de guardar se escribe el nombre del archivo y se aprieta Guardar.
+                AddHandler t.Tick, Sub()
+                                       For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           Todos(d).OfType(Of ComboBox).Single(Function(c) c.Text.EndsWith(".xlsx") AndAlso Not c.Text.StartsWith("Libro")).Text = archivo
+                                           Todos(d).OfType(Of Button).Single(Function(b) b.Text = "Save").PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                ContratosTests.Control(Of Button)(frm, "btnExportar").PerformClick()
+            End Using
+        End Using
+        Using libro As New OfficeOpenXml.ExcelPackage(New IO.FileInfo(archivo))
+            Dim hoja = libro.Workbook.Worksheets(1)
+            Assert.Contains(hoja.Cells(hoja.Dimension.Address).Select(Function(c) CStr(c.Value)), Function(v) v = deudor.ApeyNom)
+        End Using
+        IO.File.Delete(archivo)
+    End Sub
+    Private Shared Function Todos(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
+    End Function
 End Class
