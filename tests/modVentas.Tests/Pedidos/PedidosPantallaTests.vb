@@ -125,4 +125,28 @@ Public Class PedidosPantallaTests
             frmDev.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LaPromocionDelPedidoBonificaElPorcentajeDeLasLineasElegidas()
+        Dim cs As cliente_sucursal = Nothing
+        Dim cls = PedidosTests.PedidoGuardado(cs)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO PEDIDO " & cls.Pedido.id
+        Dim prom As New promocion With {.descripcion = desc, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "DIEZ POR CIENTO", .tipo = "PORCENTAJE", .descuento = 10D}
+        lin.Insert(conn, Nothing)
+        Using frm As New FrmPedido(cls.Pedido)
+            frm.Show()
+            Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").SelectAll()
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "mnuPromocion_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
+                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                 End Sub)
+            Pantalla.ConDialogos(Sub() frm.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.F10)}), Sub(d) d.Close())
+        End Using
+        Dim promo = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id).Single(Function(l) l.promocion_linea_id = lin.id)
+        Assert.Equal(36.3D, promo.bonificacion)
+    End Sub
 End Class
