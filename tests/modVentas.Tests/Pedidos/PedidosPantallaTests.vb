@@ -104,20 +104,14 @@ Public Class PedidosPantallaTests
     Public Sub FacturarDesdeLaListaRegistraElDevengamientoQueReimprimeElPedidoFacturado()
         Dim cs As cliente_sucursal = Nothing
         Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
-        Dim avisos As New List(Of String)
         Using adm = Lista(cs)
             Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura_Click"),
-                                 Sub(d)
-                                     If TypeOf d Is FrmElegirPtoVtaDeposito Then
-                                         Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick()
-                                     Else
-                                         avisos.Add(d.Text)
-                                         d.Close()
-                                     End If
-                                 End Sub)
+                                 Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
             Dim fac = factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cs.cliente_id).Single
             Dim dev = devengamiento.FillListByParameters(ClsVariablesSesion.Instancia.getConn, ClsMain.FechaHoy, ClsMain.FechaHoy, "FACTURAR PEDIDOS").Last
             Assert.Contains(fac.proceso_id, devengamiento_proceso.FillListByDevengamientoIds(New List(Of Integer) From {dev.id}, Nothing).Select(Function(x) x.proceso_id))
+            ' El punto de venta electrónico imprime las facturas como PDF.
+            Assert.True(IO.File.Exists(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "FacturasElectronicas", fac.v_PrefijoTipoNro & ".pdf")))
 
             adm.btnBuscar_Click(Nothing, Nothing)
             Pantalla.Clic(adm, "btnReimprimir_Click")
