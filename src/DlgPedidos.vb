@@ -66,6 +66,8 @@ Public Class DlgPedidos
                 Cls.gettrn.Commit()
                 ' Reload only after commit so the deleted order drops out of the list.
                 Cls.CargarPedidosPendientes()
+                ' The deleted order's row stops being current before the shorter list is bound.
+                bgsPedido.Position = 0
                 bgsPedido.DataSource = Cls.lstPedido
                 bgsPedido.ResetBindings(False)
             Catch ex As Exception

@@ -143,4 +143,37 @@ Public Class PedidosPantallaTests
         Dim promo = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id).Single(Function(l) l.promocion_linea_id = lin.id)
         Assert.Equal(36.3D, promo.bonificacion)
     End Sub
+
+    <Fact>
+    Public Sub ElPedidoSinClienteOSinLineasNoSeGuarda()
+        Dim cs As cliente_sucursal = Nothing
+        PedidosTests.PedidoGuardado(cs)
+        Dim guardar = Sub(f As FrmPedido) f.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, New KeyEventArgs(Keys.F10)})
+        Using sinCliente As New FrmPedido(New cliente, False)
+            sinCliente.Show()
+            guardar(sinCliente)
+            Assert.Equal("Elija el cliente del pedido.", Pantalla.Campo(Of ErrorProvider)(sinCliente, "erpError").GetError(Pantalla.Control(Of TextBox)(sinCliente, "txtClienteAyN")))
+        End Using
+        Using sinLineas As New FrmPedido(cs.Cliente, False)
+            sinLineas.Show()
+            guardar(sinLineas)
+            Assert.Equal("El pedido no tiene líneas.", Pantalla.Campo(Of ErrorProvider)(sinLineas, "errPedidoLinea").GetError(Pantalla.Control(Of TextBox)(sinLineas, "txtCodigoProducto")))
+            Assert.False(sinLineas.IsDisposed)
+        End Using
+        Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id))
+    End Sub
+
+    <Fact>
+    Public Sub EliminarElPedidoEnDlgPedidosLoSacaDeLosPendientes()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pendiente = PedidosTests.PedidoGuardado(cs).Pedido
+        Using dlg As New DlgPedidos(New List(Of pedido))
+            dlg.Show()
+            Dim grilla = Pantalla.Control(Of DataGridView)(dlg, "dgvPedidos")
+            Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id))
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(dlg, "btnEliminar_Click"), Nothing)
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id)
+        End Using
+        Assert.False(New pedido().Fill(pendiente.id, ClsVariablesSesion.Instancia.getConn))
+    End Sub
 End Class
