@@ -99,16 +99,13 @@ Public Class DevengamientosTests
     <Fact>
     Public Sub ImprimirTodasLasFacturasDelDevengamiento()
         Dim fac = DevengamientoDePedido()
-        Dim vistos As New List(Of String)
+        Dim abiertos = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
         Using frm = PantallaDevengamientos()
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of Button)(frm, "btnImprimirRecOP").PerformClick(),
-                                 Sub(d)
-                                     vistos.Add(d.GetType.FullName & ":" & d.Text)
-                                     d.Close()
-                                 End Sub)
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of Button)(frm, "btnImprimirRecOP").PerformClick(), Nothing)
         End Using
+        Assert.Equal(abiertos + 1, Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count)
         Assert.Contains(TablaDB.ClsEntidadAbstract.FillListBy(Of log)(Nothing, "tabla", "factura", "clave", CStr(fac.id)), Function(l) l.log.StartsWith("Reimpresion Factura"))
-        Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Single
+        Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
         Assert.NotNull(visor.ReportViewer1.Report)
         visor.Close()
     End Sub
