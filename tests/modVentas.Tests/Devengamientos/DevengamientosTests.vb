@@ -175,6 +175,16 @@ Public Class DevengamientosTests
         End Using
         IO.File.Delete(archivo)
     End Sub
+
+    <Fact>
+    Public Sub SalirDeLosDevengamientosPideConfirmacion()
+        BaseDatos.AbrirSesion()
+        Dim frm As New FrmAdmDevengamientos(New List(Of String) From {"FACTURAR PEDIDOS"})
+        frm.Show()
+        Pantalla.ConDialogos(Sub() Pantalla.Campo(Of Button)(frm, "btnCancelar").PerformClick(), Nothing)
+        Assert.True(frm.IsDisposed)
+    End Sub
+
     Private Shared Function Todos(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
     End Function
