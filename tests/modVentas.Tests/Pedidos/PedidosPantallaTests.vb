@@ -104,25 +104,92 @@ Public Class PedidosPantallaTests
     Public Sub FacturarDesdeLaListaRegistraElDevengamientoQueReimprimeElPedidoFacturado()
         Dim cs As cliente_sucursal = Nothing
         Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
-        Dim avisos As New List(Of String)
         Using adm = Lista(cs)
             Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura_Click"),
-                                 Sub(d)
-                                     If TypeOf d Is FrmElegirPtoVtaDeposito Then
-                                         Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick()
-                                     Else
-                                         avisos.Add(d.Text)
-                                         d.Close()
-                                     End If
-                                 End Sub)
+                                 Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
             Dim fac = factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cs.cliente_id).Single
             Dim dev = devengamiento.FillListByParameters(ClsVariablesSesion.Instancia.getConn, ClsMain.FechaHoy, ClsMain.FechaHoy, "FACTURAR PEDIDOS").Last
             Assert.Contains(fac.proceso_id, devengamiento_proceso.FillListByDevengamientoIds(New List(Of Integer) From {dev.id}, Nothing).Select(Function(x) x.proceso_id))
+            ' El punto de venta electrónico imprime las facturas como PDF.
+            Assert.True(IO.File.Exists(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "FacturasElectronicas", fac.v_PrefijoTipoNro & ".pdf")))
 
             adm.btnBuscar_Click(Nothing, Nothing)
             Pantalla.Clic(adm, "btnReimprimir_Click")
             Dim frmDev = Application.OpenForms.OfType(Of FrmAdmDevengamientos).Single
             frmDev.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaPromocionDelPedidoBonificaElPorcentajeDeLasLineasElegidas()
+        Dim cs As cliente_sucursal = Nothing
+        Dim cls = PedidosTests.PedidoGuardado(cs)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO PEDIDO " & cls.Pedido.id
+        Dim prom As New promocion With {.descripcion = desc, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "DIEZ POR CIENTO", .tipo = "PORCENTAJE", .descuento = 10D}
+        lin.Insert(conn, Nothing)
+        Using frm As New FrmPedido(cls.Pedido)
+            frm.Show()
+            Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").SelectAll()
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "mnuPromocion_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
+                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                 End Sub)
+            Pantalla.ConDialogos(Sub() frm.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.F10)}), Sub(d) d.Close())
+        End Using
+        Dim promo = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id).Single(Function(l) l.promocion_linea_id = lin.id)
+        Assert.Equal(36.3D, promo.bonificacion)
+    End Sub
+
+    <Fact>
+    Public Sub ElPedidoSinClienteOSinLineasNoSeGuarda()
+        Dim cs As cliente_sucursal = Nothing
+        PedidosTests.PedidoGuardado(cs)
+        Dim guardar = Sub(f As FrmPedido) f.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, New KeyEventArgs(Keys.F10)})
+        Using sinCliente As New FrmPedido(New cliente, False)
+            sinCliente.Show()
+            guardar(sinCliente)
+            Assert.Equal("Elija el cliente del pedido.", Pantalla.Campo(Of ErrorProvider)(sinCliente, "erpError").GetError(Pantalla.Control(Of TextBox)(sinCliente, "txtClienteAyN")))
+        End Using
+        Using sinLineas As New FrmPedido(cs.Cliente, False)
+            sinLineas.Show()
+            guardar(sinLineas)
+            Assert.Equal("El pedido no tiene líneas.", Pantalla.Campo(Of ErrorProvider)(sinLineas, "errPedidoLinea").GetError(Pantalla.Control(Of TextBox)(sinLineas, "txtCodigoProducto")))
+            Assert.False(sinLineas.IsDisposed)
+        End Using
+        Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id))
+    End Sub
+
+    <Fact>
+    Public Sub EliminarElPedidoEnDlgPedidosLoSacaDeLosPendientes()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pendiente = PedidosTests.PedidoGuardado(cs).Pedido
+        Using dlg As New DlgPedidos(New List(Of pedido))
+            dlg.Show()
+            Dim grilla = Pantalla.Control(Of DataGridView)(dlg, "dgvPedidos")
+            Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id))
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(dlg, "btnEliminar_Click"), Nothing)
+            Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id)
+        End Using
+        Assert.False(New pedido().Fill(pendiente.id, ClsVariablesSesion.Instancia.getConn))
+    End Sub
+
+    <Fact>
+    Public Sub ReservarProductosDevuelveLaOpcionElegida()
+        BaseDatos.AbrirSesion()
+        Using frm As New FrmReservarProductos
+            frm.Show()
+            Dim reservar = Pantalla.Control(Of RadioButton)(frm, "rbtReservarProductos")
+            Dim noReservar = Pantalla.Control(Of RadioButton)(frm, "rbtNoReservarProductos")
+            Assert.NotEqual(reservar.Checked, noReservar.Checked)
+            reservar.Checked = True
+            Assert.False(noReservar.Checked)
+            Pantalla.Control(Of Button)(frm, "btnAceptar").PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+            Assert.Equal(True, frm.Tag)
         End Using
     End Sub
 End Class
