@@ -78,4 +78,27 @@ Public Class ContratoTrabajosTests
         Dim lg = Assert.Single(log.FillListWhere(Of log)(Nothing, "tabla = 'contrato' AND clave = @p0", cls.Contrato.id.ToString))
         Assert.Contains("Precio Ant.: $700", lg.log)
     End Sub
+
+    <Fact>
+    Public Sub CambiarElTitularDejaElContratoConLosDatosDelNuevoYCambiaSusMails()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim nuevo As New cliente With {.nombre = "NUEVO", .ApeyNom = "NUEVO TITULAR " & cls.Contrato.numero, .iva = "CONSUMIDOR FINAL"}
+        nuevo.Insert(conn, Nothing)
+        Dim idNuevo = nuevo.id
+        Call New mail With {.cliente_id = cls.Cliente.id, .entidad_id = cls.Cliente.id, .mail = "viejo@titular"}.Insert(conn, Nothing)
+        Call New mail With {.cliente_id = nuevo.id, .entidad_id = nuevo.id, .mail = "nuevo@titular"}.Insert(conn, Nothing)
+        Using frm = Pantalla(cls)
+            ConDialogos(Sub() Clic(frm, "btnModificarTitular_Click"), Sub(d)
+                                                                          d.Tag = nuevo
+                                                                          d.DialogResult = DialogResult.OK
+                                                                      End Sub)
+        End Using
+        Dim titular As New cliente
+        titular.Fill(Leido(cls).cliente_id, conn)
+        Assert.Equal(nuevo.ApeyNom, titular.ApeyNom)
+        Dim mails = Function(entidad As Integer) mail.FillListWhere(Of mail)(Nothing, "entidad_id = @p0", entidad).Select(Function(m) m.mail)
+        Assert.Equal({"nuevo@titular"}, mails(titular.id))
+        Assert.Equal({"viejo@titular"}, mails(idNuevo))
+    End Sub
 End Class
