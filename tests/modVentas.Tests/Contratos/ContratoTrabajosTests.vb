@@ -101,4 +101,20 @@ Public Class ContratoTrabajosTests
         Assert.Equal({"nuevo@titular"}, mails(titular.id))
         Assert.Equal({"viejo@titular"}, mails(idNuevo))
     End Sub
+
+    <Fact>
+    Public Sub LaSuscripcionPayperticQuedaEnElClienteYSeLimpia()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim adhesion = Function()
+                           Dim c As New cliente
+                           c.Fill(cls.Cliente.id, ClsVariablesSesion.Instancia.getConn)
+                           Return c.getAdicional("PAYPERTIC_ADHESION_ID")
+                       End Function
+        Using frm = Pantalla(cls)
+            ConDialogos(Sub() Clic(frm, "GenerarSuscripcionPayperticToolStripMenuItem_Click"), Nothing)
+            Assert.NotEmpty(adhesion())
+            ConDialogos(Sub() Clic(frm, "EliminarSuscripcionToolStripMenuItem_Click"), Nothing)
+            Assert.Empty(adhesion())
+        End Using
+    End Sub
 End Class
