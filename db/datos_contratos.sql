@@ -16,3 +16,5 @@ INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orde
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (4004, 'BANCO NBCH', 0, 1, 0, 0);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
   ('CTA_CREDITO_NBCH', '4004', 'CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION', 0);
+-- El formato con que se imprime el contrato al guardarlo y al reimprimirlo.
+UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',comprobante_contrato=CONTRATO ELNERA') WHERE id = 1;

@@ -117,4 +117,16 @@ Public Class ContratoTrabajosTests
             Assert.Empty(adhesion())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ReimprimirMuestraElContratoEnElFormatoDelPuntoDeVenta()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Using frm = Pantalla(cls)
+            Clic(frm, "btnReimprimirContrato_Click")
+        End Using
+        Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+        Dim rpt = Assert.IsType(Of modReportes.rptContrato)(visor.ReportViewer1.Report)
+        Assert.Equal("CONTRATO " & cls.Contrato.numero, rpt.DocumentName)
+        visor.Close()
+    End Sub
 End Class
