@@ -166,4 +166,25 @@ Public Class ContratosTests
             Assert.Equal(500D, Assert.Single(servicio_precio_historico.FillListWhere(Of servicio_precio_historico)(Nothing, "servicio_id = @p0", s.id)).importe)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ElegirUnServicioDevuelveSuCopiaConElImporteIngresado()
+        BaseDatos.AbrirSesion()
+        Using frm As New FrmServicios("ABONO", True, "CONTRATO", "CLIENTE")
+            frm.Show()
+            Dim grilla = Control(Of DataGridView)(frm, "dgvServicios")
+            grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, servicio).id = ServicioAbono).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+            Dim importe = Control(Of TextBox)(frm, "txtImporte")
+            importe.Text = "0"
+            Control(Of Button)(frm, "btnAceptar").PerformClick()
+            Assert.Equal("El importe debe ser mayor a cero", Control(Of ErrorProvider)(frm, "ErrorProvider1").GetError(importe))
+            importe.Text = "1200"
+            Control(Of Button)(frm, "btnAceptar").PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+            Dim elegido = DirectCast(frm.Tag, servicio)
+            Assert.Equal(ServicioAbono, elegido.id)
+            Assert.Equal(1200D, elegido.importe)
+            Assert.Equal(1000D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = ServicioAbono).importe)
+        End Using
+    End Sub
 End Class
