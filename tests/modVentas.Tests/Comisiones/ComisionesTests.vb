@@ -139,4 +139,57 @@ Public Class ComisionesTests
             f.Close()
         Next
     End Sub
+
+    ''' <summary>Configurar una comisión: sus marcas, productos, categorías de cliente, servicios, formas de pago y listas de precio;
+    ''' las filas marcadas para borrar se quitan.</summary>
+    <Fact>
+    Public Sub LaComisionGuardaYQuitaSusVinculos()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim mar As New marca With {.descripcion = "MARCA COMISION"}
+        mar.Insert(conn, Nothing)
+        Dim prod As New producto With {.cod_bar = "CM" & Guid.NewGuid.ToString("N").Substring(0, 8), .descripcion = "PRODUCTO COMISION"}
+        prod.Insert(conn, Nothing)
+        Dim cat As New cliente_categoria With {.categoria = "MAYORISTA"}
+        cat.Insert(conn, Nothing)
+        Dim lp As New lista_precio
+        lp.Insert(conn, Nothing)
+        Dim serv As New servicio
+        serv.Fill(4000, conn)
+        Dim fp = ClsEnumerados.Instancia.Formas_Pago.First
+
+        Dim cls As New ClsComision
+        cls.Comision = New comision With {.nombre = "VENTA MARCA", .tipo = "VENTA", .porcentaje = 2D}
+        With cls.Comision
+            .lstComisionMarca.Add(New comision_marca With {.Marca = mar})
+            .lstComisionProducto.Add(New comision_producto With {.Producto = prod})
+            .lstComisionClienteCategoria.Add(New comision_cliente_categoria With {.Cliente_Categoria = cat})
+            .lstComisionServicio.Add(New comision_servicio With {.Servicio = serv})
+            .lstComisionFormaPago.Add(New comision_forma_pago With {.Forma_pago = fp})
+            .lstComisionListaPrecio.Add(New comision_lista_precio With {.Lista_precio = lp})
+        End With
+        cls.IniciarTrn()
+        cls.PersistirComision()
+        cls.PersistirConfigurarComision(Nothing, New TreeView)
+        cls.gettrn.Commit()
+
+        Dim guardada = Leer(Of comision)(cls.Comision.id)
+        Assert.Equal(mar.id, guardada.lstComisionMarca.Single.marca_id)
+        Assert.Equal(prod.id, guardada.lstComisionProducto.Single.producto_id)
+        Assert.Equal(cat.id, guardada.lstComisionClienteCategoria.Single.cliente_categoria_id)
+        Assert.Equal(4000, guardada.lstComisionServicio.Single.servicio_id)
+        Assert.Equal(fp.id, guardada.lstComisionFormaPago.Single.forma_pago_id)
+        Assert.Equal(lp.id, guardada.lstComisionListaPrecio.Single.lista_precio_id)
+
+        guardada.lstComisionMarca.Single.EstadoFila = "D"
+        guardada.lstComisionFormaPago.Single.EstadoFila = "D"
+        cls.Comision = guardada
+        cls.IniciarTrn()
+        cls.PersistirConfigurarComision(Nothing, New TreeView)
+        cls.gettrn.Commit()
+        Dim leida = Leer(Of comision)(guardada.id)
+        Assert.Empty(leida.lstComisionMarca)
+        Assert.Empty(leida.lstComisionFormaPago)
+        Assert.Single(leida.lstComisionProducto)
+    End Sub
 End Class
