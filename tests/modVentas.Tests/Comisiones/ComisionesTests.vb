@@ -192,4 +192,32 @@ Public Class ComisionesTests
         Assert.Empty(leida.lstComisionFormaPago)
         Assert.Single(leida.lstComisionProducto)
     End Sub
+
+    ''' <summary>Los porcentajes de un vendedor por rubro y por servicio: cada porcentaje es una comisión del vendedor con lo suyo.</summary>
+    <Fact>
+    Public Sub ElPorcentajeDelVendedorPorRubro()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim rub As New rubro With {.descripcion = "FIAMBRES"}
+        rub.Insert(conn, Nothing)
+        Dim vendedor As New usuario With {.usuario = "p" & Guid.NewGuid.ToString("N").Substring(0, 8), .ApeyNom = "VENDEDOR PORCENTAJE"}
+        vendedor.Insert(conn, Nothing)
+        Dim cls As New ClsComision
+        Dim comisionCon = Function(tiene As Func(Of comision, Boolean))
+                              vendedor.lst_UsuarioComision = Nothing
+                              Return vendedor.lst_UsuarioComision.Select(Function(uc) Leer(Of comision)(uc.comision_id)).Single(tiene)
+                          End Function
+
+        cls.IniciarTrn()
+        cls.DefinirComisionesRubros(vendedor, New List(Of rubro) From {rub}, 3D, New List(Of lista_precio))
+        cls.gettrn.Commit()
+        Assert.Equal(3D, comisionCon(Function(c) c.lstComisionRubro.Exists(Function(r) r.rubro_id = rub.id)).porcentaje)
+
+        Dim serv As New servicio
+        serv.Fill(4000, conn)
+        cls.IniciarTrn()
+        cls.DefinirComisionesServicios(vendedor, New List(Of servicio) From {serv}, 5D, New List(Of lista_precio))
+        cls.gettrn.Commit()
+        Assert.Equal(5D, comisionCon(Function(c) c.lstComisionServicio.Exists(Function(x) x.servicio_id = 4000)).porcentaje)
+    End Sub
 End Class
