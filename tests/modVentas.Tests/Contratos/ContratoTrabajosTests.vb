@@ -129,4 +129,37 @@ Public Class ContratoTrabajosTests
         Assert.Equal("CONTRATO " & cls.Contrato.numero, rpt.DocumentName)
         visor.Close()
     End Sub
+
+    ''' <summary>Con entregas en contratos (parámetro USA ENTREGA EN CONTRATO), la modalidad de entrega cargada al modificar el contrato se guarda.</summary>
+    <Fact>
+    Public Sub LaEntregaDelContratoSeGuardaConSusDias()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Call New cliente_sucursal With {.cliente_id = cls.Cliente.id, .direccion = "SAN MARTIN 100", .nombre = "CASA"}.Insert(conn, Nothing)
+        parametro.GetValor("USA ENTREGA EN CONTRATO", "0", "")
+        Dim usar = Sub(valor As String)
+                       Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'USA ENTREGA EN CONTRATO'", conn)
+                           cmd.Parameters.AddWithValue("@v", valor)
+                           cmd.ExecuteNonQuery()
+                       End Using
+                   End Sub
+        usar("1")
+        Try
+            Using frm = Pantalla(cls)
+                EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
+                                        Sub(d)
+                                            Control(Of ComboBox)(d, "cbxTipoPago").SelectedIndex = 0
+                                            Control(Of CheckedListBox)(d, "clbDias").SetItemChecked(0, True)
+                                            Control(Of TextBox)(d, "txtImporteEntr").Text = "150"
+                                            Control(Of Button)(d, "btnAgregarEntrega").PerformClick()
+                                        End Sub)
+            End Using
+        Finally
+            usar("0")
+        End Try
+        Dim entrega = Assert.Single(Leido(cls).lstContratoEntrega)
+        Assert.Equal(150D, entrega.importe)
+        Assert.Equal(ClsEnumerados.Instancia.lstDiasSemana.First, entrega.modalidad)
+        Assert.Equal("SAN MARTIN 100", TablaDB.ClsEntidadAbstract.FillListBy(Of cliente_sucursal)(conn, "id", entrega.cliente_sucursal_id).Single.direccion)
+    End Sub
 End Class
