@@ -187,4 +187,49 @@ Public Class ContratosTests
             Assert.Equal(1000D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = ServicioAbono).importe)
         End Using
     End Sub
+
+    ''' <summary>Con contratos de entidades (parámetro CONTRATOS DE ENTIDADES), el contrato nuevo lleva al titular y a la persona
+    ''' agregada, y su relación con el titular queda guardada.</summary>
+    <Fact>
+    Public Sub LasPersonasDelContratoSeGuardanConSuRelacion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "TITULAR", .ApeyNom = "TITULAR CON FAMILIA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim hijo As New cliente With {.nombre = "HIJO", .ApeyNom = "HIJO DEL TITULAR", .iva = "CONSUMIDOR FINAL"}
+        hijo.Insert(conn, Nothing)
+        parametro.GetValor("CONTRATOS DE ENTIDADES", "0", "")
+        Dim usar = Sub(valor As String)
+                       Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'CONTRATOS DE ENTIDADES'", conn)
+                           cmd.Parameters.AddWithValue("@v", valor)
+                           cmd.ExecuteNonQuery()
+                       End Using
+                   End Sub
+        usar("1")
+        Dim nuevo As contrato
+        Try
+            Using frm As New FrmContratoServicio(cli, ClsVariablesSesion.Instancia)
+                frm.Show()
+                Dim servicios = Control(Of ComboBox)(frm, "cbxTipoServicio")
+                servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = ServicioAbono)
+                Control(Of Button)(frm, "btnAgregarServicio").PerformClick()
+                Clic(frm, "btnAgregarEntidad_Click")
+                ConDialogos(Sub() Clic(frm, "btnBuscarEntidad_Click"), Sub(d)
+                                                                                               d.Tag = hijo.Entidad
+                                                                                               d.DialogResult = DialogResult.OK
+                                                                                           End Sub)
+                Control(Of ComboBox)(frm, "cbxTipoRelacion").SelectedItem = "FAMILIAR"
+                Clic(frm, "btnAgregarEntidad_Click")
+                Control(Of TextBox)(frm, "txtNroComprobante").Text = "6" & Now.ToString("HHmmss")
+                ContratosTests.Aceptando(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick())
+                nuevo = DirectCast(frm.Tag, contrato)
+            End Using
+        Finally
+            usar("0")
+        End Try
+        Dim leido As New contrato
+        leido.Fill(nuevo.id, conn)
+        Assert.Equal({cli.id, hijo.id}, leido.lstContratoEntidad.Select(Function(x) x.entidad_id).OrderBy(Function(x) x))
+        Assert.Equal("FAMILIAR", Assert.Single(relacion.FillListWhere(Of relacion)(Nothing, "entidad_id = @p0", cli.id)).relacion)
+    End Sub
 End Class
