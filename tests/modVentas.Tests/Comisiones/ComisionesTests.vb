@@ -220,4 +220,35 @@ Public Class ComisionesTests
         cls.gettrn.Commit()
         Assert.Equal(5D, comisionCon(Function(c) c.lstComisionServicio.Exists(Function(x) x.servicio_id = 4000)).porcentaje)
     End Sub
+
+    ''' <summary>El objetivo de cobranza desde FrmConfigurarComisionObjetivo: tildar un rubro tilda sus hijos, el nombre vacío toma
+    ''' los rubros tildados y un objetivo negativo no se guarda.</summary>
+    <Fact>
+    Public Sub ElObjetivoDeCobranzaSeGuardaConLosRubrosTildados()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim padre As New rubro With {.descripcion = "ALMACEN " & Guid.NewGuid.ToString("N").Substring(0, 6)}
+        padre.Insert(conn, Nothing)
+        Dim hijo As New rubro With {.descripcion = "ACEITES", .rubro_padre_id = padre.id}
+        hijo.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+        Using frm As New FrmConfigurarComisionObjetivo
+            frm.Show()
+            Clic(frm, "btnNuevo_Click")
+            Control(Of ComboBox)(frm, "cbxSucursal").SelectedValue = 1
+            Dim nodo = Control(Of TreeView)(frm, "tvRubro").Nodes.Cast(Of TreeNode).Single(Function(n) n.Tag Is ClsEnumerados.Instancia.lst_Rubro.Find(Function(r) r.id = padre.id))
+            nodo.Checked = True
+            Assert.True(nodo.Nodes(0).Checked)
+            Control(Of TextBox)(frm, "txtObjetivo").Text = "-5"
+            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
+            Assert.DoesNotContain(ClsEnumerados.Instancia.lstComision, Function(c) c.nombre = padre.descripcion)
+
+            Control(Of TextBox)(frm, "txtObjetivo").Text = "2000"
+            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
+        End Using
+        Dim guardada = Leer(Of comision)(ClsEnumerados.Instancia.lstComision.Single(Function(c) c.nombre = padre.descripcion).id)
+        Assert.Equal("COBRANZA", guardada.tipo)
+        Assert.Equal(2000D, CDec(guardada.fijo))
+        Assert.Equal({padre.id, hijo.id}, guardada.lstComisionRubro.Select(Function(r) r.rubro_id).OrderBy(Function(x) x))
+    End Sub
 End Class
