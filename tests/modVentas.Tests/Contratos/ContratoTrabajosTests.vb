@@ -162,4 +162,40 @@ Public Class ContratoTrabajosTests
         Assert.Equal(ClsEnumerados.Instancia.lstDiasSemana.First, entrega.modalidad)
         Assert.Equal("SAN MARTIN 100", TablaDB.ClsEntidadAbstract.FillListBy(Of cliente_sucursal)(conn, "id", entrega.cliente_sucursal_id).Single.direccion)
     End Sub
+
+    ''' <summary>Facturar la cuota desde el contrato: la factura que se abre con la cuota se cobra y se guarda.</summary>
+    <Fact>
+    Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas()
+        Dim cls = ContratosTests.ContratoGuardado(700D)
+        Assert.True(cls.Contrato.vTieneCuotasImpagas)
+        Using frm = Pantalla(cls)
+            Dim hecho = False
+            Using t As New Timer With {.Interval = 300}
+                AddHandler t.Tick, Sub()
+                                       For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           If TypeOf d IsNot FrmFacturaExistencia Then
+                                               Dim si = d.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Yes")
+                                               If si IsNot Nothing Then si.PerformClick() Else d.Close()
+                                           ElseIf Not hecho Then
+                                               hecho = True
+                                               ' Con otro reloj, para que éste siga contestando los avisos del guardado.
+                                               Dim cobrar As New Timer With {.Interval = 50}
+                                               AddHandler cobrar.Tick, Sub()
+                                                                           cobrar.Stop()
+                                                                           Dim fac = Campo(Of ClsFacturaVta)(d, "Cls").Factura
+                                                                           fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .forma_pago_id = 1, .importe = fac.v_TotalFactura,
+                                                                                                           .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1)})
+                                                                           Clic(d, "btnAceptar_ButtonClick")
+                                                                       End Sub
+                                               cobrar.Start()
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                Campo(Of ToolStripMenuItem)(frm, "btnFacturarCuota").PerformClick()
+            End Using
+        End Using
+        Assert.Equal(700D, Assert.Single(Leido(cls).lstFacturaLinea).precio)
+        Assert.False(Leido(cls).vTieneCuotasImpagas)
+    End Sub
 End Class
