@@ -18,3 +18,6 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
   ('CTA_CREDITO_NBCH', '4004', 'CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION', 0);
 -- El formato con que se imprime el contrato al guardarlo y al reimprimirlo.
 UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',comprobante_contrato=CONTRATO ELNERA') WHERE id = 1;
+-- El servicio con que se factura la garantía de un contrato.
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
+  (15000, 'GARANT', 'GARANTIA DE CONTRATO', 'GARANTIA', 'CLIENTE', 4003, 0, 21);

@@ -163,11 +163,8 @@ Public Class ContratoTrabajosTests
         Assert.Equal("SAN MARTIN 100", TablaDB.ClsEntidadAbstract.FillListBy(Of cliente_sucursal)(conn, "id", entrega.cliente_sucursal_id).Single.direccion)
     End Sub
 
-    ''' <summary>Facturar la cuota desde el contrato: la factura que se abre con la cuota se cobra y se guarda.</summary>
-    <Fact>
-    Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas()
-        Dim cls = ContratosTests.ContratoGuardado(700D)
-        Assert.True(cls.Contrato.vTieneCuotasImpagas)
+    ''' <summary>Toca el ítem del menú de FrmContrato; la factura que abre se cobra en efectivo y se guarda.</summary>
+    Private Shared Sub Facturando(cls As ClsContrato, item As String)
         Using frm = Pantalla(cls)
             Dim hecho = False
             Using t As New Timer With {.Interval = 300}
@@ -192,10 +189,27 @@ Public Class ContratoTrabajosTests
                                        Next
                                    End Sub
                 t.Start()
-                Campo(Of ToolStripMenuItem)(frm, "btnFacturarCuota").PerformClick()
+                Campo(Of ToolStripMenuItem)(frm, item).PerformClick()
             End Using
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas()
+        Dim cls = ContratosTests.ContratoGuardado(700D)
+        Assert.True(cls.Contrato.vTieneCuotasImpagas)
+        Facturando(cls, "btnFacturarCuota")
         Assert.Equal(700D, Assert.Single(Leido(cls).lstFacturaLinea).precio)
         Assert.False(Leido(cls).vTieneCuotasImpagas)
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaGarantiaLaCobraPorElImporteDelContrato()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Facturando(cls, "btnFacturarGarantia")
+        Dim linea = Assert.Single(Leido(cls).lstFacturaLinea)
+        Assert.Equal("GARANTIA", linea.Servicio.tipo)
+        Assert.Equal(700D, linea.precio)
+        Assert.True(Leido(cls).vTieneGarantiaFacturada)
     End Sub
 End Class
