@@ -232,4 +232,32 @@ Public Class ContratosTests
         Assert.Equal({cli.id, hijo.id}, leido.lstContratoEntidad.Select(Function(x) x.entidad_id).OrderBy(Function(x) x))
         Assert.Equal("FAMILIAR", Assert.Single(relacion.FillListWhere(Of relacion)(Nothing, "entidad_id = @p0", cli.id)).relacion)
     End Sub
+
+    <Fact>
+    Public Sub LasFacturasDelLoteSeExportanAExcel()
+        Dim cls = ContratoGuardado(1500D)
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "contratos" & Now.ToString("HHmmssfff") & ".xlsx")
+        Using frm As New FrmFacturarContratos
+            frm.Show()
+            Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+            Control(Of Button)(frm, "btnBuscar").PerformClick()
+            ' El diálogo de guardar: se escribe el archivo y se toca Guardar.
+            Using t As New Timer With {.Interval = 500}
+                AddHandler t.Tick, Sub()
+                                       For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           t.Stop()
+                                           d.Controls.OfType(Of ComboBox).Single(Function(c) c.Text.EndsWith(".xlsx") AndAlso Not c.Text.Contains("*")).Text = archivo
+                                           d.Controls.OfType(Of Button).Single(Function(b) b.Text = "Save").PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                Clic(frm, "ExcelToolStripMenuItem_Click")
+            End Using
+        End Using
+        Using paquete As New OfficeOpenXml.ExcelPackage(New IO.FileInfo(archivo))
+            Dim hoja = paquete.Workbook.Worksheets(1)
+            Assert.Contains(hoja.Cells(2, 1, hoja.Dimension.End.Row, hoja.Dimension.End.Column).Select(Function(c) Convert.ToString(c.Value)), Function(v) v = cls.Cliente.ApeyNom)
+        End Using
+        IO.File.Delete(archivo)
+    End Sub
 End Class
