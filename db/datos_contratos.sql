@@ -21,3 +21,6 @@ UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',comprobante_contrato=CONT
 -- El servicio con que se factura la garantía de un contrato.
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
   (15000, 'GARANT', 'GARANTIA DE CONTRATO', 'GARANTIA', 'CLIENTE', 4003, 0, 21);
+-- El depósito de los productos que se prestan con un contrato.
+INSERT INTO sector (id, sucursal_id, nombre, tipo) VALUES (15000, 1, 'ALQUILER', 'PRESTAMO');
+INSERT INTO deposito (id, sector_id, nombre, sucursal_id) VALUES (15000, 15000, 'DEPOSITO ALQUILER', 1);

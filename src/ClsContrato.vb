@@ -515,6 +515,8 @@ Public Class ClsContrato
                 Else
                     .producto_id = pe.producto_id
                     .Producto = pe.Producto
+                    ' Saving moves the loaned units out of this stock row.
+                    .ProductoCantidad = pe.ProductoCantidad
                 End If
                 .deposito_id = pe.deposito_id
                 .observacion = Observacion

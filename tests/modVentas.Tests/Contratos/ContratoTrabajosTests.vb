@@ -212,4 +212,37 @@ Public Class ContratoTrabajosTests
         Assert.Equal(700D, linea.precio)
         Assert.True(Leido(cls).vTieneGarantiaFacturada)
     End Sub
+
+    ''' <summary>Con productos en contratos (parámetro CONTRATOS DE PRODUCTOS), los productos prestados del depósito de alquiler
+    ''' quedan en el contrato, uno por unidad, y salen del depósito.</summary>
+    <Fact>
+    Public Sub LosProductosPrestadosQuedanEnElContratoYSalenDelDeposito()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod As New producto With {.cod_bar = "PR" & Now.ToString("HHmmssfff"), .descripcion = "ANDADOR"}
+        prod.Insert(conn, Nothing)
+        Dim pc As New producto_cantidad With {.producto_id = prod.id, .deposito_id = 15000, .cantidad = 5}
+        pc.Insert(conn, Nothing)
+        parametro.GetValor("CONTRATOS DE PRODUCTOS", "0", "")
+        Dim usar = Sub(valor As String)
+                       Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'CONTRATOS DE PRODUCTOS'", conn)
+                           cmd.Parameters.AddWithValue("@v", valor)
+                           cmd.ExecuteNonQuery()
+                       End Using
+                   End Sub
+        usar("1")
+        Try
+            Using frm = Pantalla(cls)
+                EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
+                                        Sub(d) ConDialogos(Sub() Clic(d, "btnProducto_Click"), Sub(dlg)
+                                                                                                  dlg.Tag = New List(Of npProductoExistencia) From {New npProductoExistencia(pc) With {.cantidad = 2}}
+                                                                                                  dlg.DialogResult = DialogResult.OK
+                                                                                              End Sub))
+            End Using
+        Finally
+            usar("0")
+        End Try
+        Assert.Equal(2, Leido(cls).lstContratoProductoStk.Where(Function(x) x.producto_id = prod.id).Count)
+        Assert.Equal(3D, producto_cantidad.FillListWhere(Of producto_cantidad)(Nothing, "producto_id = @p0 AND deposito_id = 15000", prod.id).Sum(Function(x) x.cantidad))
+    End Sub
 End Class
