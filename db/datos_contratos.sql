@@ -16,3 +16,11 @@ INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orde
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (4004, 'BANCO NBCH', 0, 1, 0, 0);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
   ('CTA_CREDITO_NBCH', '4004', 'CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION', 0);
+-- El formato con que se imprime el contrato al guardarlo y al reimprimirlo.
+UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',comprobante_contrato=CONTRATO ELNERA') WHERE id = 1;
+-- El servicio con que se factura la garantía de un contrato.
+INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
+  (15000, 'GARANT', 'GARANTIA DE CONTRATO', 'GARANTIA', 'CLIENTE', 4003, 0, 21);
+-- El depósito de los productos que se prestan con un contrato.
+INSERT INTO sector (id, sucursal_id, nombre, tipo) VALUES (15000, 1, 'ALQUILER', 'PRESTAMO');
+INSERT INTO deposito (id, sector_id, nombre, sucursal_id) VALUES (15000, 15000, 'DEPOSITO ALQUILER', 1);

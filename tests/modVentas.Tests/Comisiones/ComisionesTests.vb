@@ -139,4 +139,116 @@ Public Class ComisionesTests
             f.Close()
         Next
     End Sub
+
+    ''' <summary>Configurar una comisión: sus marcas, productos, categorías de cliente, servicios, formas de pago y listas de precio;
+    ''' las filas marcadas para borrar se quitan.</summary>
+    <Fact>
+    Public Sub LaComisionGuardaYQuitaSusVinculos()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim mar As New marca With {.descripcion = "MARCA COMISION"}
+        mar.Insert(conn, Nothing)
+        Dim prod As New producto With {.cod_bar = "CM" & Guid.NewGuid.ToString("N").Substring(0, 8), .descripcion = "PRODUCTO COMISION"}
+        prod.Insert(conn, Nothing)
+        Dim cat As New cliente_categoria With {.categoria = "MAYORISTA"}
+        cat.Insert(conn, Nothing)
+        Dim lp As New lista_precio
+        lp.Insert(conn, Nothing)
+        Dim serv As New servicio
+        serv.Fill(4000, conn)
+        Dim fp = ClsEnumerados.Instancia.Formas_Pago.First
+
+        Dim cls As New ClsComision
+        cls.Comision = New comision With {.nombre = "VENTA MARCA", .tipo = "VENTA", .porcentaje = 2D}
+        With cls.Comision
+            .lstComisionMarca.Add(New comision_marca With {.Marca = mar})
+            .lstComisionProducto.Add(New comision_producto With {.Producto = prod})
+            .lstComisionClienteCategoria.Add(New comision_cliente_categoria With {.Cliente_Categoria = cat})
+            .lstComisionServicio.Add(New comision_servicio With {.Servicio = serv})
+            .lstComisionFormaPago.Add(New comision_forma_pago With {.Forma_pago = fp})
+            .lstComisionListaPrecio.Add(New comision_lista_precio With {.Lista_precio = lp})
+        End With
+        cls.IniciarTrn()
+        cls.PersistirComision()
+        cls.PersistirConfigurarComision(Nothing, New TreeView)
+        cls.gettrn.Commit()
+
+        Dim guardada = Leer(Of comision)(cls.Comision.id)
+        Assert.Equal(mar.id, guardada.lstComisionMarca.Single.marca_id)
+        Assert.Equal(prod.id, guardada.lstComisionProducto.Single.producto_id)
+        Assert.Equal(cat.id, guardada.lstComisionClienteCategoria.Single.cliente_categoria_id)
+        Assert.Equal(4000, guardada.lstComisionServicio.Single.servicio_id)
+        Assert.Equal(fp.id, guardada.lstComisionFormaPago.Single.forma_pago_id)
+        Assert.Equal(lp.id, guardada.lstComisionListaPrecio.Single.lista_precio_id)
+
+        guardada.lstComisionMarca.Single.EstadoFila = "D"
+        guardada.lstComisionFormaPago.Single.EstadoFila = "D"
+        cls.Comision = guardada
+        cls.IniciarTrn()
+        cls.PersistirConfigurarComision(Nothing, New TreeView)
+        cls.gettrn.Commit()
+        Dim leida = Leer(Of comision)(guardada.id)
+        Assert.Empty(leida.lstComisionMarca)
+        Assert.Empty(leida.lstComisionFormaPago)
+        Assert.Single(leida.lstComisionProducto)
+    End Sub
+
+    ''' <summary>Los porcentajes de un vendedor por rubro y por servicio: cada porcentaje es una comisión del vendedor con lo suyo.</summary>
+    <Fact>
+    Public Sub ElPorcentajeDelVendedorPorRubro()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim rub As New rubro With {.descripcion = "FIAMBRES"}
+        rub.Insert(conn, Nothing)
+        Dim vendedor As New usuario With {.usuario = "p" & Guid.NewGuid.ToString("N").Substring(0, 8), .ApeyNom = "VENDEDOR PORCENTAJE"}
+        vendedor.Insert(conn, Nothing)
+        Dim cls As New ClsComision
+        Dim comisionCon = Function(tiene As Func(Of comision, Boolean))
+                              vendedor.lst_UsuarioComision = Nothing
+                              Return vendedor.lst_UsuarioComision.Select(Function(uc) Leer(Of comision)(uc.comision_id)).Single(tiene)
+                          End Function
+
+        cls.IniciarTrn()
+        cls.DefinirComisionesRubros(vendedor, New List(Of rubro) From {rub}, 3D, New List(Of lista_precio))
+        cls.gettrn.Commit()
+        Assert.Equal(3D, comisionCon(Function(c) c.lstComisionRubro.Exists(Function(r) r.rubro_id = rub.id)).porcentaje)
+
+        Dim serv As New servicio
+        serv.Fill(4000, conn)
+        cls.IniciarTrn()
+        cls.DefinirComisionesServicios(vendedor, New List(Of servicio) From {serv}, 5D, New List(Of lista_precio))
+        cls.gettrn.Commit()
+        Assert.Equal(5D, comisionCon(Function(c) c.lstComisionServicio.Exists(Function(x) x.servicio_id = 4000)).porcentaje)
+    End Sub
+
+    ''' <summary>El objetivo de cobranza desde FrmConfigurarComisionObjetivo: tildar un rubro tilda sus hijos, el nombre vacío toma
+    ''' los rubros tildados y un objetivo negativo no se guarda.</summary>
+    <Fact>
+    Public Sub ElObjetivoDeCobranzaSeGuardaConLosRubrosTildados()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim padre As New rubro With {.descripcion = "ALMACEN " & Guid.NewGuid.ToString("N").Substring(0, 6)}
+        padre.Insert(conn, Nothing)
+        Dim hijo As New rubro With {.descripcion = "ACEITES", .rubro_padre_id = padre.id}
+        hijo.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.Limpiar()
+        Using frm As New FrmConfigurarComisionObjetivo
+            frm.Show()
+            Clic(frm, "btnNuevo_Click")
+            Control(Of ComboBox)(frm, "cbxSucursal").SelectedValue = 1
+            Dim nodo = Control(Of TreeView)(frm, "tvRubro").Nodes.Cast(Of TreeNode).Single(Function(n) n.Tag Is ClsEnumerados.Instancia.lst_Rubro.Find(Function(r) r.id = padre.id))
+            nodo.Checked = True
+            Assert.True(nodo.Nodes(0).Checked)
+            Control(Of TextBox)(frm, "txtObjetivo").Text = "-5"
+            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
+            Assert.DoesNotContain(ClsEnumerados.Instancia.lstComision, Function(c) c.nombre = padre.descripcion)
+
+            Control(Of TextBox)(frm, "txtObjetivo").Text = "2000"
+            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
+        End Using
+        Dim guardada = Leer(Of comision)(ClsEnumerados.Instancia.lstComision.Single(Function(c) c.nombre = padre.descripcion).id)
+        Assert.Equal("COBRANZA", guardada.tipo)
+        Assert.Equal(2000D, CDec(guardada.fijo))
+        Assert.Equal({padre.id, hijo.id}, guardada.lstComisionRubro.Select(Function(r) r.rubro_id).OrderBy(Function(x) x))
+    End Sub
 End Class

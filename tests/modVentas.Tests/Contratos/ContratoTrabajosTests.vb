@@ -78,4 +78,171 @@ Public Class ContratoTrabajosTests
         Dim lg = Assert.Single(log.FillListWhere(Of log)(Nothing, "tabla = 'contrato' AND clave = @p0", cls.Contrato.id.ToString))
         Assert.Contains("Precio Ant.: $700", lg.log)
     End Sub
+
+    <Fact>
+    Public Sub CambiarElTitularDejaElContratoConLosDatosDelNuevoYCambiaSusMails()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim nuevo As New cliente With {.nombre = "NUEVO", .ApeyNom = "NUEVO TITULAR " & cls.Contrato.numero, .iva = "CONSUMIDOR FINAL"}
+        nuevo.Insert(conn, Nothing)
+        Dim idNuevo = nuevo.id
+        Call New mail With {.cliente_id = cls.Cliente.id, .entidad_id = cls.Cliente.id, .mail = "viejo@titular"}.Insert(conn, Nothing)
+        Call New mail With {.cliente_id = nuevo.id, .entidad_id = nuevo.id, .mail = "nuevo@titular"}.Insert(conn, Nothing)
+        Using frm = Pantalla(cls)
+            ConDialogos(Sub() Clic(frm, "btnModificarTitular_Click"), Sub(d)
+                                                                          d.Tag = nuevo
+                                                                          d.DialogResult = DialogResult.OK
+                                                                      End Sub)
+        End Using
+        Dim titular As New cliente
+        titular.Fill(Leido(cls).cliente_id, conn)
+        Assert.Equal(nuevo.ApeyNom, titular.ApeyNom)
+        Dim mails = Function(entidad As Integer) mail.FillListWhere(Of mail)(Nothing, "entidad_id = @p0", entidad).Select(Function(m) m.mail)
+        Assert.Equal({"nuevo@titular"}, mails(titular.id))
+        Assert.Equal({"viejo@titular"}, mails(idNuevo))
+    End Sub
+
+    <Fact>
+    Public Sub LaSuscripcionPayperticQuedaEnElClienteYSeLimpia()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim adhesion = Function()
+                           Dim c As New cliente
+                           c.Fill(cls.Cliente.id, ClsVariablesSesion.Instancia.getConn)
+                           Return c.getAdicional("PAYPERTIC_ADHESION_ID")
+                       End Function
+        Using frm = Pantalla(cls)
+            ConDialogos(Sub() Clic(frm, "GenerarSuscripcionPayperticToolStripMenuItem_Click"), Nothing)
+            Assert.NotEmpty(adhesion())
+            ConDialogos(Sub() Clic(frm, "EliminarSuscripcionToolStripMenuItem_Click"), Nothing)
+            Assert.Empty(adhesion())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReimprimirMuestraElContratoEnElFormatoDelPuntoDeVenta()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Using frm = Pantalla(cls)
+            Clic(frm, "btnReimprimirContrato_Click")
+        End Using
+        Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+        Dim rpt = Assert.IsType(Of modReportes.rptContrato)(visor.ReportViewer1.Report)
+        Assert.Equal("CONTRATO " & cls.Contrato.numero, rpt.DocumentName)
+        visor.Close()
+    End Sub
+
+    ''' <summary>Con entregas en contratos (parámetro USA ENTREGA EN CONTRATO), la modalidad de entrega cargada al modificar el contrato se guarda.</summary>
+    <Fact>
+    Public Sub LaEntregaDelContratoSeGuardaConSusDias()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Call New cliente_sucursal With {.cliente_id = cls.Cliente.id, .direccion = "SAN MARTIN 100", .nombre = "CASA"}.Insert(conn, Nothing)
+        parametro.GetValor("USA ENTREGA EN CONTRATO", "0", "")
+        Dim usar = Sub(valor As String)
+                       Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'USA ENTREGA EN CONTRATO'", conn)
+                           cmd.Parameters.AddWithValue("@v", valor)
+                           cmd.ExecuteNonQuery()
+                       End Using
+                   End Sub
+        usar("1")
+        Try
+            Using frm = Pantalla(cls)
+                EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
+                                        Sub(d)
+                                            Control(Of ComboBox)(d, "cbxTipoPago").SelectedIndex = 0
+                                            Control(Of CheckedListBox)(d, "clbDias").SetItemChecked(0, True)
+                                            Control(Of TextBox)(d, "txtImporteEntr").Text = "150"
+                                            Control(Of Button)(d, "btnAgregarEntrega").PerformClick()
+                                        End Sub)
+            End Using
+        Finally
+            usar("0")
+        End Try
+        Dim entrega = Assert.Single(Leido(cls).lstContratoEntrega)
+        Assert.Equal(150D, entrega.importe)
+        Assert.Equal(ClsEnumerados.Instancia.lstDiasSemana.First, entrega.modalidad)
+        Assert.Equal("SAN MARTIN 100", TablaDB.ClsEntidadAbstract.FillListBy(Of cliente_sucursal)(conn, "id", entrega.cliente_sucursal_id).Single.direccion)
+    End Sub
+
+    ''' <summary>Toca el ítem del menú de FrmContrato; la factura que abre se cobra en efectivo y se guarda.</summary>
+    Private Shared Sub Facturando(cls As ClsContrato, item As String)
+        Using frm = Pantalla(cls)
+            Dim hecho = False
+            Using t As New Timer With {.Interval = 300}
+                AddHandler t.Tick, Sub()
+                                       For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           If TypeOf d IsNot FrmFacturaExistencia Then
+                                               Dim si = d.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Yes")
+                                               If si IsNot Nothing Then si.PerformClick() Else d.Close()
+                                           ElseIf Not hecho Then
+                                               hecho = True
+                                               ' Con otro reloj, para que éste siga contestando los avisos del guardado.
+                                               Dim cobrar As New Timer With {.Interval = 50}
+                                               AddHandler cobrar.Tick, Sub()
+                                                                           cobrar.Stop()
+                                                                           Dim fac = Campo(Of ClsFacturaVta)(d, "Cls").Factura
+                                                                           fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .forma_pago_id = 1, .importe = fac.v_TotalFactura,
+                                                                                                           .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1)})
+                                                                           Clic(d, "btnAceptar_ButtonClick")
+                                                                       End Sub
+                                               cobrar.Start()
+                                           End If
+                                       Next
+                                   End Sub
+                t.Start()
+                Campo(Of ToolStripMenuItem)(frm, item).PerformClick()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas()
+        Dim cls = ContratosTests.ContratoGuardado(700D)
+        Assert.True(cls.Contrato.vTieneCuotasImpagas)
+        Facturando(cls, "btnFacturarCuota")
+        Assert.Equal(700D, Assert.Single(Leido(cls).lstFacturaLinea).precio)
+        Assert.False(Leido(cls).vTieneCuotasImpagas)
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaGarantiaLaCobraPorElImporteDelContrato()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Facturando(cls, "btnFacturarGarantia")
+        Dim linea = Assert.Single(Leido(cls).lstFacturaLinea)
+        Assert.Equal("GARANTIA", linea.Servicio.tipo)
+        Assert.Equal(700D, linea.precio)
+        Assert.True(Leido(cls).vTieneGarantiaFacturada)
+    End Sub
+
+    ''' <summary>Con productos en contratos (parámetro CONTRATOS DE PRODUCTOS), los productos prestados del depósito de alquiler
+    ''' quedan en el contrato, uno por unidad, y salen del depósito.</summary>
+    <Fact>
+    Public Sub LosProductosPrestadosQuedanEnElContratoYSalenDelDeposito()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod As New producto With {.cod_bar = "PR" & Now.ToString("HHmmssfff"), .descripcion = "ANDADOR"}
+        prod.Insert(conn, Nothing)
+        Dim pc As New producto_cantidad With {.producto_id = prod.id, .deposito_id = 15000, .cantidad = 5}
+        pc.Insert(conn, Nothing)
+        parametro.GetValor("CONTRATOS DE PRODUCTOS", "0", "")
+        Dim usar = Sub(valor As String)
+                       Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'CONTRATOS DE PRODUCTOS'", conn)
+                           cmd.Parameters.AddWithValue("@v", valor)
+                           cmd.ExecuteNonQuery()
+                       End Using
+                   End Sub
+        usar("1")
+        Try
+            Using frm = Pantalla(cls)
+                EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
+                                        Sub(d) ConDialogos(Sub() Clic(d, "btnProducto_Click"), Sub(dlg)
+                                                                                                  dlg.Tag = New List(Of npProductoExistencia) From {New npProductoExistencia(pc) With {.cantidad = 2}}
+                                                                                                  dlg.DialogResult = DialogResult.OK
+                                                                                              End Sub))
+            End Using
+        Finally
+            usar("0")
+        End Try
+        Assert.Equal(2, Leido(cls).lstContratoProductoStk.Where(Function(x) x.producto_id = prod.id).Count)
+        Assert.Equal(3D, producto_cantidad.FillListWhere(Of producto_cantidad)(Nothing, "producto_id = @p0 AND deposito_id = 15000", prod.id).Sum(Function(x) x.cantidad))
+    End Sub
 End Class

@@ -166,4 +166,98 @@ Public Class ContratosTests
             Assert.Equal(500D, Assert.Single(servicio_precio_historico.FillListWhere(Of servicio_precio_historico)(Nothing, "servicio_id = @p0", s.id)).importe)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ElegirUnServicioDevuelveSuCopiaConElImporteIngresado()
+        BaseDatos.AbrirSesion()
+        Using frm As New FrmServicios("ABONO", True, "CONTRATO", "CLIENTE")
+            frm.Show()
+            Dim grilla = Control(Of DataGridView)(frm, "dgvServicios")
+            grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, servicio).id = ServicioAbono).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+            Dim importe = Control(Of TextBox)(frm, "txtImporte")
+            importe.Text = "0"
+            Control(Of Button)(frm, "btnAceptar").PerformClick()
+            Assert.Equal("El importe debe ser mayor a cero", Control(Of ErrorProvider)(frm, "ErrorProvider1").GetError(importe))
+            importe.Text = "1200"
+            Control(Of Button)(frm, "btnAceptar").PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+            Dim elegido = DirectCast(frm.Tag, servicio)
+            Assert.Equal(ServicioAbono, elegido.id)
+            Assert.Equal(1200D, elegido.importe)
+            Assert.Equal(1000D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = ServicioAbono).importe)
+        End Using
+    End Sub
+
+    ''' <summary>Con contratos de entidades (parámetro CONTRATOS DE ENTIDADES), el contrato nuevo lleva al titular y a la persona
+    ''' agregada, y su relación con el titular queda guardada.</summary>
+    <Fact>
+    Public Sub LasPersonasDelContratoSeGuardanConSuRelacion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "TITULAR", .ApeyNom = "TITULAR CON FAMILIA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim hijo As New cliente With {.nombre = "HIJO", .ApeyNom = "HIJO DEL TITULAR", .iva = "CONSUMIDOR FINAL"}
+        hijo.Insert(conn, Nothing)
+        parametro.GetValor("CONTRATOS DE ENTIDADES", "0", "")
+        Dim usar = Sub(valor As String)
+                       Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'CONTRATOS DE ENTIDADES'", conn)
+                           cmd.Parameters.AddWithValue("@v", valor)
+                           cmd.ExecuteNonQuery()
+                       End Using
+                   End Sub
+        usar("1")
+        Dim nuevo As contrato
+        Try
+            Using frm As New FrmContratoServicio(cli, ClsVariablesSesion.Instancia)
+                frm.Show()
+                Dim servicios = Control(Of ComboBox)(frm, "cbxTipoServicio")
+                servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = ServicioAbono)
+                Control(Of Button)(frm, "btnAgregarServicio").PerformClick()
+                Clic(frm, "btnAgregarEntidad_Click")
+                ConDialogos(Sub() Clic(frm, "btnBuscarEntidad_Click"), Sub(d)
+                                                                                               d.Tag = hijo.Entidad
+                                                                                               d.DialogResult = DialogResult.OK
+                                                                                           End Sub)
+                Control(Of ComboBox)(frm, "cbxTipoRelacion").SelectedItem = "FAMILIAR"
+                Clic(frm, "btnAgregarEntidad_Click")
+                Control(Of TextBox)(frm, "txtNroComprobante").Text = "6" & Now.ToString("HHmmss")
+                ContratosTests.Aceptando(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick())
+                nuevo = DirectCast(frm.Tag, contrato)
+            End Using
+        Finally
+            usar("0")
+        End Try
+        Dim leido As New contrato
+        leido.Fill(nuevo.id, conn)
+        Assert.Equal({cli.id, hijo.id}, leido.lstContratoEntidad.Select(Function(x) x.entidad_id).OrderBy(Function(x) x))
+        Assert.Equal("FAMILIAR", Assert.Single(relacion.FillListWhere(Of relacion)(Nothing, "entidad_id = @p0", cli.id)).relacion)
+    End Sub
+
+    <Fact>
+    Public Sub LasFacturasDelLoteSeExportanAExcel()
+        Dim cls = ContratoGuardado(1500D)
+        Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "contratos" & Now.ToString("HHmmssfff") & ".xlsx")
+        Using frm As New FrmFacturarContratos
+            frm.Show()
+            Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+            Control(Of Button)(frm, "btnBuscar").PerformClick()
+            ' El diálogo de guardar: se escribe el archivo y se toca Guardar.
+            Using t As New Timer With {.Interval = 500}
+                AddHandler t.Tick, Sub()
+                                       For Each d In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                           t.Stop()
+                                           d.Controls.OfType(Of ComboBox).Single(Function(c) c.Text.EndsWith(".xlsx") AndAlso Not c.Text.Contains("*")).Text = archivo
+                                           d.Controls.OfType(Of Button).Single(Function(b) b.Text = "Save").PerformClick()
+                                       Next
+                                   End Sub
+                t.Start()
+                Clic(frm, "ExcelToolStripMenuItem_Click")
+            End Using
+        End Using
+        Using paquete As New OfficeOpenXml.ExcelPackage(New IO.FileInfo(archivo))
+            Dim hoja = paquete.Workbook.Worksheets(1)
+            Assert.Contains(hoja.Cells(2, 1, hoja.Dimension.End.Row, hoja.Dimension.End.Column).Select(Function(c) Convert.ToString(c.Value)), Function(v) v = cls.Cliente.ApeyNom)
+        End Using
+        IO.File.Delete(archivo)
+    End Sub
 End Class
