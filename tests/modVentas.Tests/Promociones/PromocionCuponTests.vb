@@ -88,4 +88,41 @@ Public Class PromocionCuponTests
             Assert.Contains("ya existe en la promoción: PRUEBA " & codigo, err.GetError(Control(Of TextBox)(frm, "txtCodigo")))
         End Using
     End Sub
+
+    ''' <summary>Cambiar una promoción con cupón: se modifica su descripción, se da de baja y se reactiva.</summary>
+    <Fact>
+    Public Sub ModificaDaDeBajaYReactivaLaPromocion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim codigo = "MOD" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper
+        Dim prom As New promocion With {.descripcion = "PRUEBA " & codigo, .tipo = "NORMAL", .fecha_inicio = ClsVariablesSesion.Instancia.FechaHoy.AddDays(-3),
+                                        .fecha_fin = ClsVariablesSesion.Instancia.FechaHoy.AddDays(3)}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .codigo = codigo, .descuento = 10D, .tipo = "PORCENTAJE"}.Insert(conn, Nothing)
+        Dim leida = Function()
+                        Dim p As New promocion
+                        p.Fill(prom.id, conn)
+                        Return p
+                    End Function
+
+        Using frm As New modVentas.FrmPromocionCupon
+            frm.Show()
+            Dim buscar = Sub()
+                             Control(Of TextBox)(frm, "txtBusTexto").Text = codigo
+                             Clic(frm, "btnBuscar_Click")
+                         End Sub
+            buscar()
+            Clic(frm, "btnPromModificar_Click")
+            Control(Of TextBox)(frm, "txtPromDescripción").Text = "CAMBIADA " & codigo
+            Clic(frm, "btnPromGuardar_Click")
+            Assert.Equal("CAMBIADA " & codigo, leida().descripcion)
+            buscar()
+            ConDialogos(Sub() Clic(frm, "btnPromBaja_Click"), Sub(d) d.Close())
+            Assert.True(leida().vDadaDeBaja)
+            Control(Of ComboBox)(frm, "cbxBusBaja").SelectedIndex = 0
+            buscar()
+            ConDialogos(Sub() Clic(frm, "btnPromBaja_Click"), Sub(d) d.Close())
+            Assert.False(leida().vDadaDeBaja)
+        End Using
+    End Sub
 End Class
