@@ -138,3 +138,25 @@ Public Class OrdenesBeneficioTests
         Assert.Empty(factura.FillListWhere(Of factura)(conn, "id = @p0", ordenes(0).id))
     End Sub
 End Class
+
+''' <summary>Las listas que ClsVarios carga para los combos: los usuarios de una sucursal y los tipos de gasto por su descripción o la de su cuenta.</summary>
+Public Class ClsVariosTests
+
+    <Fact>
+    Public Sub LlenaLosUsuariosDeLaSucursalYBuscaTiposDeGasto()
+        BaseDatos.AbrirSesion()
+        Dim cls As New ClsVarios
+        Using cbx As New ComboBox
+            cls.FillcbxbyUsuario(cbx, ClsVariablesSesion.Instancia.Sucursal)
+            Dim usuarios = CType(cbx.DataSource, List(Of usuario)).Select(Function(u) u.usuario).ToList
+            Assert.Contains("admin", usuarios)
+            Assert.Equal(usuarios.Count, ClsVariablesSesion.Instancia.Sucursal.lst_UsuarioSucursal.Count)
+        End Using
+        cls.Find_Gasto_tipo("vencida")
+        Assert.Contains(cls.lstGastoTipo, Function(g) g.id = 16000)
+        cls.Find_Gasto_tipo("perdida por")
+        Assert.Contains(cls.lstGastoTipo, Function(g) g.id = 16000)
+        cls.Find_Gasto_tipo("NO EXISTE")
+        Assert.Empty(cls.lstGastoTipo)
+    End Sub
+End Class
