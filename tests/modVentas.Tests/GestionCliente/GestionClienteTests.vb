@@ -137,7 +137,34 @@ Public Class OrdenesBeneficioTests
         End Using
         Assert.Empty(factura.FillListWhere(Of factura)(conn, "id = @p0", ordenes(0).id))
     End Sub
+
+    ''' <summary>Cambiar el vendedor de la orden: se elige otro usuario de la sucursal y queda en la orden.</summary>
+    <Fact>
+    Public Sub ElVendedorDeLaOrdenSeCambia()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO VENDEDOR", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim orden As New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                       .entidad_id = cli.id, .nro_factura = "OB-V", .fecha = ClsMain.FechaHoy}
+        orden.Insert(conn, Nothing)
+        Using frm As New FrmOrdenesBeneficio(cli)
+            frm.Iniciar()
+            Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+            grilla.CurrentCell = grilla.Rows(0).Cells(0)
+            Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
+            frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
+            ConDialogos(Sub() CType(Ctl(frm, "btnModificarVendedor"), ToolStripItem).PerformClick(),
+                        Sub(d)
+                            Campo(Of ComboBox)(d, "cbxDato").SelectedValue = 2
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        End Sub)
+        End Using
+        orden.Fill(orden.id, conn)
+        Assert.Equal(2, orden.usuario_id)
+    End Sub
 End Class
+
 
 ''' <summary>Las listas que ClsVarios carga para los combos: los usuarios de una sucursal y los tipos de gasto por su descripción o la de su cuenta.</summary>
 Public Class ClsVariosTests
