@@ -138,30 +138,49 @@ Public Class OrdenesBeneficioTests
         Assert.Empty(factura.FillListWhere(Of factura)(conn, "id = @p0", ordenes(0).id))
     End Sub
 
+    ''' <summary>Una orden de beneficio de un socio nuevo, en su pantalla con el menú abierto sobre ella.</summary>
+    Private Shared Function OrdenElegida(ByRef orden As factura) As FrmOrdenesBeneficio
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO ORDEN", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        orden = New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                  .entidad_id = cli.id, .nro_factura = "OB-V", .fecha = ClsMain.FechaHoy}
+        orden.Insert(conn, Nothing)
+        Dim frm As New FrmOrdenesBeneficio(cli)
+        frm.Iniciar()
+        Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+        grilla.CurrentCell = grilla.Rows(0).Cells(0)
+        frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Ctl(frm, "cmsOrdenes"), New ComponentModel.CancelEventArgs})
+        Return frm
+    End Function
+
     ''' <summary>Cambiar el vendedor de la orden: se elige otro usuario de la sucursal y queda en la orden.</summary>
     <Fact>
     Public Sub ElVendedorDeLaOrdenSeCambia()
-        BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO VENDEDOR", .iva = "CONSUMIDOR FINAL"}
-        cli.Insert(conn, Nothing)
-        Dim orden As New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
-                                       .entidad_id = cli.id, .nro_factura = "OB-V", .fecha = ClsMain.FechaHoy}
-        orden.Insert(conn, Nothing)
-        Using frm As New FrmOrdenesBeneficio(cli)
-            frm.Iniciar()
-            Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
-            grilla.CurrentCell = grilla.Rows(0).Cells(0)
-            Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
-            frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
+        Dim orden As factura = Nothing
+        Using frm = OrdenElegida(orden)
             ConDialogos(Sub() CType(Ctl(frm, "btnModificarVendedor"), ToolStripItem).PerformClick(),
                         Sub(d)
                             Campo(Of ComboBox)(d, "cbxDato").SelectedValue = 2
                             Campo(Of Button)(d, "btnAceptar").PerformClick()
                         End Sub)
         End Using
-        orden.Fill(orden.id, conn)
+        orden.Fill(orden.id, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal(2, orden.usuario_id)
+    End Sub
+
+    ''' <summary>Imprimir la orden: se abre el visor con el reporte de la orden.</summary>
+    <Fact>
+    Public Sub LaOrdenSeImprime()
+        Dim orden As factura = Nothing
+        Using frm = OrdenElegida(orden)
+            CType(Ctl(frm, "btnImprimir"), ToolStripItem).PerformClick()
+        End Using
+        Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Assert.StartsWith("ORDEN DE BENEFICIO", visor.ReportViewer1.Report.DocumentName)
+            Assert.Equal("SOCIO ORDEN", CType(visor.ReportViewer1.Report, Telerik.Reporting.Report).ReportParameters("Cliente").Value)
+        End Using
     End Sub
 End Class
 
