@@ -73,6 +73,37 @@ Public Class GestionClienteTests
             Assert.Equal(ses.Sucursal.id, CType(dlg.Tag, sucursal).id)
         End Using
     End Sub
+
+    ''' <summary>La pestaña de recibos de la gestión: lista el recibo del cliente y lo anula; el recibo ya anulado no se anula otra vez.</summary>
+    <Fact>
+    Public Sub ListaElReciboDelClienteYLoAnulaUnaVez()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "RECIBO", .ApeyNom = "CLIENTE RECIBO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim cobro As New modTesoreria.ClsCobranzas With {.Cliente = cli}
+        cobro.Recibo = New recibo With {.cliente_id = cli.id, .sucursal_id = 1, .fechahora = ClsMain.FechaHoy, .conciliado = True, .usuario_id = 1}
+        cobro.Recibo.lst_Pago.Add(New pago With {.forma_pago_id = 1, .importe = 150D})
+        cobro.IniciarTrn()
+        cobro.PersistirRecibo(ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id)
+        cobro.gettrn.Commit()
+
+        Using gestion As New FrmGestionCliente(cli, "", True, Nothing)
+            gestion.Show()
+            CType(Ctl(gestion, "tabGestion"), TabControl).SelectedTab = CType(Ctl(gestion, "tabRecibos"), TabPage)
+            Clic(gestion, "btnBuscarRecibo_Click")
+            Dim grilla = CType(Ctl(gestion, "dgvRecibos"), DataGridView)
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, recibo).id = cobro.Recibo.id))
+            Assert.Contains(Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click")), Function(m) m.Contains("Recibo Anulado"))
+            Dim leido As New recibo
+            leido.Fill(cobro.Recibo.id, conn)
+            Assert.True(leido.anulado > 0)
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, recibo).id = cobro.Recibo.id))
+            Dim otraVez = Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click"))
+            Assert.Equal(2, otraVez.Count)
+            Assert.DoesNotContain(otraVez, Function(m) m.Contains("Recibo Anulado"))
+        End Using
+    End Sub
 End Class
 
 Public Class OrdenesBeneficioTests
