@@ -73,6 +73,37 @@ Public Class GestionClienteTests
             Assert.Equal(ses.Sucursal.id, CType(dlg.Tag, sucursal).id)
         End Using
     End Sub
+
+    ''' <summary>La pestaña de recibos de la gestión: lista el recibo del cliente y lo anula; el recibo ya anulado no se anula otra vez.</summary>
+    <Fact>
+    Public Sub ListaElReciboDelClienteYLoAnulaUnaVez()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "RECIBO", .ApeyNom = "CLIENTE RECIBO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim cobro As New modTesoreria.ClsCobranzas With {.Cliente = cli}
+        cobro.Recibo = New recibo With {.cliente_id = cli.id, .sucursal_id = 1, .fechahora = ClsMain.FechaHoy, .conciliado = True, .usuario_id = 1}
+        cobro.Recibo.lst_Pago.Add(New pago With {.forma_pago_id = 1, .importe = 150D})
+        cobro.IniciarTrn()
+        cobro.PersistirRecibo(ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id)
+        cobro.gettrn.Commit()
+
+        Using gestion As New FrmGestionCliente(cli, "", True, Nothing)
+            gestion.Show()
+            CType(Ctl(gestion, "tabGestion"), TabControl).SelectedTab = CType(Ctl(gestion, "tabRecibos"), TabPage)
+            Clic(gestion, "btnBuscarRecibo_Click")
+            Dim grilla = CType(Ctl(gestion, "dgvRecibos"), DataGridView)
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, recibo).id = cobro.Recibo.id))
+            Assert.Contains(Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click")), Function(m) m.Contains("Recibo Anulado"))
+            Dim leido As New recibo
+            leido.Fill(cobro.Recibo.id, conn)
+            Assert.True(leido.anulado > 0)
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, recibo).id = cobro.Recibo.id))
+            Dim otraVez = Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click"))
+            Assert.Equal(2, otraVez.Count)
+            Assert.DoesNotContain(otraVez, Function(m) m.Contains("Recibo Anulado"))
+        End Using
+    End Sub
 End Class
 
 Public Class OrdenesBeneficioTests
@@ -136,5 +167,73 @@ Public Class OrdenesBeneficioTests
             Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) CType(r.Tag, factura).id = ordenes(0).id)
         End Using
         Assert.Empty(factura.FillListWhere(Of factura)(conn, "id = @p0", ordenes(0).id))
+    End Sub
+
+    ''' <summary>Una orden de beneficio de un socio nuevo, en su pantalla con el menú abierto sobre ella.</summary>
+    Private Shared Function OrdenElegida(ByRef orden As factura) As FrmOrdenesBeneficio
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SOCIO", .ApeyNom = "SOCIO ORDEN", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        orden = New factura With {.tipo_factura = "ORDEN BENEFICIO", .tipo = "X", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                  .entidad_id = cli.id, .nro_factura = "OB-V", .fecha = ClsMain.FechaHoy}
+        orden.Insert(conn, Nothing)
+        Dim frm As New FrmOrdenesBeneficio(cli)
+        frm.Iniciar()
+        Dim grilla = CType(Ctl(frm, "dgvOrdenes"), DataGridView)
+        grilla.CurrentCell = grilla.Rows(0).Cells(0)
+        frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Ctl(frm, "cmsOrdenes"), New ComponentModel.CancelEventArgs})
+        Return frm
+    End Function
+
+    ''' <summary>Cambiar el vendedor de la orden: se elige otro usuario de la sucursal y queda en la orden.</summary>
+    <Fact>
+    Public Sub ElVendedorDeLaOrdenSeCambia()
+        Dim orden As factura = Nothing
+        Using frm = OrdenElegida(orden)
+            ConDialogos(Sub() CType(Ctl(frm, "btnModificarVendedor"), ToolStripItem).PerformClick(),
+                        Sub(d)
+                            Campo(Of ComboBox)(d, "cbxDato").SelectedValue = 2
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        End Sub)
+        End Using
+        orden.Fill(orden.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(2, orden.usuario_id)
+    End Sub
+
+    ''' <summary>Imprimir la orden: se abre el visor con el reporte de la orden.</summary>
+    <Fact>
+    Public Sub LaOrdenSeImprime()
+        Dim orden As factura = Nothing
+        Using frm = OrdenElegida(orden)
+            CType(Ctl(frm, "btnImprimir"), ToolStripItem).PerformClick()
+        End Using
+        Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Assert.StartsWith("ORDEN DE BENEFICIO", visor.ReportViewer1.Report.DocumentName)
+            Assert.Equal("SOCIO ORDEN", CType(visor.ReportViewer1.Report, Telerik.Reporting.Report).ReportParameters("Cliente").Value)
+        End Using
+    End Sub
+End Class
+
+
+''' <summary>Las listas que ClsVarios carga para los combos: los usuarios de una sucursal y los tipos de gasto por su descripción o la de su cuenta.</summary>
+Public Class ClsVariosTests
+
+    <Fact>
+    Public Sub LlenaLosUsuariosDeLaSucursalYBuscaTiposDeGasto()
+        BaseDatos.AbrirSesion()
+        Dim cls As New ClsVarios
+        Using cbx As New ComboBox
+            cls.FillcbxbyUsuario(cbx, ClsVariablesSesion.Instancia.Sucursal)
+            Dim usuarios = CType(cbx.DataSource, List(Of usuario)).Select(Function(u) u.usuario).ToList
+            Assert.Contains("admin", usuarios)
+            Assert.Equal(usuarios.Count, ClsVariablesSesion.Instancia.Sucursal.lst_UsuarioSucursal.Count)
+        End Using
+        cls.Find_Gasto_tipo("vencida")
+        Assert.Contains(cls.lstGastoTipo, Function(g) g.id = 16000)
+        cls.Find_Gasto_tipo("perdida por")
+        Assert.Contains(cls.lstGastoTipo, Function(g) g.id = 16000)
+        cls.Find_Gasto_tipo("NO EXISTE")
+        Assert.Empty(cls.lstGastoTipo)
     End Sub
 End Class
