@@ -1,4 +1,4 @@
-﻿Option Compare Text
+Option Compare Text
 
 Imports modEntities
 Imports modEntities.ClsEnumerados
@@ -272,18 +272,13 @@ Public Class FrmAdmPedidos
         btnCargarFactura.Enabled = Not YaTieneFacturaAsociada
 
 
-        btnReimprimir.Visible = cfg_Configuracion.Param_USA_COMPROBANTE_PEDIDO OrElse (soloUnoSeleccionado AndAlso YaTieneFacturaAsociada)
+        btnReimprimir.Visible = cfg_Configuracion.Param_USA_COMPROBANTE_PEDIDO
         ' Reprint prints Cls.Pedido, the current row, so it is allowed only for a single
         ' selection.
         btnReimprimir.Enabled = soloUnoSeleccionado
     End Sub
 
     Private Sub btnReimprimir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReimprimir.Click
-        ' Un pedido facturado se reimprime con las facturas de su devengamiento.
-        If Cls.Pedido.v_TieneFacturas Then
-            modPermisos.ClsPermisos.loadForm(New FrmAdmDevengamientos(New List(Of String) From {"FACTURAR PEDIDOS"})).Show()
-            Exit Sub
-        End If
         Dim clases As New ClsPedido
 
         Dim pedidos As New List(Of pedido)

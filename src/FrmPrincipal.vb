@@ -23,6 +23,7 @@ Public Class FrmPrincipal
         New KeyValuePair(Of String, Func(Of Form))("Contratos", Function() New FrmContrato),
         New KeyValuePair(Of String, Func(Of Form))("Servicios", Function() New FrmServicios),
         New KeyValuePair(Of String, Func(Of Form))("Facturar contratos", Function() New FrmFacturarContratos),
+        New KeyValuePair(Of String, Func(Of Form))("Devengamientos", Function() New FrmAdmDevengamientos(New List(Of String) From {"FACTURACION MASIVA", "FACTURAR PEDIDOS"})),
         New KeyValuePair(Of String, Func(Of Form))("Devengamiento de intereses punitorios", Function() New FrmDevengamientoIntPunitorios),
         New KeyValuePair(Of String, Func(Of Form))("Convenios con bancos", Function() New FrmConvenioBanco),
         New KeyValuePair(Of String, Func(Of Form))("Tareas", Function() New FrmAdmTareas),

@@ -142,7 +142,7 @@ Public Class FacturaExistenciaTests
         ' La seña que el cliente pagó antes.
         Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = True, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy}
         senia.Insert(conn, Nothing)
-        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 12000,
+        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000,
                                      .descripcion = "SENIA", .cantidad = 1, .precio = 40D, .iva = 21}.Insert(conn, Nothing)
         Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
         Respondiendo(Sub() frm.Show())

@@ -101,7 +101,7 @@ Public Class PedidosPantallaTests
     End Sub
 
     <Fact>
-    Public Sub FacturarDesdeLaListaRegistraElDevengamientoQueReimprimeElPedidoFacturado()
+    Public Sub FacturarDesdeLaListaRegistraElDevengamientoYGuardaLasFacturasComoPdf()
         Dim cs As cliente_sucursal = Nothing
         Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
         Using adm = Lista(cs)
@@ -113,10 +113,6 @@ Public Class PedidosPantallaTests
             ' El punto de venta electrónico imprime las facturas como PDF.
             Assert.True(IO.File.Exists(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "FacturasElectronicas", fac.v_PrefijoTipoNro & ".pdf")))
 
-            adm.btnBuscar_Click(Nothing, Nothing)
-            Pantalla.Clic(adm, "btnReimprimir_Click")
-            Dim frmDev = Application.OpenForms.OfType(Of FrmAdmDevengamientos).Single
-            frmDev.Close()
         End Using
     End Sub
 
