@@ -96,7 +96,7 @@ Public Class FrmAdmFacturasVtaMenuTests
         m.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
-        Dim antes = IO.Directory.GetFiles(carpeta).Length
+        Dim mails = Function() IO.Directory.GetFiles(carpeta).Select(Function(x) IO.File.ReadAllText(x)).Where(Function(x) x.Contains(dir)).ToList
         ' Sin destino no se envía nada; con el mail del cliente que propone, sí.
         For Each destino In {"", Nothing}
             Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f)
@@ -108,11 +108,9 @@ Public Class FrmAdmFacturasVtaMenuTests
                                                                      End Function)
                 Clic(frm, "btnEnviarMailFactura_Click")
             End Using
-            Assert.Equal(antes + If(destino Is Nothing, 1, 0), IO.Directory.GetFiles(carpeta).Length)
+            Assert.Equal(If(destino Is Nothing, 1, 0), mails().Count)
         Next
-        Dim eml = IO.File.ReadAllText(IO.Directory.GetFiles(carpeta).OrderBy(Function(x) IO.File.GetLastWriteTimeUtc(x)).Last)
-        Assert.Contains(dir, eml)
-        Assert.Contains("application/pdf", eml)
+        Assert.Contains("application/pdf", mails().Single)
     End Sub
 
     <Fact>
@@ -184,6 +182,67 @@ Public Class FrmAdmFacturasVtaMenuTests
         End Using
         Assert.Equal(1, filas)
     End Sub
+
+    <Theory>
+    <InlineData("btnNuevaFac_Click", "FrmFacturaExistencia")>
+    <InlineData("btnFacNotaCredDevol_Click", "FrmNotaCD")>
+    <InlineData("btnPreNotaDeCreditoPorDevolucion_Click", "FrmPreNotaCD")>
+    <InlineData("btnNotaDebito_Click", "FrmNotaCD")>
+    <InlineData("btnDevolverChequeRechazado_Click", "FrmNotaCD")>
+    Public Sub LosComprobantesNuevosAbrenSuPantallaParaElCliente(handler As String, pantalla As String)
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim abierta = ""
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f)
+                                                                     abierta = f.GetType.Name & " " & f.Text
+                                                                     f.DialogResult = DialogResult.Cancel
+                                                                     Return True
+                                                                 End Function)
+            Clic(frm, handler)
+        End Using
+        Assert.StartsWith(pantalla & " ", abierta)
+        If pantalla <> "FrmFacturaExistencia" Then Assert.Contains("CLIENTE PRUEBA", abierta)
+    End Sub
+
+    <Fact>
+    Public Sub VerVencimientosMuestraLosLotesDeLosProductos()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim lote As New producto_lote With {.producto_id = prod.id, .deposito_id = 1, .nro_lote = 7, .cantidad = 5D, .vencimiento = ClsMain.FechaHoy.AddMonths(2)}
+        lote.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim filas = -1
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f)
+                                                                     If TypeOf f IsNot modFunciones.FrmGrillaConBuscador Then Return False
+                                                                     filas = Controles(f).OfType(Of DataGridView).First.Rows.Count
+                                                                     f.DialogResult = DialogResult.Cancel
+                                                                     Return True
+                                                                 End Function)
+            Clic(frm, "btnVerVencimientos_Click")
+        End Using
+        Assert.Equal(1, filas)
+    End Sub
+
+    <Fact>
+    Public Sub ConvertirAFacturaElectronicaLaNumeraEnElPuntoElectronico()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = "MANUAL", .conciliado = True}
+        pv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        venta.pto_vta_id = pv.id
+        venta.nro_factura = pv.vNro & "-00000001"
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f) Ingresar(f, ""))
+            Clic(frm, "btnConvertirAFacturaElect_Click")
+        End Using
+        Dim g = Guardada(fac)
+        Assert.True(g.Pto_vta.v_FEWebService)
+        Assert.StartsWith(g.Pto_vta.vNro & "-", g.nro_factura)
+        Assert.NotEmpty(g.getAdicional("fe_cae"))
+    End Sub
+
+    Private Shared Function Controles(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controles(x)))
+    End Function
 
     ''' <summary>Completa el dato de FrmIngresar (texto, fecha o el primer elemento de la lista) y acepta.</summary>
     Friend Shared Function Ingresar(f As Form, dato As String) As Boolean

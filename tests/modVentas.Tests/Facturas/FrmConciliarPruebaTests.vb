@@ -31,7 +31,8 @@ Public Class FrmConciliarPruebaTests
                     f.Controls.Find("txtNroFact", True).First.Text = oficial.nro_factura.Substring(5)
                 End If
                 If intentos = 2 Then f.Controls.Find("txtNroFact", True).First.Text = propuesto
-                If intentos <= 2 Then CType(f.Controls.Find("btnAceptar", True).First, Button).PerformClick() Else f.Close()
+                ' Después de contestar: el aviso que abre no detiene al reloj que contesta.
+                If intentos <= 2 Then f.BeginInvoke(New Action(AddressOf CType(f.Controls.Find("btnAceptar", True).First, Button).PerformClick)) Else f.Close()
                 Return True
             End Function)
             frm.Show()
