@@ -14,9 +14,9 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
--- El rol de los vendedores, que tiene el usuario 2: la lista de vendedores de la factura.
+-- El rol de los vendedores, que tienen los usuarios 1 y 2: la lista de vendedores de la factura y del pedido.
 INSERT INTO rol (id, nombre, adicionales) VALUES (10000, 'VENDEDOR', 'PERMISOS=VENDEDOR');
-INSERT INTO usuario_rol (id, usuario_id, rol_id) VALUES (10000, 2, 10000);
+INSERT INTO usuario_rol (id, usuario_id, rol_id) VALUES (10000, 2, 10000), (10001, 1, 10000);
 -- Anulación de números vencidos: el concepto de ajuste de facturas de importe cero, con su cuenta, que llevan
 -- las facturas que se generan para anularlas.
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (10000, 'AJUSTE FACTURA CERO', 0, 1, 0, 1);

@@ -152,6 +152,13 @@ Public Class FrmAdmFacturasVtaMenuTests
     Public Sub ModificarObservacionVencimientoVendedorYLegajoLosGuarda()
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        ' La factura es del último vendedor; el cambio elige el primero de la lista.
+        Dim vendedores = ClsEnumerados.Instancia.lstVendedor
+        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE factura SET usuario_id = @v WHERE id = @id", ClsVariablesSesion.Instancia.getConn)
+            cmd.Parameters.AddWithValue("@v", vendedores.Last.id)
+            cmd.Parameters.AddWithValue("@id", fac.id)
+            cmd.ExecuteNonQuery()
+        End Using
         Dim vto = ClsMain.FechaHoy.AddDays(30)
         For Each p In {"btnModificarObservacion_Click|NO SE ENTREGA", "btnModificarVencimiento_Click|" & vto.ToString("d"),
                        "btnFacModificarVendedor_Click|", "btnCzModificarLegajo_Click|L-77"}
@@ -163,7 +170,8 @@ Public Class FrmAdmFacturasVtaMenuTests
         Dim g = Guardada(fac)
         Assert.Equal("NO SE ENTREGA", g.observacion)
         Assert.Equal(vto, g.vencimiento)
-        Assert.Equal(2, g.usuario_id)
+        Assert.NotEqual(vendedores.Last.id, vendedores(0).id)
+        Assert.Equal(vendedores(0).id, g.usuario_id)
         Assert.Equal("L-77", g.ticket_proforma)
     End Sub
 
