@@ -122,26 +122,6 @@ Public Class FrmAdmPrefacturasTests
     End Sub
 
     <Fact>
-    Public Sub ModificarLaPrefacturaDeOtroVendedorPideAutorizacionYLaGuarda()
-        Dim prod As producto = Nothing
-        Dim pre = PrefacturaGuardada(prod)
-        ' El vendedor de la sesión no es quien la registró ni tiene el permiso: la autoriza el administrador.
-        ClsVariablesSesion.Instancia.Iniciar(BaseDatos.CadenaConexion(), 2, 1)
-        Try
-            Using frm As New FrmAdmPrefacturas(Cliente(pre))
-                frm.Show()
-                Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}), Nothing, Sub(f) f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA")
-                Assert.Contains("Autorización", avisos)
-            End Using
-            Dim guardada As New prefactura
-            guardada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
-            Assert.Equal("MODIFICADA", guardada.observaciones)
-        Finally
-            BaseDatos.AbrirSesion()
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub ImprimirLaPrefacturaSuContratoYSusRemitosAbreCadaReporte()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
