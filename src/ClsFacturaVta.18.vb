@@ -1,4 +1,4 @@
-Option Compare Text
+﻿Option Compare Text
 Imports MySql.Data.MySqlClient
 Imports modEntities
 Imports modEntities.ClsMain
@@ -470,7 +470,10 @@ Partial Public Class ClsFacturaVta
         ' Rows are grouped by client and user. Name, tax id, address and phone come from the first
         ' invoice of each group.
         Return lstFacs.GroupBy(Function(f) New With {Key f.entidad_id, Key f.usuario_id}, Function(a, [Group]) New With {a.entidad_id, a.usuario_id, [Group]}) _
-                      .Select(Function(a) New With {a.Group(0).ApeyNomV, a.Group(0).CUITV, a.Group(0).DireccionV, a.Group(0).TelefonoV, .Total = a.Group.Sum(Function(f) f.v_TotalFactura), .CantFacturas = a.Group.Count, a.entidad_id, a.usuario_id}) _
+                      .Select(Function(a) New With {a.Group(0).ApeyNomV, a.Group(0).CUITV, a.Group(0).DireccionV, a.Group(0).TelefonoV, .Total = a.Group.Sum(Function(f) f.v_TotalFactura), .CantFacturas = a.Group.Count, a.entidad_id, a.usuario_id,
+                                                       .ApeyNomC = a.Group(0).Cliente?.ApeyNom, .vCodZona = a.Group(0).ClienteSucursal?.Zona?.codigo,
+                                                       .vCantMasDe = a.Group.Count(Function(f) f.v_TotalFactura > importeComparar),
+                                                       .vCantMenosDe = a.Group.Count(Function(f) f.v_TotalFactura < importeComparar)}) _
                       .OrderBy(Function(a) a.ApeyNomV).ToList()
     End Function
 

@@ -1,4 +1,4 @@
-Imports modEntities
+﻿Imports modEntities
 Imports Telerik.WinControls.UI
 Imports Xunit
 
@@ -40,6 +40,8 @@ Public Class ReportesVentasTests
             Dim fila = Assert.Single(CType(Ctl(frm, "dgvFacturas"), DataGridView).Rows.Cast(Of DataGridViewRow))
             Assert.Equal(242D, CDec(fila.Cells(Ctl(frm, "colImporte").Index).Value))
             Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
+            Assert.Equal("CLIENTE RANKING", fila.Cells(Ctl(frm, "colCliente").Index).Value)
+            Assert.Equal({1, 0}, {CInt(fila.Cells(Ctl(frm, "colMasDe").Index).Value), CInt(fila.Cells(Ctl(frm, "colMenosDe").Index).Value)})
         End Using
     End Sub
 
@@ -61,8 +63,11 @@ Public Class ReportesVentasTests
             CType(Ctl(frm, "txtImporte"), TextBox).Text = "100"
             Respuestas.Responder(Sub() Ctl(frm, "btnConsultar").PerformClick())
             Dim importes = Function() grilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) CDec(r.Cells(Ctl(frm, "colImporte").Index).Value)).ToList
-            Dim clic = Sub() frm.GetType.GetMethod("dgv_ColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                           Invoke(frm, {grilla, New DataGridViewCellMouseEventArgs(Ctl(frm, "colImporte").Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+            Dim clicEn = Sub(col As String) frm.GetType.GetMethod("dgv_ColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                           Invoke(frm, {grilla, New DataGridViewCellMouseEventArgs(Ctl(frm, col).Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
+            Dim clic = Sub() clicEn("colImporte")
+            clicEn("colMenosDe")
+            Assert.Equal(2, grilla.Rows.Count)
             clic()
             Assert.Equal({242D, 342D}, importes())
             clic()
