@@ -1,4 +1,4 @@
-Imports MySql.Data.MySqlClient
+﻿Imports MySql.Data.MySqlClient
 
 ' Miembros de las entidades que usa la clase de facturación de venta (ClsFacturaVta).
 
@@ -54,8 +54,14 @@ Partial Public Class factura
     ''' <summary>Las facturas entre las fechas, de la sucursal de la sesión o de todas, del tipo de entidad, fiscales o no, con o sin anuladas, de los vendedores dados (vacía: todos).</summary>
     Public Shared Function FillListByRankingVentas(conn As MySqlConnection, desde As Date, hasta As Date, todasLasSucursales As Boolean, tipoEntidad As String,
                                                    fiscal As String, incluirAnuladas As Boolean, vendedores As List(Of Integer)) As List(Of factura)
-        Return FillListByParameters(conn, "", desde, hasta, 0, todasLasSucursales, tipoEntidad, 0, fiscal, incluirAnuladas,
-                                    If(todasLasSucursales, 0, ClsVariablesSesion.Instancia.Sucursal.id), vendedores:=vendedores)
+        Dim lst = FillListByParameters(conn, "", desde, hasta, 0, todasLasSucursales, tipoEntidad, 0, fiscal, incluirAnuladas,
+                                       If(todasLasSucursales, 0, ClsVariablesSesion.Instancia.Sucursal.id), vendedores:=vendedores)
+        ' Los datos del vendedor (V) que el ranking muestra por fila.
+        For Each f In lst.Where(Function(x) x.Usuario IsNot Nothing)
+            f.ApeyNomV = f.Usuario.ApeyNom : f.CUITV = f.Usuario.cuitOdni : f.DireccionV = f.Usuario.domicilio
+            f.TelefonoV = f.Usuario.lstTelefonoEntidad.FirstOrDefault?.numero
+        Next
+        Return lst
     End Function
 End Class
 

@@ -15,11 +15,12 @@ Public Class ReportesVentasTests
             rol.Insert(conn, Nothing)
         End If
         Dim usu As New usuario With {.usuario = "VENDEDOR " & Guid.NewGuid.ToString("N").Substring(0, 6), .activo = True}
+        usu.ApeyNom = usu.usuario
         usu.Insert(conn, Nothing)
         Call New usuario_rol With {.usuario_id = usu.id, .rol_id = rol.id}.Insert(conn, Nothing)
         Dim cli As New cliente With {.nombre = "CLIENTE RANKING", .ApeyNom = "CLIENTE RANKING", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
-        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .ApeyNomV = cli.ApeyNom,
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1,
                                      .usuario_id = usu.id, .entidad_id = cli.id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy}
         fac.Insert(conn, Nothing)
         Call New factura_linea With {.factura_id = fac.id, .descripcion = "VENTA", .cantidad = 2D, .precio = 121D, .iva = 21D, .deposito_id = 1}.Insert(conn, Nothing)
@@ -40,7 +41,7 @@ Public Class ReportesVentasTests
             Dim fila = Assert.Single(CType(Ctl(frm, "dgvFacturas"), DataGridView).Rows.Cast(Of DataGridViewRow))
             Assert.Equal(242D, CDec(fila.Cells(Ctl(frm, "colImporte").Index).Value))
             Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
-            Assert.Equal("CLIENTE RANKING", fila.Cells(Ctl(frm, "colCliente").Index).Value)
+            Assert.Equal({"CLIENTE RANKING", usu.ApeyNom}, {fila.Cells(Ctl(frm, "colCliente").Index).Value, fila.Cells(Ctl(frm, "colVendedor").Index).Value})
             Assert.Equal({1, 0}, {CInt(fila.Cells(Ctl(frm, "colMasDe").Index).Value), CInt(fila.Cells(Ctl(frm, "colMenosDe").Index).Value)})
         End Using
     End Sub
