@@ -438,7 +438,7 @@ Partial Public Class FrmAdmFacturasVta
     End Sub
 
     ''' <summary>Sends the web-shop points that a credit note returns.</summary>
-    Private Sub btnActualizarDelicoins_Click(sender As Object, e As EventArgs) Handles btnActualizarDelicoins.Click
+    Private Sub btnActualizarDelicoins_Click(sender As Object, e As EventArgs) Handles btnActualizarDelicoins.Click, btnActualizarElvafen.Click
         Dim fac = FacturaSeleccionada()
         If fac Is Nothing OrElse fac.tipo_factura <> "NOTA DE CREDITO" Then Exit Sub
         Dim errores = ""

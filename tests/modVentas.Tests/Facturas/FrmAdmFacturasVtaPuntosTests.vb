@@ -1,0 +1,41 @@
+Imports modEntities
+Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
+Imports Xunit
+
+''' <summary>Los puntos de la tienda web que quita una nota de crédito, desde la lista de facturas.</summary>
+Public Class FrmAdmFacturasVtaPuntosTests
+    ''' <summary>Carga datos en la tienda (lo que haría la web); devuelve su respuesta.</summary>
+    Private Shared Function Cargar(ruta As String, datos As Object) As JObject
+        Using wc As New Net.WebClient With {.Encoding = Text.Encoding.UTF8}
+            wc.Headers(Net.HttpRequestHeader.ContentType) = "application/json"
+            Return JObject.Parse(wc.UploadString(parametro.GetValor("URL API ZALRITIX", "", "") & ruta, JsonConvert.SerializeObject(datos)))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ActualizarLosPuntosDeLaNotaDeCreditoLosQuitaAlUsuarioDeLaTienda()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim usuarioWeb = CInt(Cargar("/users", New With {.firstName = "Ana", .delicoins = 80})("Id"))
+        venta.id_web = CStr(Cargar("/orders", New With {.CustomerId = usuarioWeb, .delicoinsSumados = 50, .orderStatus = "40"})("Id"))
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Dim cls As New ClsFacturaVta
+        cls.NotaFromFactura("CREDITO", fac, True)
+        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
+        cls.IniciarTrn()
+        cls.PersistirNotaCredito()
+        cls.gettrn.Commit()
+
+        Dim cli As New cliente
+        cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Using frm As New FrmAdmFacturasVta(cli)
+            frm.Show()
+            Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
+            grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).First(Function(r) CType(r.DataBoundItem, factura).id = cls.Factura.id).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+            Dim msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnActualizarElvafen"), ToolStripMenuItem).PerformClick())
+            Assert.Single(msjs)
+        End Using
+        Assert.Equal(30D, CDec(Cargar($"/users/{usuarioWeb}/delicoins", New With {.delicoins = 0})("delicoins")))
+    End Sub
+End Class
