@@ -17,3 +17,7 @@ INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orde
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (11000, 'SEÑAS DE CLIENTES', 0, 1, 0, 1);
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
   (11000, 'SRVSENIA-CLI', 'SENIA', 'SENIA', 'CLIENTE', 11000, 0, 21);
+-- La cuenta a la que pasa el importe de una seña cuando se aplica en una venta.
+INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (19000, 'SEÑAS APLICADAS', 0, 1, 0, 0);
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+  ('CUENTA SERVICIO PARCIAL', '19000', 'Cuenta a la que pasa el importe de una seña aplicada en una venta.', 0, 0, 'VENTA');

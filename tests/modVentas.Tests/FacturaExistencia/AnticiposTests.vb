@@ -1,0 +1,56 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>La venta que descuenta la seña que el cliente pagó antes, hasta su asiento contable.</summary>
+Public Class AnticiposTests
+    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+
+    Private Shared Function Campo(obj As Object, nombre As String) As Object
+        Dim p = obj.GetType.GetProperty(nombre, Flags)
+        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
+    End Function
+
+    <Fact>
+    Public Sub LaVentaQueAplicaUnaSeniaSeGuardaConSuAsientoBalanceado()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SENIA", .ApeyNom = "CLIENTE CON SENIA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = True, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy, .nro_factura = "0001-" & cli.id}
+        senia.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 121D, .iva = 21}.Insert(conn, Nothing)
+
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim c As New cuenta With {.descripcion = "VENTAS SENIA", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO SENIA", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        Dim p As New producto With {.cod_bar = "SE" & cli.id, .descripcion = "PRODUCTO SENIA", .precio_vta = 363D, .rubro_id = r.id}
+        p.Insert(conn, Nothing)
+        cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Producto = p, .producto_id = p.id,
+                                         .descripcion = p.descripcion, .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = 363D, .iva = 21})
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
+                                   If dlg Is Nothing Then Return
+                                   CType(Campo(dlg, "dgvAnticipos"), DataGridView).Rows(0).Selected = True
+                                   dlg.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+                               End Sub
+            t.Start()
+            frm.GetType.GetMethod("btnAgregarAnticipo_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        End Using
+        Assert.Equal(242D, cls.Factura.v_TotalFactura)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Assert.True(New factura().Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(conn, "proceso_id = @p0", cls.Factura.proceso_id)
+        Assert.NotEmpty(asiento)
+        Assert.Equal(asiento.Sum(Function(x) x.debe), asiento.Sum(Function(x) x.haber))
+        frm.Dispose()
+    End Sub
+End Class
