@@ -44,6 +44,7 @@ Public Class ClsZalritix
             Else
                 If Not (usarInterfazGrafica) Then EscribirLinea("---------> Creando factura para la Orden Id: " & Ord.Id)
                 ClsFactura.Factura = FacturaFromOrder(Ord, conciliado, verificarConciliacionFactura, lstProdSinIVA)
+                If Not ClsFactura.Factura.conciliado Then ClsFactura.RecalcularIVA()
                 AgregarInfoLineas(ClsFactura.Factura)
                 If Not (usarInterfazGrafica) Then EscribirLinea("Guardando factura Nro: " & ClsFactura.Factura.v_PrefijoTipoNro)
                 ClsFactura.PersistirFacturaVentaCantidad(True, FActual)

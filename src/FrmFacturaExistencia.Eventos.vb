@@ -847,7 +847,7 @@ Partial Public Class FrmFacturaExistencia
         For Each linea In CType(frm.Tag, List(Of factura_linea))
             Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                     .Servicio = Cls.ServicioSenia, .servicio_id = Cls.ServicioSenia.id,
-                                                                    .descripcion = linea.descripcion, .precio = -Math.Abs(linea.precio), .iva = linea.iva})
+                                                                    .descripcion = linea.descripcion, .precio = -Math.Abs(linea.precio), .iva = If(Cls.Factura.conciliado, linea.iva, 0)})
         Next
         ActualizarLineas()
     End Sub

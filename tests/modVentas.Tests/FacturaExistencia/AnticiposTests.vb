@@ -11,17 +11,20 @@ Public Class AnticiposTests
         Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
     End Function
 
-    <Fact>
-    Public Sub LaVentaQueAplicaUnaSeniaSeGuardaConSuAsientoBalanceado()
+    ''' <summary>Oficial, o en prueba (sin asiento de IVA) aunque la seña que se aplica lleve IVA.</summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub LaVentaQueAplicaUnaSeniaSeGuardaConSuAsientoBalanceado(conciliado As Boolean)
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New cliente With {.nombre = "SENIA", .ApeyNom = "CLIENTE CON SENIA", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
-        Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = True, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy, .nro_factura = "0001-" & cli.id}
+        Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = conciliado, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy, .nro_factura = "0001-" & cli.id}
         senia.Insert(conn, Nothing)
         Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 121D, .iva = 21}.Insert(conn, Nothing)
 
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, conciliado, cli, True, Nothing, "", False)
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         Dim c As New cuenta With {.descripcion = "VENTAS SENIA", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -31,7 +34,7 @@ Public Class AnticiposTests
         Dim p As New producto With {.cod_bar = "SE" & cli.id, .descripcion = "PRODUCTO SENIA", .precio_vta = 363D, .rubro_id = r.id}
         p.Insert(conn, Nothing)
         cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Producto = p, .producto_id = p.id,
-                                         .descripcion = p.descripcion, .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = 363D, .iva = 21})
+                                         .descripcion = p.descripcion, .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = 363D, .iva = If(conciliado, 21, 0)})
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
