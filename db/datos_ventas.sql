@@ -14,7 +14,7 @@ INSERT INTO producto_cantidad (id, producto_id, deposito_id, cantidad) VALUES (2
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (2000, 1, 2, 'PUNTO DE VENTA 2 INTERNO', 0, 0, 2, 'COMPROBANTE=PREFACTURA|PRESUPUESTO|FACTURA');
 -- El servicio de seña con que se toman los anticipos de los clientes, y su cuenta.
-INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (11000, 'SEÑAS DE CLIENTES', 0, 1, 0, 1);
+INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (11000, 'SEÑAS DE CLIENTES', 0, 1, 0, 11000);
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva) VALUES
   (11000, 'SRVSENIA-CLI', 'SENIA', 'SENIA', 'CLIENTE', 11000, 0, 21);
 -- La cuenta a la que pasa el importe de una seña cuando se aplica en una venta.
