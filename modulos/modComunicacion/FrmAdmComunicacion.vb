@@ -13,6 +13,10 @@ Public Class FrmAdmComunicacion
         Cliente = cli
         Text = "Comunicaciones"
         Pestaña.Controls.Add(dgvComunicaciones)
+        ' La pestaña está en la pantalla, así la grilla muestra las filas que se le dan antes de pasar a otra pantalla.
+        Dim tbc As New TabControl With {.Dock = DockStyle.Fill}
+        tbc.TabPages.Add(Pestaña)
+        Controls.Add(tbc)
     End Sub
 
     ''' <summary>Carga las líneas de comunicación del cliente.</summary>
