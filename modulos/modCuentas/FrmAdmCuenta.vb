@@ -1,4 +1,4 @@
-Imports modEntities
+﻿Imports modEntities
 
 ''' <summary>
 ''' La cuenta corriente de un cliente: sus comprobantes a cuenta corriente (debe) y sus recibos (haber) con el
@@ -27,6 +27,10 @@ Public Class FrmAdmCuenta
         Text = "Cuenta corriente"
         Size = New Size(700, 420)
         tbpCuenta.Controls.AddRange({dgvMovimientos, lblSaldo, btnActualizar})
+        ' La pestaña está en la pantalla, así la grilla muestra las filas que se le dan antes de pasar a otra pantalla.
+        Dim tab As New TabControl With {.Dock = DockStyle.Fill}
+        tab.TabPages.Add(tbpCuenta)
+        Controls.Add(tab)
     End Sub
 
     ''' <summary>La pestaña con la cuenta, para incorporarla en otra pantalla.</summary>
@@ -65,11 +69,6 @@ Public Class FrmAdmCuenta
     End Sub
 
     Private Sub FrmAdmCuenta_Load(sender As Object, e As EventArgs) Handles Me.Load
-        If tbpCuenta.Parent Is Nothing Then
-            Dim tab As New TabControl With {.Dock = DockStyle.Fill}
-            tab.TabPages.Add(tbpCuenta)
-            Controls.Add(tab)
-        End If
         Iniciar()
     End Sub
 End Class
