@@ -845,10 +845,12 @@ Partial Public Class FrmFacturaExistencia
         Dim frm As New DlgAnticiposCliente(Cls.Factura.Cliente, iva, lstAnticipos)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         For Each linea In CType(frm.Tag, List(Of factura_linea))
+            If linea.Factura.conciliado <> Cls.Factura.conciliado AndAlso Not Cls.Factura.v_isPreFactura Then Cls.Factura.lst_Pago.Add(Cls.NotaCreditoDeAnticipo(linea)) : Continue For
             Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                     .Servicio = Cls.ServicioSenia, .servicio_id = Cls.ServicioSenia.id,
                                                                     .descripcion = linea.descripcion, .precio = -Math.Abs(linea.precio), .iva = If(Cls.Factura.conciliado, linea.iva, 0)})
         Next
+        bgsPagos.ResetBindings(False)
         ActualizarLineas()
     End Sub
 

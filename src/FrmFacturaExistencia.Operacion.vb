@@ -425,7 +425,6 @@ Partial Public Class FrmFacturaExistencia
 
     ''' <summary>Las señas de un comprobante no conciliado usadas en uno conciliado se convierten con su nota de crédito.</summary>
     Private Sub ConvertirAnticiposPrueba()
-        Cls.lstNCAnticipos.Clear()
         For Each p In Cls.Factura.lst_Pago.Where(Function(x) x.EstadoFila <> "D" AndAlso x.Factura IsNot Nothing AndAlso x.Factura.id <> Cls.Factura.id AndAlso Cls.Factura.conciliado AndAlso Not x.Factura.conciliado)
             If Not Cls.lstNCAnticipos.Exists(Function(f) f.id = p.Factura.id) Then Cls.lstNCAnticipos.Add(p.Factura)
         Next
