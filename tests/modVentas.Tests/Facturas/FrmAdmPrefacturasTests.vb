@@ -21,6 +21,8 @@ Public Class FrmAdmPrefacturasTests
             .entidad_id = pre.Factura.entidad_id
             .sucursal_id = 1
             .usuario_id = 1
+            .usuario_registra_id = 1
+            .nro_prefactura = "0001-" & pre.Prefactura.ReturnLastNro().ToString("00000000")
             .fecha = ClsMain.FechaHoy
             .tipo_factura = "VENTA"
         End With
@@ -119,6 +121,53 @@ Public Class FrmAdmPrefacturasTests
         Dim avisos = Facturar(pre, "btnFacturarConGarantiaSeparada_Click", "btnFacturarConGarantiaSeparadaPrueba")
         Dim facs = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Factura.entidad_id)
         Assert.True(facs.Count = 2, String.Join(" | ", avisos))
+    End Sub
+
+    <Fact>
+    Public Sub ModificarLaPrefacturaDeOtroVendedorPideAutorizacionYLaGuarda()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        ' El vendedor de la sesión no es quien la registró ni tiene el permiso: la autoriza el administrador.
+        ClsVariablesSesion.Instancia.Iniciar(BaseDatos.CadenaConexion(), 2, 1)
+        Dim avisos As New List(Of String), anterior As Form = Nothing, ocupado = False, vueltas = 0
+        Try
+            Using frm As New FrmAdmPrefacturas(Cliente(pre)), t As New Timer With {.Interval = 100}
+                ' Contesta sólo el diálogo de arriba, desde la segunda vuelta en que lo ve (ya cargado), y la venta una vez por vez.
+                AddHandler t.Tick, Sub()
+                                       Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal)
+                                       If f IsNot anterior Then anterior = f : Return
+                                       If f Is Nothing OrElse (ocupado AndAlso TypeOf f Is FrmFacturaExistencia) Then Return
+                                       vueltas += 1
+                                       If vueltas > 10 Then
+                                           f.DialogResult = DialogResult.Cancel
+                                       ElseIf TypeOf f Is FrmFacturaExistencia Then
+                                           ocupado = True
+                                           f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA"
+                                           f.BeginInvoke(Sub()
+                                                             f.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(f, {Nothing, EventArgs.Empty})
+                                                             ocupado = False
+                                                         End Sub)
+                                       ElseIf f.GetType.Name = "FrmAutorizar" Then
+                                           avisos.Add(f.Text)
+                                           f.Controls.OfType(Of TextBox).First.Text = "admin"
+                                           f.Controls.OfType(Of TextBox).Last.Text = "admin"
+                                           f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
+                                       Else
+                                           avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
+                                   End Sub
+                frm.Show()
+                t.Start()
+                GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+            End Using
+            Assert.Contains("Autorización", avisos)
+            Dim guardada As New prefactura
+            guardada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+            Assert.True(guardada.observaciones = "MODIFICADA", String.Join(" | ", avisos))
+        Finally
+            BaseDatos.AbrirSesion()
+        End Try
     End Sub
 
     <Fact>
