@@ -399,7 +399,13 @@ Partial Public Class FrmAdmFacturasVta
     End Sub
 
     Private Sub btnEnviarFiscal_Click(sender As Object, e As EventArgs) Handles btnEnviarFiscal.Click
-        If FacturaSeleccionada() IsNot Nothing AndAlso ClsFV.enviarAFiscal() Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
+        Try
+            If FacturaSeleccionada() IsNot Nothing AndAlso ClsFV.enviarAFiscal() Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
+        Catch ex As Exception
+            ' No controller or no open fiscal lot: the send's transaction is undone and the reason shown.
+            ClsVariablesSesion.Instancia.getTrnActiva?.Rollback()
+            MessageBox.Show(ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End Try
     End Sub
 
     Private Sub btnConvertirAFacturaElect_Click(sender As Object, e As EventArgs) Handles btnConvertirAFacturaElect.Click

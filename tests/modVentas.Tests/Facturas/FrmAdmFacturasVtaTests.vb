@@ -114,7 +114,7 @@ Public Class FrmAdmFacturasVtaMenuTests
     End Sub
 
     <Fact>
-    Public Sub EnviarALaFiscalImprimeLaFacturaEnLaImpresora()
+    Public Sub EnviarALaFiscalPideUnLoteAbiertoEImprimeLaFacturaEnLaImpresora()
         Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
         Dim prod As producto = Nothing
         Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
@@ -122,11 +122,22 @@ Public Class FrmAdmFacturasVtaMenuTests
         pv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim fis As New fiscal With {.marca = "HASAR", .pto_vta_id = pv.id, .nombre = "HASAR P-330"}
         fis.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        venta.pto_vta_id = pv.id
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        ' Sin lote abierto no se envía: avisa y no deja la transacción abierta.
+        Dim avisos As New List(Of String)
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f)
+                                                                     avisos.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                                                     Return False
+                                                                 End Function)
+            Clic(frm, "btnEnviarFiscal_Click")
+        End Using
+        Assert.Contains("Los lotes fiscales estan deshabilitados", avisos)
+        Assert.Null(ClsVariablesSesion.Instancia.getTrnActiva)
+        Assert.Equal(0, New modFiscal.ClsFiscal().getUltimoNroFactura(Guardada(fac)))
         ' El lote abierto que sigue al último cierre Z: la factura se asocia a él.
         Dim lote As New fiscal_lote With {.fiscal_id = fis.id, .nro_lote = 1, .usuario_id = 1, .fecha_apertura = ClsMain.FechaHora}
         lote.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        venta.pto_vta_id = pv.id
-        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
         Using frm = ListaDe(fac), t = DialogosFacturas.Contestar()
             Clic(frm, "btnEnviarFiscal_Click")
         End Using

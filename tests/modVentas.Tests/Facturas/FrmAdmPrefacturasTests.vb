@@ -38,34 +38,43 @@ Public Class FrmAdmPrefacturasTests
         Return cli
     End Function
 
-    ''' <summary>Guarda la pantalla de venta que se abre como diálogo y contesta Sí a lo demás; devuelve los avisos.</summary>
+    ''' <summary>
+    ''' Contesta sólo el diálogo de arriba, desde la segunda vuelta en que lo ve (ya cargado): guarda la pantalla de venta
+    ''' (una vez por vez, hasta que se cierra), autoriza como el administrador, elige el cliente o las existencias dados y
+    ''' contesta Sí a lo demás; devuelve los avisos.
+    ''' </summary>
     Friend Shared Function GuardandoLaVenta(accion As Action, Optional elegido As cliente = Nothing, Optional preparar As Action(Of FrmFacturaExistencia) = Nothing, Optional existencias As List(Of npProductoExistencia) = Nothing) As List(Of String)
-        Dim avisos As New List(Of String)
-        Using t As New Timer With {.Interval = 250}
+        Dim avisos As New List(Of String), anterior As Form = Nothing, ocupado = False, vueltas = 0
+        Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Tag IsNot "visto").ToList
-                                       If TypeOf f Is FrmFacturaExistencia Then
-                                           f.Tag = "visto"
-                                           Dim venta = f
-                                           preparar?.Invoke(f)
-                                           f.BeginInvoke(Sub() venta.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(venta, {Nothing, EventArgs.Empty}))
-                                       ElseIf f.GetType.Name = "FrmAutorizar" Then
-                                           avisos.Add(f.Text)
-                                           f.Controls.OfType(Of TextBox).First.Text = "admin"
-                                           f.Controls.OfType(Of TextBox).Last.Text = "admin"
-                                           f.Tag = "visto"
-                                           f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
-                                       ElseIf f.GetType.Name = "DlgProductoExistencias" AndAlso existencias IsNot Nothing Then
-                                           f.Tag = existencias
-                                           f.DialogResult = DialogResult.OK
-                                       ElseIf f.GetType.Name = "DlgCliente" Then
-                                           f.Tag = elegido
-                                           f.DialogResult = DialogResult.OK
-                                       Else
-                                           avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
-                                           f.DialogResult = DialogResult.Yes
-                                       End If
-                                   Next
+                                   Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal)
+                                   If f IsNot anterior Then anterior = f : Return
+                                   If f Is Nothing OrElse (ocupado AndAlso TypeOf f Is FrmFacturaExistencia) Then Return
+                                   vueltas += 1
+                                   If vueltas > 20 Then
+                                       f.DialogResult = DialogResult.Cancel
+                                   ElseIf TypeOf f Is FrmFacturaExistencia Then
+                                       ocupado = True
+                                       preparar?.Invoke(f)
+                                       f.BeginInvoke(Sub()
+                                                         f.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(f, {Nothing, EventArgs.Empty})
+                                                         ocupado = False
+                                                     End Sub)
+                                   ElseIf f.GetType.Name = "FrmAutorizar" Then
+                                       avisos.Add(f.Text)
+                                       f.Controls.OfType(Of TextBox).First.Text = "admin"
+                                       f.Controls.OfType(Of TextBox).Last.Text = "admin"
+                                       f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
+                                   ElseIf f.GetType.Name = "DlgProductoExistencias" AndAlso existencias IsNot Nothing Then
+                                       f.Tag = existencias
+                                       f.DialogResult = DialogResult.OK
+                                   ElseIf f.GetType.Name = "DlgCliente" Then
+                                       f.Tag = elegido
+                                       f.DialogResult = DialogResult.OK
+                                   Else
+                                       avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
+                                       f.DialogResult = DialogResult.Yes
+                                   End If
                                End Sub
             t.Start()
             accion()
@@ -98,7 +107,7 @@ Public Class FrmAdmPrefacturasTests
     Private Shared Function Facturar(pre As ClsFacturaVta, metodo As String, boton As String, Optional elegido As cliente = Nothing) As List(Of String)
         Using frm As New FrmAdmPrefacturas(Cliente(pre))
             frm.Show()
-            Dim btn = frm.Controls.Find(boton, True).FirstOrDefault
+            Dim btn = GetType(FrmAdmPrefacturas).GetProperty(boton, Flags).GetValue(frm)
             Return GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod(metodo, Flags).Invoke(frm, {btn, EventArgs.Empty}), elegido)
         End Using
     End Function
@@ -112,6 +121,17 @@ Public Class FrmAdmPrefacturasTests
         Dim avisos = Facturar(pre, "btnFacturarAOtroCliente_Click", "btnFacturarPruebaAOtroCliente", otro)
         Dim fac = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", otro.id))
         Assert.Equal(pre.Prefactura.id, fac.prefactura_id)
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaPrefacturaFiscalLaAutorizaEnArca()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Dim avisos = Facturar(pre, "btnCargarFactura_Click", "btnCargarFactura")
+        Dim fac = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Factura.entidad_id))
+        Assert.True(fac.conciliado, String.Join(" | ", avisos))
+        Assert.Equal(1, fac.pto_vta_id)
+        Assert.NotEmpty(fac.getAdicional("fe_cae"))
     End Sub
 
     <Fact>
@@ -129,37 +149,11 @@ Public Class FrmAdmPrefacturasTests
         Dim pre = PrefacturaGuardada(prod)
         ' El vendedor de la sesión no es quien la registró ni tiene el permiso: la autoriza el administrador.
         ClsVariablesSesion.Instancia.Iniciar(BaseDatos.CadenaConexion(), 2, 1)
-        Dim avisos As New List(Of String), anterior As Form = Nothing, ocupado = False, vueltas = 0
         Try
-            Using frm As New FrmAdmPrefacturas(Cliente(pre)), t As New Timer With {.Interval = 100}
-                ' Contesta sólo el diálogo de arriba, desde la segunda vuelta en que lo ve (ya cargado), y la venta una vez por vez.
-                AddHandler t.Tick, Sub()
-                                       Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal)
-                                       If f IsNot anterior Then anterior = f : Return
-                                       If f Is Nothing OrElse (ocupado AndAlso TypeOf f Is FrmFacturaExistencia) Then Return
-                                       vueltas += 1
-                                       If vueltas > 10 Then
-                                           f.DialogResult = DialogResult.Cancel
-                                       ElseIf TypeOf f Is FrmFacturaExistencia Then
-                                           ocupado = True
-                                           f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA"
-                                           f.BeginInvoke(Sub()
-                                                             f.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(f, {Nothing, EventArgs.Empty})
-                                                             ocupado = False
-                                                         End Sub)
-                                       ElseIf f.GetType.Name = "FrmAutorizar" Then
-                                           avisos.Add(f.Text)
-                                           f.Controls.OfType(Of TextBox).First.Text = "admin"
-                                           f.Controls.OfType(Of TextBox).Last.Text = "admin"
-                                           f.Controls.OfType(Of Button).First(Function(b) b.Text = "Aceptar").PerformClick()
-                                       Else
-                                           avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
-                                           f.DialogResult = DialogResult.Yes
-                                       End If
-                                   End Sub
+            Dim avisos As List(Of String)
+            Using frm As New FrmAdmPrefacturas(Cliente(pre))
                 frm.Show()
-                t.Start()
-                GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+                avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}), Nothing, Sub(f) f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA")
             End Using
             Assert.Contains("Autorización", avisos)
             Dim guardada As New prefactura
