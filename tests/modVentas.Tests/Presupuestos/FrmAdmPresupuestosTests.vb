@@ -94,6 +94,28 @@ Public Class FrmAdmPresupuestosTests
     End Sub
 
     <Fact>
+    Public Sub CargarPedidoDelPresupuestoGuardaElPedidoConSusLineas()
+        Dim pre = PresupuestoGuardado()
+        Dim cs As New cliente_sucursal With {.cliente_id = pre.Presupuesto.entidad_id, .direccion = "CALLE 1"}
+        cs.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
+            frm.Show()
+            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnCargarPedido_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is FrmPedido AndAlso d.Tag Is Nothing Then
+                                         d.Tag = "visto"
+                                         d.BeginInvoke(Sub() d.GetType.GetMethod("FrmPedido_KeyDown", Flags).Invoke(d, {d, New KeyEventArgs(Keys.F10)}))
+                                     End If
+                                 End Sub)
+        End Using
+        Dim ped = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id))
+        Dim linea = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", ped.id))
+        Assert.Equal(pre.Presupuesto.lstPresupuestoLinea.First.producto_id, linea.producto_id)
+        Assert.Equal(2D, linea.cantidad)
+    End Sub
+
+    <Fact>
     Public Sub EliminarElPresupuestoDesdeLaListaLoBorra()
         Dim pre = PresupuestoGuardado()
         Dim avisos = Ejecutar(pre, "btnEliminarPresupuesto_Click")
