@@ -106,4 +106,63 @@ Public Class PresupuestosTests
         End Using
         Assert.Equal(242D, Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id)).vPrecioTotal)
     End Sub
+    <Fact>
+    Public Sub LaPantallaCambiaElPrecioYAplicaDescuentoYRecargoPorUnidades()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "PRECIOS", .ApeyNom = "CLIENTE PRECIOS", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO MODIFICABLE"}
+        r.Insert(conn, Nothing)
+        ' El precio se cambia en los productos de los rubros que nombra el parámetro.
+        parametro.GetValor("RUBROS PRODUCTOS MODIFICABLES", "", "")
+        Dim rubros = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(conn, "nombre", "RUBROS PRODUCTOS MODIFICABLES", "sucursal_id", 0).Single
+        rubros.valor = (rubros.valor & "," & r.id).TrimStart(","c) : rubros.Update(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRODUCTO MODIFICABLE", .precio_vta = 121D, .rubro_id = r.id, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        Dim promo = "PROMO PRESUPUESTO " & _azar.Next(1000000, 9999999)
+        For Each l In {New promocion_linea With {.descripcion = "DESC", .tipo = "PORCENTAJE", .descuento = 10D},
+                       New promocion_linea With {.descripcion = "REC", .tipo = "IMPORTE", .descuento = -5D}}
+            Dim p As New promocion With {.descripcion = promo & " " & l.descripcion, .fecha_inicio = Today.AddDays(-1)}
+            p.Insert(conn, Nothing)
+            l.promocion_id = p.id
+            l.Insert(conn, Nothing)
+        Next
+        ' Cantidades y precio que se contestan, en orden; la promoción que se busca en DlgPromocion.
+        Dim respuestas As New Queue(Of Decimal)({3D, 100D, 1D, 2D})
+        Dim buscar = ""
+        Using frm As New FrmPresupuesto(cli)
+            frm.Show()
+            Dim metodo = Function(n As String) GetType(FrmPresupuesto).GetMethod(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim grilla = Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestoLinea")
+            Dim hacer = Sub(accion As Action)
+                            Pantalla.ConDialogos(accion, Sub(d)
+                                                             If TypeOf d Is modFunciones.FrmIngresar Then
+                                                                 d.Tag = respuestas.Dequeue : d.DialogResult = DialogResult.OK
+                                                             ElseIf TypeOf d Is modStock.DlgPromocion Then
+                                                                 Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = buscar
+                                                                 Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                                             Else
+                                                                 d.Close()
+                                                             End If
+                                                         End Sub)
+                        End Sub
+            Dim txt = Pantalla.Control(Of TextBox)(frm, "txtProducto")
+            txt.Text = prod.cod_bar
+            hacer(Sub() metodo("txtProducto_KeyDown").Invoke(frm, {txt, New KeyEventArgs(Keys.Enter)}))
+            ' Una de las tres unidades pasa a 100; las otras dos quedan en otra línea, con el 10% de descuento.
+            hacer(Sub() Pantalla.Clic(frm, "btnModificarPrecio_Click"))
+            Pantalla.Elegir(grilla, grilla.Rows(1))
+            buscar = promo & " DESC"
+            hacer(Sub() Pantalla.Clic(frm, "btnDescuento_Click"))
+            Pantalla.Elegir(grilla, grilla.Rows(0))
+            buscar = promo & " REC"
+            hacer(Sub() Pantalla.Clic(frm, "btnRecargo_Click"))
+            hacer(Sub() Pantalla.Clic(frm, "btnConfirmar_Click"))
+        End Using
+        Dim guardado = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id))
+        Assert.Equal(2, guardado.lstPresupuestoLinea.Count)
+        Assert.Equal(100D + 5D + 242D - 24.2D, guardado.vPrecioTotal)
+        Assert.All(guardado.lstPresupuestoLinea, Sub(l) Assert.True(l.promocion_linea_id > 0))
+    End Sub
 End Class
