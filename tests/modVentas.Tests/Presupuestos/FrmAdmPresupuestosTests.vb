@@ -116,6 +116,20 @@ Public Class FrmAdmPresupuestosTests
     End Sub
 
     <Fact>
+    Public Sub ReimprimirElPresupuestoMuestraSuComprobante()
+        Dim pre = PresupuestoGuardado()
+        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
+            frm.Show()
+            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
+            Pantalla.Clic(frm, "btnReimprimirPresupuesto_Click")
+        End Using
+        Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Dim rpt = Assert.IsType(Of modReportes.rptPresupuesto)(visor.ReportViewer1.Report)
+            Assert.Equal("PRESUPUESTO " & pre.Presupuesto.nro_presupuesto, rpt.DocumentName)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EliminarElPresupuestoDesdeLaListaLoBorra()
         Dim pre = PresupuestoGuardado()
         Dim avisos = Ejecutar(pre, "btnEliminarPresupuesto_Click")
