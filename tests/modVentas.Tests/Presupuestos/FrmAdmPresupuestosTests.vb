@@ -98,6 +98,15 @@ Public Class FrmAdmPresupuestosTests
         Dim pre = PresupuestoGuardado()
         Dim cs As New cliente_sucursal With {.cliente_id = pre.Presupuesto.entidad_id, .direccion = "CALLE 1"}
         cs.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ' La línea lleva un 10% de descuento por promoción, que pasa al pedido como bonificación.
+        Dim promo As New promocion With {.descripcion = "PROMO PEDIDO", .fecha_inicio = Today.AddDays(-1)}
+        promo.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim pl As New promocion_linea With {.promocion_id = promo.id, .descripcion = "PROMO PEDIDO", .tipo = "PORCENTAJE", .descuento = 10D}
+        pl.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        With pre.Presupuesto.lstPresupuestoLinea.First
+            .promocion_linea_id = pl.id : .descuento = 24.2D
+            .Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        End With
         Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
             frm.Show()
             GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
@@ -113,6 +122,8 @@ Public Class FrmAdmPresupuestosTests
         Dim linea = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", ped.id))
         Assert.Equal(pre.Presupuesto.lstPresupuestoLinea.First.producto_id, linea.producto_id)
         Assert.Equal(2D, linea.cantidad)
+        Assert.Equal(pl.id, linea.promocion_linea_id)
+        Assert.Equal(24.2D, linea.bonificacion)
     End Sub
 
     <Fact>
