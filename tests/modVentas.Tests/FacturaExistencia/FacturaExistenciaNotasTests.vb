@@ -55,4 +55,101 @@ Public Class FacturaExistenciaNotasTests
         Assert.NotEmpty(asiento)
         Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
     End Sub
+
+    ''' <summary>La pantalla de venta de prueba para un cliente nuevo, con dos unidades de un producto con cuenta contable elegidas de la existencia.</summary>
+    Private Shared Function VentaConProducto(ByRef cls As ClsFacturaVta) As FrmFacturaExistencia
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cuenta With {.descripcion = "VENTAS PROMO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO PROMO", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        prod.rubro_id = r.id
+        prod.precio_vta = 100D
+        prod.Update(conn, Nothing)
+        Dim cli As New cliente
+        cli.Fill(fac.entidad_id, conn)
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, False, cli)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        cls = CType(GetType(FrmFacturaExistencia).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
+        Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnBuscarProductoStk_Click"),
+                             Sub(d)
+                                 d.Tag = New List(Of npProductoExistencia) From {New npProductoExistencia(New producto_cantidad With {.producto_id = prod.id, .Producto = prod, .deposito_id = 1, .cantidad = 2})}
+                                 d.DialogResult = DialogResult.OK
+                             End Sub)
+        Return frm
+    End Function
+
+    ''' <summary>Una promoción vigente, con su cuenta contable, con una línea del tipo y valor dados; devuelve su descripción.</summary>
+    Private Shared Function Promocion(tipo As String, valor As Decimal) As String
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO VENTA " & Guid.NewGuid.ToString("N").Substring(0, 10)
+        Dim c As New cuenta With {.descripcion = "DESCUENTOS Y RECARGOS", .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim p As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1), .cuenta_id = c.id, .cuenta_recargo_id = c.id}
+        p.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = p.id, .descripcion = desc, .tipo = tipo, .descuento = valor}.Insert(conn, Nothing)
+        Return desc
+    End Function
+
+    ''' <summary>Hace la acción eligiendo en DlgPromocion la promoción dada y contestando las cantidades con todas las unidades; devuelve los avisos.</summary>
+    Private Shared Function EligiendoPromocion(accion As Action, desc As String) As List(Of String)
+        Dim avisos As New List(Of String)
+        Pantalla.ConDialogos(accion, Sub(d)
+                                         If TypeOf d Is modStock.DlgPromocion Then
+                                             Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
+                                             Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                         ElseIf TypeOf d Is modFunciones.FrmIngresar Then
+                                             Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                         Else
+                                             avisos.Add(d.Text)
+                                             d.Close()
+                                         End If
+                                     End Sub)
+        Return avisos
+    End Function
+
+    Private Shared Sub CobrarYGuardar(frm As FrmFacturaExistencia, cls As ClsFacturaVta)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "btnAceptar_ButtonClick"))
+        Assert.True(cls.Factura.id > 0 AndAlso New factura().Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+    End Sub
+
+    <Fact>
+    Public Sub LaPromocionGeneralDescuentaDelTotalUnaSolaVez()
+        BaseDatos.AbrirSesion()
+        Dim cls As ClsFacturaVta = Nothing
+        Using frm = VentaConProducto(cls)
+            Dim total = cls.Factura.v_TotalFactura
+            Dim desc = Promocion("PORCENTAJE", 10D)
+            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnPromocion_Click"), desc)
+            Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
+            ' Una segunda promoción general no se admite.
+            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnPromocion_Click"), desc)
+            Assert.Single(cls.Factura.lst_FacturaLinea, Function(l) l.vEsLineaPromocion)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElDescuentoYElRecargoDeLineaCambianElTotal()
+        BaseDatos.AbrirSesion()
+        Dim cls As ClsFacturaVta = Nothing
+        Using frm = VentaConProducto(cls)
+            Dim total = cls.Factura.v_TotalFactura
+            Dim grilla = Pantalla.Control(Of DataGridView)(frm, "dgvLineas")
+            grilla.Rows(0).Selected = True
+            Pantalla.Elegir(grilla, grilla.Rows(0))
+            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnDescuento_Click"), Promocion("PORCENTAJE", 10D))
+            Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
+            ' Con la promoción puesta, el mismo botón la quita; después va el recargo.
+            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnRecargo_Click"), "")
+            Assert.Equal(total, cls.Factura.v_TotalFactura)
+            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnRecargo_Click"), Promocion("IMPORTE", 5D))
+            Assert.True(cls.Factura.v_TotalFactura > total)
+
+            CobrarYGuardar(frm, cls)
+        End Using
+    End Sub
 End Class
