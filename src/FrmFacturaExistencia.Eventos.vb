@@ -824,7 +824,7 @@ Partial Public Class FrmFacturaExistencia
 
     ''' <summary>Pago con cheques de terceros.</summary>
     Private Sub btnCheques_Click(sender As Object, e As EventArgs) Handles btnCheques.Click
-        Dim fp = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo = "CHEQUE")
+        Dim fp = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper.Contains("CHEQUE TERCERO"))
         If fp Is Nothing Then Exit Sub
         Dim nuevo As New pago With {.EstadoFila = "N", .Factura = Cls.Factura, .Forma_pago = fp, .forma_pago_id = fp.id, .importe = Math.Max(CalcularDiferencia, 0)}
         Dim frmF As Form = ClsPermisos.loadForm(New FrmPago(ClsVariablesSesion.Instancia, nuevo, Cls.Factura.v_isPreFactura, nuevo.importe, Cls.Factura.lst_Pago,

@@ -152,4 +152,33 @@ Public Class FacturaExistenciaNotasTests
             CobrarYGuardar(frm, cls)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ElChequeDeTercerosPagaLaVentaYSeGuarda()
+        BaseDatos.AbrirSesion()
+        Dim cls As ClsFacturaVta = Nothing
+        Dim nro = New Random().Next(10000000, 99999999).ToString
+        Using frm = VentaConProducto(cls)
+            ' Sin banco ni número el cheque no se acepta; con ellos, paga lo que falta.
+            Dim motivo = ""
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnCheques_Click"),
+                                 Sub(d)
+                                     If motivo = "" Then
+                                         Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                         motivo = Pantalla.Campo(Of Label)(d, "lblMensaje").Text
+                                     End If
+                                     Pantalla.Campo(Of TextBox)(d, "txtBanco").Text = "BANCO NACION"
+                                     Pantalla.Campo(Of TextBox)(d, "txtNroCheque").Text = nro
+                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                 End Sub)
+            Assert.Equal("Ingrese el banco y el número del cheque.", motivo)
+            Dim pago = Assert.Single(cls.Factura.lst_Pago)
+            Assert.Equal(cls.Factura.v_TotalFactura, pago.importe)
+
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "btnAceptar_ButtonClick"))
+            Assert.True(cls.Factura.id > 0 AndAlso New factura().Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        End Using
+        Dim cheque = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of cheque)(Nothing, "nro_cheque", nro))
+        Assert.Equal(cls.Factura.v_TotalFactura, cheque.importe)
+    End Sub
 End Class
