@@ -341,7 +341,7 @@ Partial Public Class presupuesto_linea
 
     Public ReadOnly Property vTrabajoDescripcion As String
         Get
-            Return If(trabajo_precio_id > 0, TrabajoPrecio.marca & " " & descripcion, descripcion)
+            Return If(trabajo_precio_id > 0, TrabajoPrecio.marca & " " & TrabajoPrecio.descripcion, descripcion)
         End Get
     End Property
 

@@ -79,13 +79,15 @@ Public Class PresupuestosTests
         Assert.Equal("No hay un presupuesto seleccionado.", motivo)
     End Sub
     <Fact>
-    Public Sub LaPantallaGuardaElPresupuestoYQuedaLibreParaOtro()
+    Public Sub LaPantallaGuardaElPresupuestoDeProductoYTrabajoYQuedaLibreParaOtro()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New cliente With {.nombre = "PANTALLA", .ApeyNom = "CLIENTE PANTALLA", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
         Dim prod As New producto With {.descripcion = "PRODUCTO PRESUPUESTO", .precio_vta = 121D, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
         prod.Insert(conn, Nothing)
+        Dim trabajo As New trabajo_precio With {.nro_trabajo = _azar.Next(100000, 999999), .marca = "FORD", .descripcion = "CAMBIO DE ACEITE", .precio = 500D, .moneda_id = 1}
+        trabajo.Insert(conn, Nothing)
         ' La cantidad que pide la pantalla se contesta 2; el aviso de éxito se cierra.
         Using dialogos As New Timer With {.Interval = 300}
             AddHandler dialogos.Tick, Sub()
@@ -100,11 +102,16 @@ Public Class PresupuestosTests
                 txt.Text = prod.cod_bar
                 Dim metodo = Function(n As String) GetType(FrmPresupuesto).GetMethod(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 metodo("txtProducto_KeyDown").Invoke(frm, {txt, New KeyEventArgs(Keys.Enter)})
+                Dim txtTrabajo = CType(frm.Controls.Find("txtTrabajo", True)(0), TextBox)
+                txtTrabajo.Text = trabajo.nro_trabajo.ToString
+                metodo("txtTrabajo_KeyDown").Invoke(frm, {txtTrabajo, New KeyEventArgs(Keys.Enter)})
                 metodo("btnConfirmar_Click").Invoke(frm, {Nothing, EventArgs.Empty})
                 Assert.Equal(0, CType(frm.Controls.Find("dgvPresupuestoLinea", True)(0), DataGridView).Rows.Count)
             End Using
         End Using
-        Assert.Equal(242D, Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id)).vPrecioTotal)
+        Dim guardado = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id))
+        Assert.Equal(242D + 1000D, guardado.vPrecioTotal)
+        Assert.Equal("FORD CAMBIO DE ACEITE", guardado.lstPresupuestoLinea.Single(Function(l) l.trabajo_precio_id = trabajo.id).descripcion)
     End Sub
     <Fact>
     Public Sub LaPantallaCambiaElPrecioYAplicaDescuentoYRecargoPorUnidades()
