@@ -94,6 +94,53 @@ Public Class FrmAdmPresupuestosTests
     End Sub
 
     <Fact>
+    Public Sub CargarPedidoDelPresupuestoGuardaElPedidoConSusLineas()
+        Dim pre = PresupuestoGuardado()
+        Dim cs As New cliente_sucursal With {.cliente_id = pre.Presupuesto.entidad_id, .direccion = "CALLE 1"}
+        cs.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ' La línea lleva un 10% de descuento por promoción, que pasa al pedido como bonificación.
+        Dim promo As New promocion With {.descripcion = "PROMO PEDIDO", .fecha_inicio = Today.AddDays(-1)}
+        promo.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim pl As New promocion_linea With {.promocion_id = promo.id, .descripcion = "PROMO PEDIDO", .tipo = "PORCENTAJE", .descuento = 10D}
+        pl.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        With pre.Presupuesto.lstPresupuestoLinea.First
+            .promocion_linea_id = pl.id : .descuento = 24.2D
+            .Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        End With
+        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
+            frm.Show()
+            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnCargarPedido_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is FrmPedido AndAlso d.Tag Is Nothing Then
+                                         d.Tag = "visto"
+                                         d.BeginInvoke(Sub() d.GetType.GetMethod("FrmPedido_KeyDown", Flags).Invoke(d, {d, New KeyEventArgs(Keys.F10)}))
+                                     End If
+                                 End Sub)
+        End Using
+        Dim ped = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id))
+        Dim linea = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", ped.id))
+        Assert.Equal(pre.Presupuesto.lstPresupuestoLinea.First.producto_id, linea.producto_id)
+        Assert.Equal(2D, linea.cantidad)
+        Assert.Equal(pl.id, linea.promocion_linea_id)
+        Assert.Equal(24.2D, linea.bonificacion)
+    End Sub
+
+    <Fact>
+    Public Sub ReimprimirElPresupuestoMuestraSuComprobante()
+        Dim pre = PresupuestoGuardado()
+        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
+            frm.Show()
+            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
+            Pantalla.Clic(frm, "btnReimprimirPresupuesto_Click")
+        End Using
+        Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Dim rpt = Assert.IsType(Of modReportes.rptPresupuesto)(visor.ReportViewer1.Report)
+            Assert.Equal("PRESUPUESTO " & pre.Presupuesto.nro_presupuesto, rpt.DocumentName)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EliminarElPresupuestoDesdeLaListaLoBorra()
         Dim pre = PresupuestoGuardado()
         Dim avisos = Ejecutar(pre, "btnEliminarPresupuesto_Click")
