@@ -1,0 +1,94 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>Las líneas de la factura de cliente: precio, descuento y recargo, y las teclas de la factura por cantidades.</summary>
+Public Class FacturaClienteLineasTests
+    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+    Private Shared ReadOnly _azar As New Random
+
+    Private Shared Function Campo(obj As Object, nombre As String) As Object
+        Dim p = obj.GetType.GetProperty(nombre, Flags)
+        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
+    End Function
+
+    ''' <summary>Corre la acción contestando los diálogos: la promoción buscada, el dato pedido (o el elemento propuesto) y Sí.</summary>
+    Friend Shared Sub Contestando(accion As Action, Optional dato As String = Nothing, Optional promocion As String = Nothing)
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       If TypeOf f Is modStock.DlgPromocion Then
+                                           CType(Campo(f, "txtBuscar"), TextBox).Text = promocion
+                                           CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                       ElseIf TypeOf f Is modFunciones.FrmIngresar Then
+                                           If dato IsNot Nothing AndAlso CType(Campo(f, "txtDato"), TextBox).Parent IsNot Nothing Then CType(Campo(f, "txtDato"), TextBox).Text = dato
+                                           CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                       Else
+                                           f.DialogResult = DialogResult.Yes
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+    End Sub
+
+    Private Shared Sub Llamar(frm As Form, metodo As String)
+        frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Private Shared Function Promocion(tipo As String, valor As Decimal) As String
+        Dim desc = "PROMO LINEA " & _azar.Next(1000000, 9999999)
+        Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = tipo, .descuento = valor}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Return desc
+    End Function
+
+    ''' <summary>La factura de cliente abierta con una línea de producto de 3 unidades, elegida en la grilla.</summary>
+    Private Shared Function FacturaConLinea(ByRef linea As factura_linea) As FrmFacturaCliente
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "LINEAS", .ApeyNom = "CLIENTE LINEAS", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim p As New producto With {.cod_bar = "FL" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO LINEA", .precio_vta = 100D, .rubro_id = 1001}
+        p.Insert(conn, Nothing)
+        Dim frm As New FrmFacturaCliente(cli, True)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Dim fac = CType(Campo(frm, "Cls"), ClsFacturaVta).Factura
+        linea = New factura_linea With {.EstadoFila = "N", .Factura = fac, .moneda_id = 1, .Producto = p, .producto_id = p.id, .descripcion = p.descripcion,
+                                        .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 3, .precio = 100D, .iva = 21}
+        fac.lst_FacturaLinea.Add(linea)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        dgv.CurrentCell = dgv.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        dgv.Rows(0).Selected = True
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub ElDescuentoYElRecargoDeLaLineaVanEnSuBonificacion()
+        BaseDatos.AbrirSesion()
+        Dim fl As factura_linea = Nothing
+        Dim frm = FacturaConLinea(fl)
+        Contestando(Sub() Llamar(frm, "btnDescuento_Click"), "1", Promocion("PORCENTAJE", 10D))
+        Assert.Equal(30D, fl.bonificacion)
+        fl.bonificacion = 0 : fl.promocion_linea_id = 0 : fl.Promocion_linea = Nothing
+        Contestando(Sub() Llamar(frm, "btnRecargo_Click"), "1", Promocion("IMPORTE", 5D))
+        Assert.Equal(-15D, fl.bonificacion)
+    End Sub
+
+    <Fact>
+    Public Sub ElPrecioDeLaLineaSeCambiaYSuDescuentoSeQuita()
+        BaseDatos.AbrirSesion()
+        Dim fl As factura_linea = Nothing
+        Dim frm = FacturaConLinea(fl)
+        Contestando(Sub() Llamar(frm, "btnModificarImporte_Click"), "80")
+        Assert.Equal(80D, fl.precio)
+        Contestando(Sub() Llamar(frm, "btnDescuento_Click"), "1", Promocion("PORCENTAJE", 10D))
+        Assert.Equal(24D, fl.bonificacion)
+        Contestando(Sub() Llamar(frm, "btnDescuento_Click"))
+        Assert.Equal(0D, fl.bonificacion)
+        Assert.Equal(0, fl.promocion_linea_id)
+    End Sub
+End Class
