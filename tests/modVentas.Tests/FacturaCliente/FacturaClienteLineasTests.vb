@@ -24,6 +24,8 @@ Public Class FacturaClienteLineasTests
                                        ElseIf TypeOf f Is modFunciones.FrmIngresar Then
                                            If dato IsNot Nothing AndAlso CType(Campo(f, "txtDato"), TextBox).Parent IsNot Nothing Then CType(Campo(f, "txtDato"), TextBox).Text = dato
                                            CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                       ElseIf TypeOf f Is DlgAnticiposCliente Then
+                                           Llamar(f, "btnAceptar_Click")
                                        Else
                                            f.DialogResult = DialogResult.Yes
                                        End If
@@ -90,5 +92,50 @@ Public Class FacturaClienteLineasTests
         Contestando(Sub() Llamar(frm, "btnDescuento_Click"))
         Assert.Equal(0D, fl.bonificacion)
         Assert.Equal(0, fl.promocion_linea_id)
+    End Sub
+
+    <Fact>
+    Public Sub EnLaFacturaPorCantidadesF2CambiaLaCantidadYF3ElPrecio()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "TECLAS", .ApeyNom = "CLIENTE TECLAS", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As New FrmFacturaClienteCantidad(cli, "VENTA", True, ClsVariablesSesion.Instancia)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Dim fac = CType(Campo(frm, "Cls"), ClsFacturaVta).Factura
+        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = fac, .moneda_id = 1, .producto_id = 1, .descripcion = "TECLA", .cantidad = 3, .precio = 40D, .iva = 21}
+        fac.lst_FacturaLinea.Add(fl)
+        frm.GetType.GetMethod("Refrescar", Flags).Invoke(frm, Nothing)
+        Dim tecla = Sub(k As Keys) frm.GetType.GetMethod("OnKeyDown", Flags).Invoke(frm, {New KeyEventArgs(k)})
+        Contestando(Sub() tecla(Keys.F2), "5")
+        Contestando(Sub() tecla(Keys.F3), "35")
+        Assert.Equal(5D, fl.cantidad)
+        Assert.Equal(35D, fl.precio)
+    End Sub
+
+    <Fact>
+    Public Sub LaFacturaConElAnticipoDelClienteSeGuarda()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim fl As factura_linea = Nothing
+        Dim frm = FacturaConLinea(fl)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+        Dim senia As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
+                                       .entidad_id = cls.Factura.entidad_id, .fecha = ClsMain.FechaHoy, .nro_factura = "0001-8" & _azar.Next(1000000, 9999999)}
+        senia.Insert(conn, Nothing)
+        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 100, .iva = 21, .moneda_id = 1}.Insert(conn, Nothing)
+        Contestando(Sub() Llamar(frm, "btnAgregarAnticipo_Click"))
+        Assert.Equal(2, cls.Factura.lst_FacturaLinea.Count)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+
+        Dim avisos As New List(Of String)
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(-100D, guardada.lst_FacturaLinea.Single(Function(x) x.servicio_id = 11000).precio)
     End Sub
 End Class
