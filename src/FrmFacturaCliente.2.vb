@@ -38,6 +38,7 @@ Partial Public Class FrmFacturaCliente
         ' The base constructor runs first so that Cls.Factura already holds the client, branch and
         ' user before any lines are attached to it.
         Me.New(ent, conciliado)
+        Cls.Factura.tipo_factura = "NOTA DE CREDITO"
         ' With no list, the invoice starts with no lines.
         If lineas IsNot Nothing Then
             For Each li In lineas

@@ -138,4 +138,26 @@ Public Class FacturaClienteLineasTests
         Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
         Assert.Equal(-100D, guardada.lst_FacturaLinea.Single(Function(x) x.servicio_id = 11000).precio)
     End Sub
+
+    <Fact>
+    Public Sub LaNotaDeCreditoDeLasLineasDevueltasSeGuardaVinculada()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim cli As New cliente
+        cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Dim lineas = fac.lst_FacturaLinea.Select(Function(l) CType(l.Clone, factura_linea)).ToList
+        Dim frm As New FrmFacturaCliente(cli, True, lineas, 1, 242D)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+
+        Dim avisos As New List(Of String)
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim nc As New factura
+        Assert.True(nc.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal("NOTA DE CREDITO", nc.tipo_factura)
+        Assert.Equal(fac.lst_FacturaLinea.Single.id, nc.lst_FacturaLinea.Single.CredDeb.factura_linea_id)
+    End Sub
 End Class
