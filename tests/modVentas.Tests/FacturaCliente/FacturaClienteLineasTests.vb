@@ -160,4 +160,37 @@ Public Class FacturaClienteLineasTests
         Assert.Equal("NOTA DE CREDITO", nc.tipo_factura)
         Assert.Equal(fac.lst_FacturaLinea.Single.id, nc.lst_FacturaLinea.Single.CredDeb.factura_linea_id)
     End Sub
+
+    <Fact>
+    Public Sub LaRetencionQueEntregaElClienteSeGuardaComoPago()
+        BaseDatos.AbrirSesion()
+        Dim fl As factura_linea = Nothing
+        Dim frm = FacturaConLinea(fl)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+        Dim nro = "R" & _azar.Next(1000000, 9999999)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each dlg In Application.OpenForms.OfType(Of modTesoreria.FrmPago).Where(Function(x) x.Modal).ToList
+                                       Dim fp As ComboBox = Campo(dlg, "cbxFormaPago")
+                                       fp.SelectedItem = fp.Items.Cast(Of forma_pago).First(Function(x) x.tipo = "RETENCION")
+                                       CType(Campo(dlg, "txtImporte"), TextBox).Text = Math.Round(cls.Factura.v_TotalFactura, 2).ToString
+                                       CType(Campo(dlg, "cbxRetencion"), ComboBox).SelectedIndex = 0
+                                       CType(Campo(dlg, "txtNroRetencion"), TextBox).Text = nro
+                                       CType(Campo(dlg, "txtImporteNeto"), TextBox).Text = "300"
+                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnAgregarPago_Click")
+        End Using
+
+        Dim avisos As New List(Of String)
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal(nro, Assert.Single(guardada.lst_Pago).PagoRetencion.nro_retencion)
+    End Sub
 End Class
