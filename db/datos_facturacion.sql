@@ -39,3 +39,8 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (20001, 'RETENCIONES SUFRIDAS', 0, 1, 0, 0);
 INSERT INTO forma_pago (id, nombre, tipo, cuenta_id, aplicable, moneda_id, orden) VALUES (20000, 'RETENCION', 'RETENCION', 20001, 'cliente', 1, 6);
 INSERT INTO retencion (id, cuenta_id, nombre) VALUES (20000, 20001, 'RETENCION INGRESOS BRUTOS');
+-- Un punto de venta con impresora fiscal Hasar y su lote fiscal abierto (el que sigue a su último cierre Z).
+INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
+  (20000, 1, 20, 'IMPRESORA FISCAL', 1, 1, 20, 'COMPROBANTE=FACTURA|NOTA DE CREDITO|NOTA DE DEBITO');
+INSERT INTO fiscal (id, marca, pto_vta_id, nombre, baja) VALUES (20000, 'HASAR', 20000, 'HASAR P-330', 0);
+INSERT INTO fiscal_lote (id, fiscal_id, nro_lote, usuario_id, fecha_apertura) VALUES (20000, 20000, 1, 1, NOW());

@@ -193,4 +193,44 @@ Public Class FacturaClienteLineasTests
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
         Assert.Equal(nro, Assert.Single(guardada.lst_Pago).PagoRetencion.nro_retencion)
     End Sub
+
+    <Fact>
+    Public Sub LaFacturaElectronicaGuardadaMuestraSuComprobante()
+        BaseDatos.AbrirSesion()
+        Dim fl As factura_linea = Nothing
+        Dim frm = FacturaConLinea(fl)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+        FacturaExistenciaTests.Respondiendo(Sub() CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 7000)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty))
+        Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
+        Assert.StartsWith("0003-", cls.Factura.nro_factura)
+        Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+        Assert.NotNull(visor.ReportViewer1.Report)
+        visor.Close()
+    End Sub
+
+    <Fact>
+    Public Sub LaFacturaDelPuntoDeVentaFiscalSeImprimeEnLaImpresoraYVaAlLoteAbierto()
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
+        BaseDatos.AbrirSesion()
+        Dim fl As factura_linea = Nothing
+        Dim frm = FacturaConLinea(fl)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        cls.Factura.Cliente.cuil = "20-12345678-6"
+        FacturaExistenciaTests.Respondiendo(Sub() CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 20000)
+        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                                .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty))
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal("0020-00000001", guardada.nro_factura)
+        Assert.Equal(20000, guardada.FiscalLoteLinea.fiscal_lote_id)
+    End Sub
 End Class
