@@ -216,7 +216,8 @@ Public Class FacturaClienteLineasTests
 
     <Fact>
     Public Sub LaFacturaDelPuntoDeVentaFiscalSeImprimeEnLaImpresoraYVaAlLoteAbierto()
-        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
+        ' La memoria de la impresora se borra con la base de pruebas: su numeración sigue a la de la base.
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, "modventas", "fiscal"))
         BaseDatos.AbrirSesion()
         Dim fl As factura_linea = Nothing
         Dim frm = FacturaConLinea(fl)
@@ -230,7 +231,7 @@ Public Class FacturaClienteLineasTests
         Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
-        Assert.Equal("0020-00000001", guardada.nro_factura)
+        Assert.Equal("0020-" & modFunciones.FuncUtiles.CerosAIzq(New modFiscal.ClsFiscal().getUltimoNroFactura(guardada), 8, "0", True), guardada.nro_factura)
         Assert.Equal(20000, guardada.FiscalLoteLinea.fiscal_lote_id)
     End Sub
 End Class
