@@ -31,5 +31,10 @@ Public Class ClsAnticipos
             "servicio_id IN (@p0) AND id NOT IN (@p1) AND factura_id IN (SELECT f.id FROM factura f WHERE f.entidad_id = @p2 AND f.anulado = 0 AND (@p3 < 0 OR f.conciliado = @p3)" &
             If(sucs.Count = 0, "", " AND f.sucursal_id IN (@p4)") & ") ORDER BY id",
             servicios, negro, Cliente.id, If(conciliado.HasValue, If(conciliado.Value, 1, 0), -1), If(sucs.Count = 0, New List(Of Integer) From {0}, sucs))
+        ' Cada anticipo lleva el asiento de su seña: el haber en la cuenta del servicio, lo que se puede utilizar.
+        For Each fl In lst_FacturaLinea.Where(Function(x) x.Factura.proceso_id > 0)
+            Dim ld = fl.Factura.Proceso.lst_libro_diario.Find(Function(x) x.cuenta_id = fl.Servicio.cuenta_id AndAlso x.haber > 0)
+            If ld IsNot Nothing Then fl.v_LibroDiario = ld
+        Next
     End Sub
 End Class

@@ -113,7 +113,7 @@ Public Class FacturaClienteLineasTests
     End Sub
 
     <Fact>
-    Public Sub LaFacturaConElAnticipoDelClienteSeGuarda()
+    Public Sub ElAnticipoDelClienteSeUsaHastaSuSaldoYLaFacturaSeGuarda()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim fl As factura_linea = Nothing
@@ -121,22 +121,42 @@ Public Class FacturaClienteLineasTests
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
         cls.Factura.Cliente.cuil = "20-12345678-6"
-        Dim senia As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1,
-                                       .entidad_id = cls.Factura.entidad_id, .fecha = ClsMain.FechaHoy, .nro_factura = "0001-8" & _azar.Next(1000000, 9999999)}
-        senia.Insert(conn, Nothing)
-        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 100, .iva = 21, .moneda_id = 1}.Insert(conn, Nothing)
+        ' La seña, cobrada antes en una factura guardada con su asiento.
+        Dim senia As New factura With {.tipo_factura = "VENTA", .tipo = "B", .conciliado = True, .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1, .vRealAdic = True,
+                                       .entidad_id = cls.Factura.entidad_id, .fecha = ClsMain.FechaHoy, .vencimiento = ClsMain.FechaHoy, .nro_factura = "0001-8" & _azar.Next(1000000, 9999999)}
+        senia.lst_FacturaLinea = New List(Of factura_linea) From {New factura_linea With {.servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 100, .iva = 21, .moneda_id = 1}}
+        senia.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 121D}}
+        ClsFacturaVtaTests.Facturar(senia)
         Contestando(Sub() Llamar(frm, "btnAgregarAnticipo_Click"))
-        Assert.Equal(2, cls.Factura.lst_FacturaLinea.Count)
+        Dim anticipo = cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id = 11000)
+
+        ' Más que la seña no se puede usar: se vuelve a pedir el importe.
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        Dim fila = dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) c.Value Is anticipo))
+        dgv.CurrentCell = fila.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        Dim importes As New Queue(Of String)({"500", "40"})
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.OfType(Of modFunciones.FrmIngresar).Where(Function(x) x.Modal).ToList
+                                       CType(Campo(f, "txtDato"), TextBox).Text = importes.Dequeue
+                                       CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Llamar(frm, "btnModificarImporte_Click")
+        End Using
+        Assert.Empty(importes)
+        Assert.Equal(-40D, anticipo.precio)
+
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-
         Dim avisos As New List(Of String)
         Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
-        Assert.Equal(-100D, guardada.lst_FacturaLinea.Single(Function(x) x.servicio_id = 11000).precio)
+        Assert.Equal(-40D, guardada.lst_FacturaLinea.Single(Function(x) x.servicio_id = 11000).precio)
     End Sub
 
     <Fact>
