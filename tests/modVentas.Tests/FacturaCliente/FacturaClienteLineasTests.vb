@@ -236,8 +236,9 @@ Public Class FacturaClienteLineasTests
 
     <Fact>
     Public Sub LaFacturaDelPuntoDeVentaFiscalSeImprimeEnLaImpresoraYVaAlLoteAbierto()
-        ' La memoria de la impresora se borra con la base de pruebas: su numeración sigue a la de la base.
-        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, "modventas", "fiscal"))
+        ' Una memoria de la impresora por base de pruebas: su numeración nunca queda detrás de la de la base.
+        Dim base = New MySql.Data.MySqlClient.MySqlConnectionStringBuilder(BaseDatos.CadenaConexion).Database
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, "fiscal_" & base))
         BaseDatos.AbrirSesion()
         Dim fl As factura_linea = Nothing
         Dim frm = FacturaConLinea(fl)
