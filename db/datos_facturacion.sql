@@ -31,10 +31,6 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
 -- Concepto que ofrece la nota de crédito por concepto.
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva, tipo_credeb) VALUES
   (13002, 'BONIF', 'BONIFICACION', 'NOTA CREDITO', 'CLIENTE', 4013, 0, 21, 'CREDITO');
--- La seña que se descuenta en una venta: la cuenta de servicio parcial de su asiento.
-INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (20000, 'SERVICIO PARCIAL', 0, 1, 0, 0);
-INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
-  ('CUENTA SERVICIO PARCIAL', '20000', 'Cuenta de servicio parcial del asiento de la seña aplicada en una venta.', 0, 0, '');
 -- Las retenciones que el cliente practica y entrega como pago, con su cuenta.
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (20001, 'RETENCIONES SUFRIDAS', 0, 1, 0, 0);
 INSERT INTO forma_pago (id, nombre, tipo, cuenta_id, aplicable, moneda_id, orden) VALUES (20000, 'RETENCION', 'RETENCION', 20001, 'cliente', 1, 6);
