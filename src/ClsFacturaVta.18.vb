@@ -1,4 +1,4 @@
-﻿Option Compare Text
+Option Compare Text
 Imports MySql.Data.MySqlClient
 Imports modEntities
 Imports modEntities.ClsMain

@@ -1,4 +1,4 @@
-﻿Imports modEntities
+Imports modEntities
 
 ''' <summary>
 ''' La cuenta corriente de un cliente: sus comprobantes a cuenta corriente (debe) y sus recibos (haber) con el

@@ -1,4 +1,4 @@
-﻿Imports MySql.Data.MySqlClient
+Imports MySql.Data.MySqlClient
 
 ' Miembros de las entidades que usa la clase de facturación de venta (ClsFacturaVta).
 
