@@ -1,4 +1,4 @@
-﻿Imports modEntities
+Imports modEntities
 Imports Telerik.WinControls.UI
 Imports Xunit
 
