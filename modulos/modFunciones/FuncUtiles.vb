@@ -219,7 +219,7 @@ Public Module FuncUtiles
     ''' <summary>Elige la impresora con el diálogo de impresión; si se cancela devuelve la actual.</summary>
     Public Function ConfigurarImpresora(actual As String) As String
         Using dlg As New PrintDialog With {.UseEXDialog = True}
-            If Not String.IsNullOrEmpty(actual) Then dlg.PrinterSettings.PrinterName = actual
+            If Printing.PrinterSettings.InstalledPrinters.Cast(Of String).Contains(actual) Then dlg.PrinterSettings.PrinterName = actual
             If dlg.ShowDialog = DialogResult.OK Then Return dlg.PrinterSettings.PrinterName
         End Using
         Return actual

@@ -313,4 +313,186 @@ Public Class VentaAgilTests
             Assert.StartsWith("0001-", oficial.nro_factura)
         End Using
     End Sub
+    ''' <summary>Corre la acción y, mientras dura, contesta cada diálogo modal con la respuesta dada (que devuelve True si lo contestó) o, si no, con Sí.</summary>
+    Private Shared Function Atendiendo(respuesta As Func(Of Form, Boolean), accion As Action) As List(Of String)
+        Dim avisos As New List(Of String)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Tag Is Nothing).ToList
+                                       avisos.Add(f.GetType.Name & ": " & If(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), f.Text))
+                                       If Not respuesta(f) Then f.DialogResult = DialogResult.Yes
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+        Return avisos
+    End Function
+
+    Private Shared Function Ajustes() As Configuration.SettingsBase
+        Return GetType(FrmVentaAgilProdCant).Assembly.GetType("modVentas.My.MySettings").GetProperty("Default").GetValue(Nothing)
+    End Function
+
+    <Fact>
+    Public Sub LaImpresoraDeComandasEsLaQueSeEligeEnElDialogo()
+        BaseDatos.AbrirSesion()
+        Ajustes()("ImpresoraComanda") = "COMANDAS"
+        Using frm = Pantalla()
+            Dim configurar = Sub() Llamar(frm, "btnConfigurarImpresoraComanda_Click", Nothing, EventArgs.Empty)
+            Dim boton = Function(f As Form, texto As String) As Boolean
+                            If f.GetType.Name <> "DialogForm" Then Return False
+                            f.Controls.OfType(Of Button).First(Function(b) b.Text = texto).PerformClick()
+                            Return True
+                        End Function
+            Atendiendo(Function(f) boton(f, "Cancel"), configurar)
+            Assert.Equal("COMANDAS", Ajustes()("ImpresoraComanda"))
+
+            Dim elegida As String = Nothing
+            Atendiendo(Function(f)
+                           If f.GetType.Name = "DialogForm" Then elegida = f.Controls(0).Controls.OfType(Of ComboBox).First.Text
+                           Return boton(f, "OK")
+                       End Function, configurar)
+            Assert.NotNull(elegida)
+            Assert.Equal(elegida, Ajustes()("ImpresoraComanda"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElConceptoElegidoSeAgregaConElImporteIndicado()
+        BaseDatos.AbrirSesion()
+        Dim desc = "CONCEPTO AGIL " & _azar.Next(1000000, 9999999)
+        Dim serv As New servicio With {.descripcion = desc, .tipo = "FACTURA", .aplicable = "CLIENTE", .iva = 21}
+        serv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        Using frm = Pantalla()
+            Dim intentos = 0
+            Dim avisos = Atendiendo(Function(f)
+                                        If TypeOf f IsNot FrmServicios Then Return False
+                                        intentos += 1
+                                        If intentos > 5 Then f.DialogResult = DialogResult.Cancel : Return True
+                                        CType(Campo(f, "txtBuscar"), ToolStripTextBox).Text = desc
+                                        Llamar(f, "Filtrar")
+                                        CType(Campo(f, "txtImporte"), TextBox).Text = "75"
+                                        Llamar(f, "btnAceptar_Click", Nothing, EventArgs.Empty)
+                                        Return True
+                                    End Function, Sub() Llamar(frm, "btnAgregarConcepto_Click", Nothing, EventArgs.Empty))
+            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea, Function(l) l.servicio_id = serv.id)
+            Assert.Equal(75D, fl.precio)
+            Assert.Equal(desc, fl.descripcion)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CambiarElPrecioDeLaLinea()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(100D, 5D)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            CType(Campo(frm, "dgvLineas"), DataGridView).Rows(0).Selected = True
+            Contestando("80", Sub() Llamar(frm, "btnModificarImporte_Click", Nothing, EventArgs.Empty))
+            Assert.Equal(80D, Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea).precio)
+            Assert.Equal($"{80D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QuitarLaPromocionDevuelveElTotal()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod = ProductoConStock(100D, 5D)
+        Dim prom As New promocion With {.descripcion = "PROMO AGIL", .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "PROMO AGIL", .tipo = "IMPORTE", .descuento = 15D}
+        lin.Insert(conn, Nothing)
+        Using frm = Pantalla()
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Llamar(frm, "AgregarLinea", Nothing, Nothing, lin)
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Assert.Equal(85D, cls.Factura.v_TotalFactura)
+            Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+            dgv.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, FrmVentaAgilProdCant.LineaVenta).Linea.promocion_linea_id = lin.id).Selected = True
+            Llamar(frm, "btnQuitarBonificacion_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(100D, cls.Factura.v_TotalFactura)
+            Assert.Equal($"{100D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElCodigoDeBalanzaAgregaElPesoConEnter()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        parametro.GetValor("USA CODIGO BALANZA", "0", "")
+        Dim par = parametro.FillListWhere(Of parametro)(conn, "nombre = @p0 AND sucursal_id = 0", "USA CODIGO BALANZA").Single
+        par.valor = "1"
+        par.Update(conn, Nothing)
+        Dim prod = ProductoConStock(1000D, 10D)
+        prod.cod_bar = CStr(_azar.Next(10000, 99999))
+        prod.Update(conn, Nothing)
+        Dim codigo = "20" & prod.cod_bar & "01250" & "0"
+        codigo = codigo.Substring(0, 12) & ClsVentaAgilProdCant.GenerarValidacionCodigo(codigo)
+        Using frm = Pantalla()
+            Dim txt As TextBox = Campo(frm, "txtCodigo")
+            txt.Text = codigo
+            Dim tecla = Sub(k As Keys) GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(txt, {New KeyEventArgs(k)})
+            tecla(Keys.Enter)
+            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Assert.Equal(prod.id, fl.producto_id)
+            Assert.Equal(1.25D, fl.cantidad)
+            Assert.Equal("", txt.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ElNumeroSoloAceptaDigitos()
+        BaseDatos.AbrirSesion()
+        Using frm = Pantalla()
+            Dim txt As TextBox = Campo(frm, "txtNro")
+            Dim tecla = Function(c As Char)
+                            Dim e As New KeyPressEventArgs(c)
+                            GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(txt, {e})
+                            Return e.Handled
+                        End Function
+            Assert.True(tecla("A"c))
+            Assert.False(tecla("7"c))
+            Assert.False(tecla(ChrW(8)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaVentaEnElPuntoFiscalSeImprimeYEntraEnElLoteAbierto()
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(100, 9999), .descripcion = "FISCAL AGIL", .conciliado = True, .fiscal = True, .orden = 99}
+        pv.Insert(conn, Nothing)
+        Dim fis As New fiscal With {.marca = "HASAR", .pto_vta_id = pv.id, .nombre = "HASAR P-330"}
+        fis.Insert(conn, Nothing)
+        Dim lote As New fiscal_lote With {.fiscal_id = fis.id, .nro_lote = 1, .usuario_id = 1, .fecha_apertura = ClsMain.FechaHora}
+        lote.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lstPtoVtaSucursal = Nothing
+        Dim prod = ProductoConStock(60D, 5D)
+        Using frm = Pantalla()
+            Dim nro As TextBox = Campo(frm, "txtNro")
+            CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = pv.id
+            For i = 1 To 200
+                Application.DoEvents()
+                If nro.Text <> "…" Then Exit For
+                Threading.Thread.Sleep(20)
+            Next
+            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
+            Dim avisos = Atendiendo(Function(f)
+                                        If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
+                                        Dim dlg = CType(f, modTesoreria.FrmPagos)
+                                        dlg.Pagos.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 100D})
+                                        dlg.Aceptar()
+                                        Return True
+                                    End Function, Sub() Llamar(frm, "btnGuardarVenta_Click", Nothing, EventArgs.Empty))
+            Dim venta As factura = Llamar(cls, "getUltimaFactura")
+            Assert.True(venta.pto_vta_id = pv.id, String.Join(" | ", avisos))
+            Assert.Equal(pv.vNro & "-00000001", venta.nro_factura)
+            Assert.Equal(1, New modFiscal.ClsFiscal().getUltimoNroFactura(venta))
+            Assert.Equal(lote.id, venta.FiscalLoteLinea.fiscal_lote_id)
+        End Using
+    End Sub
 End Class
