@@ -453,6 +453,8 @@ Partial Public Class FrmVentaAgilProdCant
             Cls.gettrn.Commit()
         Catch ex As Exception
             Cls.gettrn.Rollback()
+            ' The id the rolled-back insert gave is gone: the retry inserts the invoice again.
+            Cls.Factura.id = 0
             Cls.Factura.lst_Pago.RemoveAll(Function(p) p.vuelto)
             MessageBox.Show(My.Resources.Resources.ERROR_GUARDAR & vbNewLine & ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             RefrescarLineas()

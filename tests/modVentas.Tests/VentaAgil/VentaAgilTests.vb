@@ -459,7 +459,7 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
-    Public Sub LaVentaEnElPuntoFiscalSeImprimeYEntraEnElLoteAbierto()
+    Public Sub LaVentaFiscalEsperaUnLoteAbiertoYSeImprimeEnLaFiscal()
         Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
@@ -467,13 +467,12 @@ Public Class VentaAgilTests
         pv.Insert(conn, Nothing)
         Dim fis As New fiscal With {.marca = "HASAR", .pto_vta_id = pv.id, .nombre = "HASAR P-330"}
         fis.Insert(conn, Nothing)
-        Dim lote As New fiscal_lote With {.fiscal_id = fis.id, .nro_lote = 1, .usuario_id = 1, .fecha_apertura = ClsMain.FechaHora}
-        lote.Insert(conn, Nothing)
         ClsEnumerados.Instancia.lstPtoVtaSucursal = Nothing
         Dim prod = ProductoConStock(60D, 5D)
         Using frm = Pantalla()
             Dim nro As TextBox = Campo(frm, "txtNro")
-            CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = pv.id
+            Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
+            cbx.SelectedValue = pv.id
             For i = 1 To 200
                 Application.DoEvents()
                 If nro.Text <> "…" Then Exit For
@@ -481,18 +480,28 @@ Public Class VentaAgilTests
             Next
             Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
             Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Dim avisos = Atendiendo(Function(f)
-                                        If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
-                                        Dim dlg = CType(f, modTesoreria.FrmPagos)
-                                        dlg.Pagos.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 100D})
-                                        dlg.Aceptar()
-                                        Return True
-                                    End Function, Sub() Llamar(frm, "btnGuardarVenta_Click", Nothing, EventArgs.Empty))
+            Dim guardar = Function() Atendiendo(Function(f)
+                                                    If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
+                                                    Dim dlg = CType(f, modTesoreria.FrmPagos)
+                                                    If Not dlg.Pagos.Any Then dlg.Pagos.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 100D})
+                                                    dlg.Aceptar()
+                                                    Return True
+                                                End Function, Sub() Llamar(frm, "btnGuardarVenta_Click", Nothing, EventArgs.Empty))
+            Assert.Contains(guardar(), Function(a) a.Contains("Los lotes fiscales estan deshabilitados"))
+            Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+
+            ' El lote se abre como lo abre la factura de cliente: se guarda y se suma a los abiertos de la fiscal.
+            Dim lote As New fiscal_lote With {.fiscal_id = fis.id, .nro_lote = 1, .usuario_id = 1, .fecha_apertura = ClsMain.FechaHora}
+            lote.Insert(conn, Nothing)
+            CType(cbx.SelectedItem, pto_vta).PtoVtaFiscal.LotesAbiertos.Add(lote)
+            Dim avisos = guardar()
             Dim venta As factura = Llamar(cls, "getUltimaFactura")
             Assert.True(venta.pto_vta_id = pv.id, String.Join(" | ", avisos))
             Assert.Equal(pv.vNro & "-00000001", venta.nro_factura)
             Assert.Equal(1, New modFiscal.ClsFiscal().getUltimoNroFactura(venta))
             Assert.Equal(lote.id, venta.FiscalLoteLinea.fiscal_lote_id)
+            Assert.Single(venta.lst_FacturaLinea)
+            Assert.Equal(4D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
         End Using
     End Sub
 End Class
