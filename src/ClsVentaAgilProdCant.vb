@@ -365,9 +365,11 @@ Partial Public Class ClsVentaAgilProdCant
                     .lst_FacturaLinea.Add(nuevaLinea)
                 End If
             Next
-            ' Payments copied from the original invoice drop surcharge and account interest, and
-            ' are rebound to the new credit note with factura_id 0.
+            ' Payments copied from the original invoice drop surcharge and account interest, are
+            ' negated like the lines (a credit note's payments are negative), and are rebound to
+            ' the new credit note with factura_id 0.
             For Each pago_ In .lst_Pago
+                pago_.importe *= -1
                 pago_.recargo = 0
                 pago_.PagoCtaCte.interes = 0
                 pago_.factura_id = 0

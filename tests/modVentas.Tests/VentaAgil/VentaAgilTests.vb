@@ -76,22 +76,34 @@ Public Class VentaAgilTests
     Public Sub LaDevolucionDeLaUltimaVentaReingresaElStock()
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(50D, 5D)
-        Dim venta As factura
         Using frm = Pantalla()
             frm.GetType.GetField("cantidadMultiplicar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, 3D)
             Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
             Guardar(frm, 1000D)
-            venta = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
-        End Using
-        Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
-
-        Using frm = Pantalla(venta)
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Assert.Equal(3D, Assert.Single(cls.Factura.lst_FacturaLinea).cantidad)
-            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura, .Factura = cls.Factura})
-            cls.IniciarTrn()
-            Llamar(cls, "PersistirFacturaVenta", Campo(frm, "cbxTipo").Text, Campo(frm, "cbxPtoVta").SelectedItem, "")
-            cls.gettrn.Commit()
+            Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+            ' La nota de crédito se abre con lo vendido y sus pagos: se guarda y se aceptan los pagos tal como vienen.
+            Dim nc As FrmVentaAgilProdCant = Nothing
+            Dim vueltas = 0
+            Dim avisos = Atendiendo(Function(f)
+                                        If TypeOf f Is FrmVentaAgilProdCant Then
+                                            If nc Is Nothing AndAlso CType(Campo(f, "txtNro"), TextBox).Text <> "…" Then
+                                                nc = f
+                                                f.BeginInvoke(New Action(Sub() Llamar(f, "btnGuardarVenta_Click", Nothing, EventArgs.Empty)))
+                                            ElseIf nc IsNot Nothing Then
+                                                vueltas += 1
+                                                If vueltas > 25 Then f.DialogResult = DialogResult.Cancel
+                                            End If
+                                            Return True
+                                        End If
+                                        If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
+                                        vueltas += 1
+                                        If vueltas > 3 OrElse Not CType(f, modTesoreria.FrmPagos).Aceptar() Then f.DialogResult = DialogResult.Cancel
+                                        Return True
+                                    End Function, Sub() Llamar(frm, "btnNCUltFac_Click", Nothing, EventArgs.Empty))
+            Dim devolucion As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
+            Assert.True(devolucion.tipo_factura = "NOTA DE CREDITO", String.Join(" | ", avisos))
+            Assert.Equal(3D, Assert.Single(devolucion.lst_FacturaLinea).cantidad)
+            Assert.Equal(devolucion.v_TotalFactura, devolucion.vTotalPagos)
         End Using
         Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
     End Sub
@@ -318,7 +330,7 @@ Public Class VentaAgilTests
         Dim avisos As New List(Of String)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Tag Is Nothing).ToList
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
                                        avisos.Add(f.GetType.Name & ": " & If(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), f.Text))
                                        If Not respuesta(f) Then f.DialogResult = DialogResult.Yes
                                    Next
