@@ -348,7 +348,24 @@ Public Class VentaAgilTests
     <Fact>
     Public Sub LaImpresoraDeComandasEsLaQueSeEligeEnElDialogo()
         BaseDatos.AbrirSesion()
+        ' La elección se guarda en la configuración del usuario (user.config): la prueba la deja como estaba.
+        Dim raiz = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+        Dim configs = Function() IO.Directory.GetDirectories(raiz).Where(Function(d) IO.Path.GetFileName(d) <> "NuGet").
+                                     SelectMany(Function(d) IO.Directory.GetFiles(d, "user.config", IO.SearchOption.AllDirectories)).ToList
+        Dim antes = configs().ToDictionary(Function(f) f, Function(f) IO.File.ReadAllBytes(f))
+        Dim previa = Ajustes()("ImpresoraComanda")
         Ajustes()("ImpresoraComanda") = "COMANDAS"
+        Try
+            ElegirImpresora()
+        Finally
+            Ajustes()("ImpresoraComanda") = previa
+            For Each f In configs()
+                If antes.ContainsKey(f) Then IO.File.WriteAllBytes(f, antes(f)) Else IO.File.Delete(f)
+            Next
+        End Try
+    End Sub
+
+    Private Shared Sub ElegirImpresora()
         Using frm = Pantalla()
             Dim configurar = Sub() Llamar(frm, "btnConfigurarImpresoraComanda_Click", Nothing, EventArgs.Empty)
             Dim boton = Function(f As Form, texto As String) As Boolean
