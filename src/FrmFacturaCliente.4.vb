@@ -226,7 +226,7 @@ Partial Public Class FrmFacturaCliente
             Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
             Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                     .Promocion_linea = pl, .promocion_linea_id = pl.id,
-                                                                    .descripcion = pl.descripcion, .precio = -importe})
+                                                                    .descripcion = pl.descripcion, .bonificacion = importe})
             Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
             ActualizarLineas()
         End If

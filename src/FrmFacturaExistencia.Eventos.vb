@@ -497,10 +497,10 @@ Partial Public Class FrmFacturaExistencia
 
     Private Sub btnModificarDescuento_Click(sender As Object, e As EventArgs) Handles btnModificarDescuento.Click
         If Cls.FacturaLinea Is Nothing OrElse Not Cls.FacturaLinea.vEsLineaPromocion Then Exit Sub
-        Dim frm As New FrmIngresar("Indique el importe del descuento:", "Descuento", -Cls.FacturaLinea.precio, "D"c, 0, True, False)
+        Dim frm As New FrmIngresar("Indique el importe del descuento:", "Descuento", Cls.FacturaLinea.bonificacion, "D"c, 0, True, False)
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog = DialogResult.OK Then
-            Cls.FacturaLinea.precio = -Math.Abs(CDec(frm.Tag))
+            Cls.FacturaLinea.bonificacion = Math.Abs(CDec(frm.Tag))
             Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
             ActualizarLineas()
         End If
@@ -579,7 +579,7 @@ Partial Public Class FrmFacturaExistencia
         Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
         Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id,
-                                                                .descripcion = pl.descripcion, .precio = -importe})
+                                                                .descripcion = pl.descripcion, .bonificacion = importe})
         Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
         ActualizarLineas()
     End Sub

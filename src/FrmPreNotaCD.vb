@@ -138,7 +138,7 @@ Public Class FrmPreNotaCD
 							.comunicacion_linea_id = Me.ClsCom.comunicacion_linea.id
 						End If
 
-						Me.cls.PersistirPrefactura("", False)
+						Me.cls.PersistirPrefactura("", Me.cls.Prefactura.tipo_factura = "NOTA DE CREDITO")
 
 						Me.cls.gettrn.Commit()
 						OK = True

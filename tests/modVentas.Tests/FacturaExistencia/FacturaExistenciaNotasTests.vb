@@ -37,7 +37,7 @@ Public Class FacturaExistenciaNotasTests
                 .sucursal_id = 1
             End With
             nota.IniciarTrn()
-            nota.PersistirPrefactura("", False)
+            nota.PersistirPrefactura("", True)
             nota.gettrn.Commit()
         End Using
         Dim cli As New cliente
@@ -51,6 +51,8 @@ Public Class FacturaExistenciaNotasTests
         Assert.True(nc.Count = 1, String.Join(" | ", avisos))
         Assert.Equal(-242D, nc(0).v_TotalFactura)
         Assert.Equal(fac.lst_FacturaLinea.First.id, nc(0).lst_FacturaLinea.Single.CredDeb.factura_linea_id)
+        ' Las dos unidades vuelven a la existencia.
+        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
         Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", nc(0).proceso_id)
         Assert.NotEmpty(asiento)
         Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
@@ -129,7 +131,14 @@ Public Class FacturaExistenciaNotasTests
             ' Una segunda promoción general no se admite.
             EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnPromocion_Click"), desc)
             Assert.Single(cls.Factura.lst_FacturaLinea, Function(l) l.vEsLineaPromocion)
+
+            CobrarYGuardar(frm, cls)
         End Using
+        Dim guardada As New factura
+        guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", guardada.proceso_id)
+        Assert.NotEmpty(asiento)
+        Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
     End Sub
 
     <Fact>
