@@ -282,7 +282,7 @@ Partial Public Class ClsFacturaVta
                                 factLinea.cantidad = unFact.cantidad
                                 factLinea.moneda_id = unFact.moneda_id
                                 factLinea.promocion_linea_id = unFact.promocion_linea_id
-                                factLinea.deposito_id = unFact.deposito_id
+                                If .tipo_factura = "NOTA DE CREDITO" Then factLinea.deposito_id = unFact.deposito_id
 
                                 ' The note line carries the net unit price, which is the original
                                 ' price minus its unit discount plus its unit interest.

@@ -24,21 +24,12 @@ Public Class FacturaExistenciaNotasTests
     Public Sub LaPreNotaDeCreditoSeFacturaDesdeLaPantallaDeVenta()
         Dim prod As producto = Nothing
         Dim fac = FacturaGuardada(prod)
-        ' La prenota de toda la factura, como la guarda FrmPreNotaCD.
+        ' La prenota de toda la factura, guardada por FrmPreNotaCD.
         Using frm As New FrmPreNotaCD("CREDITO", fac)
             frm.Show()
             Dim nota = CType(GetType(FrmNotaCD).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
-            With nota.Prefactura
-                .fecha = ClsMain.FechaHoy
-                .nro_prefactura = frm.Controls.Find("cbxPtoVta", True).First.Text & "-" & frm.Controls.Find("txtNroFact", True).First.Text
-                .tipo_factura = nota.Factura.tipo_factura
-                .entidad_id = nota.Factura.entidad_id
-                .usuario_id = 1
-                .sucursal_id = 1
-            End With
-            nota.IniciarTrn()
-            nota.PersistirPrefactura("", True)
-            nota.gettrn.Commit()
+            Dim avisosNota = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "tsbGuardar_Click"))
+            Assert.True(nota.Prefactura.id > 0, String.Join(" | ", avisosNota))
         End Using
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
