@@ -24,21 +24,12 @@ Public Class FacturaExistenciaNotasTests
     Public Sub LaPreNotaDeCreditoSeFacturaDesdeLaPantallaDeVenta()
         Dim prod As producto = Nothing
         Dim fac = FacturaGuardada(prod)
-        ' La prenota de toda la factura, como la guarda FrmPreNotaCD.
+        ' La prenota de toda la factura, guardada por FrmPreNotaCD.
         Using frm As New FrmPreNotaCD("CREDITO", fac)
             frm.Show()
             Dim nota = CType(GetType(FrmNotaCD).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
-            With nota.Prefactura
-                .fecha = ClsMain.FechaHoy
-                .nro_prefactura = frm.Controls.Find("cbxPtoVta", True).First.Text & "-" & frm.Controls.Find("txtNroFact", True).First.Text
-                .tipo_factura = nota.Factura.tipo_factura
-                .entidad_id = nota.Factura.entidad_id
-                .usuario_id = 1
-                .sucursal_id = 1
-            End With
-            nota.IniciarTrn()
-            nota.PersistirPrefactura("", False)
-            nota.gettrn.Commit()
+            Dim avisosNota = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "tsbGuardar_Click"))
+            Assert.True(nota.Prefactura.id > 0, String.Join(" | ", avisosNota))
         End Using
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
@@ -51,6 +42,8 @@ Public Class FacturaExistenciaNotasTests
         Assert.True(nc.Count = 1, String.Join(" | ", avisos))
         Assert.Equal(-242D, nc(0).v_TotalFactura)
         Assert.Equal(fac.lst_FacturaLinea.First.id, nc(0).lst_FacturaLinea.Single.CredDeb.factura_linea_id)
+        ' Las dos unidades vuelven a la existencia.
+        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
         Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", nc(0).proceso_id)
         Assert.NotEmpty(asiento)
         Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
@@ -129,7 +122,14 @@ Public Class FacturaExistenciaNotasTests
             ' Una segunda promoción general no se admite.
             EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnPromocion_Click"), desc)
             Assert.Single(cls.Factura.lst_FacturaLinea, Function(l) l.vEsLineaPromocion)
+
+            CobrarYGuardar(frm, cls)
         End Using
+        Dim guardada As New factura
+        guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", guardada.proceso_id)
+        Assert.NotEmpty(asiento)
+        Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
     End Sub
 
     <Fact>
