@@ -21,7 +21,7 @@ Public Class FrmPreNotaCDTests
                 .sucursal_id = 1
             End With
             cls.IniciarTrn()
-            cls.PersistirPrefactura("", False)
+            cls.PersistirPrefactura("", True)
             cls.gettrn.Commit()
 
             Dim pre As New prefactura
