@@ -21,3 +21,6 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (19000, 'SEÑAS APLICADAS', 0, 1, 0, 0);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('CUENTA SERVICIO PARCIAL', '19000', 'Cuenta a la que pasa el importe de una seña aplicada en una venta.', 0, 0, 'VENTA');
+-- La categoría de la plantilla de mail de las facturas a clientes, que la pantalla de venta busca para ofrecer el envío.
+INSERT INTO salutacion_categoria (id, nombre, adicionales) VALUES (27000, 'FACTURAS A CLIENTES', 'tipo=FACTURA CLIENTE');
+UPDATE salutacion SET adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'salutacion_categoria_id=27000') WHERE tipo = 'FACTURA CLIENTE';

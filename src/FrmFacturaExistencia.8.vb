@@ -455,6 +455,7 @@ Partial Public Class FrmFacturaExistencia
             End If
 
             'Fin de billetes
+            Cls.MostrarGiftCardsEmitidas()
             frmMje = New FrmConfirmar(My.Resources.Resources.EXITO_GUARDAR, Cls.Factura.nro_factura, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1, False)
             frmMje.TopMost = True
             ClsEstilo.AplicarEstilo(frmMje, ClsVariablesSesion.Instancia)

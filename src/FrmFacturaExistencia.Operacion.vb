@@ -61,6 +61,17 @@ Partial Public Class FrmFacturaExistencia
             .Enabled = False
         End With
 
+        refrescarListaPrecio = False
+        Dim lstListas = TablaDB.ClsEntidadAbstract.FillListWhere(Of lista_precio)(Nothing, "1 = 1 ORDER BY nombre")
+        listaPrecioDefectoId = cfg_Configuracion.Param_LISTA_PRECIO_DEFECTO.id
+        cbxListaPrecios.DisplayMember = "nombre"
+        cbxListaPrecios.ValueMember = "id"
+        cbxListaPrecios.DataSource = lstListas
+        cbxListaPrecios.SelectedIndex = lstListas.FindIndex(Function(x) x.id = listaPrecioDefectoId)
+        cbxListaPrecios.Enabled = False
+        listaPrecioIdAnterior = listaPrecioDefectoId
+        refrescarListaPrecio = True
+
         dgvLineas.AutoGenerateColumns = False
         dgvPago.AutoGenerateColumns = False
         bgsPagos.DataSource = Cls.Factura.lst_Pago

@@ -1,0 +1,147 @@
+Imports System.Reflection
+Imports modEntities
+Imports Xunit
+
+''' <summary>La pantalla de venta frente al servicio de factura electrónica, y lo que ofrece al cobrar, autorizar y guardar.</summary>
+Public Class FacturaExistenciaGuardarTests
+    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+    Private Shared ReadOnly _azar As New Random
+
+    Private Shared Function Campo(obj As Object, nombre As String) As Object
+        Dim p = obj.GetType.GetProperty(nombre, Flags)
+        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
+    End Function
+
+    Private Shared Sub Llamar(frm As Object, metodo As String)
+        frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Ejecuta la acción; cada diálogo que se abre se contesta con lo que devuelve responder (Nothing: ya contestado). Devuelve sus textos.</summary>
+    Private Shared Function Contestando(accion As Action, responder As Func(Of Form, DialogResult?)) As List(Of String)
+        Dim avisos As New List(Of String)
+        ClsVariablesSesion.Instancia.SetMDI(Nothing)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
+                                       Dim r = responder(f)
+                                       If r.HasValue Then f.DialogResult = r.Value
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+        Return avisos
+    End Function
+
+    ''' <summary>Atiende los mensajes hasta que se cumple la condición (la consulta a ARCA corre en segundo plano).</summary>
+    Private Shared Sub Esperar(condicion As Func(Of Boolean))
+        Dim limite = Date.Now.AddSeconds(20)
+        While Not condicion() AndAlso Date.Now < limite
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    ''' <summary>Un punto de venta electrónico propio de la sucursal, con su controlador de ARCA.</summary>
+    Private Shared Function PtoVtaElectronico(adicionales As String) As pto_vta
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(1000, 9999), .descripcion = "PV ELECTRONICO", .conciliado = True, .fiscal = True, .orden = 0,
+                                    .adicionales = "COMPROBANTE=FACTURA,TIPO_FACTURA=E" & adicionales}
+        pv.Insert(conn, Nothing)
+        Call New fiscal With {.marca = "ARCA", .pto_vta_id = pv.id, .nombre = "FACTURA ELECTRONICA"}.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lstPtoVtaSucursal = Nothing
+        Return pv
+    End Function
+
+    ''' <summary>La pantalla de factura oficial en el punto de venta dado, con el número que propone ARCA.</summary>
+    Private Shared Function Abrir(pv As pto_vta, Optional cli As cliente = Nothing) As FrmFacturaExistencia
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
+        cbx.SelectedItem = CType(cbx.DataSource, List(Of pto_vta)).Find(Function(x) x.id = pv.id)
+        Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.Conectado)
+        Return frm
+    End Function
+
+    Private Shared Function Linea(fac As factura, precio As Decimal) As factura_linea
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cuenta With {.descripcion = "VENTAS GUARDAR", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO GUARDAR", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        Dim p As New producto With {.cod_bar = "GU" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO GUARDAR", .precio_vta = precio, .rubro_id = r.id}
+        p.Insert(conn, Nothing)
+        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = fac, .moneda_id = 1, .Producto = p, .producto_id = p.id, .descripcion = p.descripcion,
+                                          .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = precio, .iva = 21}
+        fac.lst_FacturaLinea.Add(fl)
+        Return fl
+    End Function
+
+    Private Shared Sub PagarEnEfectivo(fac As factura)
+        fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
+                                        .forma_pago_id = 1, .importe = fac.v_TotalFactura})
+    End Sub
+
+    <Fact>
+    Public Sub ElPuntoDeVentaSeConsultaEnArcaYSeReintentaSinConexion()
+        BaseDatos.AbrirSesion()
+        Dim frm = Abrir(PtoVtaElectronico(""))
+        Dim txt As TextBox = Campo(frm, "txtNroFact")
+        Dim reintentar As Button = Campo(frm, "btnReintentarArca")
+        Assert.Equal(modFiscal.EstadoArca.Conectado, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
+        Assert.Equal("00000001", txt.Text)
+        Assert.False(reintentar.Visible)
+
+        modFiscal.AFIP_Fe_Param.Url = "http://127.0.0.1:1/wsfev1/service.asmx"
+        Try
+            ' Sin conexión avisa y ofrece pasar a otro punto de venta: el usuario se queda en éste.
+            Dim avisos = Contestando(Sub()
+                                         Llamar(frm, "btnReintentarArca_Click")
+                                         Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.SinConexion)
+                                     End Sub, Function(f) DialogResult.No)
+            Assert.Equal(modFiscal.EstadoArca.SinConexion, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
+            Assert.True(reintentar.Visible)
+            Assert.Equal("", txt.Text)
+            Assert.Contains(avisos, Function(a) a.Contains("No se pudo conectar con Arca"))
+        Finally
+            modFiscal.AFIP_Fe_Param.Url = Nothing
+        End Try
+        ' Con el servicio de vuelta, el reintento propone otra vez el número.
+        Llamar(frm, "btnReintentarArca_Click")
+        Esperar(Function() txt.Text = "00000001")
+        Assert.Equal("00000001", txt.Text)
+        Assert.False(reintentar.Visible)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LaFacturaOficialSeNumeraEnArcaSeImprimeYSeEnviaPorMail()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "OFICIAL", .ApeyNom = "CLIENTE FACTURA OFICIAL", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim dir = Guid.NewGuid.ToString("N").Substring(0, 10) & "@cliente.local"
+        Call New mail With {.entidad_id = cli.id, .mail = dir}.Insert(conn, Nothing)
+        Dim pv = PtoVtaElectronico(",TIPO_REPORTE=FE A4,envia_mail=1")
+        Dim frm = Abrir(pv, cli)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Linea(cls.Factura, 100D)
+        PagarEnEfectivo(cls.Factura)
+        Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
+        IO.Directory.CreateDirectory(carpeta)
+
+        Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"),
+                                 Function(f) If(f.Controls.OfType(Of TextBox).Any AndAlso Not TypeOf f Is modFunciones.FrmIngresar, DialogResult.OK, DialogResult.Yes))
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(pv.vNro & "-00000001", guardada.nro_factura)
+        Assert.False(String.IsNullOrEmpty(guardada.v_CAE))
+        ' El comprobante queda a la vista para imprimirlo, y el mail con el PDF para el cliente.
+        Assert.Contains(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports), Function(r) r.ReportViewer1.Report IsNot Nothing)
+        Dim mails = IO.Directory.GetFiles(carpeta).Select(Function(x) IO.File.ReadAllText(x)).Where(Function(x) x.Contains(dir)).ToList
+        Assert.Contains("application/pdf", Assert.Single(mails))
+        For Each r In Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).ToList : r.Dispose() : Next
+        frm.Dispose()
+    End Sub
+End Class
