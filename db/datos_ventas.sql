@@ -24,3 +24,8 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
 -- La categoría de la plantilla de mail de las facturas a clientes, que la pantalla de venta busca para ofrecer el envío.
 INSERT INTO salutacion_categoria (id, nombre, adicionales) VALUES (27000, 'FACTURAS A CLIENTES', 'tipo=FACTURA CLIENTE');
 UPDATE salutacion SET adicionales = CONCAT_WS(',', NULLIF(adicionales, ''), 'salutacion_categoria_id=27000') WHERE tipo = 'FACTURA CLIENTE';
+-- Los permisos con que la pantalla de venta desbloquea la lista de precios y el número del comprobante, concedidos al administrador.
+INSERT INTO permiso (id, nombre, descripcion) VALUES
+  (27000, 'MODIFICAR LISTA DE PRECIOS', 'Autoriza a cambiar la lista de precios de la venta.'),
+  (27001, 'MODIFICAR NRO FACTURA', 'Autoriza a cambiar el número del comprobante de la venta.');
+INSERT INTO usuario_autorizado (id, usuario_id, permiso_id) VALUES (27000, 1, 27000), (27001, 1, 27001);

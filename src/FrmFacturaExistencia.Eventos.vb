@@ -26,6 +26,7 @@ Partial Public Class FrmFacturaExistencia
             If Not precargarConsumidorFinal AndAlso Not soloPagos Then tmrAbrir.Start()
         End If
         ActualizarLineas()
+        PrincipalPanel.Enabled = True
     End Sub
 
     Private Sub FrmFacturaExistencia_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed

@@ -144,4 +144,136 @@ Public Class FacturaExistenciaGuardarTests
         For Each r In Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).ToList : r.Dispose() : Next
         frm.Dispose()
     End Sub
+    ''' <summary>La pantalla de una venta de prueba (no conciliada) con una línea del precio dado.</summary>
+    Private Shared Function VentaDePrueba(precio As Decimal, ByRef cls As ClsFacturaVta) As FrmFacturaExistencia
+        Dim cli As New cliente With {.nombre = "PRUEBA", .ApeyNom = "CLIENTE VENTA DE PRUEBA", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm As New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        cls = Campo(frm, "Cls")
+        Linea(cls.Factura, precio).iva = 0
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        Return frm
+    End Function
+
+    Private Shared Sub CambiarParametro(nombre As String, valor As String)
+        parametro.GetValor(nombre, valor, "")
+        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @valor WHERE nombre = @nombre AND sucursal_id = 0", ClsVariablesSesion.Instancia.getConn)
+            cmd.Parameters.AddWithValue("@valor", valor)
+            cmd.Parameters.AddWithValue("@nombre", nombre)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaVentaDeGiftCardsMuestraLasTarjetasEmitidas()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cuenta With {.descripcion = "GIFT CARDS A CANJEAR", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim serv As New servicio With {.codigo = "GC" & c.id, .descripcion = "GIFT CARD", .tipo = "GIFT CARD", .aplicable = "CLIENTE", .cuenta_id = c.id, .iva = 0}
+        serv.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        CambiarParametro("GIFT CARD ACTIVO", "1")
+        CambiarParametro("GIFT CARD SERVICIO EMISION", CStr(serv.id))
+        Try
+            Dim cls As ClsFacturaVta = Nothing
+            Dim frm = VentaDePrueba(100D, cls)
+            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Servicio = serv, .servicio_id = serv.id,
+                                              .descripcion = serv.descripcion, .cantidad = 2, .precio = 500D}
+            cls.Factura.lst_FacturaLinea.Add(fl)
+            PagarEnEfectivo(cls.Factura)
+            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
+            Assert.True(avisos.Contains("Gift Cards (2)"), String.Join(" | ", avisos))
+            Assert.Equal(2, gift_card.FillListByFacturaLinea(fl.id, conn).Count)
+            frm.Dispose()
+        Finally
+            CambiarParametro("GIFT CARD ACTIVO", "0")
+            CambiarParametro("GIFT CARD SERVICIO EMISION", "0")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ElPagoConTarjetaYSuVueltoSaldanLaVenta()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim tar As New tarjeta With {.nombre = "VISA PRUEBA"}
+        tar.Insert(conn, Nothing)
+        Dim plan As New tarjeta_cobro With {.tarjeta_id = tar.id, .plan = "1 CUOTA", .cuota = 1, .activo = True}
+        plan.Insert(conn, Nothing)
+        Dim cls As ClsFacturaVta = Nothing
+        Dim frm = VentaDePrueba(100D, cls)
+        Dim total = cls.Factura.v_TotalFactura
+        Dim mensajes As New List(Of String)
+        ' El pago con tarjeta por más del total; primero sin importe, que el formulario rechaza.
+        Contestando(Sub() Llamar(frm, "btnAgregarPago_Click"),
+                    Function(f)
+                        If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
+                        Dim cbxFP As ComboBox = Campo(f, "cbxFormaPago"), cbxPlan As ComboBox = Campo(f, "cbxPlanTarjeta"), txt As TextBox = Campo(f, "txtImporte")
+                        cbxFP.SelectedItem = CType(cbxFP.DataSource, List(Of forma_pago)).Find(Function(x) x.id = 3)
+                        cbxPlan.SelectedItem = CType(cbxPlan.DataSource, List(Of tarjeta_cobro)).Find(Function(x) x.id = plan.id)
+                        txt.Text = If(mensajes.Count = 0, "", (total + 50D).ToString("0.00"))
+                        Llamar(f, "btnAceptar_Click")
+                        mensajes.Add(CType(Campo(f, "lblMensaje"), Label).Text)
+                        Return Nothing
+                    End Function)
+        Assert.Equal({"Ingrese un importe mayor a cero.", ""}, mensajes)
+        Assert.Equal(plan.id, Assert.Single(cls.Factura.lst_Pago).PagoTarjeta.tarjeta_cobro_id)
+        Assert.Equal(-50D, CDec(frm.GetType.GetMethod("CalcularDiferencia", Flags).Invoke(frm, Nothing)))
+
+        ' El vuelto en efectivo devuelve el excedente.
+        Dim avisos = Contestando(Sub() Llamar(frm, "btnVuelto_Click"),
+                                 Function(f)
+                                     If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
+                                     Llamar(f, "btnAceptar_Click")
+                                     Return Nothing
+                                 End Function)
+        Assert.Equal(0D, CDec(frm.GetType.GetMethod("CalcularDiferencia", Flags).Invoke(frm, Nothing)))
+        avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(2, guardada.lst_Pago.Count)
+        Assert.Equal(total, guardada.vTotalPagos)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub VendedorYListaDePreciosSeCambianConAutorizacion()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim lp As New lista_precio With {.nombre = "LISTA MAYORISTA " & _azar.Next(1000, 9999)}
+        lp.setAdicional("porcentaje", "-10")
+        lp.Insert(conn, Nothing)
+        Dim cls As ClsFacturaVta = Nothing
+        Dim frm = VentaDePrueba(100D, cls)
+        Dim cbxVendedor As ComboBox = Campo(frm, "cbxVendedor"), cbxLP As ComboBox = Campo(frm, "cbxListaPrecios")
+        Dim dtp As Control = Campo(frm, "dtpFecha"), txtNro As Control = Campo(frm, "txtNroFact")
+
+        Assert.False(cbxVendedor.Enabled)
+        Llamar(frm, "pbxAutorizarVendedor_Click")
+        Assert.True(cbxVendedor.Enabled)
+        cbxVendedor.SelectedValue = 2
+        Assert.False(cbxLP.Enabled)
+        Llamar(frm, "btnAutorizarLP_Click")
+        Assert.True(cbxLP.Enabled)
+        cbxLP.SelectedValue = lp.id
+        Assert.Equal(90D, cls.Factura.lst_FacturaLinea.Single.precio)
+        ' La fecha y el número se desbloquean y vuelven a bloquear.
+        Dim fechaAntes = dtp.Enabled, nroAntes = txtNro.Enabled
+        Llamar(frm, "pbxAutorizarModFecha_Click")
+        Llamar(frm, "pbxAutorizarNroFactura_Click")
+        Assert.Equal({Not fechaAntes, Not nroAntes}, {dtp.Enabled, txtNro.Enabled})
+        Llamar(frm, "pbxAutorizarModFecha_Click")
+        Llamar(frm, "pbxAutorizarNroFactura_Click")
+        Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
+
+        PagarEnEfectivo(cls.Factura)
+        Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(2, guardada.usuario_id)
+        Assert.Equal(90D, guardada.lst_FacturaLinea.Single.precio)
+        frm.Dispose()
+    End Sub
 End Class
