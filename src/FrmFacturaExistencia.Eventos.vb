@@ -801,6 +801,8 @@ Partial Public Class FrmFacturaExistencia
         If frmF.ShowDialog = DialogResult.OK Then
             Dim vPago As pago = frmF.Tag
             vPago.Factura = Cls.Factura
+            ' El vuelto se guarda negativo, así baja el total pagado.
+            vPago.importe = -Math.Abs(vPago.importe)
             Cls.Factura.lst_Pago.Add(vPago)
             bgsPagos.ResetBindings(False)
             CalcularTotales()

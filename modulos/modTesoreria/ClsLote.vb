@@ -5,7 +5,7 @@ Imports MySql.Data.MySqlClient
 Public Class ClsLote
     Inherits ClsMain
 
-    Public Property Lote As lote
+    Public Property Lote As New lote
 
     ''' <summary>Guarda el lote: si ya existe uno con el mismo número y posnet toma su id; si no, lo inserta.</summary>
     Public Sub PersistirLote(conn As MySqlConnection, trn As MySqlTransaction)
