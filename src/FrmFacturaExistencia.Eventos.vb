@@ -380,7 +380,7 @@ Partial Public Class FrmFacturaExistencia
             Dim frm As New FrmIngresar("Indique el " & titulo.ToLower & ":", titulo, lstServ, "id", "descripcion")
             ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
             If frm.ShowDialog <> DialogResult.OK Then Exit Sub
-            serv = lstServ.Find(Function(s) s.id = CInt(frm.Tag))
+            serv = frm.Tag
         End If
         Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
         ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
