@@ -108,9 +108,11 @@ Public Class FacturaExistenciaGuardarTests
             modFiscal.AFIP_Fe_Param.Url = Nothing
         End Try
         ' Con el servicio de vuelta, el reintento propone otra vez el número.
-        Llamar(frm, "btnReintentarArca_Click")
-        Esperar(Function() txt.Text = "00000001")
-        Assert.Equal("00000001", txt.Text)
+        Dim otros = Contestando(Sub()
+                                    Llamar(frm, "btnReintentarArca_Click")
+                                    Esperar(Function() txt.Text = "00000001")
+                                End Sub, Function(f) DialogResult.No)
+        Assert.True("00000001" = txt.Text, String.Join(" | ", otros))
         Assert.False(reintentar.Visible)
         frm.Dispose()
     End Sub
