@@ -130,6 +130,8 @@ Partial Public Class FrmFacturaExistencia
             cbxSucursalCliente.ValueMember = "id"
             cbxSucursalCliente.DataSource = cli.lst_Cliente_sucursal
         End If
+        ' La cuenta del cliente en la tienda de puntos, a la que se suman los puntos al guardar.
+        If cfg_Configuracion.Param_USA_TIENDA_DE_PUNTOS Then apiTiendaDePuntos.BuscarCliente(cli.v_FirstMail, "")
         btnModificarCliente_Validating(btnModificarCliente, New CancelEventArgs)
         CargarPtoVta()
     End Sub

@@ -46,7 +46,7 @@ Public Class FacturaExistenciaGuardarTests
     ''' <summary>Un punto de venta electrónico propio de la sucursal, con su controlador de ARCA.</summary>
     Private Shared Function PtoVtaElectronico(adicionales As String) As pto_vta
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(1000, 9999), .descripcion = "PV ELECTRONICO", .conciliado = True, .fiscal = True, .orden = 0,
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(1000, 9999), .descripcion = "PV ELECTRONICO", .conciliado = True, .fiscal = True, .orden = 99,
                                     .adicionales = "COMPROBANTE=FACTURA,TIPO_FACTURA=E" & adicionales}
         pv.Insert(conn, Nothing)
         Call New fiscal With {.marca = "ARCA", .pto_vta_id = pv.id, .nombre = "FACTURA ELECTRONICA"}.Insert(conn, Nothing)
@@ -277,5 +277,39 @@ Public Class FacturaExistenciaGuardarTests
         Assert.Equal(2, guardada.usuario_id)
         Assert.Equal(90D, guardada.lst_FacturaLinea.Single.precio)
         frm.Dispose()
+    End Sub
+    <Fact>
+    Public Sub LaVentaSumaPuntosAlClienteDeLaTiendaDePuntos()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "PUNTOS", .ApeyNom = "CLIENTE CON PUNTOS", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim email = $"puntos{Guid.NewGuid:N}@cliente.local"
+        Call New mail With {.entidad_id = cli.id, .mail = email}.Insert(conn, Nothing)
+        Using wc As New Net.WebClient With {.Encoding = Text.Encoding.UTF8}
+            wc.Headers(Net.HttpRequestHeader.ContentType) = "application/json"
+            wc.UploadString(parametro.GetValor("URL TIENDA DE PUNTOS", "", "") & "/clientes", Newtonsoft.Json.JsonConvert.SerializeObject(New With {.Email = email, .Puntos = 0}))
+        End Using
+        CambiarParametro("USA TIENDA DE PUNTOS", "1")
+        Try
+            Dim cls As ClsFacturaVta = Nothing
+            Dim frm = VentaDePrueba(100D, cls)
+            ' El cliente elegido en la pantalla.
+            Contestando(Sub() Llamar(frm, "btnBuscarCliente_Click"),
+                        Function(f)
+                            f.Tag = cli
+                            Return DialogResult.OK
+                        End Function)
+            PagarEnEfectivo(cls.Factura)
+            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
+            Assert.Equal(cli.id, cls.Factura.entidad_id)
+            Dim api As New modWebServices.api_tienda_de_puntos
+            Assert.True(api.BuscarCliente(email, ""))
+            Assert.Equal(100D, api.ClientResponse.Puntos)
+            frm.Dispose()
+        Finally
+            CambiarParametro("USA TIENDA DE PUNTOS", "0")
+        End Try
     End Sub
 End Class
