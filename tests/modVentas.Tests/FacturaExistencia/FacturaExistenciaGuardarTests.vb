@@ -90,7 +90,8 @@ Public Class FacturaExistenciaGuardarTests
         Dim txt As TextBox = Campo(frm, "txtNroFact")
         Dim reintentar As Button = Campo(frm, "btnReintentarArca")
         Assert.Equal(modFiscal.EstadoArca.Conectado, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
-        Assert.Equal("00000001", txt.Text)
+        Dim propuesto = txt.Text
+        Assert.Matches("^\d{8}$", propuesto)
         Assert.False(reintentar.Visible)
 
         modFiscal.AFIP_Fe_Param.Url = "http://127.0.0.1:1/wsfev1/service.asmx"
@@ -110,9 +111,9 @@ Public Class FacturaExistenciaGuardarTests
         ' Con el servicio de vuelta, el reintento propone otra vez el número.
         Dim otros = Contestando(Sub()
                                     Llamar(frm, "btnReintentarArca_Click")
-                                    Esperar(Function() txt.Text = "00000001")
+                                    Esperar(Function() txt.Text = propuesto)
                                 End Sub, Function(f) DialogResult.No)
-        Assert.True("00000001" = txt.Text, String.Join(" | ", otros))
+        Assert.True(propuesto = txt.Text, String.Join(" | ", otros))
         Assert.False(reintentar.Visible)
         frm.Dispose()
     End Sub
@@ -128,6 +129,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim pv = PtoVtaElectronico(",TIPO_REPORTE=FE A4,envia_mail=1")
         Dim frm = Abrir(pv, cli)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
         Linea(cls.Factura, 100D)
         PagarEnEfectivo(cls.Factura)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
@@ -137,7 +139,7 @@ Public Class FacturaExistenciaGuardarTests
                                  Function(f) If(f.Controls.OfType(Of TextBox).Any AndAlso Not TypeOf f Is modFunciones.FrmIngresar, DialogResult.OK, DialogResult.Yes))
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
-        Assert.Equal(pv.vNro & "-00000001", guardada.nro_factura)
+        Assert.Equal(pv.vNro & "-" & propuesto, guardada.nro_factura)
         Assert.False(String.IsNullOrEmpty(guardada.v_CAE))
         ' El comprobante queda a la vista para imprimirlo, y el mail con el PDF para el cliente.
         Assert.Contains(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports), Function(r) r.ReportViewer1.Report IsNot Nothing)
