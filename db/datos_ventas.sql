@@ -29,7 +29,3 @@ INSERT INTO permiso (id, nombre, descripcion) VALUES
   (27000, 'MODIFICAR LISTA DE PRECIOS', 'Autoriza a cambiar la lista de precios de la venta.'),
   (27001, 'MODIFICAR NRO FACTURA', 'Autoriza a cambiar el número del comprobante de la venta.');
 INSERT INTO usuario_autorizado (id, usuario_id, permiso_id) VALUES (27000, 1, 27000), (27001, 1, 27001);
--- La lista de precios general, que la pantalla de venta propone por defecto.
-INSERT INTO lista_precio (id, nombre) VALUES (27000, 'LISTA GENERAL');
-INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
-  ('LISTA PRECIO DEFECTO', '27000', 'ID de la lista de precios por defecto.', 0, 0, 'VENTA');

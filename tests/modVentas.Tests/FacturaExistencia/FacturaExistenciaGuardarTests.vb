@@ -246,40 +246,50 @@ Public Class FacturaExistenciaGuardarTests
     Public Sub VendedorYListaDePreciosSeCambianConAutorizacion()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim lp As New lista_precio With {.nombre = "LISTA MAYORISTA " & _azar.Next(1000, 9999)}
+        ' La lista general (la de por defecto en una base nueva) y otra con 10 % menos.
+        Dim general As New lista_precio With {.nombre = "LISTA GENERAL"}
+        general.Insert(conn, Nothing)
+        Dim lp As New lista_precio With {.nombre = "LISTA MAYORISTA"}
         lp.setAdicional("porcentaje", "-10")
         lp.Insert(conn, Nothing)
-        Dim cls As ClsFacturaVta = Nothing
-        Dim frm = VentaDePrueba(100D, cls)
-        Dim cbxVendedor As ComboBox = Campo(frm, "cbxVendedor"), cbxLP As ComboBox = Campo(frm, "cbxListaPrecios")
-        Dim dtp As Control = Campo(frm, "dtpFecha"), txtNro As Control = Campo(frm, "txtNroFact")
+        Try
+            Dim cls As ClsFacturaVta = Nothing
+            Dim frm = VentaDePrueba(100D, cls)
+            Dim cbxVendedor As ComboBox = Campo(frm, "cbxVendedor"), cbxLP As ComboBox = Campo(frm, "cbxListaPrecios")
+            Dim dtp As Control = Campo(frm, "dtpFecha"), txtNro As Control = Campo(frm, "txtNroFact")
 
-        Assert.False(cbxVendedor.Enabled)
-        Llamar(frm, "pbxAutorizarVendedor_Click")
-        Assert.True(cbxVendedor.Enabled)
-        cbxVendedor.SelectedValue = 2
-        Assert.False(cbxLP.Enabled)
-        Llamar(frm, "btnAutorizarLP_Click")
-        Assert.True(cbxLP.Enabled)
-        cbxLP.SelectedValue = lp.id
-        Assert.Equal(90D, cls.Factura.lst_FacturaLinea.Single.precio)
-        ' La fecha y el número se desbloquean y vuelven a bloquear.
-        Dim fechaAntes = dtp.Enabled, nroAntes = txtNro.Enabled
-        Llamar(frm, "pbxAutorizarModFecha_Click")
-        Llamar(frm, "pbxAutorizarNroFactura_Click")
-        Assert.Equal({Not fechaAntes, Not nroAntes}, {dtp.Enabled, txtNro.Enabled})
-        Llamar(frm, "pbxAutorizarModFecha_Click")
-        Llamar(frm, "pbxAutorizarNroFactura_Click")
-        Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
+            Assert.False(cbxVendedor.Enabled)
+            Llamar(frm, "pbxAutorizarVendedor_Click")
+            Assert.True(cbxVendedor.Enabled)
+            cbxVendedor.SelectedValue = 2
+            Assert.False(cbxLP.Enabled)
+            Llamar(frm, "btnAutorizarLP_Click")
+            Assert.True(cbxLP.Enabled)
+            cbxLP.SelectedValue = lp.id
+            Assert.Equal(90D, cls.Factura.lst_FacturaLinea.Single.precio)
+            ' La fecha y el número se desbloquean y vuelven a bloquear.
+            Dim fechaAntes = dtp.Enabled, nroAntes = txtNro.Enabled
+            Llamar(frm, "pbxAutorizarModFecha_Click")
+            Llamar(frm, "pbxAutorizarNroFactura_Click")
+            Assert.Equal({Not fechaAntes, Not nroAntes}, {dtp.Enabled, txtNro.Enabled})
+            Llamar(frm, "pbxAutorizarModFecha_Click")
+            Llamar(frm, "pbxAutorizarNroFactura_Click")
+            Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
 
-        PagarEnEfectivo(cls.Factura)
-        Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
-        Dim guardada As New factura
-        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
-        Assert.Equal(2, guardada.usuario_id)
-        Assert.Equal(90D, guardada.lst_FacturaLinea.Single.precio)
-        frm.Dispose()
+            PagarEnEfectivo(cls.Factura)
+            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim guardada As New factura
+            Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+            Assert.Equal(2, guardada.usuario_id)
+            Assert.Equal(90D, guardada.lst_FacturaLinea.Single.precio)
+            frm.Dispose()
+        Finally
+            ' Sin listas, las demás ventas no piden elegir una.
+            general.Delete(conn, Nothing)
+            lp.Delete(conn, Nothing)
+        End Try
     End Sub
+
     <Fact>
     Public Sub LaVentaSumaPuntosAlClienteDeLaTiendaDePuntos()
         BaseDatos.AbrirSesion()
