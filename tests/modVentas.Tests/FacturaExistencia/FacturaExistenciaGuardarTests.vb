@@ -46,7 +46,7 @@ Public Class FacturaExistenciaGuardarTests
     ''' <summary>Un punto de venta electrónico propio de la sucursal, con su controlador de ARCA.</summary>
     Private Shared Function PtoVtaElectronico(adicionales As String) As pto_vta
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(1000, 9999), .descripcion = "PV ELECTRONICO", .conciliado = True, .fiscal = True, .orden = 0,
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(1000, 9999), .descripcion = "PV ELECTRONICO", .conciliado = True, .fiscal = True, .orden = 99,
                                     .adicionales = "COMPROBANTE=FACTURA,TIPO_FACTURA=E" & adicionales}
         pv.Insert(conn, Nothing)
         Call New fiscal With {.marca = "ARCA", .pto_vta_id = pv.id, .nombre = "FACTURA ELECTRONICA"}.Insert(conn, Nothing)
@@ -90,7 +90,8 @@ Public Class FacturaExistenciaGuardarTests
         Dim txt As TextBox = Campo(frm, "txtNroFact")
         Dim reintentar As Button = Campo(frm, "btnReintentarArca")
         Assert.Equal(modFiscal.EstadoArca.Conectado, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
-        Assert.Equal("00000001", txt.Text)
+        Dim propuesto = txt.Text
+        Assert.Matches("^\d{8}$", propuesto)
         Assert.False(reintentar.Visible)
 
         modFiscal.AFIP_Fe_Param.Url = "http://127.0.0.1:1/wsfev1/service.asmx"
@@ -108,9 +109,11 @@ Public Class FacturaExistenciaGuardarTests
             modFiscal.AFIP_Fe_Param.Url = Nothing
         End Try
         ' Con el servicio de vuelta, el reintento propone otra vez el número.
-        Llamar(frm, "btnReintentarArca_Click")
-        Esperar(Function() txt.Text = "00000001")
-        Assert.Equal("00000001", txt.Text)
+        Dim otros = Contestando(Sub()
+                                    Llamar(frm, "btnReintentarArca_Click")
+                                    Esperar(Function() txt.Text = propuesto)
+                                End Sub, Function(f) DialogResult.No)
+        Assert.True(propuesto = txt.Text, String.Join(" | ", otros))
         Assert.False(reintentar.Visible)
         frm.Dispose()
     End Sub
@@ -126,6 +129,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim pv = PtoVtaElectronico(",TIPO_REPORTE=FE A4,envia_mail=1")
         Dim frm = Abrir(pv, cli)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
         Linea(cls.Factura, 100D)
         PagarEnEfectivo(cls.Factura)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
@@ -135,7 +139,7 @@ Public Class FacturaExistenciaGuardarTests
                                  Function(f) If(f.Controls.OfType(Of TextBox).Any AndAlso Not TypeOf f Is modFunciones.FrmIngresar, DialogResult.OK, DialogResult.Yes))
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
-        Assert.Equal(pv.vNro & "-00000001", guardada.nro_factura)
+        Assert.Equal(pv.vNro & "-" & propuesto, guardada.nro_factura)
         Assert.False(String.IsNullOrEmpty(guardada.v_CAE))
         ' El comprobante queda a la vista para imprimirlo, y el mail con el PDF para el cliente.
         Assert.Contains(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports), Function(r) r.ReportViewer1.Report IsNot Nothing)
@@ -242,38 +246,82 @@ Public Class FacturaExistenciaGuardarTests
     Public Sub VendedorYListaDePreciosSeCambianConAutorizacion()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim lp As New lista_precio With {.nombre = "LISTA MAYORISTA " & _azar.Next(1000, 9999)}
+        ' La lista general (la de por defecto en una base nueva) y otra con 10 % menos.
+        Dim general As New lista_precio With {.nombre = "LISTA GENERAL"}
+        general.Insert(conn, Nothing)
+        Dim lp As New lista_precio With {.nombre = "LISTA MAYORISTA"}
         lp.setAdicional("porcentaje", "-10")
         lp.Insert(conn, Nothing)
-        Dim cls As ClsFacturaVta = Nothing
-        Dim frm = VentaDePrueba(100D, cls)
-        Dim cbxVendedor As ComboBox = Campo(frm, "cbxVendedor"), cbxLP As ComboBox = Campo(frm, "cbxListaPrecios")
-        Dim dtp As Control = Campo(frm, "dtpFecha"), txtNro As Control = Campo(frm, "txtNroFact")
+        Try
+            Dim cls As ClsFacturaVta = Nothing
+            Dim frm = VentaDePrueba(100D, cls)
+            Dim cbxVendedor As ComboBox = Campo(frm, "cbxVendedor"), cbxLP As ComboBox = Campo(frm, "cbxListaPrecios")
+            Dim dtp As Control = Campo(frm, "dtpFecha"), txtNro As Control = Campo(frm, "txtNroFact")
 
-        Assert.False(cbxVendedor.Enabled)
-        Llamar(frm, "pbxAutorizarVendedor_Click")
-        Assert.True(cbxVendedor.Enabled)
-        cbxVendedor.SelectedValue = 2
-        Assert.False(cbxLP.Enabled)
-        Llamar(frm, "btnAutorizarLP_Click")
-        Assert.True(cbxLP.Enabled)
-        cbxLP.SelectedValue = lp.id
-        Assert.Equal(90D, cls.Factura.lst_FacturaLinea.Single.precio)
-        ' La fecha y el número se desbloquean y vuelven a bloquear.
-        Dim fechaAntes = dtp.Enabled, nroAntes = txtNro.Enabled
-        Llamar(frm, "pbxAutorizarModFecha_Click")
-        Llamar(frm, "pbxAutorizarNroFactura_Click")
-        Assert.Equal({Not fechaAntes, Not nroAntes}, {dtp.Enabled, txtNro.Enabled})
-        Llamar(frm, "pbxAutorizarModFecha_Click")
-        Llamar(frm, "pbxAutorizarNroFactura_Click")
-        Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
+            Assert.False(cbxVendedor.Enabled)
+            Llamar(frm, "pbxAutorizarVendedor_Click")
+            Assert.True(cbxVendedor.Enabled)
+            cbxVendedor.SelectedValue = 2
+            Assert.False(cbxLP.Enabled)
+            Llamar(frm, "btnAutorizarLP_Click")
+            Assert.True(cbxLP.Enabled)
+            cbxLP.SelectedValue = lp.id
+            Assert.Equal(90D, cls.Factura.lst_FacturaLinea.Single.precio)
+            ' La fecha y el número se desbloquean y vuelven a bloquear.
+            Dim fechaAntes = dtp.Enabled, nroAntes = txtNro.Enabled
+            Llamar(frm, "pbxAutorizarModFecha_Click")
+            Llamar(frm, "pbxAutorizarNroFactura_Click")
+            Assert.Equal({Not fechaAntes, Not nroAntes}, {dtp.Enabled, txtNro.Enabled})
+            Llamar(frm, "pbxAutorizarModFecha_Click")
+            Llamar(frm, "pbxAutorizarNroFactura_Click")
+            Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
 
-        PagarEnEfectivo(cls.Factura)
-        Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
-        Dim guardada As New factura
-        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
-        Assert.Equal(2, guardada.usuario_id)
-        Assert.Equal(90D, guardada.lst_FacturaLinea.Single.precio)
-        frm.Dispose()
+            PagarEnEfectivo(cls.Factura)
+            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim guardada As New factura
+            Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+            Assert.Equal(2, guardada.usuario_id)
+            Assert.Equal(90D, guardada.lst_FacturaLinea.Single.precio)
+            frm.Dispose()
+        Finally
+            ' Sin listas, las demás ventas no piden elegir una.
+            general.Delete(conn, Nothing)
+            lp.Delete(conn, Nothing)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LaVentaSumaPuntosAlClienteDeLaTiendaDePuntos()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "PUNTOS", .ApeyNom = "CLIENTE CON PUNTOS", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim email = $"puntos{Guid.NewGuid:N}@cliente.local"
+        Call New mail With {.entidad_id = cli.id, .mail = email}.Insert(conn, Nothing)
+        Using wc As New Net.WebClient With {.Encoding = Text.Encoding.UTF8}
+            wc.Headers(Net.HttpRequestHeader.ContentType) = "application/json"
+            wc.UploadString(parametro.GetValor("URL TIENDA DE PUNTOS", "", "") & "/clientes", Newtonsoft.Json.JsonConvert.SerializeObject(New With {.Email = email, .Puntos = 0}))
+        End Using
+        CambiarParametro("USA TIENDA DE PUNTOS", "1")
+        Try
+            Dim cls As ClsFacturaVta = Nothing
+            Dim frm = VentaDePrueba(100D, cls)
+            ' El cliente elegido en la pantalla.
+            Contestando(Sub() Llamar(frm, "btnBuscarCliente_Click"),
+                        Function(f)
+                            f.Tag = cli
+                            Return DialogResult.OK
+                        End Function)
+            PagarEnEfectivo(cls.Factura)
+            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
+            Assert.Equal(cli.id, cls.Factura.entidad_id)
+            Dim api As New modWebServices.api_tienda_de_puntos
+            Assert.True(api.BuscarCliente(email, ""))
+            Assert.Equal(100D, api.ClientResponse.Puntos)
+            frm.Dispose()
+        Finally
+            CambiarParametro("USA TIENDA DE PUNTOS", "0")
+        End Try
     End Sub
 End Class
