@@ -402,8 +402,9 @@ Partial Public Class FrmFacturaExistencia
             MessageBox.Show("No hay servicios de garantía cargados.", "Garantía", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
+        Dim cant = Cls.Factura.lst_FacturaLinea.Count
         AgregarServicio(lstGar, "", "Garantía")
-        If Cls.FacturaLinea IsNot prodLinea Then Cls.FacturaLinea.vAdicGarantiaProductoID = prodLinea.producto_id
+        If Cls.Factura.lst_FacturaLinea.Count > cant Then Cls.Factura.lst_FacturaLinea.Last.vAdicGarantiaProductoID = prodLinea.producto_id
     End Sub
 
     ''' <summary>Un contrato del cliente se factura con su cuota.</summary>

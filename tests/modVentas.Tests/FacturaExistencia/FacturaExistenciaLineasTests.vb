@@ -12,29 +12,36 @@ Public Class FacturaExistenciaLineasTests
         Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
     End Function
 
-    ''' <summary>Hace clic como el usuario, contestando cada pedido de dato con las respuestas en orden (en una lista, el texto del elemento) y cada aviso con Sí; devuelve los textos que mostró.</summary>
+    ''' <summary>Hace clic como el usuario, contestando cada pedido de dato con las respuestas en orden (en una lista, el texto del elemento; Nothing cancela) y cada aviso con Sí; devuelve los textos que mostró.</summary>
     Private Shared Function Contestando(frm As Form, metodo As String, ParamArray respuestas() As String) As List(Of String)
+        Return Contestando(Sub() frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty}), respuestas)
+    End Function
+
+    Private Shared Function Contestando(accion As Action, ParamArray respuestas() As String) As List(Of String)
         Dim avisos As New List(Of String)
         Dim cola As New Queue(Of String)(respuestas)
+        Dim vistos As New HashSet(Of Form)
         ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using t As New Timer With {.Interval = 150}
             AddHandler t.Tick, Sub()
                                    ' Sólo el diálogo de arriba: los de abajo no reciben clics.
                                    Dim f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal)
-                                   If f IsNot Nothing Then
-                                       If TypeOf f Is FrmIngresar AndAlso cola.Count > 0 Then
+                                   If f IsNot Nothing AndAlso vistos.Add(f) Then
+                                       If TypeOf f Is FrmIngresar AndAlso cola.Count > 0 AndAlso cola.Peek IsNot Nothing Then
                                            avisos.Add(CType(Campo(f, "lblMensaje"), Label).Text)
                                            Dim cbx As ComboBox = Campo(f, "cbxDato")
                                            If f.Controls.Contains(cbx) Then cbx.SelectedIndex = cbx.FindStringExact(cola.Dequeue) Else CType(Campo(f, "txtDato"), TextBox).Text = cola.Dequeue
-                                           f.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(f, {Nothing, EventArgs.Empty})
+                                           ' Después del tic, para que un aviso del diálogo no lo detenga.
+                                           f.BeginInvoke(Sub() f.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(f, {Nothing, EventArgs.Empty}))
                                        Else
+                                           If cola.Count > 0 AndAlso TypeOf f Is FrmIngresar Then cola.Dequeue()
                                            avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
                                            f.DialogResult = If(TypeOf f Is FrmIngresar, DialogResult.Cancel, DialogResult.Yes)
                                        End If
                                    End If
                                End Sub
             t.Start()
-            frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+            accion()
         End Using
         Return avisos
     End Function
@@ -94,5 +101,91 @@ Public Class FacturaExistenciaLineasTests
         Contestando(frm, "btnTrabajo_Click", "75")
         Assert.Equal(75D, Assert.Single(cls.Factura.lst_FacturaLinea).precio)
         frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LaGarantiaSeAgregaAlProductoDeLaLinea()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim gar = NuevoServicio("GARANTIA EXTENDIDA " & Now.Ticks, "GARANTIA", 25D)
+        Dim p As New producto With {.cod_bar = "GA" & gar.id, .descripcion = "PRODUCTO CON GARANTIA", .precio_vta = 200D}
+        p.Insert(conn, Nothing)
+        Dim frm = Abrir("PRESUPUESTO", Nothing)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        ' Sin una línea de producto elegida no hay a qué dar garantía.
+        Contestando(frm, "btnAgregarGarantia_Click", gar.descripcion, "25")
+        Assert.Empty(cls.Factura.lst_FacturaLinea)
+
+        cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Producto = p, .producto_id = p.id,
+                                                                .descripcion = p.descripcion, .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = 200D})
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        Elegir(frm, 0)
+        Contestando(frm, "btnAgregarGarantia_Click", gar.descripcion, "30")
+        Dim fl = cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id = gar.id)
+        Assert.Equal(p.id, fl.vAdicGarantiaProductoID)
+        Assert.Equal(230D, cls.Factura.v_TotalFactura)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ElCuponDeTarjetaSeAnulaConUnPagoNegativo()
+        BaseDatos.AbrirSesion()
+        Dim frm = Abrir("FACTURA", Nothing)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim tarjeta As New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 3),
+                                      .forma_pago_id = 3, .importe = 150D}
+        tarjeta.PagoTarjeta.cupon = "4321"
+        cls.Factura.lst_Pago.Add(tarjeta)
+        CType(Campo(frm, "bgsPagos"), BindingSource).ResetBindings(False)
+        Dim dgv As DataGridView = Campo(frm, "dgvPago")
+        dgv.CurrentCell = dgv.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+
+        Dim avisos = Contestando(frm, "btnAnularCupon_Click")
+        Assert.Contains(avisos, Function(a) a.Contains("4321"))
+        Dim anula = cls.Factura.lst_Pago.Single(Function(x) x IsNot tarjeta)
+        Assert.Equal(-150D, anula.importe)
+        Assert.Equal("4321", anula.PagoTarjeta.cupon)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ElPresupuestoConEquipoGeneraLaOrdenDeTrabajo()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "EQUIPO", .ApeyNom = "CLIENTE CON EQUIPO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim s = NuevoServicio("REPARACION " & Now.Ticks, "TRABAJO", 500D)
+        Dim antes = parametro.GetValor("USA EQUIPO", "0", "")
+        Dim usa = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(conn, "nombre", "USA EQUIPO", "sucursal_id", 0).Single
+        usa.valor = "1" : usa.Update(conn, Nothing)
+        Try
+            Dim frm = Abrir("PRESUPUESTO", cli)
+            Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+            Dim txt As TextBox = Campo(frm, "txtCodigoTrabajo")
+            txt.Text = CStr(s.id)
+            Contestando(Sub() frm.GetType.GetMethod("txtCodigoTrabajo_KeyPress", Flags).Invoke(frm, {txt, New KeyPressEventArgs(ChrW(Keys.Enter))}), "500")
+            Assert.Single(cls.Factura.lst_FacturaLinea)
+
+            ' Sin equipo, la orden no se genera ni se guarda nada.
+            Dim avisos = Contestando(frm, "btnGenerarOrden_Click", {Nothing})
+            Assert.Contains("Para generar la orden indique el equipo.", avisos)
+            Assert.Equal(0, cls.Presupuesto.id)
+
+            Dim equipo As TextBox = Campo(frm, "txtEquipoVehiculo")
+            Contestando(Sub() frm.GetType.GetMethod("txtEquipoVehiculo_KeyDown", Flags).Invoke(frm, {equipo, New KeyEventArgs(Keys.F2)}), "NOTEBOOK GRIS")
+            Assert.Equal("NOTEBOOK GRIS", equipo.Text)
+            Contestando(frm, "btnEstadoEquipo_Click", "NO ENCIENDE")
+            Contestando(frm, "btnImagenesEquipoVehiculo_Click")
+            avisos = Contestando(frm, "btnGenerarOrden_Click")
+            Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+            Dim guardado As New presupuesto
+            Assert.True(guardado.Fill(cls.Presupuesto.id, conn))
+            Assert.Equal("NO ENCIENDE", guardado.getAdicional("estado_equipo"))
+            Dim orden = TablaDB.ClsEntidadAbstract.FillListBy(Of orden)(conn, "cliente_id", cli.id).Single
+            Assert.Equal("PENDIENTE", orden.lst_OrdenLinea.Single.estado)
+            frm.Dispose()
+        Finally
+            usa.valor = antes : usa.Update(conn, Nothing)
+        End Try
     End Sub
 End Class
