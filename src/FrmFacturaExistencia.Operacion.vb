@@ -457,7 +457,7 @@ Partial Public Class FrmFacturaExistencia
 
     ''' <summary>Pide el equipo del cliente (uno de los suyos, o uno nuevo por su descripción) si falta o si se pide cambiarlo.</summary>
     Private Sub PedirDatosEquipo(cambiar As Boolean, soloSiFalta As Boolean, obligatorio As Boolean)
-        If Not cambiar AndAlso Cls.Presupuesto.Equipo.id > 0 Then Exit Sub
+        If Not cambiar AndAlso Cls.Presupuesto.Equipo.vDatosCargados Then Exit Sub
         Dim frm As New FrmIngresar("Indique el equipo del cliente:", "Equipo", txtEquipoVehiculo.Text, "S"c, 0, Not obligatorio, False)
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog = DialogResult.OK AndAlso CStr(frm.Tag).Trim <> "" Then
@@ -470,7 +470,7 @@ Partial Public Class FrmFacturaExistencia
 
     ''' <summary>Pide la patente del vehículo si falta o si se pide cambiarla.</summary>
     Private Sub PedirDatosVehiculo(cambiar As Boolean, soloSiFalta As Boolean, obligatorio As Boolean, conKilometraje As Boolean)
-        If Not cambiar AndAlso Cls.Presupuesto.Vehiculo.id > 0 Then Exit Sub
+        If Not cambiar AndAlso Cls.Presupuesto.Vehiculo.vDatosCargados Then Exit Sub
         Dim frm As New FrmIngresar("Indique la patente del vehículo:", "Patente", txtEquipoVehiculo.Text, "S"c, 0, Not obligatorio, False)
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog = DialogResult.OK AndAlso CStr(frm.Tag).Trim <> "" Then

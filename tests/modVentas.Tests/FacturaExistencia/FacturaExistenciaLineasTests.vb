@@ -188,4 +188,33 @@ Public Class FacturaExistenciaLineasTests
             usa.valor = antes : usa.Update(conn, Nothing)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ElPresupuestoConVehiculoGeneraLaOrdenAgilSupervisada()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "VEHICULO", .ApeyNom = "CLIENTE CON VEHICULO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim s = NuevoServicio("SERVICE " & Now.Ticks, "TRABAJO", 900D)
+        Dim antes = parametro.GetValor("USA VEHICULO", "0", "")
+        Dim usa = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(conn, "nombre", "USA VEHICULO", "sucursal_id", 0).Single
+        usa.valor = "1" : usa.Update(conn, Nothing)
+        Try
+            Dim frm = Abrir("PRESUPUESTO", cli)
+            Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+            CType(Campo(frm, "txtCodigoTrabajo"), TextBox).Text = CStr(s.id)
+            Contestando(frm, "btnTrabajo_Click", "900")
+            Dim patente As TextBox = Campo(frm, "txtEquipoVehiculo")
+            Contestando(Sub() frm.GetType.GetMethod("txtEquipoVehiculo_KeyUp", Flags).Invoke(frm, {patente, New KeyEventArgs(Keys.Enter)}), "ab123cd")
+            Dim avisos = Contestando(frm, "btnGenerarOrdenAgil_Click", "SIN RAYONES")
+            Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+            Assert.Equal("AB123CD", cls.Presupuesto.Vehiculo.getAdicional("chapa"))
+            Dim orden = TablaDB.ClsEntidadAbstract.FillListBy(Of orden)(conn, "cliente_id", cli.id).Single
+            Assert.True(orden.vehiculo_id > 0)
+            Assert.Equal("SUPERVISADA", orden.lst_OrdenLinea.Single.estado)
+            frm.Dispose()
+        Finally
+            usa.valor = antes : usa.Update(conn, Nothing)
+        End Try
+    End Sub
 End Class
