@@ -420,7 +420,7 @@ Partial Public Class FrmFacturaExistencia
         Dim frm As New FrmIngresar("Indique el contrato:", "Contrato", lst, "id", "numero")
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
-        Cls.Contrato = lst.Find(Function(c) c.id = CInt(frm.Tag))
+        Cls.Contrato = frm.Tag
         Cls.CargarFacturaFromContrato(Cls.Factura.conciliado, False, True, 1)
         ActualizarLineas()
     End Sub
@@ -433,10 +433,10 @@ Partial Public Class FrmFacturaExistencia
             MessageBox.Show("El cliente no tiene remitos pendientes de facturar.", "Remitos", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
-        Dim frm As New FrmIngresar("Indique el remito:", "Remito", lst, "id", "nro_remito")
+        Dim frm As New FrmIngresar("Indique el remito:", "Remito", lst, "id", "id")
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
-        For Each rl In remito_linea.FillListByRemito(CInt(frm.Tag), ClsVariablesSesion.Instancia.getConn).Where(Function(x) x.v_CantidadPendienteFacturaLinea > 0)
+        For Each rl In remito_linea.FillListByRemito(CType(frm.Tag, remito).id, ClsVariablesSesion.Instancia.getConn).Where(Function(x) x.v_CantidadPendienteFacturaLinea > 0)
             Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .Producto = rl.Producto, .producto_id = rl.producto_id,
                                               .descripcion = rl.Producto.descripcion, .cod_bar = rl.Producto.cod_bar, .deposito_id = rl.deposito_id,
                                               .cantidad = rl.v_CantidadPendienteFacturaLinea, .precio = rl.precio}

@@ -86,6 +86,26 @@ Public Class FacturaExistenciaLineasTests
     End Sub
 
     <Fact>
+    Public Sub ElRemitoElegidoTraeSusLineasPendientes()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "REMITO", .ApeyNom = "CLIENTE REMITO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRODUCTO REMITIDO", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        Dim remitoCli As New remito With {.entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy}
+        remitoCli.Insert(conn, Nothing)
+        Call New remito_linea With {.remito_id = remitoCli.id, .producto_id = prod.id, .cantidad = 2D, .precio = 100D, .deposito_id = 1}.Insert(conn, Nothing)
+        Dim frm = Abrir("FACTURA", cli)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+
+        Contestando(frm, "btnRemito_Click", CStr(remitoCli.id))
+        Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
+        Assert.Equal({prod.id, 2D, 100D}, {CDec(fl.producto_id), fl.cantidad, fl.precio})
+        frm.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub ElTrabajoSeBuscaPorSuCodigo()
         BaseDatos.AbrirSesion()
         Dim s = NuevoServicio("ALINEADO " & Now.Ticks, "TRABAJO", 70D)
