@@ -64,20 +64,6 @@ Public Class FacturaExistenciaGuardarTests
         Return frm
     End Function
 
-    Private Shared Function Linea(fac As factura, precio As Decimal) As factura_linea
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim c As New cuenta With {.descripcion = "VENTAS GUARDAR", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
-        c.Insert(conn, Nothing)
-        Dim r As New rubro With {.descripcion = "RUBRO GUARDAR", .cuenta_id = c.id}
-        r.Insert(conn, Nothing)
-        Dim p As New producto With {.cod_bar = "GU" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO GUARDAR", .precio_vta = precio, .rubro_id = r.id}
-        p.Insert(conn, Nothing)
-        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = fac, .moneda_id = 1, .Producto = p, .producto_id = p.id, .descripcion = p.descripcion,
-                                          .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = precio, .iva = 21}
-        fac.lst_FacturaLinea.Add(fl)
-        Return fl
-    End Function
-
     Private Shared Sub PagarEnEfectivo(fac As factura)
         fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                         .forma_pago_id = 1, .importe = fac.v_TotalFactura})
@@ -130,7 +116,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim frm = Abrir(pv, cli)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
-        Linea(cls.Factura, 100D)
+        FacturaExistenciaTests.LineaDeProducto(cls.Factura, 100D, 1)
         PagarEnEfectivo(cls.Factura)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
@@ -155,7 +141,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim frm As New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False)
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         cls = Campo(frm, "Cls")
-        Linea(cls.Factura, precio).iva = 0
+        FacturaExistenciaTests.LineaDeProducto(cls.Factura, precio, 1).iva = 0
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
         Return frm
     End Function

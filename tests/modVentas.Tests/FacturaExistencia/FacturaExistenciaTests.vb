@@ -37,7 +37,7 @@ Public Class FacturaExistenciaTests
         Return avisos
     End Function
 
-    Private Shared Function LineaDeProducto(fac As factura, precio As Decimal) As factura_linea
+    Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS RUBRO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
         c.Insert(conn, Nothing)
@@ -46,7 +46,7 @@ Public Class FacturaExistenciaTests
         Dim p As New producto With {.cod_bar = "FE" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO FACTURA", .precio_vta = precio, .rubro_id = r.id}
         p.Insert(conn, Nothing)
         Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = fac, .moneda_id = 1, .Producto = p, .producto_id = p.id, .descripcion = p.descripcion,
-                                          .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 2, .precio = precio, .iva = 21}
+                                          .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = cantidad, .precio = precio, .iva = 21}
         fac.lst_FacturaLinea.Add(fl)
         Return fl
     End Function
