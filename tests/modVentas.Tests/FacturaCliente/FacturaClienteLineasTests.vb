@@ -7,11 +7,6 @@ Public Class FacturaClienteLineasTests
     Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
     Private Shared ReadOnly _azar As New Random
 
-    Private Shared Function Campo(obj As Object, nombre As String) As Object
-        Dim p = obj.GetType.GetProperty(nombre, Flags)
-        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
-    End Function
-
     ''' <summary>Corre la acción contestando los diálogos: la promoción buscada, el dato pedido (o el elemento propuesto) y Sí.</summary>
     Friend Shared Sub Contestando(accion As Action, Optional dato As String = Nothing, Optional promocion As String = Nothing)
         ClsVariablesSesion.Instancia.SetMDI(Nothing)

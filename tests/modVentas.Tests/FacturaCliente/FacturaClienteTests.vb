@@ -7,11 +7,6 @@ Public Class FacturaClienteTests
     Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
     Private Shared ReadOnly _azar As New Random
 
-    Private Shared Function Campo(obj As Object, nombre As String) As Object
-        Dim p = obj.GetType.GetProperty(nombre, Flags)
-        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
-    End Function
-
     Private Shared Sub Llamar(frm As Form, metodo As String)
         frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
     End Sub

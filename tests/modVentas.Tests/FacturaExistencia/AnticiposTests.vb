@@ -6,11 +6,6 @@ Imports Xunit
 Public Class AnticiposTests
     Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
-    Private Shared Function Campo(obj As Object, nombre As String) As Object
-        Dim p = obj.GetType.GetProperty(nombre, Flags)
-        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
-    End Function
-
     ''' <summary>Vende al cliente un producto de 363 y aplica la seña de 121 que pagó antes con una factura oficial o de prueba.</summary>
     Private Shared Function VentaConSenia(conciliado As Boolean, seniaConciliada As Boolean, ivaSenia As Decimal, ByRef frm As FrmFacturaExistencia) As ClsFacturaVta
         BaseDatos.AbrirSesion()

@@ -7,11 +7,6 @@ Imports Xunit
 Public Class FacturaExistenciaLineasTests
     Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
-    Private Shared Function Campo(obj As Object, nombre As String) As Object
-        Dim p = obj.GetType.GetProperty(nombre, Flags)
-        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
-    End Function
-
     ''' <summary>Hace clic como el usuario, contestando cada pedido de dato con las respuestas en orden (en una lista, el texto del elemento; Nothing cancela) y cada aviso con Sí; devuelve los textos que mostró.</summary>
     Private Shared Function Contestando(frm As Form, metodo As String, ParamArray respuestas() As String) As List(Of String)
         Return Contestando(Sub() frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty}), respuestas)

@@ -7,11 +7,6 @@ Public Class FacturaExistenciaTests
     Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
     Private Shared ReadOnly _azar As New Random
 
-    Private Shared Function Campo(obj As Object, nombre As String) As Object
-        Dim p = obj.GetType.GetProperty(nombre, Flags)
-        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, Flags).GetValue(obj))
-    End Function
-
     ''' <summary>Ejecuta la acción respondiendo Sí a cada diálogo que abre; devuelve los textos de los avisos.</summary>
     Friend Shared Function Respondiendo(accion As Action) As List(Of String)
         Dim avisos As New List(Of String)

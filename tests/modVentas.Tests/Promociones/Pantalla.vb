@@ -17,6 +17,13 @@ Public Module Pantalla
         Return DirectCast(If(f IsNot Nothing, f.GetValue(obj), obj.GetType.GetProperty(nombre, Privado).GetValue(obj)), T)
     End Function
 
+    ''' <summary>El miembro con ese nombre, propiedad o campo, público o no, sin tipo.</summary>
+    Public Function Campo(obj As Object, nombre As String) As Object
+        Const todos = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+        Dim p = obj.GetType.GetProperty(nombre, todos)
+        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, todos).GetValue(obj))
+    End Function
+
     Public Sub Elegir(grilla As DataGridView, fila As DataGridViewRow)
         grilla.CurrentCell = fila.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
     End Sub

@@ -11,12 +11,6 @@ Public Class VentaAgilTests
             First(Function(m) m.Name = metodo AndAlso m.GetParameters.Length = args.Length).Invoke(obj, args)
     End Function
 
-    Private Shared Function Campo(obj As Object, nombre As String) As Object
-        Const f = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-        Dim p = obj.GetType.GetProperty(nombre, f)
-        Return If(p IsNot Nothing, p.GetValue(obj), obj.GetType.GetField(nombre, f).GetValue(obj))
-    End Function
-
     Private Shared Function ProductoConStock(precio As Decimal, stock As Decimal) As producto
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim p As New producto With {.cod_bar = "VA" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO AGIL", .precio_vta = precio, .rubro_id = 1001}
