@@ -55,7 +55,8 @@ Public Class FacturaExistenciaGuardarTests
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
         cbx.SelectedItem = CType(cbx.DataSource, List(Of pto_vta)).Find(Function(x) x.id = pv.id)
-        Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.Conectado)
+        ' El estado puede venir de la consulta del punto anterior: se espera también el número que propone el elegido.
+        Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.Conectado AndAlso IsNumeric(CType(Campo(frm, "txtNroFact"), TextBox).Text))
         Return frm
     End Function
 
