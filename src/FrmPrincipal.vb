@@ -53,6 +53,7 @@ Public Class FrmPrincipal
     Public Sub New()
         Text = "Ventas"
         IsMdiContainer = True
+        Bounds = Screen.PrimaryScreen.WorkingArea ' sin gestor de ventanas (Xvfb) Maximized no se aplica
         WindowState = FormWindowState.Maximized
         Dim menu As New MenuStrip
         menu.Items.Add(mnuVentas)
