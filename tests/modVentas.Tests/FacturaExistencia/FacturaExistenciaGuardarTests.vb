@@ -11,24 +11,6 @@ Public Class FacturaExistenciaGuardarTests
         frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
     End Sub
 
-    ''' <summary>Ejecuta la acción; cada diálogo que se abre se contesta con lo que devuelve responder (Nothing: ya contestado). Devuelve sus textos.</summary>
-    Private Shared Function Contestando(accion As Action, responder As Func(Of Form, DialogResult?)) As List(Of String)
-        Dim avisos As New List(Of String)
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
-        Using t As New Timer With {.Interval = 200}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                       avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
-                                       Dim r = responder(f)
-                                       If r.HasValue Then f.DialogResult = r.Value
-                                   Next
-                               End Sub
-            t.Start()
-            accion()
-        End Using
-        Return avisos
-    End Function
-
     ''' <summary>Atiende los mensajes hasta que se cumple la condición (la consulta a ARCA corre en segundo plano).</summary>
     Private Shared Sub Esperar(condicion As Func(Of Boolean))
         Dim limite = Date.Now.AddSeconds(20)
@@ -79,7 +61,7 @@ Public Class FacturaExistenciaGuardarTests
         modFiscal.AFIP_Fe_Param.Url = "http://127.0.0.1:1/wsfev1/service.asmx"
         Try
             ' Sin conexión avisa y ofrece pasar a otro punto de venta: el usuario se queda en éste.
-            Dim avisos = Contestando(Sub()
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub()
                                          Llamar(frm, "btnReintentarArca_Click")
                                          Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.SinConexion)
                                      End Sub, Function(f) DialogResult.No)
@@ -91,7 +73,7 @@ Public Class FacturaExistenciaGuardarTests
             modFiscal.AFIP_Fe_Param.Url = Nothing
         End Try
         ' Con el servicio de vuelta, el reintento propone otra vez el número.
-        Dim otros = Contestando(Sub()
+        Dim otros = FacturaExistenciaTests.Respondiendo(Sub()
                                     Llamar(frm, "btnReintentarArca_Click")
                                     Esperar(Function() txt.Text = propuesto)
                                 End Sub, Function(f) DialogResult.No)
@@ -117,7 +99,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
 
-        Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"),
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"),
                                  Function(f) If(f.Controls.OfType(Of TextBox).Any AndAlso Not TypeOf f Is modFunciones.FrmIngresar, DialogResult.OK, DialogResult.Yes))
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
@@ -169,7 +151,7 @@ Public Class FacturaExistenciaGuardarTests
                                               .descripcion = serv.descripcion, .cantidad = 2, .precio = 500D}
             cls.Factura.lst_FacturaLinea.Add(fl)
             PagarEnEfectivo(cls.Factura)
-            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.True(avisos.Contains("Gift Cards (2)"), String.Join(" | ", avisos))
             Assert.Equal(2, gift_card.FillListByFacturaLinea(fl.id, conn).Count)
@@ -193,7 +175,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim total = cls.Factura.v_TotalFactura
         Dim mensajes As New List(Of String)
         ' El pago con tarjeta por más del total; primero sin importe, que el formulario rechaza.
-        Contestando(Sub() Llamar(frm, "btnAgregarPago_Click"),
+        FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAgregarPago_Click"),
                     Function(f)
                         If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
                         Dim cbxFP As ComboBox = Campo(f, "cbxFormaPago"), cbxPlan As ComboBox = Campo(f, "cbxPlanTarjeta"), txt As TextBox = Campo(f, "txtImporte")
@@ -209,14 +191,14 @@ Public Class FacturaExistenciaGuardarTests
         Assert.Equal(-50D, CDec(frm.GetType.GetMethod("CalcularDiferencia", Flags).Invoke(frm, Nothing)))
 
         ' El vuelto en efectivo devuelve el excedente.
-        Dim avisos = Contestando(Sub() Llamar(frm, "btnVuelto_Click"),
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnVuelto_Click"),
                                  Function(f)
                                      If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
                                      Llamar(f, "btnAceptar_Click")
                                      Return Nothing
                                  End Function)
         Assert.Equal(0D, CDec(frm.GetType.GetMethod("CalcularDiferencia", Flags).Invoke(frm, Nothing)))
-        avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+        avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
         Assert.Equal(2, guardada.lst_Pago.Count)
@@ -259,7 +241,7 @@ Public Class FacturaExistenciaGuardarTests
             Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
 
             PagarEnEfectivo(cls.Factura)
-            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
             Dim guardada As New factura
             Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
             Assert.Equal(2, guardada.usuario_id)
@@ -289,13 +271,13 @@ Public Class FacturaExistenciaGuardarTests
             Dim cls As ClsFacturaVta = Nothing
             Dim frm = VentaDePrueba(100D, cls)
             ' El cliente elegido en la pantalla.
-            Contestando(Sub() Llamar(frm, "btnBuscarCliente_Click"),
+            FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnBuscarCliente_Click"),
                         Function(f)
                             f.Tag = cli
                             Return DialogResult.OK
                         End Function)
             PagarEnEfectivo(cls.Factura)
-            Dim avisos = Contestando(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.Equal(cli.id, cls.Factura.entidad_id)
             Dim api As New modWebServices.api_tienda_de_puntos

@@ -9,6 +9,18 @@ Public Class FacturaExistenciaTests
 
     ''' <summary>Ejecuta la acción respondiendo Sí a cada diálogo que abre; devuelve los textos de los avisos.</summary>
     Friend Shared Function Respondiendo(accion As Action) As List(Of String)
+        Return Respondiendo(accion, Function(f)
+                                        If f.GetType.Name <> "FrmIngresar" Then Return DialogResult.Yes
+                                        ' Lo que se pide (un motivo) se contesta con un texto.
+                                        Dim txt As TextBox = Campo(f, "txtDato")
+                                        If txt.Text = "" Then txt.Text = "PRUEBA"
+                                        CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                        Return Nothing
+                                    End Function)
+    End Function
+
+    ''' <summary>Ejecuta la acción; cada diálogo que se abre se contesta con lo que devuelve responder (Nothing: ya contestado). Devuelve sus textos.</summary>
+    Friend Shared Function Respondiendo(accion As Action, responder As Func(Of Form, DialogResult?)) As List(Of String)
         Dim avisos As New List(Of String)
         ' Sin la ventana principal (la de otra prueba ya se cerró), los diálogos se abren sueltos.
         ClsVariablesSesion.Instancia.SetMDI(Nothing)
@@ -16,14 +28,8 @@ Public Class FacturaExistenciaTests
             AddHandler t.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
                                        avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
-                                       If f.GetType.Name = "FrmIngresar" Then
-                                           ' Lo que se pide (un motivo) se contesta con un texto.
-                                           Dim txt As TextBox = Campo(f, "txtDato")
-                                           If txt.Text = "" Then txt.Text = "PRUEBA"
-                                           CType(Campo(f, "btnAceptar"), Button).PerformClick()
-                                       Else
-                                           f.DialogResult = DialogResult.Yes
-                                       End If
+                                       Dim r = responder(f)
+                                       If r.HasValue Then f.DialogResult = r.Value
                                    Next
                                End Sub
             t.Start()
