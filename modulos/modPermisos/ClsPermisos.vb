@@ -14,10 +14,35 @@ Public Class ClsPermisos
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If Not modal Then
             Dim mdi = ClsVariablesSesion.Instancia.GetMDI
-            If mdi IsNot Nothing AndAlso mdi.IsMdiContainer Then frm.MdiParent = mdi
+            If mdi IsNot Nothing AndAlso mdi.IsMdiContainer Then
+                frm.MdiParent = mdi
+                SoltarGestorMdiAlQuitarPadre(frm)
+            End If
         End If
         Return frm
     End Function
+
+    ''' <summary>
+    ''' Las pantallas que se abren como diálogo quitan el MdiParent que les dio loadForm. Mono deja entonces en la
+    ''' pantalla los manejadores de su gestor de ventanas MDI, que fallan al moverla o cambiarle el título: se
+    ''' quitan cuando la pantalla deja la ventana principal. En .NET la pantalla no tiene ese gestor.
+    ''' </summary>
+    Private Shared Sub SoltarGestorMdiAlQuitarPadre(frm As Form)
+        Const privado = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim gestor = GetType(Form).GetField("window_manager", privado)?.GetValue(frm)
+        If gestor Is Nothing Then Return
+        Dim soltar As EventHandler = Nothing
+        soltar = Sub()
+                     If frm.Parent IsNot Nothing Then Return
+                     RemoveHandler frm.ParentChanged, soltar
+                     For Each evento In {"TextChanged", "SizeChanged", "LocationChanged", "VisibleChanged"}
+                         Dim manejador = gestor.GetType.GetMethod("Form" & evento & "Handler", privado)
+                         GetType(Form).GetEvent(evento).RemoveEventHandler(frm, [Delegate].CreateDelegate(GetType(EventHandler), gestor, manejador))
+                     Next
+                     RemoveHandler frm.Closed, DirectCast(gestor.GetType.GetField("form_closed_handler", privado).GetValue(gestor), EventHandler)
+                 End Sub
+        AddHandler frm.ParentChanged, soltar
+    End Sub
 
     ''' <summary>loadForm como hija de la ventana principal.</summary>
     Public Shared Function loadMForm(frm As Form) As Form

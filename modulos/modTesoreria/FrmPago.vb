@@ -25,10 +25,10 @@ Public Class FrmPago
     Protected EsPrefactura As Boolean
     Protected lstPagos As List(Of pago)
 
-    Protected cbxFormaPago As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
+    Protected cbxFormaPago As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
     Protected txtImporte As New TextBox With {.Width = 120}
     Protected pnlTarjeta, pnlCheque, pnlCtaCte, pnlRetencion, pnlCuenta, pnlBilletes As FlowLayoutPanel
-    Protected cbxPlanTarjeta As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
+    Protected cbxPlanTarjeta As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
     Protected txtCupon As New TextBox With {.Width = 100}
     Protected txtLote As New TextBox With {.Width = 100}
     Protected txtBanco As New TextBox With {.Width = 160}
@@ -38,11 +38,11 @@ Public Class FrmPago
     Protected txtPertenece As New TextBox With {.Width = 160}
     Protected nudCuotas As New NumericUpDown With {.Minimum = 1, .Maximum = 120, .Width = 60}
     Protected dtpVencimientoCtaCte As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Width = 100}
-    Protected cbxRetencion As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
+    Protected cbxRetencion As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
     Protected txtNroRetencion As New TextBox With {.Width = 100}
     Protected dtpRetencion As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Width = 100}
     Protected txtImporteNeto As New TextBox With {.Width = 100}
-    Protected cbxCuentaBanco As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
+    Protected cbxCuentaBanco As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
     Protected txtReferencia As New TextBox With {.Width = 120}
     Protected dgvBilletes As New DataGridView With {.Width = 300, .Height = 110, .AutoGenerateColumns = False}
     Protected lblMensaje As New Label With {.AutoSize = True, .ForeColor = Color.DarkRed}

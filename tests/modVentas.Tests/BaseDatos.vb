@@ -8,8 +8,14 @@ Public Module BaseDatos
         Return c
     End Function
 
-    ''' <summary>Abre la sesión del usuario y la sucursal de db/datos.sql.</summary>
+    ''' <summary>Abre la sesión del usuario y la sucursal de db/datos.sql con la ventana principal, como Inicio.Main.</summary>
     Public Sub AbrirSesion()
         ClsVariablesSesion.Instancia.Iniciar(CadenaConexion(), 1, 1)
+        Dim mdi = ClsVariablesSesion.Instancia.GetMDI
+        If mdi Is Nothing OrElse mdi.IsDisposed Then
+            mdi = New modVentas.FrmPrincipal
+            ClsVariablesSesion.Instancia.SetMDI(mdi)
+            mdi.Show()
+        End If
     End Sub
 End Module

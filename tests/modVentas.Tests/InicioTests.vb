@@ -12,7 +12,6 @@ Public Class InicioTests
             Assert.Same(frm, ClsVariablesSesion.Instancia.GetMDI)
             Assert.Equal(modVentas.FrmPrincipal.Pantallas.Count, frm.mnuVentas.DropDownItems.Count)
         End Using
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
     End Sub
 End Class
 
@@ -46,6 +45,5 @@ Public Class MenuTests
             ' Una pantalla que se cierra sola porque el usuario canceló el diálogo inicial también vale.
             If Not frm.IsDisposed Then frm.Close()
         End Using
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
     End Sub
 End Class

@@ -43,7 +43,16 @@ Partial Public Class pago
             Return vImportePeso
         End Get
     End Property
+    Private _nombreFormaPago As String
+    ''' <summary>El nombre de la forma de pago: el guardado o, si no lo tiene, el de su forma de pago.</summary>
     Public Property NombreFormaPago As String
+        Get
+            Return If(String.IsNullOrEmpty(_nombreFormaPago) AndAlso forma_pago_id <> 0, Forma_pago.nombre, _nombreFormaPago)
+        End Get
+        Set(value As String)
+            _nombreFormaPago = value
+        End Set
+    End Property
     Public Property PagoCtaCte As pago_ctacte
         Get
             Return RefHijo(Of pago_ctacte)("pago_id")

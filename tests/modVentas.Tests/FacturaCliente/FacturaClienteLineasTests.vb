@@ -9,7 +9,6 @@ Public Class FacturaClienteLineasTests
 
     ''' <summary>Corre la acción contestando los diálogos: la promoción buscada, el dato pedido (o el elemento propuesto) y Sí.</summary>
     Friend Shared Sub Contestando(accion As Action, Optional dato As String = Nothing, Optional promocion As String = Nothing)
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList

@@ -16,7 +16,6 @@ Public Class FacturaExistenciaLineasTests
         Dim avisos As New List(Of String)
         Dim cola As New Queue(Of String)(respuestas)
         Dim vistos As New HashSet(Of Form)
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using t As New Timer With {.Interval = 150}
             AddHandler t.Tick, Sub()
                                    ' Sólo el diálogo de arriba: los de abajo no reciben clics.

@@ -22,8 +22,6 @@ Public Class FacturaExistenciaTests
     ''' <summary>Ejecuta la acción; cada diálogo que se abre se contesta con lo que devuelve responder (Nothing: ya contestado). Devuelve sus textos.</summary>
     Friend Shared Function Respondiendo(accion As Action, responder As Func(Of Form, DialogResult?)) As List(Of String)
         Dim avisos As New List(Of String)
-        ' Sin la ventana principal (la de otra prueba ya se cerró), los diálogos se abren sueltos.
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList

@@ -74,7 +74,6 @@ Public Class FrmAdmFacturasVtaMenuTests
     Public Sub ImprimirMuestraElComprobanteDeLaFactura(handler As String, titulo As String, dato As String)
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using frm = ListaDe(fac)
             Clic(frm, handler)
         End Using

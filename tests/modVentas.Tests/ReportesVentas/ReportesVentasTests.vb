@@ -136,7 +136,6 @@ Public Class ComisionesExportarTests
         Dim com As New comision With {.nombre = "SEMANAL " & Guid.NewGuid.ToString("N").Substring(0, 6), .periodo = "SEMANAL", .porcentaje = 5D}
         com.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         ClsEnumerados.Instancia.Limpiar()
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using frm = Consultada()
             Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
             grilla.CurrentCell = grilla.Rows(0).Cells(Ctl(frm, "vComprobante").Index)

@@ -136,7 +136,6 @@ Public Class VentasOnlineTests
         c.factura_id = fac.id
         c.Update(conn, Nothing)
         Dim sinFactura = CarritoEn("FACTURADO", n)
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         Using frm = Abrir(n, "Facturado")
             Dim grilla = CType(Ctl(frm, "dgvCarritos"), DataGridView)
             Dim elegir = Sub(id As Integer) grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells(Ctl(frm, "id").Index).Value) = id).Cells(Ctl(frm, "id").Index)

@@ -49,4 +49,28 @@ Public Class PermisosTests
             Assert.Equal(1, DirectCast(frm.Tag, log).usuario_id)
         End Using
     End Sub
+
+    ''' <summary>Como lo hacen las pantallas: hija de la ventana principal, suelta y abierta como diálogo, que cambia su título y se mueve.</summary>
+    <Fact>
+    Public Sub UnaHijaSueltaSeAbreComoDialogoSinFallar()
+        Dim frm = ClsPermisos.loadMForm(New Form)
+        Assert.Same(ClsVariablesSesion.Instancia.GetMDI, frm.MdiParent)
+        frm.MdiParent = Nothing
+        Dim fallas As New List(Of Exception)
+        Dim anotar As Threading.ThreadExceptionEventHandler = Sub(s, e) fallas.Add(e.Exception)
+        AddHandler Application.ThreadException, anotar
+        AddHandler frm.Shown, Sub()
+                                  frm.Text = "Otro título"
+                                  frm.Location = New Point(frm.Left + 10, frm.Top + 10)
+                                  frm.Size = New Size(frm.Width + 10, frm.Height + 10)
+                                  frm.DialogResult = DialogResult.OK
+                              End Sub
+        Try
+            Assert.Equal(DialogResult.OK, frm.ShowDialog())
+        Finally
+            RemoveHandler Application.ThreadException, anotar
+            frm.Dispose()
+        End Try
+        Assert.Empty(fallas)
+    End Sub
 End Class

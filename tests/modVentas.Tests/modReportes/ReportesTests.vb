@@ -32,7 +32,6 @@ Public Class ReportesTests
         Dim fac As New factura
         fac.Fill(f.id, ClsVariablesSesion.Instancia.getConn)
         Dim cls As New modVentas.ClsFacturaVta With {.Factura = fac}
-        ClsVariablesSesion.Instancia.SetMDI(Nothing)
         cls.ImprimirReporteComprobanteVenta(False, True, False, True)
 
         Using frm = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last

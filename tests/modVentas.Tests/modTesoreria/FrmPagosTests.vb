@@ -42,8 +42,10 @@ Public Class FrmPagosTests
         Public Sub New(total As Decimal)
             MyBase.New(ClsVariablesSesion.Instancia, False, total, New List(Of pago), Date.Today, True, New cliente, 1)
         End Sub
+        Public Mostrada As String
         Public Function Aceptar() As pago
             Show()
+            Mostrada = cbxFormaPago.Text
             btnAceptar.PerformClick()
             Return TryCast(Tag, pago)
         End Function
@@ -56,6 +58,9 @@ Public Class FrmPagosTests
             Dim p = frm.Aceptar()
             Assert.Equal(100D, p.importe)
             Assert.NotEqual(0, p.forma_pago_id)
+            ' El combo y la columna Forma de las grillas de pagos muestran el nombre de la forma.
+            Assert.Equal(p.Forma_pago.nombre, frm.Mostrada)
+            Assert.Equal(p.Forma_pago.nombre, p.NombreFormaPago)
         End Using
     End Sub
 End Class
