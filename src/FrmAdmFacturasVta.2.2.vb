@@ -1364,6 +1364,7 @@ Partial Public Class FrmAdmFacturasVta
         Me.dgvPagos.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle13
         Me.dgvPagos.ColumnHeadersHeight = 29
         Me.dgvPagos.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.formapagoDataGridView, Me.importeDataGridView, Me.ImportePesos})
+        Me.dgvPagos.ContextMenuStrip = Me.cmsFormaPago
         DataGridViewCellStyle14.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle14.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
         DataGridViewCellStyle14.Font = New System.Drawing.Font("Verdana", 7.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

@@ -347,6 +347,17 @@ Partial Public Class FrmAdmFacturasVta
         If FacturaSeleccionada() IsNot Nothing AndAlso ClsFV.ModificarVencimientoFactura() Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
     End Sub
 
+    ''' <summary>El vencimiento del pago en cuenta corriente elegido en la grilla de pagos.</summary>
+    Private Sub CambiarVencimientoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CambiarVencimientoToolStripMenuItem.Click
+        Dim p = If(dgvPagos.CurrentRow Is Nothing, Nothing, TryCast(dgvPagos.CurrentRow.DataBoundItem, pago))
+        If p Is Nothing OrElse p.Forma_pago.tipo <> "CTA CTE" Then Exit Sub
+        Dim frm As New FrmIngresar("Indique el vencimiento del pago:", "Vencimiento", p.PagoCtaCte.vencimiento.ToShortDateString, "F"c, 0, True, False)
+        If frm.ShowDialog() <> DialogResult.OK Then Exit Sub
+        p.PagoCtaCte.vencimiento = CDate(frm.Tag)
+        p.PagoCtaCte.Update(Instancia.getConn, Nothing)
+        Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
+    End Sub
+
     Private Sub btnModificarObservacion_Click(sender As Object, e As EventArgs) Handles btnModificarObservacion.Click
         If FacturaSeleccionada() IsNot Nothing AndAlso ClsFV.ModificarObservacionFactura() Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
     End Sub

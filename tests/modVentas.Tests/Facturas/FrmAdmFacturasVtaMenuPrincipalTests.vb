@@ -1,0 +1,42 @@
+Imports Xunit
+Imports modEntities
+Imports modVentas
+
+''' <summary>La lista de facturas abierta desde Ventas → Facturas de la ventana principal.</summary>
+<Collection("BaseDatos")>
+Public Class FrmAdmFacturasVtaMenuPrincipalTests
+    ''' <summary>Abre la lista desde el menú de la ventana principal y elige la factura.</summary>
+    Friend Shared Function ListaDesdeElMenu(fac As factura) As FrmAdmFacturasVta
+        BaseDatos.AbrirSesion()
+        Dim principal = CType(ClsVariablesSesion.Instancia.GetMDI, FrmPrincipal)
+        principal.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Facturas").PerformClick()
+        Dim frm = principal.MdiChildren.OfType(Of FrmAdmFacturasVta).Last
+        Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+        Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).First(Function(r) CType(r.DataBoundItem, factura).id = fac.id))
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub CambiarVencimientoDelPagoEnCuentaCorrienteLoGuarda()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        venta.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 2, .importe = 242D, .PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = ClsMain.FechaHoy}}}
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Dim vto = ClsMain.FechaHoy.AddDays(45)
+        Using frm = ListaDesdeElMenu(fac)
+            Dim pagos = Control(Of DataGridView)(frm, "dgvPagos")
+            Elegir(pagos, pagos.Rows(0))
+            ' El menú de la grilla de pagos: su ítem se habilita al abrirlo sobre un pago en cuenta corriente.
+            pagos.ContextMenuStrip.Show(pagos, New Point(5, 5))
+            Dim item = pagos.ContextMenuStrip.Items("CambiarVencimientoToolStripMenuItem")
+            Assert.True(item.Enabled)
+            Using t = DialogosFacturas.Contestar(Function(f) FrmAdmFacturasVtaMenuTests.Ingresar(f, vto.ToString("d")))
+                item.PerformClick()
+            End Using
+            pagos.ContextMenuStrip.Close()
+        End Using
+        Dim guardado As New factura
+        guardado.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(vto, guardado.lst_Pago.Single.PagoCtaCte.vencimiento)
+    End Sub
+End Class
