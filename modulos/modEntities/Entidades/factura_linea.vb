@@ -423,6 +423,13 @@ Partial Public Class factura_linea
         End Get
     End Property
 
+    ''' <summary>El IVA de la línea: el que contiene su subtotal, ya bonificado (el que suma factura.v_TotalIva).</summary>
+    Public ReadOnly Property vImporteIva As Decimal
+        Get
+            Return v_montoIvaPeso - v_iva_bonificacion
+        End Get
+    End Property
+
     ''' <summary>El precio unitario sin IVA ni impuesto suntuario.</summary>
     Public ReadOnly Property v_PrecioSinIva As Decimal
         Get

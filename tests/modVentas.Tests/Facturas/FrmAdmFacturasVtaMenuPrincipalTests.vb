@@ -39,4 +39,15 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         guardado.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal(vto, guardado.lst_Pago.Single.PagoCtaCte.vencimiento)
     End Sub
+
+    <Fact>
+    Public Sub LaColumnaIvaMuestraElIvaDeLaLinea()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Using frm = ListaDesdeElMenu(fac)
+            Dim lineas = Control(Of DataGridView)(frm, "dgvFacturaLineas")
+            ' 2 x 121 con el 21 % incluido.
+            Assert.Equal(42D, CDec(lineas.Rows(0).Cells("IVA").Value))
+        End Using
+    End Sub
 End Class
