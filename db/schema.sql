@@ -839,7 +839,7 @@ CREATE TABLE `factura` (
   `fe_request` TEXT NULL,
   `fe_response` TEXT NULL,
   `fecha` DATETIME NULL,
-  `id_web` VARCHAR(255) NULL,
+  `id_web` INT NOT NULL DEFAULT 0,
   `json` TEXT NULL,
   `marcado` TINYINT(1) NOT NULL DEFAULT 0,
   `np_id_auxiliar` VARCHAR(255) NULL,

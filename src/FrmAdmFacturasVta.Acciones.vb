@@ -454,20 +454,20 @@ Partial Public Class FrmAdmFacturasVta
         End If
     End Sub
 
-    ''' <summary>Sends the web-shop points that a credit note returns.</summary>
-    Private Sub btnActualizarDelicoins_Click(sender As Object, e As EventArgs) Handles btnActualizarDelicoins.Click, btnActualizarElvafen.Click
+    ''' <summary>Sends the web-shop points (Elvafen) that a credit note returns.</summary>
+    Private Sub btnActualizarElvafen_Click(sender As Object, e As EventArgs) Handles btnActualizarElvafen.Click
         Dim fac = FacturaSeleccionada()
         If fac Is Nothing OrElse fac.tipo_factura <> "NOTA DE CREDITO" Then Exit Sub
         Dim errores = ""
         ClsFV.IniciarTrn()
         Try
-            ClsFV.actualizarDelicoinsSimpleCommerce(fac, errores)
+            ClsFV.actualizarElvafenSimpleCommerce(fac, errores)
             ClsFV.gettrn.Commit()
         Catch ex As Exception
             ClsFV.gettrn.Rollback()
             errores &= ex.Message
         End Try
-        MessageBox.Show(If(errores = "", "Los puntos se actualizaron correctamente.", errores), "Delicoins")
+        MessageBox.Show(If(errores = "", "Los puntos se actualizaron correctamente.", errores), "Elvafen")
     End Sub
 
     Private Sub btnVerVencimientos_Click(sender As Object, e As EventArgs) Handles btnVerVencimientos.Click, btnVerVencimientosFL.Click

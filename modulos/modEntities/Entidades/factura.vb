@@ -147,7 +147,7 @@ Partial Public Class factura
     Public Property fe_request As String
     Public Property fe_response As String
     Public Property fecha As Date
-    Public Property id_web As String
+    Public Property id_web As Integer
     Private _json As String = ""
     ''' <summary>Datos adicionales en JSON (ver JsonFactura); al cambiar, se vuelven a leer.</summary>
     Public Property json As String

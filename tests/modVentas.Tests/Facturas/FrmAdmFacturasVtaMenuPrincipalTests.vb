@@ -50,4 +50,27 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
             Assert.Equal(42D, CDec(lineas.Rows(0).Cells("IVA").Value))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ActualizarElvafenDeUnaNotaDeCreditoSinPedidoWebLaMarca()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim cls As New ClsFacturaVta
+        cls.NotaFromFactura("CREDITO", fac, True)
+        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
+        cls.IniciarTrn()
+        cls.PersistirNotaCredito()
+        cls.gettrn.Commit()
+        Dim avisos As List(Of String)
+        Using frm = ListaDesdeElMenu(cls.Factura)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            avisos = Respuestas.Responder(Sub() grilla.ContextMenuStrip.Items("btnActualizarElvafen").PerformClick())
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Assert.Single(avisos)
+        Dim nota As New factura
+        nota.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(1, CInt(nota.vElvafenActualizadosAdic))
+    End Sub
 End Class
