@@ -61,10 +61,10 @@ Partial Public Class factura
             vIdFacturaGarantiaAdic = If(value Is Nothing, 0, value.id)
         End Set
     End Property
-    ''' <summary>La línea de lote fiscal que asocia la factura a su lote (la última, si se asoció más de una vez); sin ella, una nueva que apunta aquí.</summary>
+    ''' <summary>La línea de lote fiscal que asocia la factura a su lote (la última, si se asoció más de una vez); sin ella, una nueva que apunta aquí, sin estado: no se guarda hasta que se la marque "N".</summary>
     Public Property FiscalLoteLinea As fiscal_lote_linea
         Get
-            Return Cache(Function() If(FillListWhere(Of fiscal_lote_linea)(Nothing, "factura_id = @p0 AND @p0 > 0 ORDER BY id DESC", id).FirstOrDefault, New fiscal_lote_linea With {.factura_id = id}))
+            Return Cache(Function() If(FillListWhere(Of fiscal_lote_linea)(Nothing, "factura_id = @p0 AND @p0 > 0 ORDER BY id DESC", id).FirstOrDefault, New fiscal_lote_linea With {.factura_id = id, .EstadoFila = ""}))
         End Get
         Set(value As fiscal_lote_linea)
             SetCache(value)

@@ -73,4 +73,24 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         nota.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal(1, CInt(nota.vElvafenActualizadosAdic))
     End Sub
+
+    <Fact>
+    Public Sub CambiarNumeroEntrePuntosNoFiscalesNoGuardaLineaDeLote()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim nro = "0002-" & New Random().Next(10000000, 99999999)
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            Dim modificar = CType(grilla.ContextMenuStrip.Items("ToolStripMenuItem1"), ToolStripMenuItem)
+            Using t = DialogosFacturas.Contestar(Function(f) FrmAdmFacturasVtaMenuTests.Ingresar(f, nro))
+                modificar.DropDownItems("btnModificarNro").PerformClick()
+            End Using
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Dim g As New factura
+        g.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(nro, g.nro_factura)
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of fiscal_lote_linea)(Nothing, "factura_id", fac.id))
+    End Sub
 End Class
