@@ -216,10 +216,13 @@ Partial Public Class FrmAdmFacturasVta
         AbrirComprobante(New FrmNotaCD("DEBITO", ClsFV.Cliente.Entidad, True, Nothing, True))
     End Sub
 
-    ''' <summary>A credit note carrying the invoice's lines, to return them.</summary>
+    ''' <summary>
+    ''' A credit note returning what is left of the invoice's lines, on the screen that makes returns
+    ''' (as the quick sale's return of the last sale does); FrmNotaCD makes notes by concept.
+    ''' </summary>
     Private Sub btnFacNotaCredDevol_Click(sender As Object, e As EventArgs) Handles btnFacNotaCredDevol.Click
         Dim fac = FacturaSeleccionada()
-        If fac IsNot Nothing Then AbrirComprobante(New FrmNotaCD("CREDITO", fac, fac.conciliado, Instancia))
+        If fac IsNot Nothing Then AbrirComprobante(New FrmVentaAgilProdCant(fac))
     End Sub
 
     Private Sub btnPreNotaDeCreditoPorDevolucion_Click(sender As Object, e As EventArgs) Handles btnPreNotaDeCreditoPorDevolucion.Click

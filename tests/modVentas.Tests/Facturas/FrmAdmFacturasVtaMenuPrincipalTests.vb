@@ -93,4 +93,36 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Assert.Equal(nro, g.nro_factura)
         Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of fiscal_lote_linea)(Nothing, "factura_id", fac.id))
     End Sub
+
+    <Fact>
+    Public Sub LaNotaDeCreditoPorDevolucionGuardaLasLineasDevueltasYSuTipo()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim vueltas = 0
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            ' La devolución se guarda en el punto de venta 1, con los pagos que trae de la factura.
+            Using t = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f Is modTesoreria.FrmPagos Then
+                                                         If Not CType(f, modTesoreria.FrmPagos).Aceptar() Then f.DialogResult = DialogResult.Cancel
+                                                         Return True
+                                                     End If
+                                                     If TypeOf f IsNot FrmVentaAgilProdCant Then Return False
+                                                     vueltas += 1
+                                                     If vueltas = 1 Then Control(Of ComboBox)(f, "cbxPtoVta").SelectedValue = 1
+                                                     If vueltas > 1 AndAlso Control(Of TextBox)(f, "txtNro").Text <> "…" AndAlso vueltas < 100 Then
+                                                         vueltas = 100
+                                                         f.BeginInvoke(New Action(Sub() Control(Of Button)(f, "btnGuardarVenta").PerformClick()))
+                                                     End If
+                                                     If vueltas > 150 Then f.DialogResult = DialogResult.Cancel
+                                                     Return True
+                                                 End Function)
+                grilla.ContextMenuStrip.Items("btnFacNotaCredDevol").PerformClick()
+            End Using
+        End Using
+        Dim nc = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", fac.entidad_id).Single(Function(f) f.tipo_factura = "NOTA DE CREDITO")
+        Assert.True(nc.vEsDevolucion)
+        Assert.Equal("PRUEBA VENTA", nc.lst_FacturaLinea.Single.descripcion)
+    End Sub
 End Class

@@ -203,7 +203,6 @@ Public Class FrmAdmFacturasVtaMenuTests
 
     <Theory>
     <InlineData("btnNuevaFac_Click", "FrmFacturaExistencia")>
-    <InlineData("btnFacNotaCredDevol_Click", "FrmNotaCD")>
     <InlineData("btnPreNotaDeCreditoPorDevolucion_Click", "FrmPreNotaCD")>
     <InlineData("btnNotaDebito_Click", "FrmNotaCD")>
     <InlineData("btnDevolverChequeRechazado_Click", "FrmNotaCD")>
