@@ -55,6 +55,8 @@ Public Class ClsEstilo
     End Sub
 
     Public Shared Sub EstiloGrilla(dgv As DataGridView)
+        ' Una grilla con columnas diseñadas muestra sólo ésas, no una más por cada propiedad de lo que lista.
+        If dgv.Columns.Count > 0 Then dgv.AutoGenerateColumns = False
         dgv.EnableHeadersVisualStyles = False
         dgv.BackgroundColor = Color.White
         dgv.ColumnHeadersDefaultCellStyle.BackColor = ColorEncabezado

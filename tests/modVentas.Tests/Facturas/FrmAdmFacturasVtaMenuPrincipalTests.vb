@@ -125,4 +125,15 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Assert.True(nc.vEsDevolucion)
         Assert.Equal("PRUEBA VENTA", nc.lst_FacturaLinea.Single.descripcion)
     End Sub
+
+    <Fact>
+    Public Sub LasGrillasMuestranSoloSusColumnasDiseniadas()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Using frm = ListaDesdeElMenu(fac), disenio As New FrmAdmFacturasVta
+            For Each grilla In {"dgvFacturas", "dgvFacturaLineas", "dgvFacturaImpuesto", "dgvPagos"}
+                Assert.Equal(Control(Of DataGridView)(disenio, grilla).Columns.Count, Control(Of DataGridView)(frm, grilla).Columns.Count)
+            Next
+        End Using
+    End Sub
 End Class
