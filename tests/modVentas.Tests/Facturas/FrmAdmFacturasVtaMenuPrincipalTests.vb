@@ -136,4 +136,37 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
             Next
         End Using
     End Sub
+
+    ''' <summary>La barra y el menú de la lista abren sus pantallas como diálogo dentro de la ventana principal.</summary>
+    <Theory>
+    <InlineData("btnNuevaFac", "FrmFacturaExistencia conciliada True real True")>
+    <InlineData("btnFacturaPrueba", "FrmFacturaExistencia conciliada False real True")>
+    <InlineData("btnFacturaAzul", "FrmFacturaExistencia conciliada True real False")>
+    <InlineData("btnModifFormaPago", "FrmPagos")>
+    Public Sub LosItemsAbrenSuPantalla(item As String, esperado As String)
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim abierta = ""
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            Dim items = If(item = "btnModifFormaPago", CType(grilla.ContextMenuStrip.Items("ToolStripMenuItem1"), ToolStripMenuItem).DropDownItems,
+                           CType(Control(Of ToolStrip)(frm, "tsFactura").Items("tsdFactura"), ToolStripDropDownButton).DropDownItems)
+            Using t = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f Is FrmFacturaExistencia Then
+                                                         abierta = $"FrmFacturaExistencia conciliada {Campo(f, "conciliadoDefecto")} real {Campo(f, "regReal")}"
+                                                     ElseIf TypeOf f Is modTesoreria.FrmPagos Then
+                                                         abierta = "FrmPagos"
+                                                     Else
+                                                         Return False
+                                                     End If
+                                                     f.DialogResult = DialogResult.Cancel
+                                                     Return True
+                                                 End Function)
+                items(item).PerformClick()
+            End Using
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Assert.Equal(esperado, abierta)
+    End Sub
 End Class
