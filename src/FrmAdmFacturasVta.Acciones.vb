@@ -350,7 +350,7 @@ Partial Public Class FrmAdmFacturasVta
         If FacturaSeleccionada() IsNot Nothing AndAlso ClsFV.ModificarVencimientoFactura() Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
     End Sub
 
-    ''' <summary>El vencimiento del pago en cuenta corriente elegido en la grilla de pagos.</summary>
+    ''' <summary>Changes the due date of the current-account payment chosen in the payments grid.</summary>
     Private Sub CambiarVencimientoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CambiarVencimientoToolStripMenuItem.Click
         Dim p = If(dgvPagos.CurrentRow Is Nothing, Nothing, TryCast(dgvPagos.CurrentRow.DataBoundItem, pago))
         If p Is Nothing OrElse p.Forma_pago.tipo <> "CTA CTE" Then Exit Sub
@@ -457,20 +457,20 @@ Partial Public Class FrmAdmFacturasVta
         End If
     End Sub
 
-    ''' <summary>Sends the web-shop points (Elvafen) that a credit note returns.</summary>
-    Private Sub btnActualizarElvafen_Click(sender As Object, e As EventArgs) Handles btnActualizarElvafen.Click
+    ''' <summary>Sends the web-shop points that a credit note returns: each item runs the update its name says.</summary>
+    Private Sub btnActualizarDelicoins_Click(sender As Object, e As EventArgs) Handles btnActualizarDelicoins.Click, btnActualizarElvafen.Click
         Dim fac = FacturaSeleccionada()
         If fac Is Nothing OrElse fac.tipo_factura <> "NOTA DE CREDITO" Then Exit Sub
         Dim errores = ""
         ClsFV.IniciarTrn()
         Try
-            ClsFV.actualizarElvafenSimpleCommerce(fac, errores)
+            If sender Is btnActualizarElvafen Then ClsFV.actualizarElvafenSimpleCommerce(fac, errores) Else ClsFV.actualizarDelicoinsSimpleCommerce(fac, errores)
             ClsFV.gettrn.Commit()
         Catch ex As Exception
             ClsFV.gettrn.Rollback()
             errores &= ex.Message
         End Try
-        MessageBox.Show(If(errores = "", "Los puntos se actualizaron correctamente.", errores), "Elvafen")
+        MessageBox.Show(If(errores = "", "Los puntos se actualizaron correctamente.", errores), "Delicoins")
     End Sub
 
     Private Sub btnVerVencimientos_Click(sender As Object, e As EventArgs) Handles btnVerVencimientos.Click, btnVerVencimientosFL.Click
