@@ -116,6 +116,7 @@ Partial Public Class FrmFacturaExistencia
         lblFinanciacion.Text = String.Format("Financiación: {0:c}", TotalIntereses)
         lblFinanciacion.Visible = TotalIntereses <> 0
         lblCantLineas.Text = "Líneas: " & lineas.Count
+        btnAceptar.Enabled = soloPagos OrElse lineas.Count > 0
     End Sub
 
     Private Function CalcularDiferencia() As Decimal

@@ -1,4 +1,4 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 Imports modEntities
 Imports Xunit
 
@@ -160,6 +160,52 @@ Public Class FacturaExistenciaTests
         End Using
         Assert.Equal(160D, cls.Factura.v_TotalFactura)
         Assert.Equal(-40D, cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id > 0).precio)
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>Una venta como la hace el usuario: dos productos de la existencia, efectivo y cheque que saldan el total, y Guardar.</summary>
+    <Fact>
+    Public Sub LaVentaDeDosProductosCobradaEnEfectivoYChequeSeGuardaConGuardar()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "GUARDAR", .ApeyNom = "CLIENTE GUARDAR", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim prods = {LineaDeProducto(New factura, 100D).Producto, LineaDeProducto(New factura, 50D).Producto}
+        For Each p In prods : producto_cantidad.ActualizarStkCantidad(conn, Nothing, p.id, 10D, 1) : Next
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False), False), FrmFacturaExistencia)
+        Respondiendo(Sub() frm.Show())
+        Dim guardar As ToolStripSplitButton = Campo(frm, "btnAceptar")
+        For Each p In prods
+            frm.txtCodigoProducto.Text = p.cod_bar
+            Respondiendo(Sub() frm.btnBuscarProductoStk.PerformClick(),
+                         Function(f)
+                             If Not TypeOf f Is modStock.DlgProductoExistencias Then Return DialogResult.Yes
+                             CType(f.AcceptButton, Button).PerformClick()
+                             Return Nothing
+                         End Function)
+        Next
+        Assert.True(guardar.Enabled)
+        ' 100 en efectivo y los 50 que faltan con un cheque.
+        For Each importe In {"100", "50"}
+            Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
+                         Function(f)
+                             If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
+                             Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
+                             cbx.SelectedItem = CType(cbx.DataSource, List(Of forma_pago)).Find(Function(x) x.id = If(importe = "100", 1, 4))
+                             CType(Campo(f, "txtImporte"), TextBox).Text = importe
+                             CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
+                             CType(Campo(f, "txtNroCheque"), TextBox).Text = "123456"
+                             CType(f.AcceptButton, Button).PerformClick()
+                             Return Nothing
+                         End Function)
+        Next
+        Dim avisos = Respondiendo(Sub() guardar.PerformButtonClick())
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.Equal(prods.Select(Function(p) p.id), guardada.lst_FacturaLinea.Select(Function(l) l.producto_id))
+        Assert.Equal({100D, 50D}, guardada.lst_Pago.Select(Function(p) p.importe).OrderByDescending(Function(x) x))
         frm.Dispose()
     End Sub
 End Class
