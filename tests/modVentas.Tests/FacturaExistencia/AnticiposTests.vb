@@ -46,7 +46,7 @@ Public Class AnticiposTests
         Dim conn = ClsVariablesSesion.Instancia.getConn
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = importe})
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm))
         Assert.True(New factura().Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
         Dim asiento = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(conn, "proceso_id = @p0", cls.Factura.proceso_id)
         Assert.NotEmpty(asiento)

@@ -95,11 +95,12 @@ Public Class FacturaExistenciaGuardarTests
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
         FacturaExistenciaTests.LineaDeProducto(cls.Factura, 100D, 1)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
         PagarEnEfectivo(cls.Factura)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
 
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"),
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm),
                                  Function(f) If(f.Controls.OfType(Of TextBox).Any AndAlso Not TypeOf f Is modFunciones.FrmIngresar, DialogResult.OK, DialogResult.Yes))
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
@@ -151,7 +152,7 @@ Public Class FacturaExistenciaGuardarTests
                                               .descripcion = serv.descripcion, .cantidad = 2, .precio = 500D}
             cls.Factura.lst_FacturaLinea.Add(fl)
             PagarEnEfectivo(cls.Factura)
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.True(avisos.Contains("Gift Cards (2)"), String.Join(" | ", avisos))
             Assert.Equal(2, gift_card.FillListByFacturaLinea(fl.id, conn).Count)
@@ -198,7 +199,7 @@ Public Class FacturaExistenciaGuardarTests
                                      Return Nothing
                                  End Function)
         Assert.Equal(0D, CDec(frm.GetType.GetMethod("CalcularDiferencia", Flags).Invoke(frm, Nothing)))
-        avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+        avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
         Assert.Equal(2, guardada.lst_Pago.Count)
@@ -241,7 +242,7 @@ Public Class FacturaExistenciaGuardarTests
             Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
 
             PagarEnEfectivo(cls.Factura)
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Dim guardada As New factura
             Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
             Assert.Equal(2, guardada.usuario_id)
@@ -277,7 +278,7 @@ Public Class FacturaExistenciaGuardarTests
                             Return DialogResult.OK
                         End Function)
             PagarEnEfectivo(cls.Factura)
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnAceptar_ButtonClick"), Function(f) DialogResult.Yes)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.Equal(cli.id, cls.Factura.entidad_id)
             Dim api As New modWebServices.api_tienda_de_puntos

@@ -106,7 +106,7 @@ Public Class FacturaExistenciaNotasTests
     Private Shared Sub CobrarYGuardar(frm As FrmFacturaExistencia, cls As ClsFacturaVta)
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "btnAceptar_ButtonClick"))
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm))
         Assert.True(cls.Factura.id > 0 AndAlso New factura().Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
     End Sub
 
@@ -175,7 +175,7 @@ Public Class FacturaExistenciaNotasTests
             Dim pago = Assert.Single(cls.Factura.lst_Pago)
             Assert.Equal(cls.Factura.v_TotalFactura, pago.importe)
 
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "btnAceptar_ButtonClick"))
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm))
             Assert.True(cls.Factura.id > 0 AndAlso New factura().Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
         End Using
         Dim cheque = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of cheque)(Nothing, "nro_cheque", nro))

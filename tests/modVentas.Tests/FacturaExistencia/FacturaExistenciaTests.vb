@@ -36,6 +36,11 @@ Public Class FacturaExistenciaTests
         Return avisos
     End Function
 
+    ''' <summary>Hace clic en Guardar, como el usuario: sólo guarda si la pantalla lo habilitó.</summary>
+    Friend Shared Sub Guardar(frm As FrmFacturaExistencia)
+        CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+    End Sub
+
     Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS RUBRO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -57,15 +62,15 @@ Public Class FacturaExistenciaTests
         Dim avisos = Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 100D)
-        Dim guardar = Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        avisos = Respondiendo(guardar)
+        avisos = Respondiendo(Sub() Guardar(frm))
         Assert.Equal(0, cls.Factura.id)
         Assert.Equal("Faltan pagos.", CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")))
 
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
-        avisos = Respondiendo(guardar)
+        avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
@@ -85,8 +90,9 @@ Public Class FacturaExistenciaTests
                      End Sub)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 80D)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
         Dim guardado As New presupuesto
         Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
@@ -108,7 +114,7 @@ Public Class FacturaExistenciaTests
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
 
-        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Prefactura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New prefactura
         Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
@@ -174,7 +180,6 @@ Public Class FacturaExistenciaTests
         For Each p In prods : producto_cantidad.ActualizarStkCantidad(conn, Nothing, p.id, 10D, 1) : Next
         Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False), False), FrmFacturaExistencia)
         Respondiendo(Sub() frm.Show())
-        Dim guardar As ToolStripSplitButton = Campo(frm, "btnAceptar")
         For Each p In prods
             frm.txtCodigoProducto.Text = p.cod_bar
             Respondiendo(Sub() frm.btnBuscarProductoStk.PerformClick(),
@@ -184,7 +189,7 @@ Public Class FacturaExistenciaTests
                              Return Nothing
                          End Function)
         Next
-        Assert.True(guardar.Enabled)
+        Assert.True(CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).Enabled)
         ' 100 en efectivo y los 50 que faltan con un cheque.
         For Each importe In {"100", "50"}
             Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
@@ -199,7 +204,7 @@ Public Class FacturaExistenciaTests
                              Return Nothing
                          End Function)
         Next
-        Dim avisos = Respondiendo(Sub() guardar.PerformButtonClick())
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         Dim guardada As New factura
         Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
