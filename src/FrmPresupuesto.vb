@@ -6,7 +6,7 @@ Imports modFunciones
 Public Class FrmPresupuesto
     Private Cls As New ClsPresupuesto
 
-    Private bgsLineas As New BindingSource
+    Private WithEvents bgsLineas As New BindingSource
     Private mostrarCostos As Boolean = True
 
 Public Sub New()
@@ -305,6 +305,11 @@ Public Sub New()
             Me.colOT.Visible = False
         End If
 
+        Me.lblTotal.Text = String.Format("{0:c}", Cls.Presupuesto.vPrecioTotal)
+    End Sub
+
+    ''' <summary>Cada vez que se vuelven a mostrar las líneas, el total del presupuesto.</summary>
+    Private Sub bgsLineas_ListChanged(sender As Object, e As ListChangedEventArgs) Handles bgsLineas.ListChanged
         Me.lblTotal.Text = String.Format("{0:c}", Cls.Presupuesto.vPrecioTotal)
     End Sub
 

@@ -172,4 +172,32 @@ Public Class PresupuestosTests
         Assert.Equal(100D + 5D + 242D - 24.2D, guardado.vPrecioTotal)
         Assert.All(guardado.lstPresupuestoLinea, Sub(l) Assert.True(l.promocion_linea_id > 0))
     End Sub
+    <Fact>
+    Public Sub ElTotalDeLaPantallaSumaLasLineasQueSeAgregan()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "TOTAL", .ApeyNom = "CLIENTE TOTAL", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRODUCTO TOTAL", .precio_vta = 121D, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        ' Como la abre el menú: el cliente y el producto se eligen en sus buscadores; la cantidad que se pide es 2.
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmPresupuesto, False)
+        frm.Show()
+        Dim responder = Sub(d As Form)
+                            If TypeOf d Is modEntidad.DlgCliente Then
+                                d.Tag = cli : d.DialogResult = DialogResult.OK
+                            ElseIf TypeOf d Is modStock.DlgProducto Then
+                                CType(d.AcceptButton, Button).PerformClick()
+                            ElseIf TypeOf d Is modFunciones.FrmIngresar Then
+                                d.Tag = 2D : d.DialogResult = DialogResult.OK
+                            Else
+                                d.Close()
+                            End If
+                        End Sub
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarCliente").PerformClick(), responder)
+        Pantalla.Control(Of TextBox)(frm, "txtProducto").Text = prod.cod_bar
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductos").PerformClick(), responder)
+        Assert.Equal(String.Format("{0:c}", 242D), Pantalla.Control(Of Label)(frm, "lblTotal").Text)
+        frm.Dispose()
+    End Sub
 End Class
