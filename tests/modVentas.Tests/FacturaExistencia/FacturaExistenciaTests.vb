@@ -169,6 +169,42 @@ Public Class FacturaExistenciaTests
         frm.Dispose()
     End Sub
 
+    ''' <summary>Un producto nuevo con 10 unidades en existencia, que se escribe y se elige en el buscador de existencias de la pantalla.</summary>
+    Private Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
+        Dim p = LineaDeProducto(New factura, precio).Producto
+        producto_cantidad.ActualizarStkCantidad(ClsVariablesSesion.Instancia.getConn, Nothing, p.id, 10D, 1)
+        frm.txtCodigoProducto.Text = p.cod_bar
+        Respondiendo(Sub() frm.btnBuscarProductoStk.PerformClick(),
+                     Function(f)
+                         If Not TypeOf f Is modStock.DlgProductoExistencias Then Return DialogResult.Yes
+                         CType(f.AcceptButton, Button).PerformClick()
+                         Return Nothing
+                     End Function)
+        Return p
+    End Function
+
+    ''' <summary>Agrega un pago en el diálogo de pagos: la forma de pago y el importe (el cheque, con banco y número).</summary>
+    Private Shared Sub Cobrar(frm As FrmFacturaExistencia, formaPagoId As Integer, importe As String)
+        Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
+                     Function(f)
+                         If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
+                         Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
+                         cbx.SelectedItem = CType(cbx.DataSource, List(Of forma_pago)).Find(Function(x) x.id = formaPagoId)
+                         CType(Campo(f, "txtImporte"), TextBox).Text = importe
+                         CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
+                         CType(Campo(f, "txtNroCheque"), TextBox).Text = "123456"
+                         CType(f.AcceptButton, Button).PerformClick()
+                         Return Nothing
+                     End Function)
+    End Sub
+
+    ''' <summary>La venta de prueba al cliente, abierta bajo la ventana principal.</summary>
+    Private Shared Function AbrirVenta(cli As cliente) As FrmFacturaExistencia
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False), False), FrmFacturaExistencia)
+        Respondiendo(Sub() frm.Show())
+        Return frm
+    End Function
+
     ''' <summary>Una venta como la hace el usuario: dos productos de la existencia, efectivo y cheque que saldan el total, y Guardar.</summary>
     <Fact>
     Public Sub LaVentaDeDosProductosCobradaEnEfectivoYChequeSeGuardaConGuardar()
@@ -176,34 +212,12 @@ Public Class FacturaExistenciaTests
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New cliente With {.nombre = "GUARDAR", .ApeyNom = "CLIENTE GUARDAR", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
-        Dim prods = {LineaDeProducto(New factura, 100D).Producto, LineaDeProducto(New factura, 50D).Producto}
-        For Each p In prods : producto_cantidad.ActualizarStkCantidad(conn, Nothing, p.id, 10D, 1) : Next
-        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False), False), FrmFacturaExistencia)
-        Respondiendo(Sub() frm.Show())
-        For Each p In prods
-            frm.txtCodigoProducto.Text = p.cod_bar
-            Respondiendo(Sub() frm.btnBuscarProductoStk.PerformClick(),
-                         Function(f)
-                             If Not TypeOf f Is modStock.DlgProductoExistencias Then Return DialogResult.Yes
-                             CType(f.AcceptButton, Button).PerformClick()
-                             Return Nothing
-                         End Function)
-        Next
+        Dim frm = AbrirVenta(cli)
+        Dim prods = {AgregarDeLaExistencia(frm, 100D), AgregarDeLaExistencia(frm, 50D)}
         Assert.True(CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).Enabled)
         ' 100 en efectivo y los 50 que faltan con un cheque.
-        For Each importe In {"100", "50"}
-            Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
-                         Function(f)
-                             If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
-                             Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
-                             cbx.SelectedItem = CType(cbx.DataSource, List(Of forma_pago)).Find(Function(x) x.id = If(importe = "100", 1, 4))
-                             CType(Campo(f, "txtImporte"), TextBox).Text = importe
-                             CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
-                             CType(Campo(f, "txtNroCheque"), TextBox).Text = "123456"
-                             CType(f.AcceptButton, Button).PerformClick()
-                             Return Nothing
-                         End Function)
-        Next
+        Cobrar(frm, 1, "100")
+        Cobrar(frm, 4, "50")
         Dim avisos = Respondiendo(Sub() Guardar(frm))
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         Dim guardada As New factura
@@ -211,6 +225,30 @@ Public Class FacturaExistenciaTests
         Assert.Equal(cli.id, guardada.entidad_id)
         Assert.Equal(prods.Select(Function(p) p.id), guardada.lst_FacturaLinea.Select(Function(l) l.producto_id))
         Assert.Equal({100D, 50D}, guardada.lst_Pago.Select(Function(p) p.importe).OrderByDescending(Function(x) x))
+        Assert.All(prods, Sub(p) Assert.Equal(9D, ClsFacturaVtaTests.Existencia(p.id)))
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(conn, "proceso_id", guardada.proceso_id)
+        Assert.NotEmpty(asiento)
+        Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LaLineaMovidaYLaQuitadaQuedanAsiAlGuardar()
+        BaseDatos.AbrirSesion()
+        Dim frm = AbrirVenta(Nothing)
+        Dim prods = {AgregarDeLaExistencia(frm, 10D), AgregarDeLaExistencia(frm, 20D), AgregarDeLaExistencia(frm, 30D)}
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        ' La tercera sube al segundo lugar y la primera se quita.
+        Pantalla.Elegir(dgv, dgv.Rows(2))
+        CType(Campo(frm, "btnArriba"), Button).PerformClick()
+        Pantalla.Elegir(dgv, dgv.Rows(0))
+        Respondiendo(Sub() CType(Campo(frm, "btnEliminarLinea"), ToolStripMenuItem).PerformClick())
+        Cobrar(frm, 1, "50")
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal({prods(2).id, prods(1).id}, guardada.lst_FacturaLinea.Select(Function(l) l.producto_id))
         frm.Dispose()
     End Sub
 End Class
