@@ -213,8 +213,11 @@ Public Class FacturaExistenciaTests
         Dim cli As New cliente With {.nombre = "GUARDAR", .ApeyNom = "CLIENTE GUARDAR", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
         Dim frm = AbrirVenta(cli)
+        ' Sin líneas no hay qué guardar.
+        Dim btnGuardar As ToolStripSplitButton = Campo(frm, "btnAceptar")
+        Assert.False(btnGuardar.Enabled)
         Dim prods = {AgregarDeLaExistencia(frm, 100D), AgregarDeLaExistencia(frm, 50D)}
-        Assert.True(CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).Enabled)
+        Assert.True(btnGuardar.Enabled)
         ' 100 en efectivo y los 50 que faltan con un cheque.
         Cobrar(frm, 1, "100")
         Cobrar(frm, 4, "50")
