@@ -16,7 +16,7 @@ Public Class AnticiposTests
         senia.Insert(conn, Nothing)
         Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 121D, .iva = ivaSenia}.Insert(conn, Nothing)
 
-        frm = New FrmFacturaExistencia("FACTURA", True, conciliado, cli, True, Nothing, "", False)
+        frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, conciliado, cli, True, Nothing, "", False))
         Dim f = frm
         FacturaExistenciaTests.Respondiendo(Sub() f.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")

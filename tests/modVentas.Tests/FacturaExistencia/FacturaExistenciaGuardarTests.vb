@@ -33,7 +33,7 @@ Public Class FacturaExistenciaGuardarTests
 
     ''' <summary>La pantalla de factura oficial en el punto de venta dado, con el número que propone ARCA.</summary>
     Private Shared Function Abrir(pv As pto_vta, Optional cli As cliente = Nothing) As FrmFacturaExistencia
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
         cbx.SelectedItem = CType(cbx.DataSource, List(Of pto_vta)).Find(Function(x) x.id = pv.id)
@@ -117,7 +117,7 @@ Public Class FacturaExistenciaGuardarTests
     Private Shared Function VentaDePrueba(precio As Decimal, ByRef cls As ClsFacturaVta) As FrmFacturaExistencia
         Dim cli As New cliente With {.nombre = "PRUEBA", .ApeyNom = "CLIENTE VENTA DE PRUEBA", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False)
+        Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         cls = Campo(frm, "Cls")
         FacturaExistenciaTests.LineaDeProducto(cls.Factura, precio, 1).iva = 0

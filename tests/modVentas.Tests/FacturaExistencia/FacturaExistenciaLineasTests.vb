@@ -41,7 +41,7 @@ Public Class FacturaExistenciaLineasTests
     End Function
 
     Private Shared Function Abrir(comprobante As String, cli As cliente) As FrmFacturaExistencia
-        Dim frm As New FrmFacturaExistencia(comprobante, True, True, cli, True, Nothing, "", False)
+        Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia(comprobante, True, True, cli, True, Nothing, "", False))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         Return frm
     End Function

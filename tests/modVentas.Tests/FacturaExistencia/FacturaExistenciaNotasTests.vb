@@ -63,7 +63,7 @@ Public Class FacturaExistenciaNotasTests
         prod.Update(conn, Nothing)
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, conn)
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, False, cli)
+        Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         cls = CType(GetType(FrmFacturaExistencia).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
         Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnBuscarProductoStk_Click"),

@@ -41,6 +41,11 @@ Public Class FacturaExistenciaTests
         CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
     End Sub
 
+    ''' <summary>La pantalla como la abren el menú y las listas: hija de la ventana principal.</summary>
+    Friend Shared Function BajoLaPrincipal(frm As FrmFacturaExistencia) As FrmFacturaExistencia
+        Return CType(modPermisos.ClsPermisos.loadForm(frm, False), FrmFacturaExistencia)
+    End Function
+
     Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS RUBRO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -58,7 +63,7 @@ Public Class FacturaExistenciaTests
     <Fact>
     Public Sub FacturarAlConsumidorFinalConPagoEnEfectivo()
         BaseDatos.AbrirSesion()
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, Nothing)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, Nothing))
         Dim avisos = Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 100D)
@@ -85,7 +90,7 @@ Public Class FacturaExistenciaTests
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim frm As FrmFacturaExistencia = Nothing
         Respondiendo(Sub()
-                         frm = New FrmFacturaExistencia(cli, False, "PRESUPUESTO")
+                         frm = BajoLaPrincipal(New FrmFacturaExistencia(cli, False, "PRESUPUESTO"))
                          frm.Show()
                      End Sub)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
@@ -106,7 +111,7 @@ Public Class FacturaExistenciaTests
         BaseDatos.AbrirSesion()
         Dim cli As New cliente With {.nombre = "PREFACTURA", .ApeyNom = "CLIENTE PREFACTURADO", .iva = "CONSUMIDOR FINAL", .cuil = "20-12345678-6"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim frm As New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 60D)
@@ -149,7 +154,7 @@ Public Class FacturaExistenciaTests
         senia.Insert(conn, Nothing)
         Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000,
                                      .descripcion = "SENIA", .cantidad = 1, .precio = 40D, .iva = 21}.Insert(conn, Nothing)
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 100D)
@@ -200,7 +205,7 @@ Public Class FacturaExistenciaTests
 
     ''' <summary>La venta de prueba al cliente, abierta bajo la ventana principal.</summary>
     Private Shared Function AbrirVenta(cli As cliente) As FrmFacturaExistencia
-        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False), False), FrmFacturaExistencia)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Return frm
     End Function
