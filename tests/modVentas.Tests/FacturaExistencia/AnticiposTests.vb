@@ -16,7 +16,7 @@ Public Class AnticiposTests
         senia.Insert(conn, Nothing)
         Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000, .descripcion = "SENIA", .cantidad = 1, .precio = 121D, .iva = ivaSenia}.Insert(conn, Nothing)
 
-        frm = New FrmFacturaExistencia("FACTURA", True, conciliado, cli, True, Nothing, "", False)
+        frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, conciliado, cli, True, Nothing, "", False))
         Dim f = frm
         FacturaExistenciaTests.Respondiendo(Sub() f.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
@@ -46,7 +46,7 @@ Public Class AnticiposTests
         Dim conn = ClsVariablesSesion.Instancia.getConn
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = importe})
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm))
         Assert.True(New factura().Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
         Dim asiento = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(conn, "proceso_id = @p0", cls.Factura.proceso_id)
         Assert.NotEmpty(asiento)

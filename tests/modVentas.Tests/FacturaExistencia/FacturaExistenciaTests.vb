@@ -1,4 +1,4 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 Imports modEntities
 Imports Xunit
 
@@ -36,6 +36,16 @@ Public Class FacturaExistenciaTests
         Return avisos
     End Function
 
+    ''' <summary>Hace clic en Guardar, como el usuario: sólo guarda si la pantalla lo habilitó.</summary>
+    Friend Shared Sub Guardar(frm As FrmFacturaExistencia)
+        CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+    End Sub
+
+    ''' <summary>La pantalla como la abren el menú y las listas: hija de la ventana principal.</summary>
+    Friend Shared Function BajoLaPrincipal(frm As FrmFacturaExistencia) As FrmFacturaExistencia
+        Return CType(modPermisos.ClsPermisos.loadForm(frm, False), FrmFacturaExistencia)
+    End Function
+
     Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS RUBRO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -53,19 +63,19 @@ Public Class FacturaExistenciaTests
     <Fact>
     Public Sub FacturarAlConsumidorFinalConPagoEnEfectivo()
         BaseDatos.AbrirSesion()
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, Nothing)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, Nothing))
         Dim avisos = Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 100D)
-        Dim guardar = Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        avisos = Respondiendo(guardar)
+        avisos = Respondiendo(Sub() Guardar(frm))
         Assert.Equal(0, cls.Factura.id)
         Assert.Equal("Faltan pagos.", CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")))
 
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
-        avisos = Respondiendo(guardar)
+        avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
@@ -80,13 +90,14 @@ Public Class FacturaExistenciaTests
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim frm As FrmFacturaExistencia = Nothing
         Respondiendo(Sub()
-                         frm = New FrmFacturaExistencia(cli, False, "PRESUPUESTO")
+                         frm = BajoLaPrincipal(New FrmFacturaExistencia(cli, False, "PRESUPUESTO"))
                          frm.Show()
                      End Sub)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 80D)
+        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
         Dim guardado As New presupuesto
         Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
@@ -100,7 +111,7 @@ Public Class FacturaExistenciaTests
         BaseDatos.AbrirSesion()
         Dim cli As New cliente With {.nombre = "PREFACTURA", .ApeyNom = "CLIENTE PREFACTURADO", .iva = "CONSUMIDOR FINAL", .cuil = "20-12345678-6"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim frm As New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 60D)
@@ -108,7 +119,7 @@ Public Class FacturaExistenciaTests
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
 
-        Dim avisos = Respondiendo(Sub() frm.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Prefactura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New prefactura
         Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
@@ -143,7 +154,7 @@ Public Class FacturaExistenciaTests
         senia.Insert(conn, Nothing)
         Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000,
                                      .descripcion = "SENIA", .cantidad = 1, .precio = 40D, .iva = 21}.Insert(conn, Nothing)
-        Dim frm As New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False)
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 100D)
@@ -160,6 +171,92 @@ Public Class FacturaExistenciaTests
         End Using
         Assert.Equal(160D, cls.Factura.v_TotalFactura)
         Assert.Equal(-40D, cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id > 0).precio)
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>Un producto nuevo con 10 unidades en existencia, que se escribe y se elige en el buscador de existencias de la pantalla.</summary>
+    Private Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
+        Dim p = LineaDeProducto(New factura, precio).Producto
+        producto_cantidad.ActualizarStkCantidad(ClsVariablesSesion.Instancia.getConn, Nothing, p.id, 10D, 1)
+        frm.txtCodigoProducto.Text = p.cod_bar
+        Respondiendo(Sub() frm.btnBuscarProductoStk.PerformClick(),
+                     Function(f)
+                         If Not TypeOf f Is modStock.DlgProductoExistencias Then Return DialogResult.Yes
+                         CType(f.AcceptButton, Button).PerformClick()
+                         Return Nothing
+                     End Function)
+        Return p
+    End Function
+
+    ''' <summary>Agrega un pago en el diálogo de pagos: la forma de pago y el importe (el cheque, con banco y número).</summary>
+    Private Shared Sub Cobrar(frm As FrmFacturaExistencia, formaPagoId As Integer, importe As String)
+        Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
+                     Function(f)
+                         If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
+                         Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
+                         cbx.SelectedItem = CType(cbx.DataSource, List(Of forma_pago)).Find(Function(x) x.id = formaPagoId)
+                         CType(Campo(f, "txtImporte"), TextBox).Text = importe
+                         CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
+                         CType(Campo(f, "txtNroCheque"), TextBox).Text = "123456"
+                         CType(f.AcceptButton, Button).PerformClick()
+                         Return Nothing
+                     End Function)
+    End Sub
+
+    ''' <summary>La venta de prueba al cliente, abierta bajo la ventana principal.</summary>
+    Private Shared Function AbrirVenta(cli As cliente) As FrmFacturaExistencia
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
+        Respondiendo(Sub() frm.Show())
+        Return frm
+    End Function
+
+    ''' <summary>Una venta como la hace el usuario: dos productos de la existencia, efectivo y cheque que saldan el total, y Guardar.</summary>
+    <Fact>
+    Public Sub LaVentaDeDosProductosCobradaEnEfectivoYChequeSeGuardaConGuardar()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "GUARDAR", .ApeyNom = "CLIENTE GUARDAR", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim frm = AbrirVenta(cli)
+        ' Sin líneas no hay qué guardar.
+        Dim btnGuardar As ToolStripSplitButton = Campo(frm, "btnAceptar")
+        Assert.False(btnGuardar.Enabled)
+        Dim prods = {AgregarDeLaExistencia(frm, 100D), AgregarDeLaExistencia(frm, 50D)}
+        Assert.True(btnGuardar.Enabled)
+        ' 100 en efectivo y los 50 que faltan con un cheque.
+        Cobrar(frm, 1, "100")
+        Cobrar(frm, 4, "50")
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.Equal(prods.Select(Function(p) p.id), guardada.lst_FacturaLinea.Select(Function(l) l.producto_id))
+        Assert.Equal({100D, 50D}, guardada.lst_Pago.Select(Function(p) p.importe).OrderByDescending(Function(x) x))
+        Assert.All(prods, Sub(p) Assert.Equal(9D, ClsFacturaVtaTests.Existencia(p.id)))
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(conn, "proceso_id", guardada.proceso_id)
+        Assert.NotEmpty(asiento)
+        Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
+        frm.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LaLineaMovidaYLaQuitadaQuedanAsiAlGuardar()
+        BaseDatos.AbrirSesion()
+        Dim frm = AbrirVenta(Nothing)
+        Dim prods = {AgregarDeLaExistencia(frm, 10D), AgregarDeLaExistencia(frm, 20D), AgregarDeLaExistencia(frm, 30D)}
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        ' La tercera sube al segundo lugar y la primera se quita.
+        Pantalla.Elegir(dgv, dgv.Rows(2))
+        CType(Campo(frm, "btnArriba"), Button).PerformClick()
+        Pantalla.Elegir(dgv, dgv.Rows(0))
+        Respondiendo(Sub() CType(Campo(frm, "btnEliminarLinea"), ToolStripMenuItem).PerformClick())
+        Cobrar(frm, 1, "50")
+        Dim avisos = Respondiendo(Sub() Guardar(frm))
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal({prods(2).id, prods(1).id}, guardada.lst_FacturaLinea.Select(Function(l) l.producto_id))
         frm.Dispose()
     End Sub
 End Class
