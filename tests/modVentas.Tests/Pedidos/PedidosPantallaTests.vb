@@ -18,6 +18,46 @@ Public Class PedidosPantallaTests
         Return adm
     End Function
 
+    ''' <summary>Ventas → Pedidos en la ventana principal, con todos los estados, buscada y con el pedido dado elegido.</summary>
+    Private Shared Function DesdeElMenu(p As pedido) As FrmAdmPedidos
+        Dim principal = DirectCast(ClsVariablesSesion.Instancia.GetMDI, FrmPrincipal)
+        principal.mnuVentas.DropDownItems.Cast(Of ToolStripItem).Single(Function(i) i.Text = "Pedidos").PerformClick()
+        Dim adm = principal.MdiChildren.OfType(Of FrmAdmPedidos).Last
+        For Each estado In Pantalla.Control(Of Telerik.WinControls.UI.RadCheckedDropDownList)(adm, "cbxRadEstado").Items.OfType(Of Telerik.WinControls.UI.RadCheckedListDataItem)
+            estado.Checked = True
+        Next
+        Pantalla.Control(Of Button)(adm, "btnBuscar").PerformClick()
+        Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
+        Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = p.id))
+        Return adm
+    End Function
+
+    Private Shared Sub Guardar(frm As Form)
+        frm.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.F10)})
+    End Sub
+
+    <Fact>
+    Public Sub EliminarLaUltimaLineaDelPedidoLaQuitaYActualizaLosTotales()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
+        Dim total = "", lineas = ""
+        Using adm = DesdeElMenu(pedido)
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnModificar").PerformClick(),
+                                 Sub(d)
+                                     If Not TypeOf d Is FrmPedido OrElse total <> "" Then Exit Sub
+                                     Dim grilla = Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos")
+                                     Pantalla.Elegir(grilla, grilla.Rows(1))
+                                     Pantalla.Campo(Of ToolStripMenuItem)(d, "btnEliminar").PerformClick()
+                                     total = Pantalla.Control(Of Label)(d, "lblSubTotalRedondeo").Text
+                                     lineas = Pantalla.Control(Of Label)(d, "lblCantidadDeProductosCargados").Text
+                                     Guardar(d)
+                                 End Sub)
+        End Using
+        Assert.Equal("Total: " & 242D.ToString("N2"), total)
+        Assert.Equal("#Lineas:  1", lineas)
+        Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", pedido.id))
+    End Sub
+
     <Fact>
     Public Sub ModificarElPedidoDesdeLaListaGuardaLaNuevaCantidad()
         Dim cs As cliente_sucursal = Nothing
