@@ -47,6 +47,32 @@ Partial Public Class pedido
         End Get
     End Property
 
+    ''' <summary>El nombre del vendedor del pedido.</summary>
+    Public ReadOnly Property v_VendedorAyN As String
+        Get
+            Return If(vendedor_id > 0, Ref(Of usuario)(NameOf(vendedor_id)).ApeyNom, "")
+        End Get
+    End Property
+
+    ''' <summary>La zona de la sucursal del cliente.</summary>
+    Public ReadOnly Property v_Zona As String
+        Get
+            Return ClienteSucursal.vZonaNombre
+        End Get
+    End Property
+
+    ''' <summary>Los números de las facturas de las líneas del pedido.</summary>
+    Public ReadOnly Property vNroFactura As String
+        Get
+            Return Cache(Function()
+                             Dim lineaIds = lst_Pedido_linea.Where(Function(l) l.factura_linea_id > 0).Select(Function(l) l.factura_linea_id).Distinct.ToList
+                             If lineaIds.Count = 0 Then Return ""
+                             Dim facturaIds = FillListBy(Of factura_linea)(Nothing, "id", lineaIds).Select(Function(fl) fl.factura_id).Distinct.ToList
+                             Return String.Join(", ", FillListBy(Of factura)(Nothing, "id", facturaIds).Select(Function(f) f.nro_factura))
+                         End Function)
+        End Get
+    End Property
+
     ''' <summary>Si alguna línea del pedido ya se facturó.</summary>
     Public ReadOnly Property v_TieneFacturas As Boolean
         Get

@@ -59,6 +59,24 @@ Public Class PedidosPantallaTests
     End Sub
 
     <Fact>
+    Public Sub LaListaMuestraElVendedorLaZonaYElNumeroDeFactura()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
+        cs.zona_id = 14000
+        cs.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim fact As New ClsFacturarPedidos
+        fact.IniciarTrn()
+        fact.FacturarPedidos(New List(Of pedido) From {pedido}, ClsEnumerados.Instancia.lstPtoVtaSucursal.First(Function(p) p.id = 1), ClsMain.FechaHoy, Nothing, "ENTREGA", 1)
+        fact.gettrn.Commit()
+        Using adm = DesdeElMenu(pedido)
+            Dim fila = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos").CurrentRow
+            Assert.Equal("ADMINISTRADOR", fila.Cells("colVendedorPedido").Value)
+            Assert.Equal("CENTRO", fila.Cells("colZonaPedido").Value)
+            Assert.Equal(fact.lstFactura.Single.nro_factura, fila.Cells("colNroFactura").Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ModificarElPedidoDesdeLaListaGuardaLaNuevaCantidad()
         Dim cs As cliente_sucursal = Nothing
         Dim id = PedidosTests.PedidoGuardado(cs).Pedido.id
