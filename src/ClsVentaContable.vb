@@ -1018,6 +1018,11 @@ Public Class ClsVentaContable
                 Diario = New libro_diario(IIf(fl.bonificacion * Mult > 0, fl.Promocion_linea.Promocion.cuenta_id, fl.Promocion_linea.Promocion.cuenta_recargo_id), Importe,
                                           0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                 If Diario.v_Importe <> 0 Then lstDiario.Add(Diario)
+            ElseIf fl.producto_id > 0 Then
+                ' La bonificación propia de la línea (sin promoción) descuenta, sin impuestos, el ingreso de su producto.
+                Importe = M.CotizarDePeso((fl.bonificacion - fl.v_iva_bonificacion - fl.v_suntuario_bonificacion) * proporcion)
+                Diario = New libro_diario(fl.Producto.Rubro.Cuenta.ingreso, Importe, 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
+                If Diario.v_Importe <> 0 Then lstDiario.Add(Diario)
             End If
         End If
     End Sub

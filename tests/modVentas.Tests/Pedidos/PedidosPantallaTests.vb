@@ -77,6 +77,23 @@ Public Class PedidosPantallaTests
     End Sub
 
     <Fact>
+    Public Sub FacturarUnPedidoConUnaLineaBonificadaDejaElAsientoBalanceado()
+        Dim cs As cliente_sucursal = Nothing
+        Dim cls = PedidosTests.PedidoGuardado(cs)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        cls.Pedido.lst_Pedido_linea.First.bonificacion = 10D
+        cls.Pedido.lst_Pedido_linea.First.Update(conn, Nothing)
+        Using adm = DesdeElMenu(cls.Pedido)
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnCargarFactura").PerformClick(),
+                                 Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
+        End Using
+        Dim fac = factura.FillListWhere(Of factura)(conn, "entidad_id = @p0", cs.cliente_id).Single
+        Assert.Equal(353D, fac.v_TotalFactura)
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(conn, "proceso_id = @p0", fac.proceso_id)
+        Assert.Equal(Math.Round(asiento.Sum(Function(x) x.haber), 2), Math.Round(asiento.Sum(Function(x) x.debe), 2))
+    End Sub
+
+    <Fact>
     Public Sub ModificarElPedidoDesdeLaListaGuardaLaNuevaCantidad()
         Dim cs As cliente_sucursal = Nothing
         Dim id = PedidosTests.PedidoGuardado(cs).Pedido.id
