@@ -47,6 +47,7 @@ Public Class ClsCampaniaComunicacion
     Public Shared Sub EnviarPlantillaFacturasProveedor(entidadId As Integer, tipo As String, facturas As String, permitirSeleccionarMailDest As Boolean, ByRef ok As Boolean)
         Dim msjError = ""
         ok = Enviar(entidadId, tipo, 0, New Dictionary(Of String, String) From {{"{FACTURAS}", facturas}}, Nothing, 0, permitirSeleccionarMailDest, msjError)
+        If Not ok Then Avisar(msjError, False)
     End Sub
 
     Private Shared Function Adjuntar(reportes As List(Of Telerik.Reporting.Report)) As Dictionary(Of String, Byte())
