@@ -56,20 +56,20 @@ Partial Public Class promocion_linea
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vPLCantCadaAdic As String
+    Public Property vPLCantCadaAdic As Decimal
         Get
-            Return getAdicional("plcant_cada")
+            Return Val(getAdicional("plcant_cada"))
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             setAdicional("plcant_cada", value)
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vPLCantPromocionAdic As String
+    Public Property vPLCantPromocionAdic As Decimal
         Get
-            Return getAdicional("plcant_promocion")
+            Return Val(getAdicional("plcant_promocion"))
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             setAdicional("plcant_promocion", value)
         End Set
     End Property

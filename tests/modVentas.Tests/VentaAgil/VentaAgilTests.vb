@@ -19,9 +19,9 @@ Public Class VentaAgilTests
         Return p
     End Function
 
-    ''' <summary>La pantalla en el punto de venta 1 (el primero de la lista puede ser el fiscal que dejó otra prueba).</summary>
+    ''' <summary>La pantalla abierta como la abre el menú, en el punto de venta 1 (el primero de la lista puede ser el fiscal que dejó otra prueba).</summary>
     Private Shared Function Pantalla(Optional venta As factura = Nothing) As FrmVentaAgilProdCant
-        Dim frm = If(venta Is Nothing, New FrmVentaAgilProdCant, New FrmVentaAgilProdCant(venta))
+        Dim frm As FrmVentaAgilProdCant = modPermisos.ClsPermisos.loadForm(If(venta Is Nothing, New FrmVentaAgilProdCant, New FrmVentaAgilProdCant(venta)), False)
         frm.Show()
         For i = 1 To 50
             Application.DoEvents()
@@ -35,6 +35,97 @@ Public Class VentaAgilTests
         Next
         Return frm
     End Function
+
+    ''' <summary>Escribe el código en la pantalla y da Enter.</summary>
+    Private Shared Sub Tipear(frm As FrmVentaAgilProdCant, codigo As String)
+        Dim txt As TextBox = Campo(frm, "txtCodigo")
+        txt.Text = codigo
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(txt, {New KeyEventArgs(Keys.Enter)})
+    End Sub
+
+    ''' <summary>
+    ''' Hace clic en el botón contestando los diálogos: en los pagos agrega uno por cada "forma=importe" dado (sin importe,
+    ''' lo que falta; un cheque con banco y número) y acepta; los avisos con Sí. Devuelve los textos de los diálogos.
+    ''' </summary>
+    Friend Shared Function ConPagos(boton As Button, ParamArray pagos() As String) As List(Of String)
+        Dim agregados = 0
+        Return FacturaExistenciaTests.Respondiendo(Sub() boton.PerformClick(),
+            Function(f)
+                If TypeOf f Is modTesoreria.FrmPago Then
+                    Dim pago = pagos(agregados - 1).Split("="c)
+                    Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
+                    cbx.SelectedItem = cbx.Items.Cast(Of forma_pago).First(Function(x) x.nombre = pago(0))
+                    If pago.Length > 1 Then CType(Campo(f, "txtImporte"), TextBox).Text = pago(1)
+                    CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
+                    CType(Campo(f, "txtNroCheque"), TextBox).Text = "1234"
+                    CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                    Return Nothing
+                End If
+                If TypeOf f IsNot modTesoreria.FrmPagos Then Return DialogResult.Yes
+                Dim dlg = CType(f, modTesoreria.FrmPagos)
+                If Application.OpenForms.OfType(Of modTesoreria.FrmPago).Any Then Return Nothing
+                If agregados < pagos.Length AndAlso dlg.Pagos.Count = agregados Then
+                    agregados += 1
+                    dlg.BeginInvoke(New Action(Sub() CType(Campo(dlg, "btnAgregar"), Button).PerformClick()))
+                ElseIf agregados = pagos.Length AndAlso dlg.Pagos.Count = agregados Then
+                    CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                End If
+                Return Nothing
+            End Function)
+    End Function
+
+    <Fact>
+    Public Sub GuardarConDosPagosDaElCambioYDescuentaElStock()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(100D, 10D)
+        Using frm = Pantalla()
+            Tipear(frm, prod.cod_bar)
+            Tipear(frm, prod.cod_bar)
+            Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
+            Assert.Equal(2D, Assert.Single(venta.lst_FacturaLinea).cantidad)
+            Dim avisos = ConPagos(Campo(frm, "btnGuardarVenta"), "CHEQUE=150", "EFECTIVO=100")
+
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(venta.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+            Assert.Equal({"CHEQUE", "EFECTIVO"}, guardada.lst_Pago.Where(Function(p) Not p.vuelto).Select(Function(p) p.Forma_pago.nombre).OrderBy(Function(n) n).ToArray)
+            Assert.Equal(-(250D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
+            Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaPromocionAutomaticaHechaEnNuevaPromocionSeAplicaAlVender()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(200D, 5D)
+        Dim desc = "PROMO AGIL " & _azar.Next(1000000, 9999999)
+        Dim nueva As Form = modPermisos.ClsPermisos.loadForm(New FrmPromocionNueva, False)
+        nueva.Show()
+        ConDialogos(Sub() Campo(Of ToolStripMenuItem)(nueva, "btnNuevaPromocionLinea").PerformClick(),
+                    Sub(d)
+                        Campo(Of TextBox)(d, "txtDescripcion").Text = "10% EN TODO"
+                        Campo(Of NumericUpDown)(d, "nudValor").Value = 10
+                        Campo(Of TextBox)(d, "txtAplicable").Text = "FACTURA LINEA CLIENTE"
+                        Campo(Of CheckBox)(d, "chkAutomatica").Checked = True
+                        Campo(Of Button)(d, "btnAceptar").PerformClick()
+                    End Sub)
+        Control(Of TextBox)(nueva, "txtDescripcion").Text = desc
+        Control(Of CheckBox)(nueva, "chkDescuento").Checked = True
+        ConDialogos(Sub() Control(Of Button)(nueva, "btnBuscarCuenta").PerformClick(), Sub(d) Campo(Of Button)(d, "btnAceptar").PerformClick())
+        Control(Of Button)(nueva, "btnGuardar").PerformClick()
+        Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(ClsVariablesSesion.Instancia.getConn, "descripcion", desc).Single
+        Try
+            Using frm = Pantalla()
+                Tipear(frm, prod.cod_bar)
+                Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+                Assert.Equal(prom.lstPromocionLinea.Single.id, fl.promocion_linea_id)
+                Assert.Equal($"{180D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
+            End Using
+        Finally
+            ' La promoción automática alcanza a todo producto: no queda para las demás pruebas.
+            prom.lstPromocionLinea.Single.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
+            prom.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
+        End Try
+    End Sub
 
     Private Shared Sub Guardar(frm As FrmVentaAgilProdCant, importe As Decimal)
         Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
