@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports modEntities
 Imports Xunit
 
-''' <summary>La venta rápida como la hace FrmVentaAgilProdCant: código, cantidad, pagos con cambio, guardar.</summary>
+''' <summary>La venta rápida en FrmVentaAgilProdCant, abierta bajo la ventana principal: código, cantidad, pagos con cambio, guardar.</summary>
 Public Class VentaAgilTests
     Private Shared ReadOnly _azar As New Random
 
@@ -44,36 +44,48 @@ Public Class VentaAgilTests
     End Sub
 
     ''' <summary>
-    ''' Hace clic en el botón contestando los diálogos: en los pagos agrega uno por cada "forma=importe" dado (sin importe,
-    ''' lo que falta; un cheque con banco y número) y acepta; los avisos con Sí. Devuelve los textos de los diálogos.
+    ''' Contesta los diálogos de los pagos: en FrmPagos agrega uno por cada "forma=importe" dado (sin importe, lo que
+    ''' falta; un cheque con banco y número) y acepta; los avisos con Sí.
     ''' </summary>
-    Friend Shared Function ConPagos(boton As Button, ParamArray pagos() As String) As List(Of String)
-        Dim agregados = 0
-        Return FacturaExistenciaTests.Respondiendo(Sub() boton.PerformClick(),
-            Function(f)
-                If TypeOf f Is modTesoreria.FrmPago Then
-                    Dim pago = pagos(agregados - 1).Split("="c)
-                    Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
-                    cbx.SelectedItem = cbx.Items.Cast(Of forma_pago).First(Function(x) x.nombre = pago(0))
-                    If pago.Length > 1 Then CType(Campo(f, "txtImporte"), TextBox).Text = pago(1)
-                    CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
-                    CType(Campo(f, "txtNroCheque"), TextBox).Text = "1234"
-                    CType(Campo(f, "btnAceptar"), Button).PerformClick()
-                    Return Nothing
-                End If
-                If TypeOf f IsNot modTesoreria.FrmPagos Then Return DialogResult.Yes
-                Dim dlg = CType(f, modTesoreria.FrmPagos)
-                If Application.OpenForms.OfType(Of modTesoreria.FrmPago).Any Then Return Nothing
-                If agregados < pagos.Length AndAlso dlg.Pagos.Count = agregados Then
-                    agregados += 1
-                    dlg.BeginInvoke(New Action(Sub() CType(Campo(dlg, "btnAgregar"), Button).PerformClick()))
-                ElseIf agregados = pagos.Length AndAlso dlg.Pagos.Count = agregados Then
-                    CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
-                End If
-                Return Nothing
-            End Function)
+    Friend Shared Function Pagando(ParamArray pagos() As String) As Func(Of Form, DialogResult?)
+        Dim agregados = 0, previos = -1
+        Return Function(f)
+                   If TypeOf f Is modTesoreria.FrmPago Then
+                       Dim pago = pagos(agregados - 1).Split("="c)
+                       Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
+                       cbx.SelectedItem = cbx.Items.Cast(Of forma_pago).First(Function(x) x.nombre = pago(0))
+                       If pago.Length > 1 Then CType(Campo(f, "txtImporte"), TextBox).Text = pago(1)
+                       CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
+                       CType(Campo(f, "txtNroCheque"), TextBox).Text = "1234"
+                       CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                       Return Nothing
+                   End If
+                   If TypeOf f IsNot modTesoreria.FrmPagos Then Return DialogResult.Yes
+                   Dim dlg = CType(f, modTesoreria.FrmPagos)
+                   If Application.OpenForms.OfType(Of modTesoreria.FrmPago).Any Then Return Nothing
+                   If previos < 0 Then previos = dlg.Pagos.Count
+                   If agregados < pagos.Length AndAlso dlg.Pagos.Count - previos = agregados Then
+                       agregados += 1
+                       dlg.BeginInvoke(New Action(Sub() CType(Campo(dlg, "btnAgregar"), Button).PerformClick()))
+                   ElseIf agregados = pagos.Length AndAlso dlg.Pagos.Count - previos = agregados Then
+                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                   End If
+                   Return Nothing
+               End Function
     End Function
 
+    ''' <summary>Hace clic en el botón contestando los pagos con Pagando. Devuelve los textos de los diálogos.</summary>
+    Friend Shared Function ConPagos(boton As Button, ParamArray pagos() As String) As List(Of String)
+        Return FacturaExistenciaTests.Respondiendo(Sub() boton.PerformClick(), Pagando(pagos))
+    End Function
+
+    Private Shared Function Menu(frm As Form, nombre As String) As ToolStripMenuItem
+        Return Campo(Of ToolStripMenuItem)(frm, nombre)
+    End Function
+
+    Private Shared Function Boton(frm As Form, nombre As String) As Button
+        Return Campo(Of Button)(frm, nombre)
+    End Function
     <Fact>
     Public Sub GuardarConDosPagosDaElCambioYDescuentaElStock()
         BaseDatos.AbrirSesion()
@@ -127,64 +139,28 @@ Public Class VentaAgilTests
         End Try
     End Sub
 
-    Private Shared Sub Guardar(frm As FrmVentaAgilProdCant, importe As Decimal)
-        Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-        cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = importe, .Factura = cls.Factura})
-        Assert.True(CBool(Llamar(cls, "PagosValidos")))
-        Llamar(cls, "CargarVuelto")
-        cls.IniciarTrn()
-        Llamar(cls, "PersistirFacturaVenta", Campo(frm, "cbxTipo").Text, Campo(frm, "cbxPtoVta").SelectedItem, "")
-        cls.gettrn.Commit()
-    End Sub
-
-    <Fact>
-    Public Sub VenderPorCodigoConCantidadYCambioGuardaYDescuentaStock()
-        BaseDatos.AbrirSesion()
-        Dim prod = ProductoConStock(100D, 10D)
-        Using frm = Pantalla()
-            Assert.False(String.IsNullOrEmpty(CType(Campo(frm, "txtNro"), TextBox).Text))
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
-            Assert.Equal(2D, fl.cantidad)
-            Guardar(frm, 500D)
-
-            Dim guardada As New factura
-            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
-            Assert.Equal(-(500D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
-            Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
-        End Using
-    End Sub
-
     <Fact>
     Public Sub LaDevolucionDeLaUltimaVentaReingresaElStock()
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(50D, 5D)
         Using frm = Pantalla()
-            frm.GetType.GetField("cantidadMultiplicar", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, 3D)
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Guardar(frm, 1000D)
+            For i = 1 To 3
+                Tipear(frm, prod.cod_bar)
+            Next
+            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
             Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
             ' La nota de crédito se abre con lo vendido y sus pagos: se guarda y se aceptan los pagos tal como vienen.
-            Dim nc As FrmVentaAgilProdCant = Nothing
+            Dim pagos = Pagando()
             Dim vueltas = 0
-            Dim avisos = Atendiendo(Function(f)
-                                        If TypeOf f Is FrmVentaAgilProdCant Then
-                                            If nc Is Nothing AndAlso CType(Campo(f, "txtNro"), TextBox).Text <> "…" Then
-                                                nc = f
-                                                f.BeginInvoke(New Action(Sub() Llamar(f, "btnGuardarVenta_Click", Nothing, EventArgs.Empty)))
-                                            ElseIf nc IsNot Nothing Then
-                                                vueltas += 1
-                                                If vueltas > 25 Then f.DialogResult = DialogResult.Cancel
-                                            End If
-                                            Return True
-                                        End If
-                                        If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
-                                        vueltas += 1
-                                        If vueltas > 3 OrElse Not CType(f, modTesoreria.FrmPagos).Aceptar() Then f.DialogResult = DialogResult.Cancel
-                                        Return True
-                                    End Function, Sub() Llamar(frm, "btnNCUltFac_Click", Nothing, EventArgs.Empty))
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnNCUltFac").PerformClick(),
+                Function(f)
+                    If TypeOf f IsNot FrmVentaAgilProdCant Then Return pagos(f)
+                    If vueltas = 0 AndAlso CType(Campo(f, "txtNro"), TextBox).Text <> "…" Then
+                        f.BeginInvoke(New Action(Sub() Boton(f, "btnGuardarVenta").PerformClick()))
+                    End If
+                    If vueltas > 0 OrElse CType(Campo(f, "txtNro"), TextBox).Text <> "…" Then vueltas += 1
+                    Return If(vueltas > 25, DialogResult.Cancel, CType(Nothing, DialogResult?))
+                End Function)
             Dim devolucion As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
             Assert.True(devolucion.tipo_factura = "NOTA DE CREDITO", String.Join(" | ", avisos))
             Assert.Equal(3D, Assert.Single(devolucion.lst_FacturaLinea).cantidad)
@@ -194,34 +170,14 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
-    Public Sub LaVentaDePruebaSeGuardaSinConciliarEnElPuntoDeVentaInterno()
-        BaseDatos.AbrirSesion()
-        Dim prod = ProductoConStock(30D, 4D)
-        Using frm = Pantalla()
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 30D, .Factura = cls.Factura})
-            cls.IniciarTrn()
-            Llamar(cls, "PersistirFacturaVentaPrueba")
-            cls.gettrn.Commit()
-            Dim guardada As New factura
-            Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
-            Assert.False(guardada.conciliado)
-            Assert.False(guardada.Pto_vta.conciliado)
-        End Using
-        Assert.Equal(3D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
-    End Sub
-
-    <Fact>
     Public Sub AnularLaUltimaVentaLaMarcaAnuladaYReingresaElStock()
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(40D, 6D)
         Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Guardar(frm, 100D)
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(cls, "AnularUltimaFactura"))
-            Dim ultima As factura = Llamar(cls, "getUltimaFactura")
+            Tipear(frm, prod.cod_bar)
+            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO=100")
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnAnularUltFac").PerformClick())
+            Dim ultima As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
             Assert.True(ultima.anulado > 0, String.Join(" | ", avisos))
         End Using
         Assert.Equal(6D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
@@ -232,9 +188,9 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
             Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
-            Dim acceso = Sub(c As Control) Llamar(frm, "Acceso_Click", c, EventArgs.Empty)
-            acceso(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
-            acceso(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
+            Dim clic = Sub(c As Control) GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+            clic(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
+            clic(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
             Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
             Assert.Equal(2000, fl.producto_id)
             Assert.Equal(150D, fl.precio)
@@ -244,21 +200,31 @@ Public Class VentaAgilTests
     <Fact>
     Public Sub LaVentaParaElLocalNumeraSuComandaYLaReimprime()
         BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim prod = ProductoConStock(20D, 5D)
-        Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Llamar(frm, "btnLocal_Click", Nothing, EventArgs.Empty)
-            Guardar(frm, 20D)
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Dim ultima As factura = Llamar(cls, "getUltimaFactura")
-            Assert.Equal("LOCAL", ultima.vTipoComandaAdic)
-            Assert.Matches("^L \d{8}$", ultima.ticket_proforma)
+        ' Los botones LOCAL, ENVIO y RESERVA se muestran con el parámetro encendido; la prueba lo deja apagado.
+        parametro.GetValor("USA TIPO DE COMANDA", "0", "")
+        Dim par = parametro.FillListWhere(Of parametro)(conn, "nombre = @p0 AND sucursal_id = 0", "USA TIPO DE COMANDA").Single
+        par.valor = "1"
+        par.Update(conn, Nothing)
+        Try
+            Using frm = Pantalla()
+                Tipear(frm, prod.cod_bar)
+                Boton(frm, "btnLocal").PerformClick()
+                ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
+                Dim ultima As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
+                Assert.Equal("LOCAL", ultima.vTipoComandaAdic)
+                Assert.Matches("^L \d{8}$", ultima.ticket_proforma)
 
-            FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnReimprimirComanda_Click", Nothing, EventArgs.Empty))
-            Using vista = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
-                Assert.IsType(Of modReportes.rptComanda)(vista.ReportViewer1.Report)
+                FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnReimprimirComanda").PerformClick())
+                Using vista = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+                    Assert.IsType(Of modReportes.rptComanda)(vista.ReportViewer1.Report)
+                End Using
             End Using
-        End Using
+        Finally
+            par.valor = "0"
+            par.Update(conn, Nothing)
+        End Try
     End Sub
 
     <Fact>
@@ -266,8 +232,8 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(10D, 5D)
         Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnCancelar_Click", Nothing, EventArgs.Empty))
+            Tipear(frm, prod.cod_bar)
+            FacturaExistenciaTests.Respondiendo(Sub() Boton(frm, "btnCancelar").PerformClick())
             Assert.Empty(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
             Using cmd As New MySql.Data.MySqlClient.MySqlCommand("SELECT log FROM log WHERE Log_categoria = 'DESCARTAR FACTURA' ORDER BY id DESC LIMIT 1", ClsVariablesSesion.Instancia.getConn)
                 Assert.EndsWith("Cant. Productos: 1 | Importe Total: 10.00", CStr(cmd.ExecuteScalar))
@@ -280,10 +246,10 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(10D, 5D)
         Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Guardar(frm, 10D)
+            Tipear(frm, prod.cod_bar)
             Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
-            Llamar(frm, "btnVerFacturas_Click", Nothing, EventArgs.Empty)
+            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
+            Menu(frm, "btnVerFacturas").PerformClick()
             Using lista = Application.OpenForms.OfType(Of FrmAdmFacturasVta).Last
                 Dim dgv As DataGridView = Campo(lista, "dgvFacturas")
                 Assert.Contains(dgv.Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, factura).id = venta.id)
@@ -292,7 +258,7 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
-    Public Sub LaPromocionElegidaBonificaLaVenta()
+    Public Sub LaPromocionElegidaBonificaLaVentaYSeQuita()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim prod = ProductoConStock(100D, 5D)
@@ -302,20 +268,20 @@ Public Class VentaAgilTests
         Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "IMPORTE", .descuento = 15D}
         lin.Insert(conn, Nothing)
         Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Using t As New Timer With {.Interval = 200}
-                AddHandler t.Tick, Sub()
-                                       For Each dlg In Application.OpenForms.OfType(Of modStock.DlgPromocion).Where(Function(x) x.Modal).ToList
-                                           CType(Campo(dlg, "txtBuscar"), TextBox).Text = desc
-                                           CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
-                                       Next
-                                   End Sub
-                t.Start()
-                Llamar(frm, "btnAgregarPromocion_Click", Nothing, EventArgs.Empty)
-            End Using
+            Tipear(frm, prod.cod_bar)
+            ConDialogos(Sub() Boton(frm, "btnAgregarPromocion").PerformClick(),
+                        Sub(dlg)
+                            CType(Campo(dlg, "txtBuscar"), TextBox).Text = desc
+                            CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
+                        End Sub)
             Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
             Assert.Equal(15D, cls.Factura.lst_FacturaLinea.Single(Function(l) l.promocion_linea_id = lin.id).bonificacion)
-            Assert.Equal(85D, cls.Factura.v_TotalFactura)
+            Assert.Equal($"{85D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
+
+            Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+            dgv.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, FrmVentaAgilProdCant.LineaVenta).Linea.promocion_linea_id = lin.id).Selected = True
+            Menu(frm, "btnQuitarBonificacion").PerformClick()
+            Assert.Equal($"{100D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
         End Using
     End Sub
 
@@ -342,19 +308,18 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(10D, 20D)
         Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Tipear(frm, prod.cod_bar)
             Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
             Dim dgv As DataGridView = Campo(frm, "dgvLineas")
             dgv.Rows(0).Selected = True
-            Contestando("5", Sub() Llamar(frm, "btnModifCantLinea_Click", Nothing, EventArgs.Empty))
+            Contestando("5", Sub() Menu(frm, "btnModifCantLinea").PerformClick())
             Assert.Equal(5D, fl.cantidad)
             dgv.Rows(0).Selected = True
-            Contestando("2", Sub() Llamar(frm, "btnQuitarLinea_Click", Nothing, EventArgs.Empty))
+            Contestando("2", Sub() Menu(frm, "btnQuitarLinea").PerformClick())
             Assert.Equal(3D, fl.cantidad)
             Assert.Equal($"{30D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
         End Using
     End Sub
-
     <Fact>
     Public Sub ElClienteBuscadoPorNombreQuedaEnLaVenta()
         BaseDatos.AbrirSesion()
@@ -363,7 +328,7 @@ Public Class VentaAgilTests
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Using frm = Pantalla()
             CType(Campo(frm, "txtCliente"), TextBox).Text = nombre
-            Llamar(frm, "btnBuscarCliente_Click", Nothing, EventArgs.Empty)
+            CType(Campo(frm, "btnBuscarCliente"), Button).PerformClick()
             Assert.Equal(cli.id, CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.entidad_id)
             Assert.Equal(nombre, CType(Campo(frm, "lblCliente"), Label).Text)
         End Using
@@ -375,37 +340,33 @@ Public Class VentaAgilTests
         Dim prod = ProductoConStock(30D, 4D)
         Using frm = Pantalla()
             Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            cls.Factura.lst_Pago.Add(New pago With {.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 30D, .Factura = cls.Factura})
-            cls.IniciarTrn()
-            Llamar(cls, "PersistirFacturaVentaPrueba")
-            cls.gettrn.Commit()
-            Dim prueba = cls.Factura.id
+            Tipear(frm, prod.cod_bar)
+            Dim venta = cls.Factura
+            ConPagos(Boton(frm, "btnGuardarVentaPrueba"), "EFECTIVO")
+            Dim prueba As New factura
+            Assert.True(prueba.Fill(venta.id, ClsVariablesSesion.Instancia.getConn))
+            Assert.False(prueba.conciliado)
+            Assert.False(prueba.Pto_vta.conciliado)
+            Assert.Equal(3D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+
             Dim avisos As New List(Of String)
-            Using t As New Timer With {.Interval = 200}
-                AddHandler t.Tick, Sub()
-                                       For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                           If TypeOf f Is FrmConciliarPrueba Then
-                                               If f.Tag IsNot Nothing Then Continue For
-                                               f.Tag = True
-                                               Dim dlg = f
-                                               dlg.BeginInvoke(New Action(Sub()
-                                                                              CType(Campo(dlg, "cbxPtoVta"), ComboBox).SelectedValue = 1
-                                                                              Llamar(dlg, "btnAceptar_Click", Nothing, EventArgs.Empty)
-                                                                              If dlg.DialogResult <> DialogResult.OK Then dlg.DialogResult = DialogResult.Cancel
-                                                                          End Sub))
-                                           Else
-                                               avisos.Add(If(f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), f.Text))
-                                               f.DialogResult = DialogResult.Yes
-                                           End If
-                                       Next
-                                   End Sub
-                t.Start()
-                Dim sinImpresora = Record.Exception(Sub() Llamar(frm, "btnImprimirUltFac_Click", Nothing, EventArgs.Empty))
-                If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora.GetBaseException)
-            End Using
+            Dim elegido = False
+            Dim sinImpresora = Record.Exception(
+                Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnImprimirUltFac").PerformClick(),
+                    Function(f)
+                        If TypeOf f IsNot FrmConciliarPrueba Then Return DialogResult.Yes
+                        If elegido Then Return Nothing
+                        elegido = True
+                        f.BeginInvoke(New Action(Sub()
+                                                     CType(Campo(f, "cbxPtoVta"), ComboBox).SelectedValue = 1
+                                                     Boton(f, "btnAceptar").PerformClick()
+                                                     If f.DialogResult <> DialogResult.OK Then f.DialogResult = DialogResult.Cancel
+                                                 End Sub))
+                        Return Nothing
+                    End Function))
+            If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora.GetBaseException)
             Dim oficial As New factura
-            oficial.Fill(prueba, ClsVariablesSesion.Instancia.getConn)
+            oficial.Fill(venta.id, ClsVariablesSesion.Instancia.getConn)
             Assert.True(oficial.conciliado, String.Join(" | ", avisos))
             Assert.StartsWith("0001-", oficial.nro_factura)
         End Using
@@ -452,7 +413,7 @@ Public Class VentaAgilTests
 
     Private Shared Sub ElegirImpresora()
         Using frm = Pantalla()
-            Dim configurar = Sub() Llamar(frm, "btnConfigurarImpresoraComanda_Click", Nothing, EventArgs.Empty)
+            Dim configurar = Sub() Menu(frm, "btnConfigurarImpresoraComanda").PerformClick()
             Dim boton = Function(f As Form, texto As String) As Boolean
                             If f.GetType.Name <> "DialogForm" Then Return False
                             f.Controls.OfType(Of Button).First(Function(b) b.Text = texto).PerformClick()
@@ -485,11 +446,11 @@ Public Class VentaAgilTests
                                         intentos += 1
                                         If intentos > 5 Then f.DialogResult = DialogResult.Cancel : Return True
                                         CType(Campo(f, "txtBuscar"), ToolStripTextBox).Text = desc
-                                        Llamar(f, "Filtrar")
+                                        CType(Campo(f, "btnBuscar"), ToolStripButton).PerformClick()
                                         CType(Campo(f, "txtImporte"), TextBox).Text = "75"
-                                        Llamar(f, "btnAceptar_Click", Nothing, EventArgs.Empty)
+                                        CType(Campo(f, "btnAceptar"), Button).PerformClick()
                                         Return True
-                                    End Function, Sub() Llamar(frm, "btnAgregarConcepto_Click", Nothing, EventArgs.Empty))
+                                    End Function, Sub() CType(Campo(frm, "btnAgregarConcepto"), Button).PerformClick())
             Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea, Function(l) l.servicio_id = serv.id)
             Assert.Equal(75D, fl.precio)
             Assert.Equal(desc, fl.descripcion)
@@ -501,33 +462,11 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(100D, 5D)
         Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Tipear(frm, prod.cod_bar)
             CType(Campo(frm, "dgvLineas"), DataGridView).Rows(0).Selected = True
-            Contestando("80", Sub() Llamar(frm, "btnModificarImporte_Click", Nothing, EventArgs.Empty))
+            Contestando("80", Sub() Menu(frm, "btnModificarImporte").PerformClick())
             Assert.Equal(80D, Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea).precio)
             Assert.Equal($"{80D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub QuitarLaPromocionDevuelveElTotal()
-        BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim prod = ProductoConStock(100D, 5D)
-        Dim prom As New promocion With {.descripcion = "PROMO AGIL", .fecha_inicio = Today.AddDays(-1)}
-        prom.Insert(conn, Nothing)
-        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "PROMO AGIL", .tipo = "IMPORTE", .descuento = 15D}
-        lin.Insert(conn, Nothing)
-        Using frm = Pantalla()
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
-            Llamar(frm, "AgregarLinea", Nothing, Nothing, lin)
-            Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Assert.Equal(85D, cls.Factura.v_TotalFactura)
-            Dim dgv As DataGridView = Campo(frm, "dgvLineas")
-            dgv.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, FrmVentaAgilProdCant.LineaVenta).Linea.promocion_linea_id = lin.id).Selected = True
-            Llamar(frm, "btnQuitarBonificacion_Click", Nothing, EventArgs.Empty)
-            Assert.Equal(100D, cls.Factura.v_TotalFactura)
-            Assert.Equal($"{100D:c}", CType(Campo(frm, "lblTotal"), Label).Text)
         End Using
     End Sub
 
@@ -592,15 +531,9 @@ Public Class VentaAgilTests
                 If nro.Text <> "…" Then Exit For
                 Threading.Thread.Sleep(20)
             Next
-            Llamar(frm, "AgregarProductoPorCodigo", prod.cod_bar)
+            Tipear(frm, prod.cod_bar)
             Dim cls As ClsVentaAgilProdCant = Campo(frm, "Cls")
-            Dim guardar = Function() Atendiendo(Function(f)
-                                                    If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
-                                                    Dim dlg = CType(f, modTesoreria.FrmPagos)
-                                                    If Not dlg.Pagos.Any Then dlg.Pagos.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1), .forma_pago_id = 1, .importe = 100D})
-                                                    dlg.Aceptar()
-                                                    Return True
-                                                End Function, Sub() Llamar(frm, "btnGuardarVenta_Click", Nothing, EventArgs.Empty))
+            Dim guardar = Function() ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO=100")
             Assert.Contains(guardar(), Function(a) a.Contains("Los lotes fiscales estan deshabilitados"))
             Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
 
