@@ -1,0 +1,87 @@
+Imports Xunit
+Imports modEntities
+Imports modVentas
+
+''' <summary>Las notas de FrmNotaCD abiertas como las abre el listado de facturas, hechas con sus botones y menús.</summary>
+<Collection("BaseDatos")>
+Public Class NotasPantallaTests
+
+    ''' <summary>La nota como la abre el listado de facturas: preparada como diálogo y mostrada bajo la ventana principal.</summary>
+    Friend Shared Function Abrir(nota As FrmNotaCD) As FrmNotaCD
+        modFiscal.AFIP_Fe_Param.Url = Nothing ' la dirección del parámetro, la del servicio de esta máquina
+        Dim frm As FrmNotaCD = modPermisos.ClsPermisos.loadForm(nota, True)
+        frm.Show()
+        Return frm
+    End Function
+
+    ''' <summary>Contesta el pago que se abre con la forma de pago dada y el importe (vacío: el que propone); los avisos con Sí.</summary>
+    Friend Shared Function Pagando(forma As String, Optional importe As String = "") As Func(Of Form, DialogResult?)
+        Return Function(f)
+                   If TypeOf f IsNot modTesoreria.FrmPago Then Return DialogResult.Yes
+                   Dim cbx As ComboBox = Campo(f, "cbxFormaPago")
+                   If cbx.Enabled Then cbx.SelectedItem = cbx.Items.Cast(Of forma_pago).First(Function(x) x.nombre = forma)
+                   If importe <> "" Then Campo(Of TextBox)(f, "txtImporte").Text = importe
+                   Campo(Of Button)(f, "btnAceptar").PerformClick()
+                   Return Nothing
+               End Function
+    End Function
+
+    ''' <summary>Guarda la nota con su botón, contestando Sí; devuelve la nota guardada y los textos de los diálogos.</summary>
+    Friend Shared Function Guardar(frm As FrmNotaCD, ByRef avisos As List(Of String)) As factura
+        avisos = FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+        Dim nota As New factura
+        nota.FillByfactura(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.id, ClsVariablesSesion.Instancia.getConn)
+        Return nota
+    End Function
+
+    <Fact>
+    Public Sub LaNotaDeDebitoPorConceptoSeGuardaConSuCAE()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim frm = Abrir(New FrmNotaCD(fac, CType(True, Boolean?)))
+        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of Button)(frm, "btnServicioFactura").PerformClick(),
+            Function(f)
+                Dim cbx As ComboBox = Campo(f, "cbxDato")
+                If cbx.Items.Count > 0 Then
+                    cbx.SelectedItem = cbx.Items.Cast(Of servicio).Single(Function(s) s.descripcion = "SERVICIO TECNICO")
+                Else
+                    Campo(Of TextBox)(f, "txtDato").Text = "150"
+                End If
+                Campo(Of Button)(f, "btnAceptar").PerformClick()
+                Return Nothing
+            End Function)
+        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripMenuItem)(frm, "btnAgregarPago").PerformClick(), Pagando("EFECTIVO"))
+        Dim avisos As List(Of String) = Nothing
+        Dim nota = Guardar(frm, avisos)
+
+        Assert.True(nota.tipo_factura = "NOTA DE DEBITO", String.Join(" | ", avisos))
+        Dim linea = nota.lst_FacturaLinea.Single
+        Assert.Equal("DEBITO", linea.Servicio.tipo_credeb)
+        Assert.Equal(150D, linea.precio)
+        Assert.Equal(150D, nota.lst_Pago.Single.importe)
+        Assert.False(String.IsNullOrEmpty(nota.v_CAE))
+    End Sub
+
+    <Fact>
+    Public Sub LosPagosDeLaNotaSeQuitanAgreganYModifican()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim frm = Abrir(New FrmNotaCD("CREDITO", fac, fac.conciliado, ClsVariablesSesion.Instancia))
+        Dim dgv As DataGridView = Campo(frm, "dgvPago")
+        Dim menu = Function(nombre As String) Campo(Of ToolStripMenuItem)(frm, nombre)
+        ' La devolución que propone la pantalla se quita, y se paga en efectivo primero una parte y luego todo.
+        dgv.SelectAll()
+        menu("btnEliminarPago").PerformClick()
+        Assert.Equal(0, dgv.Rows.Count)
+        FacturaExistenciaTests.Respondiendo(Sub() menu("btnAgregarPago").PerformClick(), Pagando("EFECTIVO", "100"))
+        dgv.CurrentCell = dgv.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        FacturaExistenciaTests.Respondiendo(Sub() menu("btnModificarPago").PerformClick(), Pagando("EFECTIVO", "242"))
+        Dim avisos As List(Of String) = Nothing
+        Dim nota = Guardar(frm, avisos)
+
+        Assert.True(nota.id > 0, String.Join(" | ", avisos))
+        Dim pago = nota.lst_Pago.Single
+        Assert.Equal(1, pago.forma_pago_id)
+        Assert.Equal(-242D, pago.importe)
+    End Sub
+End Class
