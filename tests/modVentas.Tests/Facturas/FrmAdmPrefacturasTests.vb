@@ -2,13 +2,18 @@ Imports Xunit
 Imports modEntities
 Imports modVentas
 
-''' <summary>La lista de prefacturas pendientes de un cliente, con las líneas de la elegida.</summary>
+''' <summary>
+''' La lista de prefacturas pendientes, abierta desde el menú de la ventana principal, y lo que su menú contextual hace con
+''' la elegida: modificarla, facturarla (también a otro cliente y con la garantía aparte), anularla e imprimirla.
+''' </summary>
 <Collection("BaseDatos")>
 Public Class FrmAdmPrefacturasTests
     Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
 
-    Private Shared Function PrefacturaGuardada(ByRef prod As producto) As ClsFacturaVta
+    ''' <summary>Una prefactura de hoy de dos unidades a 121 para un cliente nuevo, pagada con la forma de pago dada.</summary>
+    Private Shared Function PrefacturaGuardada(ByRef prod As producto, Optional forma_pago_id As Integer = 1) As ClsFacturaVta
         Dim pre As New ClsFacturaVta With {.Factura = ClsFacturaVtaTests.NuevaVenta(prod)}
+        pre.Factura.lst_Pago.Single.forma_pago_id = forma_pago_id
         ' El rubro del producto con la cuenta contable que pide la factura.
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS PREFACTURA", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -30,12 +35,6 @@ Public Class FrmAdmPrefacturasTests
         pre.PersistirPrefactura()
         pre.gettrn.Commit()
         Return pre
-    End Function
-
-    Private Shared Function Cliente(pre As ClsFacturaVta) As cliente
-        Dim cli As New cliente
-        cli.Fill(pre.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
-        Return cli
     End Function
 
     ''' <summary>
@@ -82,65 +81,113 @@ Public Class FrmAdmPrefacturasTests
         Return avisos
     End Function
 
-    <Fact>
-    Public Sub LaListaDelClienteMuestraSuPrefacturaPendiente()
-        Dim prod As producto = Nothing
-        Dim pre = PrefacturaGuardada(prod)
-        Using frm As New FrmAdmPrefacturas(Cliente(pre))
-            frm.Show()
-            Dim lista = CType(frm.Controls.Find("dgvPreFacturas", True).First, DataGridView)
-            Dim lineas = CType(frm.Controls.Find("dgvPreFacturaLineas", True).First, DataGridView)
-            Assert.Equal(pre.Prefactura.id, CType(lista.Rows.Cast(Of DataGridViewRow).Single.DataBoundItem, prefactura).id)
-            Assert.Equal(242D, CDec(lineas.Rows(0).Cells("SubTotal").Value))
-            Assert.Equal(pre.Prefactura.id, frm.PrefacturaSeleccionada.id)
-            ' Anularla: el usuario confirma y elige el depósito de devolución; la mercadería vuelve.
-            Using DialogosFacturas.ResponderTodo()
-                GetType(FrmAdmPrefacturas).GetMethod("btnAnularPrefactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
-            End Using
-            Dim anulada As New prefactura
-            anulada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
-            Assert.True(anulada.anulada > New Date(1900, 1, 2), CStr(anulada.anulada))
-            Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
-        End Using
-    End Sub
-
-    Private Shared Function Facturar(pre As ClsFacturaVta, metodo As String, boton As String, Optional elegido As cliente = Nothing) As List(Of String)
-        Using frm As New FrmAdmPrefacturas(Cliente(pre))
-            frm.Show()
-            Dim btn = GetType(FrmAdmPrefacturas).GetProperty(boton, Flags).GetValue(frm)
-            Return GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod(metodo, Flags).Invoke(frm, {btn, EventArgs.Empty}), elegido)
+    Private Shared Function EnLaLista(pre As ClsFacturaVta, item As String, Optional llenar As Action(Of Form) = Nothing) As List(Of String)
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
+            Return FrmAdmPresupuestosTests.DelMenuContextual(Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas"), pre.Prefactura.id, item, llenar)
         End Using
     End Function
 
+    ''' <summary>Las facturas del cliente (una, o las dadas), hechas de la prefactura con su producto, cantidad y precio.</summary>
+    Private Shared Function FacturasDeLaPrefactura(pre As ClsFacturaVta, prod As producto, entidad_id As Integer, avisos As List(Of String), Optional cuantas As Integer = 1) As List(Of factura)
+        Dim fac = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", entidad_id)
+        Assert.True(fac.Count = cuantas, String.Join(" | ", avisos))
+        For Each f In fac
+            Dim l = f.lst_FacturaLinea.Single
+            Assert.Equal({prod.id, pre.Prefactura.id}, {l.producto_id, f.prefactura_id})
+            Assert.Equal({2D, 121D}, {l.cantidad, l.precio})
+        Next
+        Dim facturada As New prefactura
+        facturada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Contains(facturada.factura_id, fac.Select(Function(f) f.id))
+        Return fac
+    End Function
+
+    Private Shared Sub CambiarParametro(nombre As String, valor As String)
+        parametro.GetValor(nombre, valor, "")
+        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @valor WHERE nombre = @nombre AND sucursal_id = 0", ClsVariablesSesion.Instancia.getConn)
+            cmd.Parameters.AddWithValue("@valor", valor)
+            cmd.Parameters.AddWithValue("@nombre", nombre)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
     <Fact>
-    Public Sub FacturarLaPrefacturaAOtroClienteLaFacturaAEse()
+    Public Sub LaListaDelMenuMuestraLaPrefacturaPendienteConSusLineas()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
-        Dim otro As New cliente With {.nombre = "OTRO", .ApeyNom = "OTRO CLIENTE", .iva = "CONSUMIDOR FINAL"}
-        otro.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim avisos = Facturar(pre, "btnFacturarAOtroCliente_Click", "btnFacturarPruebaAOtroCliente", otro)
-        Dim fac = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", otro.id))
-        Assert.Equal(pre.Prefactura.id, fac.prefactura_id)
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
+            Dim lista = Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas")
+            Pantalla.Elegir(lista, lista.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, prefactura).id = pre.Prefactura.id))
+            Dim lineas = Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturaLineas")
+            Assert.Equal(242D, CDec(lineas.Rows.Cast(Of DataGridViewRow).Single.Cells("SubTotal").Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnularLaPrefacturaDevuelveLaMercaderia()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Dim avisos = EnLaLista(pre, "btnAnularPrefactura")
+        Dim anulada As New prefactura
+        anulada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.True(anulada.anulada > New Date(1900, 1, 2), String.Join(" | ", avisos))
+        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaPrefacturaDePruebaGuardaLaFacturaYLaSacaDeLaLista()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Dim avisos = EnLaLista(pre, "btnCargarFacturaPrueba")
+        Assert.False(FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos).Single.conciliado)
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
+            Assert.DoesNotContain(Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas").Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, prefactura).id = pre.Prefactura.id)
+        End Using
     End Sub
 
     <Fact>
     Public Sub FacturarLaPrefacturaFiscalLaAutorizaEnArca()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
-        Dim avisos = Facturar(pre, "btnCargarFactura_Click", "btnCargarFactura")
-        Dim fac = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Factura.entidad_id))
-        Assert.True(fac.conciliado, String.Join(" | ", avisos))
-        Assert.Equal(1, fac.pto_vta_id)
+        Dim avisos = EnLaLista(pre, "btnCargarFactura")
+        Dim fac = FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos).Single
+        Assert.True(fac.conciliado)
         Assert.NotEmpty(fac.getAdicional("fe_cae"))
     End Sub
 
     <Fact>
-    Public Sub FacturarConGarantiaSeparadaGuardaLaFacturaDeProductos()
+    Public Sub FacturarLaPrefacturaAOtroClienteLaFacturaAEse()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
-        Dim avisos = Facturar(pre, "btnFacturarConGarantiaSeparada_Click", "btnFacturarConGarantiaSeparadaPrueba")
-        Dim facs = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Factura.entidad_id)
-        Assert.True(facs.Count = 2, String.Join(" | ", avisos))
+        Dim otro As New cliente With {.nombre = "CLIENTE", .apellido = "OTRO " & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .iva = "CONSUMIDOR FINAL"}
+        otro.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim avisos = EnLaLista(pre, "btnFacturarPruebaAOtroCliente",
+                               Sub(d)
+                                   If d.GetType.Name <> "DlgCliente" Then Exit Sub
+                                   Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = otro.apellido
+                                   Pantalla.Campo(Of Button)(d, "btnBuscar").PerformClick()
+                                   Dim grilla = Pantalla.Campo(Of DataGridView)(d, "dgvClientes")
+                                   Pantalla.Elegir(grilla, grilla.Rows(0))
+                                   Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                               End Sub)
+        FacturasDeLaPrefactura(pre, prod, otro.id, avisos)
+    End Sub
+
+    <Fact>
+    Public Sub FacturarConGarantiaSeparadaFiscalGuardaLaFacturaDeProductosAutorizada()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        CambiarParametro("FACTURAR GARANTIA SEPARADA", "1")
+        Try
+            ' La de la pantalla de venta y la fiscal de sus productos, autorizada en ARCA; se apuntan una a la otra.
+            Dim avisos = EnLaLista(pre, "btnFacturarConGarantiaSeparada/btnFacturarConGarantiaSeparadaFiscal")
+            Dim facs = FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos, 2)
+            Assert.Equal({facs(1).id, facs(0).id}, {facs(0).vIdFacturaGarantiaAdic, facs(1).vIdFacturaGarantiaAdic})
+            Assert.True(facs(1).conciliado)
+            Assert.NotEmpty(facs(1).getAdicional("fe_cae"))
+        Finally
+            CambiarParametro("FACTURAR GARANTIA SEPARADA", "0")
+        End Try
     End Sub
 
     <Fact>
@@ -150,48 +197,32 @@ Public Class FrmAdmPrefacturasTests
         ' El vendedor de la sesión no es quien la registró ni tiene el permiso: la autoriza el administrador.
         ClsVariablesSesion.Instancia.Iniciar(BaseDatos.CadenaConexion(), 2, 1)
         Try
-            Dim avisos As List(Of String)
-            Using frm As New FrmAdmPrefacturas(Cliente(pre))
-                frm.Show()
-                avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnModificar_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}), Nothing, Sub(f) f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA")
-            End Using
+            Dim avisos = EnLaLista(pre, "btnModificar", Sub(f) If TypeOf f Is FrmFacturaExistencia Then f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADA")
             Assert.Contains("Autorización", avisos)
             Dim guardada As New prefactura
             guardada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
             Assert.True(guardada.observaciones = "MODIFICADA", String.Join(" | ", avisos))
+            Assert.Equal(pre.Factura.entidad_id, guardada.entidad_id)
+            Dim l = guardada.lst_PrefacturaLinea.Single
+            Assert.Equal({2D, 121D}, {l.cantidad, l.precio})
         Finally
             BaseDatos.AbrirSesion()
         End Try
     End Sub
 
     <Fact>
-    Public Sub ImprimirLaPrefacturaSuContratoYSusRemitosAbreCadaReporte()
+    Public Sub ImprimirLaPrefacturaYSuContratoAbreCadaReporte()
         Dim prod As producto = Nothing
-        Dim pre = PrefacturaGuardada(prod)
-        Using frm As New FrmAdmPrefacturas(Cliente(pre))
-            frm.Show()
-            For Each metodo In {"btnImprimir_Click", "btnImprimirContrato_Click", "btnPfImprimirRemito_Click", "btnPfImprimirRemitoSinValor_Click"}
+        Dim pre = PrefacturaGuardada(prod, 2)
+        CambiarParametro("USA CONTRATO CTA CTE", "1")
+        Try
+            For Each item In {"btnImprimir", "btnImprimirContrato"}
                 Dim antes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
-                Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
-                Assert.True(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count > antes, metodo & ": " & String.Join(" | ", avisos))
+                Dim avisos = EnLaLista(pre, item)
+                Assert.True(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count > antes, item & ": " & String.Join(" | ", avisos))
             Next
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub FacturarLaPrefacturaDePruebaGuardaLaFacturaYLaSacaDeLaLista()
-        Dim prod As producto = Nothing
-        Dim pre = PrefacturaGuardada(prod)
-        Dim cli = Cliente(pre)
-        Using frm As New FrmAdmPrefacturas(cli)
-            frm.Show()
-            Dim avisos = GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnCargarFactura_Click", Flags).Invoke(frm, {frm.Controls.Find("btnCargarFacturaPrueba", True).FirstOrDefault, EventArgs.Empty}))
-            Dim fac = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", cli.id)
-            Assert.True(fac.Count = 1, String.Join(" | ", avisos))
-            Assert.Equal(242D, fac(0).v_TotalFactura)
-            Dim facturada As New prefactura
-            facturada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
-            Assert.Equal(fac(0).id, facturada.factura_id)
-        End Using
+        Finally
+            CambiarParametro("USA CONTRATO CTA CTE", "0")
+        End Try
     End Sub
 End Class

@@ -1,12 +1,15 @@
 Imports Xunit
 Imports modEntities
 
-''' <summary>Lo que la lista de presupuestos hace con el elegido a través de la pantalla de venta: facturarlo, prefacturarlo, modificarlo, duplicarlo, eliminarlo.</summary>
+''' <summary>
+''' Lo que la lista de presupuestos, abierta desde el menú de la ventana principal, hace con el elegido desde su menú
+''' contextual: modificarlo, duplicarlo, facturarlo, prefacturarlo, pedirlo, reimprimirlo y eliminarlo.
+''' </summary>
 <Collection("BaseDatos")>
 Public Class FrmAdmPresupuestosTests
     Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
 
-    ''' <summary>Un presupuesto guardado de un producto con cuenta contable, para un cliente nuevo.</summary>
+    ''' <summary>Un presupuesto guardado hoy de dos unidades a 121 de un producto con cuenta contable, IVA y existencias, para un cliente nuevo.</summary>
     Private Shared Function PresupuestoGuardado() As ClsPresupuesto
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
@@ -17,6 +20,11 @@ Public Class FrmAdmPresupuestosTests
         Dim prod As New producto With {.descripcion = "PRODUCTO PRESUPUESTADO", .precio_vta = 121D, .rubro_id = r.id, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
         prod.Insert(conn, Nothing)
         producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 1)
+        ' Con su IVA, que pide la factura fiscal.
+        Dim iva As New tipo_producto_calculo With {.tipo = "IVA"}
+        iva.Insert(conn, Nothing)
+        Dim calc As New producto_calculo With {.producto_id = prod.id, .tipo_producto_calculo_id = iva.id, .importe = 21D, .empresa_id = ClsVariablesSesion.Instancia.Empresa.id}
+        calc.Insert(conn, Nothing)
         Dim cli As New cliente With {.nombre = "PRESUPUESTO", .ApeyNom = "CLIENTE DEL PRESUPUESTO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
         Dim cls As New ClsPresupuesto
@@ -34,63 +42,164 @@ Public Class FrmAdmPresupuestosTests
         Return cls
     End Function
 
-    ''' <summary>Abre la lista del cliente del presupuesto y llama al manejador con el emisor dado; devuelve los avisos.</summary>
-    Private Shared Function Ejecutar(pre As ClsPresupuesto, metodo As String, Optional boton As String = Nothing, Optional preparar As Action(Of FrmFacturaExistencia) = Nothing) As List(Of String)
-        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
-            frm.Show()
-            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
-            Dim emisor = If(boton Is Nothing, Nothing, GetType(FrmAdmPresupuestos).GetField("_" & boton, Flags)?.GetValue(frm))
-            ' Del depósito se toman las unidades presupuestadas.
-            Dim linea = pre.Presupuesto.lstPresupuestoLinea.First
-            Dim stock As New List(Of npProductoExistencia) From {New npProductoExistencia(New producto_cantidad With {.producto_id = linea.producto_id, .Producto = linea.Producto, .deposito_id = 1, .cantidad = linea.cantidad})}
-            Return FrmAdmPrefacturasTests.GuardandoLaVenta(Sub() GetType(FrmAdmPresupuestos).GetMethod(metodo, Flags).Invoke(frm, {emisor, EventArgs.Empty}), Nothing, preparar, stock)
+    ''' <summary>Abre la pantalla de ese título desde el menú Ventas de la ventana principal de la sesión abierta.</summary>
+    Friend Shared Function DelMenu(titulo As String) As Form
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = titulo).PerformClick()
+        Return mdi.MdiChildren.Last
+    End Function
+
+    ''' <summary>
+    ''' Elige en la grilla la fila del documento, abre su menú contextual y hace clic en el ítem, contestando los diálogos
+    ''' como el usuario (ver Contestando); devuelve los avisos.
+    ''' </summary>
+    Friend Shared Function DelMenuContextual(grilla As DataGridView, id As Integer, item As String, Optional llenar As Action(Of Form) = Nothing, Optional cobrar As Boolean = False) As List(Of String)
+        Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(CallByName(r.DataBoundItem, "id", CallType.Get)) = id))
+        Dim cms = grilla.ContextMenuStrip
+        cms.Show(grilla, New Drawing.Point(20, 20))
+        ' Un ítem de un submenú se nombra como "padre/ítem": se abre el submenú del padre.
+        Dim it As ToolStripItem = Nothing
+        For Each nombre In item.Split("/"c)
+            Dim padre = TryCast(it, ToolStripDropDownItem)
+            padre?.ShowDropDown()
+            it = If(padre Is Nothing, cms.Items, padre.DropDownItems)(nombre)
+        Next
+        Try
+            Assert.True(it.Available AndAlso it.Enabled, item)
+            Return Contestando(Sub() it.PerformClick(), llenar, cobrar)
+        Finally
+            cms.Close()
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Hace la acción contestando cada diálogo una vez cargado: llenar lo completa primero; la pantalla de venta se cobra
+    ''' (si cobrar) y se guarda; los pagos, las existencias y las autorizaciones (como el administrador) se aceptan; a los
+    ''' avisos se contesta Sí u OK. Un diálogo que sigue abierto mucho tiempo se cancela. Devuelve los textos de todos.
+    ''' </summary>
+    Friend Shared Function Contestando(accion As Action, Optional llenar As Action(Of Form) = Nothing, Optional cobrar As Boolean = False) As List(Of String)
+        Dim avisos As New List(Of String), vueltas As New Dictionary(Of Form, Integer)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                       Dim n = If(vueltas.ContainsKey(f), vueltas(f), 0) + 1
+                                       vueltas(f) = n
+                                       If n = 1 Then avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text)) : Continue For
+                                       If n > 60 Then f.DialogResult = DialogResult.Cancel : Continue For
+                                       If f.GetType.Assembly.GetName.Name = "System.Windows.Forms" Then
+                                           Dim si = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Yes" OrElse b.Text = "OK")
+                                           If si IsNot Nothing Then si.PerformClick() Else f.Close()
+                                           Continue For
+                                       End If
+                                       If n > 2 Then Continue For
+                                       Dim frm = f
+                                       frm.BeginInvoke(Sub()
+                                                           llenar?.Invoke(frm)
+                                                           If frm.DialogResult <> DialogResult.None Then Exit Sub
+                                                           Select Case frm.GetType.Name
+                                                               Case "FrmFacturaExistencia"
+                                                                   If cobrar Then Pantalla.Control(Of Button)(frm, "btnAgregarPago2").PerformClick()
+                                                                   CType(Pantalla.Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+                                                               Case "FrmAutorizar"
+                                                                   Pantalla.Campo(Of TextBox)(frm, "txtUsuario").Text = "admin"
+                                                                   Pantalla.Campo(Of TextBox)(frm, "txtClave").Text = "admin"
+                                                                   Botones(frm).First(Function(b) b.Text = "Aceptar").PerformClick()
+                                                               Case "FrmIngresar"
+                                                                   Dim lista = Pantalla.Campo(Of ComboBox)(frm, "cbxDato")
+                                                                   If lista.Visible AndAlso lista.SelectedIndex < 0 Then lista.SelectedIndex = 0
+                                                                   Pantalla.Campo(Of Button)(frm, "btnAceptar").PerformClick()
+                                                               Case "FrmPago", "DlgProductoExistencias"
+                                                                   Pantalla.Campo(Of Button)(frm, "btnAceptar").PerformClick()
+                                                               Case "FrmConfirmar"
+                                                                   Botones(frm).First(Function(b) b.DialogResult = DialogResult.Yes OrElse b.DialogResult = DialogResult.OK).PerformClick()
+                                                           End Select
+                                                       End Sub)
+                                   Next
+                               End Sub
+            t.Start()
+            accion()
+        End Using
+        Return avisos
+    End Function
+
+    Private Shared Function Botones(c As Control) As IEnumerable(Of Button)
+        Return c.Controls.OfType(Of Button).Concat(c.Controls.Cast(Of Control).SelectMany(Function(x) Botones(x)))
+    End Function
+
+    ''' <summary>La lista de presupuestos del menú y, en ella, el ítem del menú contextual hecho sobre el presupuesto.</summary>
+    Private Shared Function EnLaLista(pre As ClsPresupuesto, item As String, Optional llenar As Action(Of Form) = Nothing, Optional cobrar As Boolean = False) As List(Of String)
+        Using frm = DelMenu("Presupuestos")
+            Return DelMenuContextual(Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestos"), pre.Presupuesto.id, item, llenar, cobrar)
         End Using
     End Function
 
-    Private Shared Sub Cobrar(f As FrmFacturaExistencia)
-        Dim cls As ClsFacturaVta = f.GetType.GetField("Cls", Flags).GetValue(f)
-        Dim falta = cls.Factura.v_TotalFactura - cls.Factura.lst_Pago.Sum(Function(x) x.importe)
-        If falta > 0 Then cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                                .forma_pago_id = 1, .importe = falta})
+    ''' <summary>El documento tiene el cliente, el producto, la cantidad y el precio del presupuesto.</summary>
+    Friend Shared Sub ComoElPresupuesto(pre As ClsPresupuesto, entidad_id As Integer, producto_id As Integer, cantidad As Decimal, precio As Decimal)
+        Dim pl = pre.Presupuesto.lstPresupuestoLinea.Single
+        Assert.Equal({pre.Presupuesto.entidad_id, pl.producto_id}, {entidad_id, producto_id})
+        Assert.Equal({2D, 121D}, {cantidad, precio})
     End Sub
 
-    Private Shared Function Releido(pre As ClsPresupuesto) As presupuesto
-        Dim p As New presupuesto
-        p.Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn)
-        Return p
+    Private Shared Function Facturas(pre As ClsPresupuesto) As List(Of factura)
+        Return TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
     End Function
 
     <Fact>
-    Public Sub FacturarElPresupuestoGuardaLaFacturaDeSuCliente()
+    Public Sub FacturarElPresupuestoDePruebaGuardaLaFacturaDeSuClienteYSusLineas()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = Ejecutar(pre, "btnCargarFactura_Click", "CargarFacturaPruebaToolStripMenuItem", AddressOf Cobrar)
-        Dim fac = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
+        Dim avisos = EnLaLista(pre, "CargarFacturaPruebaToolStripMenuItem", cobrar:=True)
+        Dim fac = Facturas(pre)
         Assert.True(fac.Count = 1, String.Join(" | ", avisos))
-        Assert.Equal(242D, fac(0).v_TotalFactura)
+        Dim l = fac(0).lst_FacturaLinea.Single
+        ComoElPresupuesto(pre, fac(0).entidad_id, l.producto_id, l.cantidad, l.precio)
+        Assert.False(fac(0).conciliado)
+    End Sub
+
+    <Fact>
+    Public Sub FacturarElPresupuestoFiscalLaAutorizaEnArca()
+        Dim pre = PresupuestoGuardado()
+        Dim avisos = EnLaLista(pre, "btnCargarFactura", cobrar:=True)
+        Dim fac = Facturas(pre)
+        Assert.True(fac.Count = 1, String.Join(" | ", avisos))
+        Dim l = fac(0).lst_FacturaLinea.Single
+        ComoElPresupuesto(pre, fac(0).entidad_id, l.producto_id, l.cantidad, l.precio)
+        Assert.True(fac(0).conciliado)
+        Assert.NotEmpty(fac(0).getAdicional("fe_cae"))
     End Sub
 
     <Fact>
     Public Sub PrefacturarElPresupuestoGuardaLaPrefacturaYLoMarca()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = Ejecutar(pre, "btnCargarPrefactura_Click", Nothing, AddressOf Cobrar)
+        Dim avisos = EnLaLista(pre, "btnCargarPrefactura", cobrar:=True)
         Dim pf = TablaDB.ClsEntidadAbstract.FillListBy(Of prefactura)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
         Assert.True(pf.Count = 1, String.Join(" | ", avisos))
-        Assert.Equal(pf(0).id, Releido(pre).prefactura_id)
+        Dim l = pf(0).lst_PrefacturaLinea.Single
+        ComoElPresupuesto(pre, pf(0).entidad_id, l.producto_id, l.cantidad, l.precio)
+        Dim p As New presupuesto
+        p.Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(pf(0).id, p.prefactura_id)
     End Sub
 
     <Fact>
-    Public Sub ModificarYDuplicarElPresupuesto()
+    Public Sub ModificarElPresupuestoGuardaElCambioConSuNumero()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = Ejecutar(pre, "btnPresupModificar_Click", Nothing, Sub(f) f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADO")
+        Dim avisos = EnLaLista(pre, "btnModificar", Sub(f) If TypeOf f Is FrmFacturaExistencia Then f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADO")
         Dim lista = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
-        Assert.True(lista.Count = 1, String.Join(" | ", avisos))
-        Assert.Equal("MODIFICADO", lista(0).observaciones)
+        Assert.True(lista.Count = 1 AndAlso lista(0).observaciones = "MODIFICADO", String.Join(" | ", avisos))
         Assert.Equal(pre.Presupuesto.nro_presupuesto, lista(0).nro_presupuesto)
+        Dim l = lista(0).lstPresupuestoLinea.Single
+        ComoElPresupuesto(pre, lista(0).entidad_id, l.producto_id, l.cantidad, l.precio)
+    End Sub
 
-        avisos = Ejecutar(pre, "btnPresupDuplicar_Click")
-        lista = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
-        Assert.True(lista.Count = 2, String.Join(" | ", avisos))
-        Assert.NotEqual(lista(0).nro_presupuesto, lista(1).nro_presupuesto)
+    <Fact>
+    Public Sub DuplicarElPresupuestoGuardaOtroConSusLineas()
+        Dim pre = PresupuestoGuardado()
+        Dim avisos = EnLaLista(pre, "btnDuplicar")
+        Dim otro = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id).Where(Function(x) x.id <> pre.Presupuesto.id).ToList
+        Assert.True(otro.Count = 1, String.Join(" | ", avisos))
+        Assert.NotEqual(pre.Presupuesto.nro_presupuesto, otro(0).nro_presupuesto)
+        Dim l = otro(0).lstPresupuestoLinea.Single
+        ComoElPresupuesto(pre, otro(0).entidad_id, l.producto_id, l.cantidad, l.precio)
     End Sub
 
     <Fact>
@@ -107,21 +216,17 @@ Public Class FrmAdmPresupuestosTests
             .promocion_linea_id = pl.id : .descuento = 24.2D
             .Update(ClsVariablesSesion.Instancia.getConn, Nothing)
         End With
-        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
-            frm.Show()
-            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
-            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnCargarPedido_Click"),
-                                 Sub(d)
-                                     If TypeOf d Is FrmPedido AndAlso d.Tag Is Nothing Then
-                                         d.Tag = "visto"
-                                         d.BeginInvoke(Sub() d.GetType.GetMethod("FrmPedido_KeyDown", Flags).Invoke(d, {d, New KeyEventArgs(Keys.F10)}))
-                                     End If
-                                 End Sub)
-        End Using
+        Dim filas = 0
+        EnLaLista(pre, "btnCargarPedido", Sub(d)
+                                             If Not TypeOf d Is FrmPedido Then Exit Sub
+                                             filas = Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos").RowCount
+                                             ' F10 guarda el pedido.
+                                             d.GetType.GetMethod("FrmPedido_KeyDown", Flags).Invoke(d, {d, New KeyEventArgs(Keys.F10)})
+                                         End Sub)
+        Assert.Equal(1, filas)
         Dim ped = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id))
         Dim linea = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", ped.id))
-        Assert.Equal(pre.Presupuesto.lstPresupuestoLinea.First.producto_id, linea.producto_id)
-        Assert.Equal(2D, linea.cantidad)
+        ComoElPresupuesto(pre, pre.Presupuesto.entidad_id, linea.producto_id, linea.cantidad, linea.precio)
         Assert.Equal(pl.id, linea.promocion_linea_id)
         Assert.Equal(24.2D, linea.bonificacion)
     End Sub
@@ -129,11 +234,7 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub ReimprimirElPresupuestoMuestraSuComprobante()
         Dim pre = PresupuestoGuardado()
-        Using frm As New FrmAdmPresupuestos(pre.Presupuesto.Cliente)
-            frm.Show()
-            GetType(FrmAdmPresupuestos).GetMethod("btnBuscarPresup_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty, Nothing})
-            Pantalla.Clic(frm, "btnReimprimirPresupuesto_Click")
-        End Using
+        EnLaLista(pre, "btnReimprimirPresupuesto")
         Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
             Dim rpt = Assert.IsType(Of modReportes.rptPresupuesto)(visor.ReportViewer1.Report)
             Assert.Equal("PRESUPUESTO " & pre.Presupuesto.nro_presupuesto, rpt.DocumentName)
@@ -143,7 +244,7 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub EliminarElPresupuestoDesdeLaListaLoBorra()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = Ejecutar(pre, "btnEliminarPresupuesto_Click")
+        Dim avisos = EnLaLista(pre, "btnEliminarPresupuesto")
         Assert.Contains("El presupuesto se ha eliminado con éxito.", avisos)
         Assert.False(New presupuesto().Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
     End Sub
