@@ -2019,7 +2019,6 @@ CREATE TABLE `prefactura_pago` (
   `prepago_ctacte_id` INT NOT NULL DEFAULT 0,
   `pre_pago_tarjeta_id` INT NOT NULL DEFAULT 0,
   `pre_cheque_id` INT NOT NULL DEFAULT 0,
-  `ImportePesos` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `anulado` INT NOT NULL DEFAULT 0,
   `deposito` VARCHAR(255) NULL,
   `forma_pago_id` INT NOT NULL DEFAULT 0,

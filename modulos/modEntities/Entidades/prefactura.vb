@@ -178,6 +178,35 @@ Partial Public Class prefactura
         End Get
     End Property
 
+    Public ReadOnly Property vClienteCuitOdni As String
+        Get
+            Return Entidad.cuitOdni
+        End Get
+    End Property
+
+    Public Property UsuarioRegistra As usuario
+        Get
+            Return Ref(Of usuario)(NameOf(usuario_registra_id))
+        End Get
+        Set(value As usuario)
+            SetRef(NameOf(usuario_registra_id), value)
+        End Set
+    End Property
+
+    ''' <summary>El vendedor (apellido y nombre).</summary>
+    Public ReadOnly Property v_VendedorAyN As String
+        Get
+            Return Usuario.ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>Quién la registró y cuándo ("admin 15/12/2026").</summary>
+    Public ReadOnly Property vUsuarioFechaRegistra As String
+        Get
+            Return (UsuarioRegistra.usuario & " " & fecha.ToString("dd/MM/yyyy")).Trim
+        End Get
+    End Property
+
     ''' <summary>Si es una prefactura de devolución (nota de crédito con adicional tipo_nota DEVOLUCION).</summary>
     Public ReadOnly Property vEsDevolucion As Boolean
         Get

@@ -17,7 +17,23 @@ Partial Public Class prefactura_pago
             SetRef(NameOf(forma_pago_id), value)
         End Set
     End Property
-    Public Property ImportePesos As Decimal
+    ''' <summary>El importe en pesos: el de la prefactura, que no guarda otra moneda.</summary>
+    Public ReadOnly Property ImportePesos As Decimal
+        Get
+            Return importe
+        End Get
+    End Property
+    Public ReadOnly Property vFormaPago As String
+        Get
+            Return FormaPago.nombre
+        End Get
+    End Property
+    ''' <summary>El total del pago en pesos: importe más su recargo (porcentaje).</summary>
+    Public ReadOnly Property v_total As Decimal
+        Get
+            Return ImportePesos + Math.Round(ImportePesos * recargo / 100, 2)
+        End Get
+    End Property
     Public Property PreCheque As precheque
         Get
             Return Ref(Of precheque)(NameOf(pre_cheque_id))

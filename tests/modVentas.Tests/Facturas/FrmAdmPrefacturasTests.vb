@@ -120,6 +120,11 @@ Public Class FrmAdmPrefacturasTests
             Pantalla.Elegir(lista, lista.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, prefactura).id = pre.Prefactura.id))
             Dim lineas = Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturaLineas")
             Assert.Equal(242D, CDec(lineas.Rows.Cast(Of DataGridViewRow).Single.Cells("SubTotal").Value))
+            ' El vendedor, quién la registró y su pago en efectivo.
+            Dim fila = lista.CurrentRow
+            Assert.Equal({"ADMINISTRADOR", "admin " & ClsMain.FechaHoy.ToString("dd/MM/yyyy")}, {fila.Cells("UsuarioNombre").Value, fila.Cells("colRegistro").Value})
+            Dim pago = Pantalla.Control(Of DataGridView)(frm, "dgvPagos").Rows.Cast(Of DataGridViewRow).Single
+            Assert.Equal({"EFECTIVO", 242D, 242D}, {pago.Cells("formapagoDataGridView").Value, CDec(pago.Cells("importeDataGridView").Value), CDec(pago.Cells("ImportePesos").Value)})
         End Using
     End Sub
 
