@@ -223,7 +223,8 @@ Public Class FrmAdmPrefacturasTests
         Try
             For Each item In {"btnImprimir", "btnImprimirContrato"}
                 Dim antes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
-                Dim avisos = EnLaLista(pre, item)
+                ' Sin registrar garantes para el contrato.
+                Dim avisos = EnLaLista(pre, item, Sub(d) If d.GetType.Name = "FrmAsociado" Then d.Close())
                 Assert.True(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count > antes, item & ": " & String.Join(" | ", avisos))
             Next
         Finally

@@ -9,7 +9,7 @@ Imports modEntities
 Public Class FrmAdmPresupuestosTests
     Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
 
-    ''' <summary>Un presupuesto guardado hoy de dos unidades a 121 de un producto con cuenta contable, IVA y existencias, para un cliente nuevo.</summary>
+    ''' <summary>Un presupuesto guardado hoy de dos unidades a 121 de un producto con cuenta contable, IVA y existencias, en efectivo, para un cliente nuevo.</summary>
     Private Shared Function PresupuestoGuardado() As ClsPresupuesto
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
@@ -34,6 +34,7 @@ Public Class FrmAdmPresupuestosTests
             .fechahora = ClsMain.FechaHora
             .sucursal_id = 1
             .usuario_id = 1
+            .forma_pago_id = 1
             .lstPresupuestoLinea.Add(New presupuesto_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D})
         End With
         cls.IniciarTrn()
@@ -53,7 +54,7 @@ Public Class FrmAdmPresupuestosTests
     ''' Elige en la grilla la fila del documento, abre su menú contextual y hace clic en el ítem, contestando los diálogos
     ''' como el usuario (ver Contestando); devuelve los avisos.
     ''' </summary>
-    Friend Shared Function DelMenuContextual(grilla As DataGridView, id As Integer, item As String, Optional llenar As Action(Of Form) = Nothing, Optional cobrar As Boolean = False) As List(Of String)
+    Friend Shared Function DelMenuContextual(grilla As DataGridView, id As Integer, item As String, Optional llenar As Action(Of Form) = Nothing) As List(Of String)
         Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(CallByName(r.DataBoundItem, "id", CallType.Get)) = id))
         Dim cms = grilla.ContextMenuStrip
         cms.Show(grilla, New Drawing.Point(20, 20))
@@ -66,18 +67,18 @@ Public Class FrmAdmPresupuestosTests
         Next
         Try
             Assert.True(it.Available AndAlso it.Enabled, item)
-            Return Contestando(Sub() it.PerformClick(), llenar, cobrar)
+            Return Contestando(Sub() it.PerformClick(), llenar)
         Finally
             cms.Close()
         End Try
     End Function
 
     ''' <summary>
-    ''' Hace la acción contestando cada diálogo una vez cargado: llenar lo completa primero; la pantalla de venta se cobra
-    ''' (si cobrar) y se guarda; los pagos, las existencias y las autorizaciones (como el administrador) se aceptan; a los
-    ''' avisos se contesta Sí u OK. Un diálogo que sigue abierto mucho tiempo se cancela. Devuelve los textos de todos.
+    ''' Hace la acción contestando cada diálogo una vez cargado: llenar lo completa primero; la pantalla de venta se guarda;
+    ''' las existencias, los depósitos y las autorizaciones (como el administrador) se aceptan; a los avisos se
+    ''' contesta Sí u OK. Un diálogo que sigue abierto mucho tiempo se cancela. Devuelve los textos de todos.
     ''' </summary>
-    Friend Shared Function Contestando(accion As Action, Optional llenar As Action(Of Form) = Nothing, Optional cobrar As Boolean = False) As List(Of String)
+    Friend Shared Function Contestando(accion As Action, Optional llenar As Action(Of Form) = Nothing) As List(Of String)
         Dim avisos As New List(Of String), vueltas As New Dictionary(Of Form, Integer)
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
@@ -98,7 +99,6 @@ Public Class FrmAdmPresupuestosTests
                                                            If frm.DialogResult <> DialogResult.None Then Exit Sub
                                                            Select Case frm.GetType.Name
                                                                Case "FrmFacturaExistencia"
-                                                                   If cobrar Then Pantalla.Control(Of Button)(frm, "btnAgregarPago2").PerformClick()
                                                                    CType(Pantalla.Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
                                                                Case "FrmAutorizar"
                                                                    Pantalla.Campo(Of TextBox)(frm, "txtUsuario").Text = "admin"
@@ -108,7 +108,7 @@ Public Class FrmAdmPresupuestosTests
                                                                    Dim lista = Pantalla.Campo(Of ComboBox)(frm, "cbxDato")
                                                                    If lista.Visible AndAlso lista.SelectedIndex < 0 Then lista.SelectedIndex = 0
                                                                    Pantalla.Campo(Of Button)(frm, "btnAceptar").PerformClick()
-                                                               Case "FrmPago", "DlgProductoExistencias"
+                                                               Case "DlgProductoExistencias"
                                                                    Pantalla.Campo(Of Button)(frm, "btnAceptar").PerformClick()
                                                                Case "FrmConfirmar"
                                                                    Botones(frm).First(Function(b) b.DialogResult = DialogResult.Yes OrElse b.DialogResult = DialogResult.OK).PerformClick()
@@ -127,9 +127,9 @@ Public Class FrmAdmPresupuestosTests
     End Function
 
     ''' <summary>La lista de presupuestos del menú y, en ella, el ítem del menú contextual hecho sobre el presupuesto.</summary>
-    Private Shared Function EnLaLista(pre As ClsPresupuesto, item As String, Optional llenar As Action(Of Form) = Nothing, Optional cobrar As Boolean = False) As List(Of String)
+    Private Shared Function EnLaLista(pre As ClsPresupuesto, item As String, Optional llenar As Action(Of Form) = Nothing) As List(Of String)
         Using frm = DelMenu("Presupuestos")
-            Return DelMenuContextual(Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestos"), pre.Presupuesto.id, item, llenar, cobrar)
+            Return DelMenuContextual(Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestos"), pre.Presupuesto.id, item, llenar)
         End Using
     End Function
 
@@ -147,7 +147,7 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub FacturarElPresupuestoDePruebaGuardaLaFacturaDeSuClienteYSusLineas()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = EnLaLista(pre, "CargarFacturaPruebaToolStripMenuItem", cobrar:=True)
+        Dim avisos = EnLaLista(pre, "CargarFacturaPruebaToolStripMenuItem")
         Dim fac = Facturas(pre)
         Assert.True(fac.Count = 1, String.Join(" | ", avisos))
         Dim l = fac(0).lst_FacturaLinea.Single
@@ -158,7 +158,7 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub FacturarElPresupuestoFiscalLaAutorizaEnArca()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = EnLaLista(pre, "btnCargarFactura", cobrar:=True)
+        Dim avisos = EnLaLista(pre, "btnCargarFactura")
         Dim fac = Facturas(pre)
         Assert.True(fac.Count = 1, String.Join(" | ", avisos))
         Dim l = fac(0).lst_FacturaLinea.Single
@@ -168,9 +168,9 @@ Public Class FrmAdmPresupuestosTests
     End Sub
 
     <Fact>
-    Public Sub PrefacturarElPresupuestoGuardaLaPrefacturaYLoMarca()
+    Public Sub PrefacturarElPresupuestoGuardaLaPrefacturaListadaYLoMarca()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = EnLaLista(pre, "btnCargarPrefactura", cobrar:=True)
+        Dim avisos = EnLaLista(pre, "btnCargarPrefactura")
         Dim pf = TablaDB.ClsEntidadAbstract.FillListBy(Of prefactura)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
         Assert.True(pf.Count = 1, String.Join(" | ", avisos))
         Dim l = pf(0).lst_PrefacturaLinea.Single
@@ -178,6 +178,10 @@ Public Class FrmAdmPresupuestosTests
         Dim p As New presupuesto
         p.Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal(pf(0).id, p.prefactura_id)
+        ' Queda en la lista de prefacturas.
+        Using lista = DelMenu("Prefacturas")
+            Assert.Contains(Pantalla.Control(Of DataGridView)(lista, "dgvPreFacturas").Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, prefactura).id = pf(0).id)
+        End Using
     End Sub
 
     <Fact>
