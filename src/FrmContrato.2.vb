@@ -7,7 +7,7 @@ Partial Public Class FrmContrato
 
     Private Cls As New ClsContrato()
     Private clsEst As New ClsEstilo(Nothing)
-    Private bgsContratos As New BindingSource()
+    Private bgsContratos As New BindingSource(GetType(contrato), "")
     Private bgsContratoServicio As New BindingSource()
     Private bgsDomEntrega As New BindingSource()
     Private fuenteSel As New Font("Verdana", 9.0F, FontStyle.Bold)

@@ -12,8 +12,8 @@ Partial Public Class FrmContratoServicio
     Inherits Form
 
     Dim Cls As New ClsContrato
-    Dim bgsServicios As New BindingSource
-    Dim bgsProductos As New BindingSource
+    Dim bgsServicios As New BindingSource(GetType(contrato_servicio), "")
+    Dim bgsProductos As New BindingSource(GetType(contrato_producto_stk), "")
     Private EntregaObligatoria As Boolean = False
     Private backupRelacion As String = ""
     Dim Renovar As Boolean = False

@@ -157,4 +157,32 @@ Partial Public Class contrato
         End Using
     End Function
 
+    ''' <summary>El nombre del cliente del contrato.</summary>
+    Public ReadOnly Property vClienteApeyNom As String
+        Get
+            Return Cliente.ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>Los teléfonos del cliente del contrato.</summary>
+    Public ReadOnly Property vTelefonos As String
+        Get
+            Return String.Join(" / ", Cliente.lst_Telefono.Select(Function(t) t.numero))
+        End Get
+    End Property
+
+    ''' <summary>El nombre de la forma de pago del contrato.</summary>
+    Public ReadOnly Property vFormaPago As String
+        Get
+            Return If(ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = forma_de_pago_id)?.nombre, "")
+        End Get
+    End Property
+
+    ''' <summary>Las cuotas a hoy, sin parámetro para que una grilla pueda mostrarlas.</summary>
+    Public ReadOnly Property vCantCuotasHoy As Integer
+        Get
+            Return vCantCuotasHoy(Date.MinValue)
+        End Get
+    End Property
+
 End Class

@@ -30,4 +30,18 @@ Partial Public Class contrato_servicio
     Public Property moneda_id As Integer
     Public Property promocion_linea_id As Integer
     Public Property servicio_id As Integer
+
+    ''' <summary>El precio unitario del servicio en el contrato.</summary>
+    Public ReadOnly Property vImporte As Decimal
+        Get
+            Return importe
+        End Get
+    End Property
+
+    ''' <summary>Importe menos bonificación, por cantidad (como suma vTotalImporteContrato).</summary>
+    Public ReadOnly Property vSubtotal As Decimal
+        Get
+            Return (importe - bonificacion) * cantidad
+        End Get
+    End Property
 End Class

@@ -10,7 +10,7 @@ Public Class ContratosTests
     Private Const ServicioAbono As Integer = 4000
 
     ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
-    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0) As ClsContrato
+    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1) As ClsContrato
         BaseDatos.AbrirSesion()
         Dim cli As New cliente With {.nombre = "CONTRATO", .ApeyNom = "CLIENTE CONTRATO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
@@ -24,7 +24,7 @@ Public Class ContratosTests
             .fecha_baja = dbCOLUMNS.getDefaultValue(GetType(Date))
             .forma_de_pago_id = 2
             .numero = "0001-" & Now.ToString("HHmmssff")
-            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = 1, .importe = importe, .iva = 21})
+            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = cantidad, .importe = importe, .iva = 21})
         End With
         Assert.True(cls.PersistirContrato())
         Return cls
@@ -49,6 +49,34 @@ Public Class ContratosTests
         Dim suc = ClsVariablesSesion.Instancia.Sucursal.id
         Assert.Empty(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, False))
         Assert.Single(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, True))
+    End Sub
+
+    ''' <summary>La lista de contratos del menú y la pantalla que abre Modificar muestran en sus grillas el cliente, su teléfono,
+    ''' la forma de pago, las cuotas a hoy, el precio y el subtotal de cada servicio y el total.</summary>
+    <Fact>
+    Public Sub LasGrillasDelContratoMuestranSusDatosYSubtotales()
+        Dim cls = ContratoGuardado(1000D, 0, 2)
+        Call New telefono With {.cliente_id = cls.Cliente.id, .entidad_id = cls.Cliente.id, .numero = "362-4000000"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
+        frm.Show()
+        Dim grilla = Control(Of DataGridView)(frm, "dgvContratos")
+        Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id)
+        Assert.Equal({"CLIENTE CONTRATO", "362-4000000", "CUENTA CORRIENTE", "1"},
+                     {"colClienteApeyNom", "colTelefono", "colFormaPago", "colCuotasImpagas"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
+        Pantalla.Elegir(grilla, fila)
+        Assert.Equal(2000D, CDec(Control(Of DataGridView)(frm, "dgvContratoServicios").Rows(0).Cells("dgvColSubtotal").Value))
+        Dim precio, subtotal As Object, total = ""
+        ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(frm, "btnModificar").PerformClick(),
+                    Sub(d)
+                        Dim servicio = Control(Of DataGridView)(d, "dgvServicios").Rows(0)
+                        precio = servicio.Cells("costo").Value
+                        subtotal = servicio.Cells("colLinSubtotal").Value
+                        total = Control(Of Label)(d, "lblTotal").Text
+                        d.DialogResult = DialogResult.Cancel
+                    End Sub)
+        frm.Close()
+        Assert.Equal({1000D, 2000D}, {CDec(precio), CDec(subtotal)})
+        Assert.Equal(String.Format("Total: {0:c}", 2000D), total)
     End Sub
 
     <Fact>
