@@ -377,6 +377,8 @@ Partial Public Class ClsFacturaVta
                     .bonificacion = linCont.bonificacion
                     .promocion_linea_id = linCont.promocion_linea_id
                     .precio = linCont.importe
+                    .iva = linCont.iva
+                    .contrato_id = linCont.contrato_id
                 End With
                 fctr.lst_FacturaLinea.Add(lineas)
             Next

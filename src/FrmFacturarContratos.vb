@@ -253,6 +253,7 @@ Public Class FrmFacturarContratos
                         If Not cls.Factura.get_nroRepetido(0) Then
 
                             cls.PersistirFacturaVenta(False, False, "", False, True)
+                            cls.ControlarPtoVentaFiscalFacturaElectronica(cls.Factura)
                         Else
 
                             Throw New Exception(String.Format("El número de factura {0} ya se encuentra guardado en la base de datos. Debe seleccionar otro número", cls.Factura.nro_factura))

@@ -79,24 +79,30 @@ Public Class ContratosTests
         Assert.Equal(String.Format("Total: {0:c}", 2000D), total)
     End Sub
 
+    ''' <summary>Facturar contratos, abierta desde el menú: una factura por contrato con sus servicios y su IVA, autorizada con CAE
+    ''' en el punto de venta electrónico, y el contrato facturado no se vuelve a proponer en el período.</summary>
     <Fact>
-    Public Sub FacturarContratosArmaUnaFacturaPorContratoConSusServicios()
-        Dim cls = ContratoGuardado(1500D)
-        Using frm As New FrmFacturarContratos
-            frm.Show()
-            Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
-            Control(Of Button)(frm, "btnBuscar").PerformClick()
-            Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
-            Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
-            Assert.Equal(cls.Cliente.id, f.entidad_id)
-            Assert.Equal(1500D, Assert.Single(f.lst_FacturaLinea).precio)
-            Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+    Public Sub FacturarContratosAutorizaUnaFacturaPorContratoYNoLaVuelveAProponer()
+        Dim cls = ContratoGuardado(1210D)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmFacturarContratos, False)
+        frm.Show()
+        Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+        Dim buscar = Function()
+                         Control(Of Button)(frm, "btnBuscar").PerformClick()
+                         Return DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura)).FindAll(Function(x) x.ticket_proforma = cls.Contrato.id)
+                     End Function
+        Dim f = Assert.Single(buscar())
+        Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+        ConDialogos(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick(), Nothing)
+        Assert.Empty(buscar())
+        frm.Close()
 
-            Aceptando(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick())
-            Dim guardada = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
-            Assert.Equal(f.nro_factura, guardada.nro_factura)
-            Assert.Equal(1500D, Assert.Single(guardada.lst_FacturaLinea).precio)
-        End Using
+        Dim guardada = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
+        Dim linea = Assert.Single(guardada.lst_FacturaLinea)
+        Assert.Equal({1210D, 21D}, {linea.precio, linea.iva})
+        Dim autorizada = New modFiscal.ClsFiscalElectronica().Consultar(1, 6, CLng(guardada.nro_factura.Split("-"c).Last))
+        Assert.Equal(autorizada.CodAutorizacion, guardada.getAdicional("fe_cae"))
+        Assert.Equal({1210D, 1000D, 210D}, {autorizada.ImpTotal, autorizada.ImpNeto, autorizada.ImpIVA})
     End Sub
 
     <Fact>
