@@ -35,8 +35,11 @@ Partial Public Class FrmContrato
             ' value.
             Cls.lstContratos = contrato.FillListByPropiasBySucursal(ClsVariablesSesion.Instancia.Sucursal.id, Cls.Cliente.id, IIf(pnlFechas.Visible, fDesde, dbCOLUMNS.getDefaultValue(fDesde.GetType)), IIf(pnlFechas.Visible, fHasta, dbCOLUMNS.getDefaultValue(fHasta.GetType)), vigente)
         End If
+        ' La grilla se suelta mientras cambia la lista: Mono le avisa del cambio antes de llevar la posición a la lista nueva.
+        dgvContratos.DataSource = Nothing
         bgsContratos.DataSource = Cls.lstContratos
         bgsContratos.ResetBindings(False)
+        dgvContratos.DataSource = bgsContratos
         ' The number column is hidden when every contract has an empty number. It is also hidden
         ' when the list is empty, because Exists returns False.
         If Not Cls.lstContratos.Exists(Function(c) c.numero <> "") Then

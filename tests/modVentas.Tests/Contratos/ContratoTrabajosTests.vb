@@ -7,10 +7,12 @@ Imports Xunit
 <Collection("BaseDatos")>
 Public Class ContratoTrabajosTests
 
-    ''' <summary>FrmContrato del cliente del contrato, con el contrato elegido.</summary>
-    Private Shared Function Pantalla(cls As ClsContrato) As FrmContrato
-        Dim frm As New FrmContrato(cls.Cliente)
+    ''' <summary>FrmContrato abierta desde el menú de la ventana principal, con el contrato elegido en su lista.</summary>
+    Friend Shared Function Pantalla(cls As ClsContrato) As Form
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
         frm.Show()
+        Dim grilla = ContratosTests.Control(Of DataGridView)(frm, "dgvContratos")
+        Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id))
         Return frm
     End Function
 

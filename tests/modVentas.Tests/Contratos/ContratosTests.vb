@@ -35,20 +35,17 @@ Public Class ContratosTests
         Return DirectCast(frm.GetType.GetProperty(nombre, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(frm), T)
     End Function
 
+    ''' <summary>Finalizar, desde la lista del menú, un contrato sin cuotas impagas: queda de baja hoy y sale de los vigentes.</summary>
     <Fact>
-    Public Sub ElContratoNuevoSeListaEntreLosVigentesYAlFinalizarloPasaANoVigentes()
-        Dim cls = ContratoGuardado()
-        Using frm As New FrmContrato(cls.Cliente)
-            frm.Iniciar()
-            Dim fila = Assert.Single(Control(Of DataGridView)(frm, "dgvContratos").Rows.Cast(Of DataGridViewRow))
-            Assert.Equal(cls.Contrato.id, DirectCast(fila.DataBoundItem, contrato).id)
-        End Using
-
-        cls.Contrato.fecha_baja = ClsMain.FechaHoy
-        Assert.True(cls.PersistirContrato(True))
-        Dim suc = ClsVariablesSesion.Instancia.Sucursal.id
-        Assert.Empty(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, False))
-        Assert.Single(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, True))
+    Public Sub FinalizarElContratoDesdeLaListaLoPasaANoVigentes()
+        Dim cls = ContratoGuardado(1000D, 1)
+        Dim frm = ContratoTrabajosTests.Pantalla(cls)
+        ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(frm, "btnFinalizarContrato").PerformClick(), Nothing)
+        Assert.DoesNotContain(Control(Of DataGridView)(frm, "dgvContratos").Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id)
+        frm.Close()
+        Dim leido As New contrato
+        leido.Fill(cls.Contrato.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(ClsMain.FechaHoy, leido.fecha_baja.Date)
     End Sub
 
     ''' <summary>La lista de contratos del menú y la pantalla que abre Modificar muestran en sus grillas el cliente, su teléfono,
