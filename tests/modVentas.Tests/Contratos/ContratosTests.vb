@@ -10,7 +10,7 @@ Public Class ContratosTests
     Private Const ServicioAbono As Integer = 4000
 
     ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
-    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0) As ClsContrato
+    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1) As ClsContrato
         BaseDatos.AbrirSesion()
         Dim cli As New cliente With {.nombre = "CONTRATO", .ApeyNom = "CLIENTE CONTRATO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
@@ -24,7 +24,7 @@ Public Class ContratosTests
             .fecha_baja = dbCOLUMNS.getDefaultValue(GetType(Date))
             .forma_de_pago_id = 2
             .numero = "0001-" & Now.ToString("HHmmssff")
-            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = 1, .importe = importe, .iva = 21})
+            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = cantidad, .importe = importe, .iva = 21})
         End With
         Assert.True(cls.PersistirContrato())
         Return cls
@@ -35,40 +35,71 @@ Public Class ContratosTests
         Return DirectCast(frm.GetType.GetProperty(nombre, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(frm), T)
     End Function
 
+    ''' <summary>Finalizar, desde la lista del menú, un contrato sin cuotas impagas: queda de baja hoy y sale de los vigentes.</summary>
     <Fact>
-    Public Sub ElContratoNuevoSeListaEntreLosVigentesYAlFinalizarloPasaANoVigentes()
-        Dim cls = ContratoGuardado()
-        Using frm As New FrmContrato(cls.Cliente)
-            frm.Iniciar()
-            Dim fila = Assert.Single(Control(Of DataGridView)(frm, "dgvContratos").Rows.Cast(Of DataGridViewRow))
-            Assert.Equal(cls.Contrato.id, DirectCast(fila.DataBoundItem, contrato).id)
-        End Using
-
-        cls.Contrato.fecha_baja = ClsMain.FechaHoy
-        Assert.True(cls.PersistirContrato(True))
-        Dim suc = ClsVariablesSesion.Instancia.Sucursal.id
-        Assert.Empty(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, False))
-        Assert.Single(contrato.FillListByPropiasBySucursal(suc, cls.Cliente.id, Date.MinValue, Date.MinValue, True))
+    Public Sub FinalizarElContratoDesdeLaListaLoPasaANoVigentes()
+        Dim cls = ContratoGuardado(1000D, 1)
+        Dim frm = ContratoTrabajosTests.Pantalla(cls)
+        ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(frm, "btnFinalizarContrato").PerformClick(), Nothing)
+        Assert.DoesNotContain(Control(Of DataGridView)(frm, "dgvContratos").Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id)
+        frm.Close()
+        Dim leido As New contrato
+        leido.Fill(cls.Contrato.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(ClsMain.FechaHoy, leido.fecha_baja.Date)
     End Sub
 
+    ''' <summary>La lista de contratos del menú y la pantalla que abre Modificar muestran en sus grillas el cliente, su teléfono,
+    ''' la forma de pago, las cuotas a hoy, el precio y el subtotal de cada servicio y el total.</summary>
     <Fact>
-    Public Sub FacturarContratosArmaUnaFacturaPorContratoConSusServicios()
-        Dim cls = ContratoGuardado(1500D)
-        Using frm As New FrmFacturarContratos
-            frm.Show()
-            Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
-            Control(Of Button)(frm, "btnBuscar").PerformClick()
-            Dim facturas = DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura))
-            Dim f = Assert.Single(facturas, Function(x) x.ticket_proforma = cls.Contrato.id)
-            Assert.Equal(cls.Cliente.id, f.entidad_id)
-            Assert.Equal(1500D, Assert.Single(f.lst_FacturaLinea).precio)
-            Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+    Public Sub LasGrillasDelContratoMuestranSusDatosYSubtotales()
+        Dim cls = ContratoGuardado(1000D, 0, 2)
+        Call New telefono With {.cliente_id = cls.Cliente.id, .entidad_id = cls.Cliente.id, .numero = "362-4000000"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
+        frm.Show()
+        Dim grilla = Control(Of DataGridView)(frm, "dgvContratos")
+        Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id)
+        Assert.Equal({"CLIENTE CONTRATO", "362-4000000", "CUENTA CORRIENTE", "1"},
+                     {"colClienteApeyNom", "colTelefono", "colFormaPago", "colCuotasImpagas"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
+        Pantalla.Elegir(grilla, fila)
+        Assert.Equal(2000D, CDec(Control(Of DataGridView)(frm, "dgvContratoServicios").Rows(0).Cells("dgvColSubtotal").Value))
+        Dim precio, subtotal As Object, total = ""
+        ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(frm, "btnModificar").PerformClick(),
+                    Sub(d)
+                        Dim servicio = Control(Of DataGridView)(d, "dgvServicios").Rows(0)
+                        precio = servicio.Cells("costo").Value
+                        subtotal = servicio.Cells("colLinSubtotal").Value
+                        total = Control(Of Label)(d, "lblTotal").Text
+                        d.DialogResult = DialogResult.Cancel
+                    End Sub)
+        frm.Close()
+        Assert.Equal({1000D, 2000D}, {CDec(precio), CDec(subtotal)})
+        Assert.Equal(String.Format("Total: {0:c}", 2000D), total)
+    End Sub
 
-            Aceptando(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick())
-            Dim guardada = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
-            Assert.Equal(f.nro_factura, guardada.nro_factura)
-            Assert.Equal(1500D, Assert.Single(guardada.lst_FacturaLinea).precio)
-        End Using
+    ''' <summary>Facturar contratos, abierta desde el menú: una factura por contrato con sus servicios y su IVA, autorizada con CAE
+    ''' en el punto de venta electrónico, y el contrato facturado no se vuelve a proponer en el período.</summary>
+    <Fact>
+    Public Sub FacturarContratosAutorizaUnaFacturaPorContratoYNoLaVuelveAProponer()
+        Dim cls = ContratoGuardado(1210D)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmFacturarContratos, False)
+        frm.Show()
+        Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+        Dim buscar = Function()
+                         Control(Of Button)(frm, "btnBuscar").PerformClick()
+                         Return DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura)).FindAll(Function(x) x.ticket_proforma = cls.Contrato.id)
+                     End Function
+        Dim f = Assert.Single(buscar())
+        Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+        ConDialogos(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick(), Nothing)
+        Assert.Empty(buscar())
+        frm.Close()
+
+        Dim guardada = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
+        Dim linea = Assert.Single(guardada.lst_FacturaLinea)
+        Assert.Equal({1210D, 21D}, {linea.precio, linea.iva})
+        Dim autorizada = New modFiscal.ClsFiscalElectronica().Consultar(1, 6, CLng(guardada.nro_factura.Split("-"c).Last))
+        Assert.Equal(autorizada.CodAutorizacion, guardada.getAdicional("fe_cae"))
+        Assert.Equal({1210D, 1000D, 210D}, {autorizada.ImpTotal, autorizada.ImpNeto, autorizada.ImpIVA})
     End Sub
 
     <Fact>
