@@ -28,8 +28,8 @@ Public Class FrmComisionCondicion
             .DataSource = ClsEnumerados.Instancia.lst_TipoDeComision
         End With
 
-        dgvCondicion.DataSource = bgsCondicion
         bgsCondicion.DataSource = ClsEnumerados.Instancia.lstCondicion
+        dgvCondicion.DataSource = bgsCondicion
         ctrles(False)
         ' CheckedChanged fires only on a change, and the box starts unticked, so the text box must
         ' be hidden here.
@@ -61,6 +61,7 @@ Public Class FrmComisionCondicion
         txtNombre.Text = ""
         txtLimiteInferior.Text = ""
         txtLimiteSuperior.Text = ""
+        nudCantCuotas.Value = 0
 
         Cls.Condicion = Nothing
         Cls.Condicion.EstadoFila = "N"c

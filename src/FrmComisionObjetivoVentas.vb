@@ -18,9 +18,9 @@ Public Class FrmComisionObjetivoVentas
     Private Sub FrmCondicion_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ClsEstilo.AplicarEstilo(Me, ClsVariablesSesion.Instancia)
         Me.dgvCondicion.AutoGenerateColumns = False
+        bgsCondicion.DataSource = ClsEnumerados.Instancia.lstCondicion
         Me.dgvCondicion.DataSource = Me.bgsCondicion
 
-        bgsCondicion.DataSource = ClsEnumerados.Instancia.lstCondicion
 
         With Me.cbxTipo
             .ValueMember = "id"

@@ -16,8 +16,8 @@ Public Class FrmConfigurarComisionObjetivo
 
         modEstilos.ClsEstilo.AplicarEstilo(Me, ClsVariablesSesion.Instancia)
 
-        dgvComision.DataSource = bgsComision
         bgsComision.DataSource = ClsEnumerados.Instancia.lstComision.OrderBy(Function(c) c.vStrSucursal).ToList
+        dgvComision.DataSource = bgsComision
         With cbxSucursal
             .ValueMember = "id"
             .DisplayMember = "nombre"
@@ -82,8 +82,8 @@ Public Class FrmConfigurarComisionObjetivo
 
     Private Sub btnEliminar_Click(sender As Object, e As EventArgs) Handles btnEliminar.Click
         If dgvComision.SelectedRows.Count > 0 Then
+            Cls.Comision = dgvComision.CurrentRow.DataBoundItem
             If MessageBox.Show("¿Esta seguro que desea eliminar la Comisión " & Cls.Comision.nombre & "?", "Atencion", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                Cls.Comision = dgvComision.CurrentRow.DataBoundItem
                 Cls.Comision.EstadoFila = "D"
                 Cls.PersistirComision()
 

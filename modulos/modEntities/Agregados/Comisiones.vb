@@ -33,6 +33,28 @@ Partial Public Class usuario_comision
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
+
+    ''' <summary>Nombre, tipo y valor de la comisión asignada, como los muestra la grilla de asignadas.</summary>
+    Public ReadOnly Property v_NombreComision As String
+        Get
+            Return Comision?.nombre
+        End Get
+    End Property
+    Public ReadOnly Property v_TipoComision As String
+        Get
+            Return Comision?.tipo
+        End Get
+    End Property
+    Public ReadOnly Property v_ValorComision As Decimal
+        Get
+            Return If(Comision Is Nothing, 0D, Comision.v_ValorComision)
+        End Get
+    End Property
+    Public ReadOnly Property v_TipoValorComision As String
+        Get
+            Return Comision?.v_TipoValorComision
+        End Get
+    End Property
 End Class
 
 Partial Public Class comision
@@ -40,6 +62,34 @@ Partial Public Class comision
     Public ReadOnly Property vStrSucursal As String
         Get
             Return String.Join(", ", lstComisionSucursal.Where(Function(cs) cs.EstadoFila <> "D" AndAlso cs.Sucursal IsNot Nothing).Select(Function(cs) cs.Sucursal.nombre))
+        End Get
+    End Property
+
+    ''' <summary>Los rubros de la comisión, separados por coma.</summary>
+    Public ReadOnly Property vStrRubro As String
+        Get
+            Return String.Join(", ", lstComisionRubro.Where(Function(cr) cr.EstadoFila <> "D" AndAlso cr.Rubro IsNot Nothing).Select(Function(cr) cr.Rubro.descripcion))
+        End Get
+    End Property
+
+    ''' <summary>El objetivo de la comisión por objetivo: su importe fijo.</summary>
+    Public ReadOnly Property vObjetivo As Decimal
+        Get
+            Return fijo
+        End Get
+    End Property
+
+    ''' <summary>El valor de la comisión: su porcentaje, o el importe fijo si no tiene porcentaje.</summary>
+    Public ReadOnly Property v_ValorComision As Decimal
+        Get
+            Return If(porcentaje > 0, porcentaje, fijo)
+        End Get
+    End Property
+
+    ''' <summary>Qué es el valor de la comisión: PORCENTAJE o FIJO.</summary>
+    Public ReadOnly Property v_TipoValorComision As String
+        Get
+            Return If(porcentaje > 0, "PORCENTAJE", "FIJO")
         End Get
     End Property
 End Class

@@ -19,20 +19,21 @@ Public Class AsignacionDeComisionTests
         ClsEnumerados.Instancia.Limpiar()
 
         For vez = 1 To 2
-            Using frm As New modVentas.FrmAsignacionDeComision(ClsVariablesSesion.Instancia)
-                frm.Show()
-                Control(Of ComboBox)(frm, "cbxSucursales").SelectedValue = 1
-                Dim vendedores = Control(Of DataGridView)(frm, "dgvVendedores")
-                Elegir(vendedores, vendedores.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, usuario).id = vendedor.id))
-                Dim asignadas = Control(Of DataGridView)(frm, "dgvUsuarioComision")
-                ' La segunda vez la comisión ya está asignada: se muestra y no se agrega de nuevo.
-                Assert.Equal(vez - 1, asignadas.RowCount)
-                Dim comisiones = Control(Of DataGridView)(frm, "dgvComisiones")
-                Elegir(comisiones, comisiones.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, comision).id = com.id))
-                ConDialogos(Sub() Clic(frm, "btnAgregar_Click"), Nothing)
-                Assert.Equal(1, asignadas.RowCount)
-                ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-            End Using
+            Dim frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmAsignacionDeComision(ClsVariablesSesion.Instancia), False)
+            frm.Show()
+            Control(Of ComboBox)(frm, "cbxSucursales").SelectedValue = 1
+            Dim vendedores = Control(Of DataGridView)(frm, "dgvVendedores")
+            Elegir(vendedores, vendedores.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, usuario).id = vendedor.id))
+            Dim asignadas = Control(Of DataGridView)(frm, "dgvUsuarioComision")
+            ' La segunda vez la comisión ya está asignada: se muestra y no se agrega de nuevo.
+            Assert.Equal(vez - 1, asignadas.RowCount)
+            Dim comisiones = Control(Of DataGridView)(frm, "dgvComisiones")
+            Elegir(comisiones, comisiones.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("Comision").FormattedValue = "VENTA 5%" AndAlso r.Cells("Tipo").FormattedValue = com.tipo))
+            ConDialogos(Sub() Control(Of Button)(frm, "btnAgregar").PerformClick(), Nothing)
+            Dim fila = Assert.Single(asignadas.Rows.Cast(Of DataGridViewRow))
+            Assert.Equal({"VENTA 5%", com.tipo, 5D.ToString("N2"), "PORCENTAJE"}, fila.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.FormattedValue)))
+            ConDialogos(Sub() Control(Of Button)(frm, "btnGuardar").PerformClick(), Nothing)
+            frm.Close()
             Dim vinculo = Assert.Single(usuario_comision.FillListByUsuCom(com.id, vendedor.id, conn))
             Assert.False(vinculo.vBaja)
         Next

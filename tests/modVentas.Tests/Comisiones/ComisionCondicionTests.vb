@@ -1,35 +1,41 @@
 Imports modEntities
 Imports Xunit
 
-''' <summary>Las condiciones de comisión desde su pantalla: el alta con su tipo, y la modificación que conserva el tipo guardado.</summary>
+''' <summary>Las condiciones de comisión desde su pantalla: el alta con su tipo, Nuevo que empieza en blanco, y la modificación que conserva el tipo guardado; la grilla muestra lo guardado.</summary>
 Public Class ComisionCondicionTests
     <Fact>
     Public Sub LaCondicionSeDaDeAltaYSeModificaConSuTipo()
         BaseDatos.AbrirSesion()
         Dim nombre = "CUOTAS " & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Using frm As New modVentas.FrmComisionCondicion(ClsVariablesSesion.Instancia)
-            frm.Show()
-            Clic(frm, "btnNuevo_Click")
-            Control(Of TextBox)(frm, "txtNombre").Text = nombre
-            Control(Of ComboBox)(frm, "cbxTipo").SelectedItem = "IMPORTE"
-            Control(Of TextBox)(frm, "txtLimiteInferior").Text = "500"
-            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-        End Using
-        Dim guardada = ClsEnumerados.Instancia.lstCondicion.Single(Function(c) c.descripcion = nombre)
-        Assert.Equal("IMPORTE", guardada.tipo)
-        Assert.Equal(500D, guardada.limite_inf)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmComisionCondicion(ClsVariablesSesion.Instancia), False)
+        frm.Show()
+        Dim grilla = Control(Of DataGridView)(frm, "dgvCondicion")
+        Dim fila = Function(n As String) grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("ocupacionDataGridView").FormattedValue = n)
+        Pulsar(frm, "btnNuevo")
+        Control(Of TextBox)(frm, "txtNombre").Text = nombre
+        Control(Of ComboBox)(frm, "cbxTipo").SelectedItem = "IMPORTE"
+        Control(Of TextBox)(frm, "txtLimiteInferior").Text = "500"
+        Control(Of NumericUpDown)(frm, "nudCantCuotas").Value = 3
+        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
 
-        Using frm As New modVentas.FrmComisionCondicion(ClsVariablesSesion.Instancia)
-            frm.Show()
-            Dim grilla = Control(Of DataGridView)(frm, "dgvCondicion")
-            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.DataBoundItem Is guardada))
-            Clic(frm, "btnEditar_Click")
-            Control(Of TextBox)(frm, "txtNombre").Text = nombre & " MOD"
-            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-        End Using
-        Dim leida = TablaDB.ClsEntidadAbstract.FillListBy(Of comision_condicion)(ClsVariablesSesion.Instancia.getConn, "id", guardada.id).Single
-        Assert.Equal(nombre & " MOD", leida.descripcion)
+        ' Nuevo con la condición elegida: la nueva no lleva sus cuotas.
+        Elegir(grilla, fila(nombre))
+        Pulsar(frm, "btnNuevo")
+        Control(Of TextBox)(frm, "txtNombre").Text = nombre & " NUEVA"
+        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+
+        Elegir(grilla, fila(nombre))
+        Pulsar(frm, "btnEditar")
+        Control(Of TextBox)(frm, "txtNombre").Text = nombre & " MOD"
+        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+
+        Dim modificada = fila(nombre & " MOD")
+        Assert.Equal("IMPORTE", modificada.Cells("fecha_celebracion").FormattedValue)
+        Assert.Equal(500D.ToString("N2"), modificada.Cells("colDescripcion").FormattedValue)
+        Assert.Equal("3", modificada.Cells("colCuotas").FormattedValue)
+        Assert.Equal("0", fila(nombre & " NUEVA").Cells("colCuotas").FormattedValue)
+        Dim leida = TablaDB.ClsEntidadAbstract.FillListBy(Of comision_condicion)(ClsVariablesSesion.Instancia.getConn, "descripcion", nombre & " MOD").Single
         Assert.Equal("IMPORTE", leida.tipo)
-        Assert.Equal(500D, leida.limite_inf)
+        frm.Close()
     End Sub
 End Class

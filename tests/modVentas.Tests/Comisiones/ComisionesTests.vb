@@ -222,7 +222,7 @@ Public Class ComisionesTests
     End Sub
 
     ''' <summary>El objetivo de cobranza desde FrmConfigurarComisionObjetivo: tildar un rubro tilda sus hijos, el nombre vacío toma
-    ''' los rubros tildados y un objetivo negativo no se guarda.</summary>
+    ''' los rubros tildados, un objetivo negativo no se guarda; la grilla muestra lo guardado y borra la fila elegida.</summary>
     <Fact>
     Public Sub ElObjetivoDeCobranzaSeGuardaConLosRubrosTildados()
         BaseDatos.AbrirSesion()
@@ -232,23 +232,38 @@ Public Class ComisionesTests
         Dim hijo As New rubro With {.descripcion = "ACEITES", .rubro_padre_id = padre.id}
         hijo.Insert(conn, Nothing)
         ClsEnumerados.Instancia.Limpiar()
-        Using frm As New FrmConfigurarComisionObjetivo
-            frm.Show()
-            Clic(frm, "btnNuevo_Click")
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmConfigurarComisionObjetivo, False)
+        frm.Show()
+        For Each nombre In {"", padre.descripcion & " B"}
+            Pulsar(frm, "btnNuevo")
             Control(Of ComboBox)(frm, "cbxSucursal").SelectedValue = 1
+            Control(Of TextBox)(frm, "txtNombre").Text = nombre
             Dim nodo = Control(Of TreeView)(frm, "tvRubro").Nodes.Cast(Of TreeNode).Single(Function(n) n.Tag Is ClsEnumerados.Instancia.lst_Rubro.Find(Function(r) r.id = padre.id))
             nodo.Checked = True
             Assert.True(nodo.Nodes(0).Checked)
             Control(Of TextBox)(frm, "txtObjetivo").Text = "-5"
-            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-            Assert.DoesNotContain(ClsEnumerados.Instancia.lstComision, Function(c) c.nombre = padre.descripcion)
-
+            ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+            Assert.True(Control(Of TextBox)(frm, "txtObjetivo").Enabled)
             Control(Of TextBox)(frm, "txtObjetivo").Text = "2000"
-            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-        End Using
+            ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+        Next
         Dim guardada = Leer(Of comision)(ClsEnumerados.Instancia.lstComision.Single(Function(c) c.nombre = padre.descripcion).id)
         Assert.Equal("COBRANZA", guardada.tipo)
-        Assert.Equal(2000D, CDec(guardada.fijo))
         Assert.Equal({padre.id, hijo.id}, guardada.lstComisionRubro.Select(Function(r) r.rubro_id).OrderBy(Function(x) x))
+
+        Dim grilla = Control(Of DataGridView)(frm, "dgvComision")
+        Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("colNombre").FormattedValue = padre.descripcion)
+        Assert.Equal(padre.descripcion & ", ACEITES", fila.Cells("colStrRubro").FormattedValue)
+        Assert.Equal(ClsVariablesSesion.Instancia.Sucursal.nombre, fila.Cells("colSucursal").FormattedValue)
+        Assert.Equal(2000D.ToString("N2"), fila.Cells("colObjetivo").FormattedValue)
+        ' Se borra la fila en que está la grilla, y es la que nombra el aviso.
+        Dim filas = grilla.RowCount
+        Dim elegida As comision = grilla.CurrentRow.DataBoundItem
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Pulsar(frm, "btnEliminar"))
+        Assert.Contains("Comisión " & elegida.nombre & "?", avisos.Single)
+        Assert.Null(Leer(Of comision)(elegida.id))
+        Assert.Equal(filas - 1, grilla.RowCount)
+        Elegir(grilla, grilla.Rows(grilla.RowCount - 1))
+        frm.Close()
     End Sub
 End Class

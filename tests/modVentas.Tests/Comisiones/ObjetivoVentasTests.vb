@@ -1,32 +1,33 @@
 Imports modEntities
 Imports Xunit
 
-''' <summary>Los objetivos de ventas desde FrmComisionObjetivoVentas: el alta con su tipo y su objetivo, y el objetivo negativo que no se guarda.</summary>
+''' <summary>Los objetivos de ventas desde FrmComisionObjetivoVentas: el alta con su tipo y su objetivo, que muestra la grilla, y el objetivo negativo que no se guarda.</summary>
 Public Class ObjetivoVentasTests
     <Fact>
     Public Sub ElObjetivoSeGuardaYSeMuestraAlElegirlo()
         BaseDatos.AbrirSesion()
         Dim nombre = "OBJETIVO " & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Using frm As New modVentas.FrmComisionObjetivoVentas(ClsVariablesSesion.Instancia)
-            frm.Show()
-            Dim antes = ClsEnumerados.Instancia.lstCondicion.Count
-            Clic(frm, "btnNuevo_Click")
-            Control(Of TextBox)(frm, "txtNombre").Text = nombre
-            Control(Of ComboBox)(frm, "cbxTipo").SelectedItem = "IMPORTE"
-            Control(Of TextBox)(frm, "txtObjVenta").Text = "-5"
-            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-            Assert.Equal(antes, ClsEnumerados.Instancia.lstCondicion.Count)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmComisionObjetivoVentas(ClsVariablesSesion.Instancia), False)
+        frm.Show()
+        Dim antes = ClsEnumerados.Instancia.lstCondicion.Count
+        Pulsar(frm, "btnNuevo")
+        Control(Of TextBox)(frm, "txtNombre").Text = nombre
+        Control(Of ComboBox)(frm, "cbxTipo").SelectedItem = "IMPORTE"
+        Control(Of TextBox)(frm, "txtObjVenta").Text = "-5"
+        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+        Assert.Equal(antes, ClsEnumerados.Instancia.lstCondicion.Count)
 
-            Control(Of TextBox)(frm, "txtObjVenta").Text = "50000"
-            ConDialogos(Sub() Clic(frm, "btnGuardar_Click"), Nothing)
-            Dim guardada = ClsEnumerados.Instancia.lstCondicion.Single(Function(c) c.descripcion = nombre)
-            Dim leida = TablaDB.ClsEntidadAbstract.FillListBy(Of comision_condicion)(Nothing, "id", guardada.id).Single
-            Assert.Equal(50000D, leida.objetivo)
-            Assert.Equal("IMPORTE", leida.tipo)
+        Control(Of TextBox)(frm, "txtObjVenta").Text = "50000"
+        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+        Dim leida = TablaDB.ClsEntidadAbstract.FillListBy(Of comision_condicion)(Nothing, "descripcion", nombre).Single
+        Assert.Equal(50000D, leida.objetivo)
+        Assert.Equal("IMPORTE", leida.tipo)
 
-            Dim grilla = Control(Of DataGridView)(frm, "dgvCondicion")
-            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.DataBoundItem Is guardada))
-            Assert.Equal(50000D, CDec(Control(Of TextBox)(frm, "txtObjVenta").Text))
-        End Using
+        Dim grilla = Control(Of DataGridView)(frm, "dgvCondicion")
+        Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("ocupacionDataGridView").FormattedValue = nombre)
+        Assert.Equal(50000D.ToString("N2"), fila.Cells("colObjetivoVenta").FormattedValue)
+        Elegir(grilla, fila)
+        Assert.Equal(50000D, CDec(Control(Of TextBox)(frm, "txtObjVenta").Text))
+        frm.Close()
     End Sub
 End Class

@@ -12,6 +12,11 @@ Public Module Pantalla
         frm.GetType.GetMethod(metodo, Privado).Invoke(frm, {Nothing, EventArgs.Empty})
     End Sub
 
+    ''' <summary>Pulsa el botón de la pantalla o de su barra (PerformClick).</summary>
+    Public Sub Pulsar(frm As Form, boton As String)
+        Campo(frm, boton).PerformClick()
+    End Sub
+
     Public Function Campo(Of T)(obj As Object, nombre As String) As T
         Dim f = obj.GetType.GetField(nombre, Privado)
         Return DirectCast(If(f IsNot Nothing, f.GetValue(obj), obj.GetType.GetProperty(nombre, Privado).GetValue(obj)), T)
