@@ -135,18 +135,20 @@ Partial Public Class cliente
     End Function
 
     ''' <summary>
-    ''' El saldo del cliente en su cuenta (debe menos haber de sus asientos): positivo es deuda, negativo crédito a favor.
+    ''' El saldo del cliente en su cuenta corriente (debe menos haber de sus asientos en las cuentas de las formas de pago CTA CTE):
+    ''' positivo es deuda, negativo crédito a favor.
     ''' conciliado filtra los asientos conciliados o no (Nothing: todos); lstSucursalId, las sucursales (Nothing: todas).
     ''' </summary>
     Public Function Saldo(Optional hasta As Date = Nothing, Optional conciliado As Boolean? = Nothing, Optional lstSucursalId As List(Of Integer) = Nothing,
                           Optional desde As Date = Nothing) As Decimal
-        Dim where = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE entidad_id = @p0"
+        Dim where = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE entidad_id = @p0" &
+                    " AND cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p5 AND cuenta_id <> 0)"
         If hasta > #1/1/1900# AndAlso hasta <> Date.MaxValue Then where &= " AND fecha <= @p1"
         If desde > #1/1/1900# Then where &= " AND fecha >= @p2"
         If conciliado.HasValue Then where &= " AND conciliado = @p3"
         If lstSucursalId IsNot Nothing Then where &= " AND sucursal_id IN (@p4)"
         Using cmd = Comando(where, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva,
-                            {id, hasta, desde, conciliado.GetValueOrDefault, If(lstSucursalId, New List(Of Integer))})
+                            {id, hasta, desde, conciliado.GetValueOrDefault, If(lstSucursalId, New List(Of Integer)), "CTA CTE"})
             Return CDec(cmd.ExecuteScalar)
         End Using
     End Function

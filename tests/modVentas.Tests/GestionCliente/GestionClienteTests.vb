@@ -28,6 +28,31 @@ Public Class GestionClienteTests
             End Using
         End Using
     End Sub
+    ''' <summary>El saldo en cuenta corriente de la gestión y del recibo: la factura en cuenta corriente menos lo cobrado.</summary>
+    <Fact>
+    Public Sub ElSaldoEsLaFacturaEnCuentaCorrienteMenosElRecibo()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        venta.lst_Pago(0).forma_pago_id = 2 ' CUENTA CORRIENTE
+        venta.lst_Pago(0).PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = ClsMain.FechaHoy}
+        Dim cli As New cliente
+        cli.Fill(ClsFacturaVtaTests.Facturar(venta).Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Dim gestion = modPermisos.ClsPermisos.loadForm(New FrmGestionCliente(cli, "", True, Nothing), False)
+        gestion.Show()
+        Dim saldo As Label = Ctl(gestion, "lblCtaCteValor")
+        Assert.StartsWith(242D.ToString("C2"), saldo.Text)
+        Dim saldoRecibo = ""
+        ConDialogos(Sub() Pulsar(gestion, "btnNuevoRecibo"),
+                    Sub(d)
+                        saldoRecibo = Campo(d, "lblSaldo").Text
+                        Campo(d, "txtImporte").Text = "100"
+                        Campo(d, "btnGuardar").PerformClick()
+                    End Sub)
+        Assert.Equal(242D.ToString("C2"), saldoRecibo)
+        Assert.StartsWith(142D.ToString("C2"), saldo.Text)
+        gestion.Close()
+    End Sub
+
     ''' <summary>Modificar los datos del cliente desde su gestión: sin apellido no se guarda; con los datos, se guardan y la gestión sigue con el cliente guardado.</summary>
     <Fact>
     Public Sub ModificaLosDatosDelClienteDesdeSuGestion()
