@@ -7,4 +7,11 @@ Partial Public Class cai_linea
             Return CInt(nro_desde + cantidad_autorizada - 1)
         End Get
     End Property
+
+    ''' <summary>El número y la descripción del punto de venta de la línea.</summary>
+    Public ReadOnly Property vPtoNroDescripcion As String
+        Get
+            Return If(pto_vta_id = 0, "", PtoVta.vNro & " - " & PtoVta.descripcion)
+        End Get
+    End Property
 End Class

@@ -21,4 +21,28 @@ Public Class FrmCaiAltaModificarTests
             Assert.True(CBool(controlar.Invoke(frm, Nothing)))
         End Using
     End Sub
+
+    ''' <summary>Las líneas de un CAI muestran su punto de venta, en la lista de CAI y al modificarlo.</summary>
+    <Fact>
+    Public Sub LasLineasMuestranSuPuntoDeVenta()
+        AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cai With {.nro = "8" & Now.ToString("MMddHHmmssfff"), .fecha = Today, .vencimiento = Today.AddMonths(6), .notificar = Today.AddMonths(5)}
+        c.Insert(conn, Nothing)
+        Call New cai_linea With {.cai_id = c.id, .pto_vta_id = 1, .tipo_comprobante = "FACTURAS A", .nro_desde = 1, .cantidad_autorizada = 100}.Insert(conn, Nothing)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmCai, False)
+        frm.Show()
+        Dim cais = Control(Of DataGridView)(frm, "dgvCai")
+        Elegir(cais, cais.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, cai).id = c.id))
+        Dim linea = Assert.Single(Control(Of DataGridView)(frm, "dgvCaiLinea").Rows.Cast(Of DataGridViewRow))
+        Assert.Equal("0001 - PUNTO DE VENTA 1", linea.Cells("colPtoVtaLinea").FormattedValue)
+        Dim enModificar = ""
+        ConDialogos(Sub() Pulsar(frm, "btnModificar"),
+                    Sub(d)
+                        enModificar = Control(Of DataGridView)(d, "dgv").Rows(0).Cells("colPtoVta").FormattedValue
+                        d.Close()
+                    End Sub)
+        Assert.Equal("0001 - PUNTO DE VENTA 1", enModificar)
+        frm.Close()
+    End Sub
 End Class
