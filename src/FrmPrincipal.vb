@@ -34,7 +34,6 @@ Public Class FrmPrincipal
         New KeyValuePair(Of String, Func(Of Form))("Nueva promoción", Function() New FrmPromocionNueva),
         New KeyValuePair(Of String, Func(Of Form))("Promoción pronto consumo", Function() New FrmPromocionProntoConsumo),
         New KeyValuePair(Of String, Func(Of Form))("Vencimiento de productos", Function() New FrmAdmVencimientoProductos),
-        New KeyValuePair(Of String, Func(Of Form))("Reservar productos", Function() New FrmReservarProductos),
         New KeyValuePair(Of String, Func(Of Form))("Comisiones por rubro", Function() New FrmComisionesRubros),
         New KeyValuePair(Of String, Func(Of Form))("Ranking de vendedores", Function() New FrmReporteRanking),
         New KeyValuePair(Of String, Func(Of Form))("Ventas por vendedor y categoría", Function() New FrmReporteProductoRefinanciacion),
