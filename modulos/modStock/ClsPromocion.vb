@@ -28,17 +28,20 @@ Public Class ClsPromocion
 
     ''' <summary>
     ''' Promociones cuya descripción contiene el texto, vigentes a la fecha (Date.MinValue = cualquiera; sin fin: 1900-01-01 o vacía), dadas de baja o no
-    ''' (Nothing = todas), con líneas de producto o con cupones si se pide, de la empresa (0 = todas), con líneas del
-    ''' Producto elegido si soloProductoSeleccionado, y del tipo (vacío = todos).
+    ''' (Nothing = todas), con cupones si se pide, de la empresa (0 = todas), con líneas del Producto elegido si
+    ''' soloProductoSeleccionado, y del tipo (vacío = todos). conProductos carga con cada promoción sus líneas.
     ''' </summary>
     Public Function FindPromocionesActuales(texto As String, fecha As Date, dadaDeBaja As Boolean?, conProductos As Boolean, conCupones As Boolean,
                                             empresa_id As Integer, soloProductoSeleccionado As Boolean, tipo As String) As List(Of promocion)
         Dim lst = promocion.FillListWhere(Of promocion)(getConn, "descripcion LIKE @p0 AND (@p1 = '' OR tipo = @p1) AND (@p2 = 0 OR empresa_id = @p2) ORDER BY descripcion",
                                                        "%" & texto & "%", tipo, empresa_id)
+        If conProductos AndAlso lst.Any Then
+            Dim lineas = promocion_linea.FillListBy(Of promocion_linea)(getConn, "promocion_id", lst.Select(Function(p) p.id).ToList)
+            lst.ForEach(Sub(p) p.lstPromocionLinea = lineas.FindAll(Function(l) l.promocion_id = p.id))
+        End If
         Return lst.FindAll(Function(p) _
             (fecha = Date.MinValue OrElse (p.fecha_inicio <= fecha AndAlso (p.fecha_fin <= #1/1/1900# OrElse p.fecha_fin >= fecha.Date))) AndAlso
             (Not dadaDeBaja.HasValue OrElse p.vDadaDeBaja = dadaDeBaja.Value) AndAlso
-            (Not conProductos OrElse p.lstPromocionLinea.Exists(Function(l) l.producto_id > 0)) AndAlso
             (Not conCupones OrElse p.lstPromocionLinea.Exists(Function(l) Not String.IsNullOrWhiteSpace(l.codigo))) AndAlso
             (Not soloProductoSeleccionado OrElse Producto Is Nothing OrElse p.lstPromocionLinea.Exists(Function(l) l.producto_id = Producto.id)))
     End Function

@@ -14,7 +14,8 @@ Public Module Pantalla
 
     ''' <summary>Pulsa el botón de la pantalla o de su barra (PerformClick).</summary>
     Public Sub Pulsar(frm As Form, boton As String)
-        Campo(frm, boton).PerformClick()
+        Dim b = Campo(frm, boton)
+        If TypeOf b Is ToolStripItem Then DirectCast(b, ToolStripItem).PerformClick() Else DirectCast(b, IButtonControl).PerformClick()
     End Sub
 
     Public Function Campo(Of T)(obj As Object, nombre As String) As T

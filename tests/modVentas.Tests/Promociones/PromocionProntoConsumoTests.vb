@@ -1,38 +1,39 @@
 Imports modEntities
 Imports Xunit
 
-''' <summary>Las promociones de pronto consumo desde su pantalla: el alta con su campaña, y el cambio y la baja de sus líneas.</summary>
+''' <summary>Las promociones de pronto consumo desde su pantalla: el alta con su campaña, que la lista muestra, y el cambio y la baja de sus líneas.</summary>
 Public Class PromocionProntoConsumoTests
     <Fact>
     Public Sub CreaLaPromocionYCambiaYQuitaSuLinea()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim desc = "PRONTO " & Guid.NewGuid.ToString("N").Substring(0, 8)
-        Dim frm As New modVentas.FrmPromocionProntoConsumo
+        Dim frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmPromocionProntoConsumo, False)
         frm.Show()
-        ConDialogos(Sub() Clic(frm, "btnAgregar_Click"), Sub(d)
-                                                            Campo(Of TextBox)(d, "txtDescripcion").Text = desc
-                                                            Clic(d, "btnAceptar_Click")
-                                                        End Sub)
+        ConDialogos(Sub() Pulsar(frm, "btnAgregar"), Sub(d)
+                                                         Campo(Of TextBox)(d, "txtDescripcion").Text = desc
+                                                         Campo(d, "btnAceptar").PerformClick()
+                                                     End Sub)
         Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(conn, "descripcion", desc).Single
-        Assert.Equal("PRONTO CONSUMO", prom.tipo)
         Assert.Equal("PROMOCIONES PARA PRONTO CONSUMO", prom.Marketing.descripcion)
+        Dim grilla = Control(Of DataGridView)(frm, "dgvPromociones")
+        Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("colPromoDescrip").FormattedValue = desc)
+        Assert.Equal("PRONTO CONSUMO", fila.Cells("colPromoTipo").FormattedValue)
 
         ' The line of a product near its expiry, as the stock screens leave it.
         Dim prod As New producto With {.descripcion = "LECHE", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
         prod.Insert(conn, Nothing)
         Dim lin As New promocion_linea With {.promocion_id = prom.id, .producto_id = prod.id, .descripcion = "LECHE", .tipo = "PORCENTAJE", .descuento = 20D}
         lin.Insert(conn, Nothing)
-        Clic(frm, "btnBuscar_Click")
-        Dim grilla = Control(Of DataGridView)(frm, "dgvPromociones")
+        Pulsar(frm, "btnBuscar")
         Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, promocion).id = prom.id))
         Dim lineas = Control(Of DataGridView)(frm, "dgvPromocionLinea")
         Elegir(lineas, lineas.Rows(0))
 
-        ConDialogos(Sub() Clic(frm, "btnModificarLinea_Click"), Sub(d)
+        ConDialogos(Sub() Pulsar(frm, "btnModificarLinea"), Sub(d)
                                                                    Campo(Of ComboBox)(d, "cbxLista").SelectedItem = "IMPORTE"
                                                                    Campo(Of TextBox)(d, "txtDato").Text = "150"
-                                                                   Clic(d, "btnAceptar_Click")
+                                                                   d.AcceptButton.PerformClick()
                                                                End Sub)
         lin.Fill(lin.id, conn)
         Assert.Equal("IMPORTE", lin.tipo)
@@ -40,7 +41,7 @@ Public Class PromocionProntoConsumoTests
 
         Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, promocion).id = prom.id))
         Elegir(lineas, lineas.Rows(0))
-        ConDialogos(Sub() Clic(frm, "btnEliminarLinea_Click"), Nothing)
+        ConDialogos(Sub() Pulsar(frm, "btnEliminarLinea"), Nothing)
         Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of promocion_linea)(conn, "promocion_id", prom.id))
         frm.Close()
     End Sub
