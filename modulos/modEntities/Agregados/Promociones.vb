@@ -36,6 +36,34 @@ Partial Public Class promocion_linea
             Return If(Producto Is Nothing, "", Producto.cod_bar)
         End Get
     End Property
+
+    ''' <summary>El stock del producto de la línea (el clon de pronto consumo).</summary>
+    Public ReadOnly Property vCantidadEnStock As Decimal
+        Get
+            Return If(producto_id = 0, 0D, Producto.vCantidadEnStock)
+        End Get
+    End Property
+
+    ''' <summary>El lote con existencia del producto de la línea que vence primero (Nothing si no tiene).</summary>
+    Private ReadOnly Property LoteProducto As producto_lote
+        Get
+            Return Cache(Function() FillListWhere(Of producto_lote)(Nothing, "producto_id = @p0 AND cantidad > 0 ORDER BY vencimiento", producto_id).FirstOrDefault)
+        End Get
+    End Property
+
+    ''' <summary>El vencimiento del lote del producto de la línea (Date.MinValue si no tiene lote).</summary>
+    Public ReadOnly Property vVencimiento As Date
+        Get
+            Return If(LoteProducto Is Nothing, Date.MinValue, LoteProducto.vencimiento)
+        End Get
+    End Property
+
+    ''' <summary>Los días que faltan hasta el vencimiento del lote (negativos si ya venció; 0 sin lote).</summary>
+    Public ReadOnly Property vDiasVencimiento As Integer
+        Get
+            Return If(LoteProducto Is Nothing, 0, (vVencimiento.Date - ClsMain.FechaHoy.Date).Days)
+        End Get
+    End Property
 End Class
 
 Partial Public Class promocion
