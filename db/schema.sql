@@ -2013,12 +2013,6 @@ CREATE TABLE `prefactura_linea` (
 
 CREATE TABLE `prefactura_pago` (
   `id` INT NOT NULL AUTO_INCREMENT,
-  `prepago_vale_id` INT NOT NULL DEFAULT 0,
-  `prepago_retencion_id` INT NOT NULL DEFAULT 0,
-  `prepago_cuenta_id` INT NOT NULL DEFAULT 0,
-  `prepago_ctacte_id` INT NOT NULL DEFAULT 0,
-  `pre_pago_tarjeta_id` INT NOT NULL DEFAULT 0,
-  `pre_cheque_id` INT NOT NULL DEFAULT 0,
   `anulado` INT NOT NULL DEFAULT 0,
   `deposito` VARCHAR(255) NULL,
   `forma_pago_id` INT NOT NULL DEFAULT 0,
@@ -2028,12 +2022,6 @@ CREATE TABLE `prefactura_pago` (
   `vuelto` VARCHAR(255) NULL,
   `adicionales` TEXT NULL,
   PRIMARY KEY (`id`),
-  KEY (`prepago_vale_id`),
-  KEY (`prepago_retencion_id`),
-  KEY (`prepago_cuenta_id`),
-  KEY (`prepago_ctacte_id`),
-  KEY (`pre_pago_tarjeta_id`),
-  KEY (`pre_cheque_id`),
   KEY (`forma_pago_id`),
   KEY (`prefactura_id`)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;

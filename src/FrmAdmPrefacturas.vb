@@ -226,7 +226,7 @@ Public Class FrmAdmPrefacturas
     End Sub
 
     Protected Sub dgvPreFacturas_SelectionChanged(sender As Object, e As EventArgs) Handles dgvPreFacturas.SelectionChanged
-        If dgvPreFacturas.CurrentRow IsNot Nothing Then
+        If dgvPreFacturas.CurrentRow?.DataBoundItem IsNot Nothing Then
             ' Modify, bill and void read ClsFV.Prefactura, so this assignment decides which
             ' prefactura they act on.
             ClsFV.Prefactura = DirectCast(dgvPreFacturas.CurrentRow.DataBoundItem, prefactura)

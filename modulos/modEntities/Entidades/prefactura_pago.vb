@@ -1,14 +1,9 @@
 Imports MySql.Data.MySqlClient
 
+''' <summary>Un pago de una prefactura; el detalle de cada tipo (tarjeta, cheque, cuenta corriente...) apunta al pago.</summary>
 Partial Public Class prefactura_pago
     Inherits TablaDB.ClsEntidadAbstract
 
-    Public Property prepago_vale_id As Integer
-    Public Property prepago_retencion_id As Integer
-    Public Property prepago_cuenta_id As Integer
-    Public Property prepago_ctacte_id As Integer
-    Public Property pre_pago_tarjeta_id As Integer
-    Public Property pre_cheque_id As Integer
     Public Property FormaPago As forma_pago
         Get
             Return Ref(Of forma_pago)(NameOf(forma_pago_id))
@@ -36,50 +31,50 @@ Partial Public Class prefactura_pago
     End Property
     Public Property PreCheque As precheque
         Get
-            Return Ref(Of precheque)(NameOf(pre_cheque_id))
+            Return RefHijo(Of precheque)("pago_id")
         End Get
         Set(value As precheque)
-            SetRef(NameOf(pre_cheque_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PrePagoTarjeta As prepago_tarjeta
         Get
-            Return Ref(Of prepago_tarjeta)(NameOf(pre_pago_tarjeta_id))
+            Return RefHijo(Of prepago_tarjeta)("pago_id")
         End Get
         Set(value As prepago_tarjeta)
-            SetRef(NameOf(pre_pago_tarjeta_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PrepagoCtacte As prepago_ctacte
         Get
-            Return Ref(Of prepago_ctacte)(NameOf(prepago_ctacte_id))
+            Return RefHijo(Of prepago_ctacte)("pago_id")
         End Get
         Set(value As prepago_ctacte)
-            SetRef(NameOf(prepago_ctacte_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PrepagoCuenta As prepago_cuenta
         Get
-            Return Ref(Of prepago_cuenta)(NameOf(prepago_cuenta_id))
+            Return RefHijo(Of prepago_cuenta)("prefactura_pago_id")
         End Get
         Set(value As prepago_cuenta)
-            SetRef(NameOf(prepago_cuenta_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PrepagoRetencion As prepago_retencion
         Get
-            Return Ref(Of prepago_retencion)(NameOf(prepago_retencion_id))
+            Return RefHijo(Of prepago_retencion)("prefactura_pago_id")
         End Get
         Set(value As prepago_retencion)
-            SetRef(NameOf(prepago_retencion_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property PrepagoVale As prepago_vale
         Get
-            Return Ref(Of prepago_vale)(NameOf(prepago_vale_id))
+            Return RefHijo(Of prepago_vale)("prefactura_pago_id")
         End Get
         Set(value As prepago_vale)
-            SetRef(NameOf(prepago_vale_id), value)
+            SetCache(value)
         End Set
     End Property
     Public Property anulado As Integer

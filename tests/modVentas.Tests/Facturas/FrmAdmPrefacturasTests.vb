@@ -14,6 +14,7 @@ Public Class FrmAdmPrefacturasTests
     Private Shared Function PrefacturaGuardada(ByRef prod As producto, Optional forma_pago_id As Integer = 1) As ClsFacturaVta
         Dim pre As New ClsFacturaVta With {.Factura = ClsFacturaVtaTests.NuevaVenta(prod)}
         pre.Factura.lst_Pago.Single.forma_pago_id = forma_pago_id
+        If forma_pago_id = 2 Then pre.Factura.lst_Pago.Single.PagoCtaCte.cuotas = 1
         ' El rubro del producto con la cuenta contable que pide la factura.
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS PREFACTURA", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -148,6 +149,15 @@ Public Class FrmAdmPrefacturasTests
         Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
             Assert.DoesNotContain(Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas").Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, prefactura).id = pre.Prefactura.id)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FacturarLaPrefacturaEnCuentaCorrienteLlevaSusCuotas()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod, 2)
+        Dim avisos = EnLaLista(pre, "btnCargarFacturaPrueba")
+        Dim pago = FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos).Single.lst_Pago.Single
+        Assert.Equal({2, 1}, {pago.forma_pago_id, pago.PagoCtaCte.cuotas})
     End Sub
 
     <Fact>
