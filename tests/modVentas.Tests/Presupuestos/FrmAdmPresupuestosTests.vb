@@ -99,7 +99,9 @@ Public Class FrmAdmPresupuestosTests
                                                            If frm.DialogResult <> DialogResult.None Then Exit Sub
                                                            Select Case frm.GetType.Name
                                                                Case "FrmFacturaExistencia"
-                                                                   CType(Pantalla.Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+                                                                   ' Con Guardar deshabilitado el usuario sólo puede cerrarla.
+                                                                   Dim guardar = CType(Pantalla.Campo(frm, "btnAceptar"), ToolStripSplitButton)
+                                                                   If guardar.Enabled Then guardar.PerformButtonClick() Else avisos.Add("Guardar deshabilitado") : frm.DialogResult = DialogResult.Cancel
                                                                Case "FrmAutorizar"
                                                                    Pantalla.Campo(Of TextBox)(frm, "txtUsuario").Text = "admin"
                                                                    Pantalla.Campo(Of TextBox)(frm, "txtClave").Text = "admin"
