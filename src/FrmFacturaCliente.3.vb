@@ -534,6 +534,8 @@ Partial Public Class FrmFacturaCliente
 
         CargarTipoYPtoVta()
         ActualizarLineas()
+        'habilito y cargo controles
+        PrincipalPanel.Enabled = True
 
         ' Sin cliente (la pantalla abierta desde el menú), se lo pide apenas se muestra.
         If Cls.Factura.entidad_id = 0 Then tmrAbrir.Start()

@@ -251,4 +251,51 @@ Public Class FacturaClienteTests
         End Using
         Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
     End Sub
+
+    <Fact>
+    Public Sub DesdeElMenuElClienteElegidoFacturaUnProductoYUnConceptoYVolverCierra()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SUR SA", .apellido = "FERRETERIA DEL", .ApeyNom = "FERRETERIA DEL SUR SA", .iva = "RESPONSABLE INSCRIPTO", .cuil = "30-71234567-1"}
+        cli.Insert(conn, Nothing)
+        Dim p As New producto With {.cod_bar = "MN" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO MENU", .precio_vta = 50D, .rubro_id = 1001}
+        p.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, p.id, 5D, 1)
+        Dim contestar = Sub(accion As Action) Pantalla.ConDialogos(accion, Sub(d)
+                                                                              If TypeOf d Is modEntidad.DlgCliente Then
+                                                                                  d.Tag = cli : d.DialogResult = DialogResult.OK
+                                                                              ElseIf TypeOf d Is modFunciones.FrmIngresar OrElse TypeOf d Is modTesoreria.FrmPago Then
+                                                                                  CType(Campo(d, "btnAceptar"), Button).PerformClick()
+                                                                              Else
+                                                                                  CType(d.AcceptButton, Button).PerformClick()
+                                                                              End If
+                                                                          End Sub)
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        Dim frm As FrmFacturaCliente = Nothing
+        contestar(Sub()
+                      mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Factura de cliente").PerformClick()
+                      frm = mdi.MdiChildren.OfType(Of FrmFacturaCliente).Last
+                      Dim hasta = Now.AddSeconds(10)
+                      Do Until frm.Text.Contains(cli.ApeyNom) OrElse Now > hasta
+                          Application.DoEvents()
+                      Loop
+                  End Sub)
+        Pantalla.Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = p.cod_bar
+        contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick())
+        Pantalla.Control(Of TextBox)(frm, "txtServicio").Text = "SERVICIO TECNICO"
+        contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarServicio").PerformClick())
+        Assert.Equal(2, Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows.Count)
+        contestar(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick())
+        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() CType(Campo(frm, "btnGuardar"), ToolStripButton).PerformClick()))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.id, conn))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.Equal({p.id, 0}, guardada.lst_FacturaLinea.OrderBy(Function(l) l.servicio_id).Select(Function(l) l.producto_id))
+        Assert.Equal(13003, guardada.lst_FacturaLinea.Max(Function(l) l.servicio_id))
+        contestar(Sub() CType(Campo(frm, "btnSalir"), ToolStripButton).PerformClick())
+        Assert.True(frm.IsDisposed)
+    End Sub
 End Class
