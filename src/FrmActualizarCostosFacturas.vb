@@ -82,4 +82,7 @@ Public Class FrmActualizarCostosFacturas
             End If
         End If
     End Sub
+    Private Sub btnCerrar_Click(sender As Object, e As EventArgs) Handles btnCerrar.Click
+        Me.Close()
+    End Sub
 End Class

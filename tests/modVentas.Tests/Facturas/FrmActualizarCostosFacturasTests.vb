@@ -32,4 +32,13 @@ Public Class FrmActualizarCostosFacturasTests
         linea.Fill(fac.lst_FacturaLinea.First.id, conn)
         Assert.Equal(55D, linea.costo)
     End Sub
+
+    <Fact>
+    Public Sub CerrarCierraLaPantalla()
+        BaseDatos.AbrirSesion()
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmActualizarCostosFacturas, False)
+        frm.Show()
+        CType(frm.Controls.Find("btnCerrar", True).First, Button).PerformClick()
+        Assert.True(frm.IsDisposed)
+    End Sub
 End Class
