@@ -524,6 +524,21 @@ Partial Public Class factura_linea
         End Get
     End Property
 
+    ''' <summary>El nombre del depósito de la línea (columna Depósito de las grillas de líneas); vacío si no tiene.</summary>
+    Public ReadOnly Property vDepositoLinea As String
+        Get
+            Return If(deposito_id > 0, Deposito.nombre, "")
+        End Get
+    End Property
+
+    ''' <summary>Los depósitos de los que sale la línea: el suyo o, si no tiene, los de sus líneas de orden de entrega.</summary>
+    Public ReadOnly Property v_LstDeposito As String
+        Get
+            If deposito_id > 0 Then Return vDepositoLinea
+            Return String.Join(", ", lst_OrdenEntregaLinea.Where(Function(o) o.deposito_id > 0).Select(Function(o) o.Deposito.nombre).Distinct)
+        End Get
+    End Property
+
     ''' <summary>Para una línea de nota: la línea de la factura de origen (por su crédito/débito); nueva si no tiene.</summary>
     Public ReadOnly Property vFacturaLinea As factura_linea
         Get

@@ -298,4 +298,23 @@ Public Class FacturaClienteTests
         contestar(Sub() CType(Campo(frm, "btnSalir"), ToolStripButton).PerformClick())
         Assert.True(frm.IsDisposed)
     End Sub
+
+    <Fact>
+    Public Sub PorCantidadesLaLineaDelProductoMuestraSuIvaYSuDeposito()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "SUR SA", .apellido = "FERRETERIA DEL", .ApeyNom = "FERRETERIA DEL SUR SA", .iva = "RESPONSABLE INSCRIPTO", .cuil = "30-71234567-1"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        Dim elegir = Sub(d As Form)
+                         If TypeOf d Is modEntidad.DlgCliente Then d.Tag = cli : d.DialogResult = DialogResult.OK Else CType(d.AcceptButton, Button).PerformClick()
+                     End Sub
+        Pantalla.ConDialogos(Sub() mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Factura de cliente por cantidades").PerformClick(), elegir)
+        Dim frm = mdi.MdiChildren.OfType(Of FrmFacturaClienteCantidad).Last
+        Assert.Equal("A", Pantalla.Control(Of Label)(frm, "lblTipoFactura").Text)
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarProducto"), ToolStripMenuItem).PerformClick(), elegir)
+        Dim fila = Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows(0)
+        Assert.Equal(21D, CDec(fila.Cells("IVA").Value))
+        Assert.Equal("DEPOSITO CENTRAL", fila.Cells("colDeposito").Value)
+    End Sub
 End Class
