@@ -458,7 +458,7 @@ Partial Public Class FrmFacturaClienteCantidad
         End If
         Dim frm As New FrmIngresar("Indique el concepto:", "Concepto", lstServ, "id", "descripcion")
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
-        Dim serv As servicio = lstServ.Find(Function(s) s.id = CInt(frm.Tag))
+        Dim serv As servicio = frm.Tag
         Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
         Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,

@@ -317,4 +317,16 @@ Public Class FacturaClienteTests
         Assert.Equal(21D, CDec(fila.Cells("IVA").Value))
         Assert.Equal("DEPOSITO CENTRAL", fila.Cells("colDeposito").Value)
     End Sub
+
+    <Fact>
+    Public Sub PorCantidadesElConceptoDeVentaSeAgregaConSuImporte()
+        BaseDatos.AbrirSesion()
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaClienteCantidad(Cliente(), "VENTA", True, ClsVariablesSesion.Instancia), False), FrmFacturaClienteCantidad)
+        frm.Show()
+        Pantalla.Control(Of TextBox)(frm, "txtDescripcion").Text = "SERVICIO TECNICO"
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarServicio"), ToolStripMenuItem).PerformClick(), Sub(d) CType(Campo(d, "btnAceptar"), Button).PerformClick())
+        Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_FacturaLinea)
+        Assert.Equal(13003, fl.servicio_id)
+        Assert.Equal(1000D, fl.precio)
+    End Sub
 End Class
