@@ -1769,7 +1769,7 @@ CREATE TABLE `pago_tarjeta` (
   `conciliado` TINYINT(1) NOT NULL DEFAULT 0,
   `controlado` VARCHAR(255) NULL,
   `cuotas` INT NOT NULL DEFAULT 0,
-  `cupon` VARCHAR(255) NULL,
+  `cupon` BIGINT NOT NULL DEFAULT 0,
   `fecha` DATETIME NULL,
   `importe` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `lote` VARCHAR(255) NULL,

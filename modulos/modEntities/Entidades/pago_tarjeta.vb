@@ -55,7 +55,7 @@ Partial Public Class pago_tarjeta
     Public Property conciliado As Boolean
     Public Property controlado As String
     Public Property cuotas As Integer
-    Public Property cupon As String
+    Public Property cupon As Long
     Public Property fecha As Date
     Public Property importe As Decimal
     Public Property lote As String

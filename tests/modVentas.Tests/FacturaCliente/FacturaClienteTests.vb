@@ -329,4 +329,27 @@ Public Class FacturaClienteTests
         Assert.Equal(13003, fl.servicio_id)
         Assert.Equal(1000D, fl.precio)
     End Sub
+
+    <Fact>
+    Public Sub ElPagoSeModificaYSeEliminaDesdeElMenuDePagos()
+        BaseDatos.AbrirSesion()
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaCliente(Cliente(), True), False), FrmFacturaCliente)
+        Mostrar(frm)
+        Dim aceptar = Sub(d As Form) If d.AcceptButton IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick() Else CType(Campo(d, "btnAceptar"), Button).PerformClick()
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick(), aceptar)
+        Dim cms As ContextMenuStrip = Campo(frm, "cmsPagos")
+        Dim opcion = Sub(nombre As String)
+                         cms.Show(Pantalla.Control(Of DataGridView)(frm, "dgvPago"), New Drawing.Point(5, 30))
+                         cms.Close()
+                         Pantalla.ConDialogos(Sub() cms.Items(nombre).PerformClick(), aceptar)
+                     End Sub
+        Dim pagos = CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_Pago
+        opcion("btnAgregarPago")
+        Assert.Equal(150D, Assert.Single(pagos).importe)
+        opcion("btnModificarPago")
+        Assert.Equal(150D, Assert.Single(pagos).importe)
+        opcion("btnEliminarPago")
+        Assert.Empty(pagos)
+    End Sub
 End Class
