@@ -129,6 +129,7 @@ Partial Public Class FrmFacturaCliente
             ' Cls.FacturaLinea need exactly one selected row.
             Cls.FacturaLinea = Nothing
         End If
+        btnPromocion.Enabled = dgvLineas.SelectedRows.Count <> 0
     End Sub
     ''' <summary>Vuelve a armar la grilla de líneas desde la factura y recalcula los totales.</summary>
     Private Sub ActualizarLineas()

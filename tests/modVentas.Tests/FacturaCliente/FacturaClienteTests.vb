@@ -234,10 +234,11 @@ Public Class FacturaClienteTests
         Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
         prom.Insert(conn, Nothing)
         Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "PORCENTAJE", .descuento = 10D}.Insert(conn, Nothing)
-        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaCliente(Cliente(), True), False), FrmFacturaCliente)
         Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        AgregarLinea(cls.Factura, 100D)
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick(), Sub(d) CType(d.AcceptButton, Button).PerformClick())
         Dim total = cls.Factura.v_TotalFactura
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
@@ -247,7 +248,7 @@ Public Class FacturaClienteTests
                                    Next
                                End Sub
             t.Start()
-            Llamar(frm, "btnPromocion_Click")
+            Pantalla.Control(Of Button)(frm, "btnPromocion").PerformClick()
         End Using
         Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
     End Sub
