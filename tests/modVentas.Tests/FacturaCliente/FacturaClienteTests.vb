@@ -234,10 +234,11 @@ Public Class FacturaClienteTests
         Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
         prom.Insert(conn, Nothing)
         Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "PORCENTAJE", .descuento = 10D}.Insert(conn, Nothing)
-        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaCliente(Cliente(), True), False), FrmFacturaCliente)
         Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        AgregarLinea(cls.Factura, 100D)
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick(), Sub(d) CType(d.AcceptButton, Button).PerformClick())
         Dim total = cls.Factura.v_TotalFactura
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
@@ -247,8 +248,109 @@ Public Class FacturaClienteTests
                                    Next
                                End Sub
             t.Start()
-            Llamar(frm, "btnPromocion_Click")
+            Pantalla.Control(Of Button)(frm, "btnPromocion").PerformClick()
         End Using
         Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
+    End Sub
+
+    <Fact>
+    Public Sub DesdeElMenuElClienteElegidoFacturaUnProductoYUnConceptoYVolverCierra()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "SUR SA", .apellido = "FERRETERIA DEL", .ApeyNom = "FERRETERIA DEL SUR SA", .iva = "RESPONSABLE INSCRIPTO", .cuil = "30-71234567-1"}
+        cli.Insert(conn, Nothing)
+        Dim p As New producto With {.cod_bar = "MN" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO MENU", .precio_vta = 50D, .rubro_id = 1001}
+        p.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, p.id, 5D, 1)
+        Dim contestar = Sub(accion As Action) Pantalla.ConDialogos(accion, Sub(d)
+                                                                              If TypeOf d Is modEntidad.DlgCliente Then
+                                                                                  d.Tag = cli : d.DialogResult = DialogResult.OK
+                                                                              ElseIf TypeOf d Is modFunciones.FrmIngresar OrElse TypeOf d Is modTesoreria.FrmPago Then
+                                                                                  CType(Campo(d, "btnAceptar"), Button).PerformClick()
+                                                                              Else
+                                                                                  CType(d.AcceptButton, Button).PerformClick()
+                                                                              End If
+                                                                          End Sub)
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        Dim frm As FrmFacturaCliente = Nothing
+        contestar(Sub()
+                      mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Factura de cliente").PerformClick()
+                      frm = mdi.MdiChildren.OfType(Of FrmFacturaCliente).Last
+                      Dim hasta = Now.AddSeconds(10)
+                      Do Until frm.Text.Contains(cli.ApeyNom) OrElse Now > hasta
+                          Application.DoEvents()
+                      Loop
+                  End Sub)
+        Pantalla.Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = p.cod_bar
+        contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick())
+        Pantalla.Control(Of TextBox)(frm, "txtServicio").Text = "SERVICIO TECNICO"
+        contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarServicio").PerformClick())
+        Assert.Equal(2, Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows.Count)
+        contestar(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick())
+        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() CType(Campo(frm, "btnGuardar"), ToolStripButton).PerformClick()))
+        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.id, conn))
+        Assert.Equal(cli.id, guardada.entidad_id)
+        Assert.Equal({p.id, 0}, guardada.lst_FacturaLinea.OrderBy(Function(l) l.servicio_id).Select(Function(l) l.producto_id))
+        Assert.Equal(13003, guardada.lst_FacturaLinea.Max(Function(l) l.servicio_id))
+        contestar(Sub() CType(Campo(frm, "btnSalir"), ToolStripButton).PerformClick())
+        Assert.True(frm.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub PorCantidadesLaLineaDelProductoMuestraSuIvaYSuDeposito()
+        BaseDatos.AbrirSesion()
+        Dim cli As New cliente With {.nombre = "SUR SA", .apellido = "FERRETERIA DEL", .ApeyNom = "FERRETERIA DEL SUR SA", .iva = "RESPONSABLE INSCRIPTO", .cuil = "30-71234567-1"}
+        cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        Dim elegir = Sub(d As Form)
+                         If TypeOf d Is modEntidad.DlgCliente Then d.Tag = cli : d.DialogResult = DialogResult.OK Else CType(d.AcceptButton, Button).PerformClick()
+                     End Sub
+        Pantalla.ConDialogos(Sub() mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Factura de cliente por cantidades").PerformClick(), elegir)
+        Dim frm = mdi.MdiChildren.OfType(Of FrmFacturaClienteCantidad).Last
+        Assert.Equal("A", Pantalla.Control(Of Label)(frm, "lblTipoFactura").Text)
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarProducto"), ToolStripMenuItem).PerformClick(), elegir)
+        Dim fila = Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows(0)
+        Assert.Equal(21D, CDec(fila.Cells("IVA").Value))
+        Assert.Equal("DEPOSITO CENTRAL", fila.Cells("colDeposito").Value)
+    End Sub
+
+    <Fact>
+    Public Sub PorCantidadesElConceptoDeVentaSeAgregaConSuImporte()
+        BaseDatos.AbrirSesion()
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaClienteCantidad(Cliente(), "VENTA", True, ClsVariablesSesion.Instancia), False), FrmFacturaClienteCantidad)
+        frm.Show()
+        Pantalla.Control(Of TextBox)(frm, "txtDescripcion").Text = "SERVICIO TECNICO"
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarServicio"), ToolStripMenuItem).PerformClick(), Sub(d) CType(Campo(d, "btnAceptar"), Button).PerformClick())
+        Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_FacturaLinea)
+        Assert.Equal(13003, fl.servicio_id)
+        Assert.Equal(1000D, fl.precio)
+    End Sub
+
+    <Fact>
+    Public Sub ElPagoSeModificaYSeEliminaDesdeElMenuDePagos()
+        BaseDatos.AbrirSesion()
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaCliente(Cliente(), True), False), FrmFacturaCliente)
+        Mostrar(frm)
+        Dim aceptar = Sub(d As Form) If d.AcceptButton IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick() Else CType(Campo(d, "btnAceptar"), Button).PerformClick()
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick(), aceptar)
+        Dim cms As ContextMenuStrip = Campo(frm, "cmsPagos")
+        Dim opcion = Sub(nombre As String)
+                         cms.Show(Pantalla.Control(Of DataGridView)(frm, "dgvPago"), New Drawing.Point(5, 30))
+                         cms.Close()
+                         Pantalla.ConDialogos(Sub() cms.Items(nombre).PerformClick(), aceptar)
+                     End Sub
+        Dim pagos = CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_Pago
+        opcion("btnAgregarPago")
+        Assert.Equal(150D, Assert.Single(pagos).importe)
+        opcion("btnModificarPago")
+        Assert.Equal(150D, Assert.Single(pagos).importe)
+        opcion("btnEliminarPago")
+        Assert.Empty(pagos)
     End Sub
 End Class
