@@ -144,9 +144,8 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(50D, 5D)
         Using frm = Pantalla()
-            For i = 1 To 3
-                Tipear(frm, prod.cod_bar)
-            Next
+            Contestando("3", Sub() Boton(frm, "btnCantidad").PerformClick())
+            Tipear(frm, prod.cod_bar)
             ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
             Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
             ' La nota de crédito se abre con lo vendido y sus pagos: se guarda y se aceptan los pagos tal como vienen.
