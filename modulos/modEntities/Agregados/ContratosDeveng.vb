@@ -76,6 +76,20 @@ End Class
 
 Partial Public Class libro_diario
 
+    ''' <summary>Los teléfonos de la entidad del asiento.</summary>
+    Public ReadOnly Property vTelefonos As String
+        Get
+            Return String.Join(" / ", Entidad.lstTelefonoEntidad.Select(Function(t) t.numero))
+        End Get
+    End Property
+
+    ''' <summary>La descripción de la cuenta del asiento.</summary>
+    Public ReadOnly Property Cuenta_Descripcion As String
+        Get
+            Return Cuenta.descripcion
+        End Get
+    End Property
+
     Private Shared Function Nulo(Of T)(v As Object) As List(Of T)
         Return If(TryCast(v, List(Of T)), New List(Of T))
     End Function

@@ -112,27 +112,6 @@ Public Class ContratosTests
         Assert.Equal(1, cus.getPermisoRol("COBRADOR"))
     End Sub
 
-    <Fact>
-    Public Sub CambiarElPrecioDeUnServicioLoLlevaALosContratosVigentes()
-        Dim cls = ContratoGuardado()
-        Dim serv As New ClsServicios
-        serv.Servicio.Fill(ServicioAbono, ClsVariablesSesion.Instancia.getConn)
-        Dim precio = serv.Servicio.importe
-        Try
-            serv.Servicio.importe = 1234D
-            serv.IniciarTrn()
-            serv.PersistirServicio(True)
-            serv.gettrn.Commit()
-            Dim cs = Assert.Single(contrato_servicio.FillListByServicio(ServicioAbono, ClsVariablesSesion.Instancia.getConn), Function(x) x.contrato_id = cls.Contrato.id)
-            Assert.Equal(1234D, cs.importe)
-        Finally
-            serv.Servicio.importe = precio
-            serv.IniciarTrn()
-            serv.PersistirServicio()
-            serv.gettrn.Commit()
-        End Try
-    End Sub
-
     ''' <summary>Acepta (Sí) cada diálogo que la acción abre, como lo haría el usuario.</summary>
     Friend Shared Sub Aceptando(accion As Action)
         Using aceptar As New Timer With {.Interval = 300}
@@ -172,10 +151,10 @@ Public Class ContratosTests
     End Sub
 
     <Fact>
-    Public Sub ElServicioNuevoSeGuardaYSuCambioDePrecioQuedaEnElHistorial()
-        BaseDatos.AbrirSesion()
+    Public Sub ElServicioNuevoSeGuardaYSuCambioDePrecioQuedaEnElHistorialYEnLosContratos()
+        Dim cls = ContratoGuardado(500D)
         Dim descripcion = "SERVICIO " & Now.ToString("HHmmssfff")
-        Using frm As New FrmServicios
+        Using frm = modPermisos.ClsPermisos.loadForm(New FrmServicios, False)
             frm.Show()
             Control(Of ToolStripButton)(frm, "btnNuevo").PerformClick()
             Control(Of TextBox)(frm, "txtDescripcion").Text = descripcion
@@ -183,10 +162,19 @@ Public Class ContratosTests
             tipos.SetItemChecked(tipos.Items.IndexOf("CONTRATO"), True)
             Control(Of ComboBox)(frm, "cbxAplicable").Text = "CLIENTE"
             Control(Of TextBox)(frm, "txtImporte").Text = "500"
+            Dim cuenta As New cuenta
+            cuenta.Fill(4003, ClsVariablesSesion.Instancia.getConn)
+            ConDialogos(Sub() Control(Of Button)(frm, "btnBuscarCuenta").PerformClick(), Sub(d)
+                                                                                             d.Tag = cuenta
+                                                                                             d.DialogResult = DialogResult.OK
+                                                                                         End Sub)
             Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
             Dim s = Assert.Single(ClsEnumerados.Instancia.lstServicio, Function(x) x.descripcion = descripcion)
             Assert.Equal(500D, s.importe)
             Assert.True(s.vEsTipo("CONTRATO"))
+            Dim cs = Assert.Single(cls.Contrato.lstContratoServicio)
+            cs.servicio_id = s.id
+            cs.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
 
             Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = descripcion
             Control(Of ToolStripButton)(frm, "btnBuscar").PerformClick()
@@ -195,6 +183,8 @@ Public Class ContratosTests
             Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
             Assert.Equal(650D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = s.id).importe)
             Assert.Equal(500D, Assert.Single(servicio_precio_historico.FillListWhere(Of servicio_precio_historico)(Nothing, "servicio_id = @p0", s.id)).importe)
+            ' A la pregunta de llevar el precio a los contratos vigentes se contestó que sí.
+            Assert.Equal(650D, Assert.Single(contrato_servicio.FillListByServicio(s.id, ClsVariablesSesion.Instancia.getConn)).importe)
         End Using
     End Sub
 

@@ -44,6 +44,24 @@ Public Class DevengamientosTests
         Assert.DoesNotContain(cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, yaDevengados), Function(x) x.entidad_id = deudor.id)
     End Sub
 
+    ''' <summary>Desde el menú: la grilla muestra al deudor con su teléfono y su cuenta, y Confirmar le emite la nota de débito
+    ''' por el interés del concepto (3 % de 2.000).</summary>
+    <Fact>
+    Public Sub ConfirmarDesdeLaPantallaEmiteLaNotaDeDebitoDelDeudor()
+        Dim deudor = DeudorVencido(2000D, True)
+        Call New telefono With {.cliente_id = deudor.id, .entidad_id = deudor.id, .numero = "362-4111111"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmDevengamientoIntPunitorios, False)
+        frm.Show()
+        ContratosTests.Aceptando(Sub() ContratosTests.Control(Of Button)(frm, "btnBuscar").PerformClick())
+        Dim fila = ContratosTests.Control(Of DataGridView)(frm, "dgvClientes").Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
+        Assert.Equal({"CLIENTE DEUDOR", "362-4111111", "DEUDORES POR VENTAS"}, {"clmCliente", "clmTelefono", "clmCuenta"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
+        Pantalla.ConDialogos(Sub() ContratosTests.Control(Of Button)(frm, "btnConfirmar").PerformClick(), Sub(d) d.DialogResult = DialogResult.Yes)
+        frm.Close()
+        Dim nd = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", deudor.id))
+        Assert.Equal("NOTA DE DEBITO", nd.tipo_factura)
+        Assert.Equal(60D, Assert.Single(nd.lst_FacturaLinea).precio)
+    End Sub
+
     <Fact>
     Public Sub ElDevengamientoGuardaSusProcesos()
         BaseDatos.AbrirSesion()
