@@ -315,6 +315,7 @@ Partial Class FrmAdmVencimientoProductos
         '
         Me.colVencimiento.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.DisplayedCells
         Me.colVencimiento.DataPropertyName = "vencimiento"
+        Me.colVencimiento.DefaultCellStyle.Format = "d"
         Me.colVencimiento.HeaderText = "Vencimiento"
         Me.colVencimiento.MinimumWidth = 6
         Me.colVencimiento.Name = "colVencimiento"

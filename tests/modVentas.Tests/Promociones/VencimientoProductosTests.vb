@@ -1,7 +1,7 @@
 Imports modEntities
 Imports Xunit
 
-''' <summary>Los lotes del depósito de vencidos desde su pantalla: la lista, el cambio de vencimiento de una parte y el pase a un depósito de venta.</summary>
+''' <summary>Los lotes del depósito de vencidos desde su pantalla: la lista con su vencimiento, el cambio de vencimiento de una parte y el pase a un depósito de venta.</summary>
 Public Class VencimientoProductosTests
     ''' <summary>Contesta los FrmIngresar de la pantalla: la fecha, la cantidad y el depósito destino.</summary>
     Private Shared Sub Ingresar(d As Form, fecha As Date, cantidad As String, deposito_id As Integer)
@@ -27,21 +27,23 @@ Public Class VencimientoProductosTests
         Call New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 10D, .vencimiento = hoy.AddDays(-2)}.Insert(conn, Nothing)
         producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 10D, 5000)
 
-        Using frm As New modVentas.FrmAdmVencimientoProductos
+        Dim frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmAdmVencimientoProductos, False)
+        Using frm
             frm.Show()
             Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
-            Dim elegirLote = Sub(i As Integer)
-                                 Clic(frm, "btnBuscar_Click")
-                                 Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = Lotes(prod.id)(i).id))
-                             End Sub
+            Dim elegirLote = Function(i As Integer)
+                                 Pulsar(frm, "btnBuscar")
+                                 Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = Lotes(prod.id)(i).id)
+                                 Elegir(grilla, fila)
+                                 Return fila
+                             End Function
             Assert.Equal(5000, Control(Of ComboBox)(frm, "cbxDeposito").SelectedValue)
-            elegirLote(0)
-            ConDialogos(Sub() Clic(frm, "btnModificarFechaVencimiento_Click"), Sub(d) Ingresar(d, hoy.AddDays(30), "4", 0))
+            Assert.Equal(hoy.AddDays(-2).ToString("d"), elegirLote(0).Cells("colVencimiento").FormattedValue)
+            ConDialogos(Sub() Pulsar(frm, "btnModificarFechaVencimiento"), Sub(d) Ingresar(d, hoy.AddDays(30), "4", 0))
             Assert.Equal({6D, 4D}, Lotes(prod.id).Select(Function(l) l.cantidad))
-            Assert.Equal(hoy.AddDays(30), Lotes(prod.id)(1).vencimiento)
 
-            elegirLote(1)
-            ConDialogos(Sub() Clic(frm, "btnQuitarDeDepositoVencidos_Click"), Sub(d) Ingresar(d, hoy, "4", 5001))
+            Assert.Equal(hoy.AddDays(30).ToString("d"), elegirLote(1).Cells("colVencimiento").FormattedValue)
+            ConDialogos(Sub() Pulsar(frm, "btnQuitarDeDepositoVencidos"), Sub(d) Ingresar(d, hoy, "4", 5001))
             Assert.Equal({5000, 5001}, Lotes(prod.id).Select(Function(l) l.deposito_id))
             Assert.Equal(4D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(conn, "producto_id", prod.id, "deposito_id", 5001).Single.cantidad)
             Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, producto_lote).deposito_id = 5001)
