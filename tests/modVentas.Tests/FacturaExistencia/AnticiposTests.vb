@@ -33,10 +33,10 @@ Public Class AnticiposTests
                                    Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
                                    If dlg Is Nothing Then Return
                                    CType(Campo(dlg, "dgvAnticipos"), DataGridView).Rows(0).Selected = True
-                                   dlg.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+                                   FacturaExistenciaTests.Clic(dlg, "btnAceptar")
                                End Sub
             t.Start()
-            frm.GetType.GetMethod("btnAgregarAnticipo_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+            FacturaExistenciaTests.Clic(frm, "btnAgregarAnticipo")
         End Using
         Return cls
     End Function

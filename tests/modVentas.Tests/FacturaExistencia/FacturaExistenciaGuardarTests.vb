@@ -8,7 +8,7 @@ Public Class FacturaExistenciaGuardarTests
     Private Shared ReadOnly _azar As New Random
 
     Private Shared Sub Llamar(frm As Object, metodo As String)
-        frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        FacturaExistenciaTests.Clic(frm, metodo.Replace("_Click", ""))
     End Sub
 
     ''' <summary>Atiende los mensajes hasta que se cumple la condición (la consulta a ARCA corre en segundo plano).</summary>
@@ -50,6 +50,7 @@ Public Class FacturaExistenciaGuardarTests
     <Fact>
     Public Sub ElPuntoDeVentaSeConsultaEnArcaYSeReintentaSinConexion()
         BaseDatos.AbrirSesion()
+        Dim otro = PtoVtaElectronico("")
         Dim frm = Abrir(PtoVtaElectronico(""))
         Dim txt As TextBox = Campo(frm, "txtNroFact")
         Dim reintentar As Button = Campo(frm, "btnReintentarArca")
@@ -60,24 +61,32 @@ Public Class FacturaExistenciaGuardarTests
 
         modFiscal.AFIP_Fe_Param.Url = "http://127.0.0.1:1/wsfev1/service.asmx"
         Try
-            ' Sin conexión avisa y ofrece pasar a otro punto de venta: el usuario se queda en éste.
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub()
-                                         Llamar(frm, "btnReintentarArca_Click")
-                                         Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.SinConexion)
-                                     End Sub, Function(f) DialogResult.No)
-            Assert.Equal(modFiscal.EstadoArca.SinConexion, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
+            ' Al elegir otro punto de venta sin conexión queda sin número y se ofrece reintentar.
+            Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
+            cbx.SelectedItem = CType(cbx.DataSource, List(Of pto_vta)).Find(Function(x) x.id = otro.id)
+            Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.SinConexion)
             Assert.True(reintentar.Visible)
             Assert.Equal("", txt.Text)
+            ' El reintento sin conexión avisa y ofrece pasar a otro punto de venta: el usuario se queda en éste.
+            Dim avisado = False
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub()
+                                         Llamar(frm, "btnReintentarArca_Click")
+                                         Esperar(Function() avisado)
+                                     End Sub, Function(f)
+                                                  avisado = True
+                                                  Return DialogResult.No
+                                              End Function)
+            Assert.Equal(modFiscal.EstadoArca.SinConexion, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
             Assert.Contains(avisos, Function(a) a.Contains("No se pudo conectar con Arca"))
         Finally
             modFiscal.AFIP_Fe_Param.Url = Nothing
         End Try
-        ' Con el servicio de vuelta, el reintento propone otra vez el número.
+        ' Con el servicio de vuelta, el reintento propone el número.
         Dim otros = FacturaExistenciaTests.Respondiendo(Sub()
                                     Llamar(frm, "btnReintentarArca_Click")
-                                    Esperar(Function() txt.Text = propuesto)
+                                    Esperar(Function() IsNumeric(txt.Text))
                                 End Sub, Function(f) DialogResult.No)
-        Assert.True(propuesto = txt.Text, String.Join(" | ", otros))
+        Assert.True(Text.RegularExpressions.Regex.IsMatch(txt.Text, "^\d{8}$"), String.Join(" | ", otros))
         Assert.False(reintentar.Visible)
         frm.Dispose()
     End Sub

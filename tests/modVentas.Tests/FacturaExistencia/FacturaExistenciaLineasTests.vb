@@ -9,7 +9,7 @@ Public Class FacturaExistenciaLineasTests
 
     ''' <summary>Hace clic como el usuario, contestando cada pedido de dato con las respuestas en orden (en una lista, el texto del elemento; Nothing cancela) y cada aviso con Sí; devuelve los textos que mostró.</summary>
     Private Shared Function Contestando(frm As Form, metodo As String, ParamArray respuestas() As String) As List(Of String)
-        Return Contestando(Sub() frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty}), respuestas)
+        Return Contestando(Sub() FacturaExistenciaTests.Clic(frm, metodo.Replace("_Click", "")), respuestas)
     End Function
 
     Private Shared Function Contestando(accion As Action, ParamArray respuestas() As String) As List(Of String)
@@ -26,7 +26,7 @@ Public Class FacturaExistenciaLineasTests
                                            Dim cbx As ComboBox = Campo(f, "cbxDato")
                                            If f.Controls.Contains(cbx) Then cbx.SelectedIndex = cbx.FindStringExact(cola.Dequeue) Else CType(Campo(f, "txtDato"), TextBox).Text = cola.Dequeue
                                            ' Después del tic, para que un aviso del diálogo no lo detenga.
-                                           f.BeginInvoke(Sub() f.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(f, {Nothing, EventArgs.Empty}))
+                                           f.BeginInvoke(Sub() FacturaExistenciaTests.Clic(f, "btnAceptar"))
                                        Else
                                            If cola.Count > 0 AndAlso TypeOf f Is FrmIngresar Then cola.Dequeue()
                                            avisos.Add(If(f.GetType.GetField("msgbox_text", Flags)?.GetValue(f), f.Text))
@@ -42,7 +42,7 @@ Public Class FacturaExistenciaLineasTests
 
     Private Shared Function Abrir(comprobante As String, cli As cliente) As FrmFacturaExistencia
         Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia(comprobante, True, True, cli, True, Nothing, "", False))
-        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        FacturaExistenciaTests.Mostrar(frm)
         Return frm
     End Function
 

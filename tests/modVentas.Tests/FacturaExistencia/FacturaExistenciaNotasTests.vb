@@ -66,7 +66,7 @@ Public Class FacturaExistenciaNotasTests
         Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         cls = CType(GetType(FrmFacturaExistencia).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
-        Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnBuscarProductoStk_Click"),
+        Pantalla.ConDialogos(Sub() FacturaExistenciaTests.Clic(frm, "btnBuscarProductoStk"),
                              Sub(d)
                                  d.Tag = New List(Of npProductoExistencia) From {New npProductoExistencia(New producto_cantidad With {.producto_id = prod.id, .Producto = prod, .deposito_id = 1, .cantidad = 2})}
                                  d.DialogResult = DialogResult.OK
@@ -117,10 +117,10 @@ Public Class FacturaExistenciaNotasTests
         Using frm = VentaConProducto(cls)
             Dim total = cls.Factura.v_TotalFactura
             Dim desc = Promocion("PORCENTAJE", 10D)
-            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnPromocion_Click"), desc)
+            EligiendoPromocion(Sub() FacturaExistenciaTests.Clic(frm, "btnPromocion"), desc)
             Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
             ' Una segunda promoción general no se admite.
-            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnPromocion_Click"), desc)
+            EligiendoPromocion(Sub() FacturaExistenciaTests.Clic(frm, "btnPromocion"), desc)
             Assert.Single(cls.Factura.lst_FacturaLinea, Function(l) l.vEsLineaPromocion)
 
             CobrarYGuardar(frm, cls)
@@ -141,12 +141,12 @@ Public Class FacturaExistenciaNotasTests
             Dim grilla = Pantalla.Control(Of DataGridView)(frm, "dgvLineas")
             grilla.Rows(0).Selected = True
             Pantalla.Elegir(grilla, grilla.Rows(0))
-            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnDescuento_Click"), Promocion("PORCENTAJE", 10D))
+            EligiendoPromocion(Sub() FacturaExistenciaTests.Clic(frm, "btnDescuento"), Promocion("PORCENTAJE", 10D))
             Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
             ' Con la promoción puesta, el mismo botón la quita; después va el recargo.
-            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnRecargo_Click"), "")
+            EligiendoPromocion(Sub() FacturaExistenciaTests.Clic(frm, "btnRecargo"), "")
             Assert.Equal(total, cls.Factura.v_TotalFactura)
-            EligiendoPromocion(Sub() Pantalla.Clic(frm, "btnRecargo_Click"), Promocion("IMPORTE", 5D))
+            EligiendoPromocion(Sub() FacturaExistenciaTests.Clic(frm, "btnRecargo"), Promocion("IMPORTE", 5D))
             Assert.True(cls.Factura.v_TotalFactura > total)
 
             CobrarYGuardar(frm, cls)
@@ -161,7 +161,7 @@ Public Class FacturaExistenciaNotasTests
         Using frm = VentaConProducto(cls)
             ' Sin banco ni número el cheque no se acepta; con ellos, paga lo que falta.
             Dim motivo = ""
-            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnCheques_Click"),
+            Pantalla.ConDialogos(Sub() FacturaExistenciaTests.Clic(frm, "btnCheques"),
                                  Sub(d)
                                      If motivo = "" Then
                                          Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()

@@ -38,12 +38,38 @@ Public Class FacturaExistenciaTests
 
     ''' <summary>Hace clic en Guardar, como el usuario: sólo guarda si la pantalla lo habilitó.</summary>
     Friend Shared Sub Guardar(frm As FrmFacturaExistencia)
-        CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+        Clic(frm, "btnAceptar")
+    End Sub
+
+    ''' <summary>Hace clic en el botón, menú o imagen de la pantalla con ese nombre, como el usuario (nada si no está habilitado).</summary>
+    Friend Shared Sub Clic(frm As Object, nombre As String)
+        Dim c = Campo(frm, nombre)
+        If TypeOf c Is ToolStripSplitButton Then
+            CType(c, ToolStripSplitButton).PerformButtonClick()
+        ElseIf TypeOf c Is ToolStripItem Then
+            CType(c, ToolStripItem).PerformClick()
+        ElseIf TypeOf c Is Button Then
+            CType(c, Button).PerformClick()
+        ElseIf CType(c, Control).Enabled Then
+            GetType(Control).GetMethod("OnClick", Flags).Invoke(c, {EventArgs.Empty})
+        End If
     End Sub
 
     ''' <summary>La pantalla como la abren el menú y las listas: hija de la ventana principal.</summary>
     Friend Shared Function BajoLaPrincipal(frm As FrmFacturaExistencia) As FrmFacturaExistencia
         Return CType(modPermisos.ClsPermisos.loadForm(frm, False), FrmFacturaExistencia)
+    End Function
+
+    ''' <summary>Muestra la pantalla contestando lo que pide al abrir: sin cliente, el buscador de clientes, que se deja sin elegir.</summary>
+    Friend Shared Function Mostrar(frm As FrmFacturaExistencia) As List(Of String)
+        Return Respondiendo(Sub()
+                                frm.Show()
+                                Dim tmr As Timer = Campo(frm, "tmrAbrir")
+                                While tmr.Enabled
+                                    Application.DoEvents()
+                                    Threading.Thread.Sleep(20)
+                                End While
+                            End Sub)
     End Function
 
     Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
@@ -64,7 +90,7 @@ Public Class FacturaExistenciaTests
     Public Sub FacturarAlConsumidorFinalConPagoEnEfectivo()
         BaseDatos.AbrirSesion()
         Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, Nothing))
-        Dim avisos = Respondiendo(Sub() frm.Show())
+        Dim avisos = Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         LineaDeProducto(cls.Factura, 100D)
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
@@ -164,10 +190,10 @@ Public Class FacturaExistenciaTests
                                    Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
                                    If dlg Is Nothing Then Return
                                    CType(Campo(dlg, "dgvAnticipos"), DataGridView).Rows(0).Selected = True
-                                   dlg.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+                                   Clic(dlg, "btnAceptar")
                                End Sub
             t.Start()
-            frm.GetType.GetMethod("btnAgregarAnticipo_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+            Clic(frm, "btnAgregarAnticipo")
         End Using
         Assert.Equal(160D, cls.Factura.v_TotalFactura)
         Assert.Equal(-40D, cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id > 0).precio)
@@ -206,7 +232,7 @@ Public Class FacturaExistenciaTests
     ''' <summary>La venta de prueba al cliente, abierta bajo la ventana principal.</summary>
     Private Shared Function AbrirVenta(cli As cliente) As FrmFacturaExistencia
         Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
-        Respondiendo(Sub() frm.Show())
+        Mostrar(frm)
         Return frm
     End Function
 
