@@ -96,7 +96,7 @@ Public Class PresupuestosTests
                                           Next
                                       End Sub
             dialogos.Start()
-            Using frm As New FrmPresupuesto(cli)
+            Using frm = modPermisos.ClsPermisos.loadForm(New FrmPresupuesto(cli), False)
                 frm.Show()
                 Dim txt = CType(frm.Controls.Find("txtProducto", True)(0), TextBox)
                 txt.Text = prod.cod_bar
@@ -105,7 +105,7 @@ Public Class PresupuestosTests
                 Dim txtTrabajo = CType(frm.Controls.Find("txtTrabajo", True)(0), TextBox)
                 txtTrabajo.Text = trabajo.nro_trabajo.ToString
                 metodo("txtTrabajo_KeyDown").Invoke(frm, {txtTrabajo, New KeyEventArgs(Keys.Enter)})
-                metodo("btnConfirmar_Click").Invoke(frm, {Nothing, EventArgs.Empty})
+                FacturaExistenciaTests.Clic(frm, "btnAceptar")
                 Assert.Equal(0, CType(frm.Controls.Find("dgvPresupuestoLinea", True)(0), DataGridView).Rows.Count)
             End Using
         End Using
@@ -138,7 +138,7 @@ Public Class PresupuestosTests
         ' Cantidades y precio que se contestan, en orden; la promoción que se busca en DlgPromocion.
         Dim respuestas As New Queue(Of Decimal)({3D, 100D, 1D, 2D})
         Dim buscar = ""
-        Using frm As New FrmPresupuesto(cli)
+        Using frm = modPermisos.ClsPermisos.loadForm(New FrmPresupuesto(cli), False)
             frm.Show()
             Dim metodo = Function(n As String) GetType(FrmPresupuesto).GetMethod(n, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim grilla = Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestoLinea")
@@ -158,14 +158,14 @@ Public Class PresupuestosTests
             txt.Text = prod.cod_bar
             hacer(Sub() metodo("txtProducto_KeyDown").Invoke(frm, {txt, New KeyEventArgs(Keys.Enter)}))
             ' Una de las tres unidades pasa a 100; las otras dos quedan en otra línea, con el 10% de descuento.
-            hacer(Sub() Pantalla.Clic(frm, "btnModificarPrecio_Click"))
+            hacer(Sub() FacturaExistenciaTests.Clic(frm, "btnModificarPrecio"))
             Pantalla.Elegir(grilla, grilla.Rows(1))
             buscar = promo & " DESC"
-            hacer(Sub() Pantalla.Clic(frm, "btnDescuento_Click"))
+            hacer(Sub() FacturaExistenciaTests.Clic(frm, "btnDescuento"))
             Pantalla.Elegir(grilla, grilla.Rows(0))
             buscar = promo & " REC"
-            hacer(Sub() Pantalla.Clic(frm, "btnRecargo_Click"))
-            hacer(Sub() Pantalla.Clic(frm, "btnConfirmar_Click"))
+            hacer(Sub() FacturaExistenciaTests.Clic(frm, "btnRecargo"))
+            hacer(Sub() FacturaExistenciaTests.Clic(frm, "btnAceptar"))
         End Using
         Dim guardado = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id))
         Assert.Equal(2, guardado.lstPresupuestoLinea.Count)
