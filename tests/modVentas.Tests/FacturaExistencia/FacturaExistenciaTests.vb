@@ -89,18 +89,16 @@ Public Class FacturaExistenciaTests
     <Fact>
     Public Sub FacturarAlConsumidorFinalConPagoEnEfectivo()
         BaseDatos.AbrirSesion()
-        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, Nothing))
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, Nothing))
         Dim avisos = Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 100D)
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        AgregarDeLaExistencia(frm, 100D)
 
         avisos = Respondiendo(Sub() Guardar(frm))
         Assert.Equal(0, cls.Factura.id)
-        Assert.Equal("Faltan pagos.", CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")))
+        Assert.True("Faltan pagos." = CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")), String.Join(" | ", avisos))
 
-        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+        Cobrar(frm, 1, cls.Factura.v_TotalFactura.ToString("0.00"))
         avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New factura
@@ -120,15 +118,14 @@ Public Class FacturaExistenciaTests
                          frm.Show()
                      End Sub)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 80D)
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        AgregarDeLaExistencia(frm, 80D)
 
         Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
         Dim guardado As New presupuesto
         Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardado.entidad_id)
-        Assert.Equal(2D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
+        Assert.Equal(1D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
         frm.Dispose()
     End Sub
 
@@ -140,17 +137,15 @@ Public Class FacturaExistenciaTests
         Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 60D)
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+        AgregarDeLaExistencia(frm, 60D)
+        Cobrar(frm, 1, "60")
 
         Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Prefactura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New prefactura
         Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardada.entidad_id)
-        Assert.Equal(2D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
+        Assert.Equal(1D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
         frm.Dispose()
     End Sub
 
