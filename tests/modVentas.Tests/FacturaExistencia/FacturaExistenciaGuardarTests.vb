@@ -42,9 +42,8 @@ Public Class FacturaExistenciaGuardarTests
         Return frm
     End Function
 
-    Private Shared Sub PagarEnEfectivo(fac As factura)
-        fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                        .forma_pago_id = 1, .importe = fac.v_TotalFactura})
+    Private Shared Sub PagarEnEfectivo(frm As FrmFacturaExistencia)
+        FacturaExistenciaTests.Cobrar(frm, 1, CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.v_TotalFactura.ToString("0.00"))
     End Sub
 
     <Fact>
@@ -105,7 +104,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
         FacturaExistenciaTests.LineaDeProducto(cls.Factura, 100D, 1)
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-        PagarEnEfectivo(cls.Factura)
+        PagarEnEfectivo(frm)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
 
@@ -129,8 +128,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         cls = Campo(frm, "Cls")
-        FacturaExistenciaTests.LineaDeProducto(cls.Factura, precio, 1).iva = 0
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        FacturaExistenciaTests.AgregarDeLaExistencia(frm, precio)
         Return frm
     End Function
 
@@ -160,7 +158,7 @@ Public Class FacturaExistenciaGuardarTests
             Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Servicio = serv, .servicio_id = serv.id,
                                               .descripcion = serv.descripcion, .cantidad = 2, .precio = 500D}
             cls.Factura.lst_FacturaLinea.Add(fl)
-            PagarEnEfectivo(cls.Factura)
+            PagarEnEfectivo(frm)
             Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.True(avisos.Contains("Gift Cards (2)"), String.Join(" | ", avisos))
@@ -250,7 +248,7 @@ Public Class FacturaExistenciaGuardarTests
             Llamar(frm, "pbxAutorizarNroFactura_Click")
             Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
 
-            PagarEnEfectivo(cls.Factura)
+            PagarEnEfectivo(frm)
             Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Dim guardada As New factura
             Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
@@ -286,7 +284,7 @@ Public Class FacturaExistenciaGuardarTests
                             f.Tag = cli
                             Return DialogResult.OK
                         End Function)
-            PagarEnEfectivo(cls.Factura)
+            PagarEnEfectivo(frm)
             Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.Equal(cli.id, cls.Factura.entidad_id)

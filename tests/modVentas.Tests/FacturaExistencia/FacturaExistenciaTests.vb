@@ -196,7 +196,7 @@ Public Class FacturaExistenciaTests
     End Sub
 
     ''' <summary>Un producto nuevo con 10 unidades en existencia, que se escribe y se elige en el buscador de existencias de la pantalla.</summary>
-    Private Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
+    Friend Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
         Dim p = LineaDeProducto(New factura, precio).Producto
         producto_cantidad.ActualizarStkCantidad(ClsVariablesSesion.Instancia.getConn, Nothing, p.id, 10D, 1)
         frm.txtCodigoProducto.Text = p.cod_bar
@@ -210,7 +210,7 @@ Public Class FacturaExistenciaTests
     End Function
 
     ''' <summary>Agrega un pago en el diálogo de pagos: la forma de pago y el importe (el cheque, con banco y número).</summary>
-    Private Shared Sub Cobrar(frm As FrmFacturaExistencia, formaPagoId As Integer, importe As String)
+    Friend Shared Sub Cobrar(frm As FrmFacturaExistencia, formaPagoId As Integer, importe As String)
         Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
                      Function(f)
                          If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
