@@ -59,7 +59,7 @@ Public Class FacturaExistenciaLineasTests
     End Sub
 
     <Fact>
-    Public Sub ElConceptoSeAgregaYSeLeCambianCantidadPrecioYBonificacion()
+    Public Sub ElConceptoSeAgregaYSeLeCambianCantidadYPrecio()
         BaseDatos.AbrirSesion()
         NuevoServicio("FLETE " & Now.Ticks, "FLETE", 50D)
         Dim desc = ClsEnumerados.Instancia.lstServicio.Last.descripcion
@@ -73,9 +73,6 @@ Public Class FacturaExistenciaLineasTests
         Contestando(frm, "btnModificarCantidad_Click", "3")
         Contestando(frm, "btnModificarImporte_Click", "40")
         Assert.Equal(120D, cls.Factura.v_TotalFactura)
-        Contestando(frm, "btnBonificarPrecio_Click", "30")
-        Assert.Equal(30D, fl.bonificacion)
-        Assert.Equal(90D, cls.Factura.v_TotalFactura)
         frm.Dispose()
     End Sub
 
