@@ -8,7 +8,7 @@ Public Class FacturaExistenciaGuardarTests
     Private Shared ReadOnly _azar As New Random
 
     Private Shared Sub Llamar(frm As Object, metodo As String)
-        frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        FacturaExistenciaTests.Clic(frm, metodo.Replace("_Click", ""))
     End Sub
 
     ''' <summary>Atiende los mensajes hasta que se cumple la condición (la consulta a ARCA corre en segundo plano).</summary>
@@ -42,14 +42,14 @@ Public Class FacturaExistenciaGuardarTests
         Return frm
     End Function
 
-    Private Shared Sub PagarEnEfectivo(fac As factura)
-        fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                        .forma_pago_id = 1, .importe = fac.v_TotalFactura})
+    Private Shared Sub PagarEnEfectivo(frm As FrmFacturaExistencia)
+        FacturaExistenciaTests.Cobrar(frm, 1, CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.v_TotalFactura.ToString("0.00"))
     End Sub
 
     <Fact>
     Public Sub ElPuntoDeVentaSeConsultaEnArcaYSeReintentaSinConexion()
         BaseDatos.AbrirSesion()
+        Dim otro = PtoVtaElectronico("")
         Dim frm = Abrir(PtoVtaElectronico(""))
         Dim txt As TextBox = Campo(frm, "txtNroFact")
         Dim reintentar As Button = Campo(frm, "btnReintentarArca")
@@ -60,24 +60,32 @@ Public Class FacturaExistenciaGuardarTests
 
         modFiscal.AFIP_Fe_Param.Url = "http://127.0.0.1:1/wsfev1/service.asmx"
         Try
-            ' Sin conexión avisa y ofrece pasar a otro punto de venta: el usuario se queda en éste.
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub()
-                                         Llamar(frm, "btnReintentarArca_Click")
-                                         Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.SinConexion)
-                                     End Sub, Function(f) DialogResult.No)
-            Assert.Equal(modFiscal.EstadoArca.SinConexion, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
+            ' Al elegir otro punto de venta sin conexión queda sin número y se ofrece reintentar.
+            Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
+            cbx.SelectedItem = CType(cbx.DataSource, List(Of pto_vta)).Find(Function(x) x.id = otro.id)
+            Esperar(Function() CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca) = modFiscal.EstadoArca.SinConexion)
             Assert.True(reintentar.Visible)
             Assert.Equal("", txt.Text)
+            ' El reintento sin conexión avisa y ofrece pasar a otro punto de venta: el usuario se queda en éste.
+            Dim avisado = False
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub()
+                                         Llamar(frm, "btnReintentarArca_Click")
+                                         Esperar(Function() avisado)
+                                     End Sub, Function(f)
+                                                  avisado = True
+                                                  Return DialogResult.No
+                                              End Function)
+            Assert.Equal(modFiscal.EstadoArca.SinConexion, CType(Campo(frm, "estadoArcaActual"), modFiscal.EstadoArca))
             Assert.Contains(avisos, Function(a) a.Contains("No se pudo conectar con Arca"))
         Finally
             modFiscal.AFIP_Fe_Param.Url = Nothing
         End Try
-        ' Con el servicio de vuelta, el reintento propone otra vez el número.
+        ' Con el servicio de vuelta, el reintento propone el número.
         Dim otros = FacturaExistenciaTests.Respondiendo(Sub()
                                     Llamar(frm, "btnReintentarArca_Click")
-                                    Esperar(Function() txt.Text = propuesto)
+                                    Esperar(Function() IsNumeric(txt.Text))
                                 End Sub, Function(f) DialogResult.No)
-        Assert.True(propuesto = txt.Text, String.Join(" | ", otros))
+        Assert.True(Text.RegularExpressions.Regex.IsMatch(txt.Text, "^\d{8}$"), String.Join(" | ", otros))
         Assert.False(reintentar.Visible)
         frm.Dispose()
     End Sub
@@ -96,7 +104,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
         FacturaExistenciaTests.LineaDeProducto(cls.Factura, 100D, 1)
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-        PagarEnEfectivo(cls.Factura)
+        PagarEnEfectivo(frm)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
 
@@ -120,8 +128,7 @@ Public Class FacturaExistenciaGuardarTests
         Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
         FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
         cls = Campo(frm, "Cls")
-        FacturaExistenciaTests.LineaDeProducto(cls.Factura, precio, 1).iva = 0
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        FacturaExistenciaTests.AgregarDeLaExistencia(frm, precio)
         Return frm
     End Function
 
@@ -151,7 +158,7 @@ Public Class FacturaExistenciaGuardarTests
             Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Servicio = serv, .servicio_id = serv.id,
                                               .descripcion = serv.descripcion, .cantidad = 2, .precio = 500D}
             cls.Factura.lst_FacturaLinea.Add(fl)
-            PagarEnEfectivo(cls.Factura)
+            PagarEnEfectivo(frm)
             Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.True(avisos.Contains("Gift Cards (2)"), String.Join(" | ", avisos))
@@ -241,7 +248,7 @@ Public Class FacturaExistenciaGuardarTests
             Llamar(frm, "pbxAutorizarNroFactura_Click")
             Assert.Equal({fechaAntes, nroAntes}, {dtp.Enabled, txtNro.Enabled})
 
-            PagarEnEfectivo(cls.Factura)
+            PagarEnEfectivo(frm)
             Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Dim guardada As New factura
             Assert.True(guardada.FillByfactura(cls.Factura.id, conn), String.Join(" | ", avisos))
@@ -277,7 +284,7 @@ Public Class FacturaExistenciaGuardarTests
                             f.Tag = cli
                             Return DialogResult.OK
                         End Function)
-            PagarEnEfectivo(cls.Factura)
+            PagarEnEfectivo(frm)
             Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm), Function(f) DialogResult.Yes)
             Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
             Assert.Equal(cli.id, cls.Factura.entidad_id)

@@ -38,12 +38,38 @@ Public Class FacturaExistenciaTests
 
     ''' <summary>Hace clic en Guardar, como el usuario: sólo guarda si la pantalla lo habilitó.</summary>
     Friend Shared Sub Guardar(frm As FrmFacturaExistencia)
-        CType(Campo(frm, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+        Clic(frm, "btnAceptar")
+    End Sub
+
+    ''' <summary>Hace clic en el botón, menú o imagen de la pantalla con ese nombre, como el usuario (nada si no está habilitado).</summary>
+    Friend Shared Sub Clic(frm As Object, nombre As String)
+        Dim c = Campo(frm, nombre)
+        If TypeOf c Is ToolStripSplitButton Then
+            CType(c, ToolStripSplitButton).PerformButtonClick()
+        ElseIf TypeOf c Is ToolStripItem Then
+            CType(c, ToolStripItem).PerformClick()
+        ElseIf TypeOf c Is Button Then
+            CType(c, Button).PerformClick()
+        ElseIf CType(c, Control).Enabled Then
+            GetType(Control).GetMethod("OnClick", Flags).Invoke(c, {EventArgs.Empty})
+        End If
     End Sub
 
     ''' <summary>La pantalla como la abren el menú y las listas: hija de la ventana principal.</summary>
     Friend Shared Function BajoLaPrincipal(frm As FrmFacturaExistencia) As FrmFacturaExistencia
         Return CType(modPermisos.ClsPermisos.loadForm(frm, False), FrmFacturaExistencia)
+    End Function
+
+    ''' <summary>Muestra la pantalla contestando lo que pide al abrir: sin cliente, el buscador de clientes, que se deja sin elegir.</summary>
+    Friend Shared Function Mostrar(frm As FrmFacturaExistencia) As List(Of String)
+        Return Respondiendo(Sub()
+                                frm.Show()
+                                Dim tmr As Timer = Campo(frm, "tmrAbrir")
+                                While tmr.Enabled
+                                    Application.DoEvents()
+                                    Threading.Thread.Sleep(20)
+                                End While
+                            End Sub)
     End Function
 
     Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
@@ -63,18 +89,16 @@ Public Class FacturaExistenciaTests
     <Fact>
     Public Sub FacturarAlConsumidorFinalConPagoEnEfectivo()
         BaseDatos.AbrirSesion()
-        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, Nothing))
-        Dim avisos = Respondiendo(Sub() frm.Show())
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, Nothing))
+        Dim avisos = Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 100D)
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        AgregarDeLaExistencia(frm, 100D)
 
         avisos = Respondiendo(Sub() Guardar(frm))
         Assert.Equal(0, cls.Factura.id)
-        Assert.Equal("Faltan pagos.", CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")))
+        Assert.True("Faltan pagos." = CType(Campo(frm, "erpFormasPago"), ErrorProvider).GetError(Campo(frm, "dgvPago")), String.Join(" | ", avisos))
 
-        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+        Cobrar(frm, 1, cls.Factura.v_TotalFactura.ToString("0.00"))
         avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New factura
@@ -94,15 +118,14 @@ Public Class FacturaExistenciaTests
                          frm.Show()
                      End Sub)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 80D)
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        AgregarDeLaExistencia(frm, 80D)
 
         Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
         Dim guardado As New presupuesto
         Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardado.entidad_id)
-        Assert.Equal(2D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
+        Assert.Equal(1D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
         frm.Dispose()
     End Sub
 
@@ -114,17 +137,15 @@ Public Class FacturaExistenciaTests
         Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("PREFACTURA", True, False, cli, True, Nothing, "", False))
         Respondiendo(Sub() frm.Show())
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 60D)
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-        cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
-                                                .forma_pago_id = 1, .importe = cls.Factura.v_TotalFactura})
+        AgregarDeLaExistencia(frm, 60D)
+        Cobrar(frm, 1, "60")
 
         Dim avisos = Respondiendo(Sub() Guardar(frm))
         Assert.True(cls.Prefactura.id > 0, String.Join(" | ", avisos))
         Dim guardada As New prefactura
         Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardada.entidad_id)
-        Assert.Equal(2D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
+        Assert.Equal(1D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
         frm.Dispose()
     End Sub
 
@@ -164,10 +185,10 @@ Public Class FacturaExistenciaTests
                                    Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
                                    If dlg Is Nothing Then Return
                                    CType(Campo(dlg, "dgvAnticipos"), DataGridView).Rows(0).Selected = True
-                                   dlg.GetType.GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
+                                   Clic(dlg, "btnAceptar")
                                End Sub
             t.Start()
-            frm.GetType.GetMethod("btnAgregarAnticipo_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+            Clic(frm, "btnAgregarAnticipo")
         End Using
         Assert.Equal(160D, cls.Factura.v_TotalFactura)
         Assert.Equal(-40D, cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id > 0).precio)
@@ -175,7 +196,7 @@ Public Class FacturaExistenciaTests
     End Sub
 
     ''' <summary>Un producto nuevo con 10 unidades en existencia, que se escribe y se elige en el buscador de existencias de la pantalla.</summary>
-    Private Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
+    Friend Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
         Dim p = LineaDeProducto(New factura, precio).Producto
         producto_cantidad.ActualizarStkCantidad(ClsVariablesSesion.Instancia.getConn, Nothing, p.id, 10D, 1)
         frm.txtCodigoProducto.Text = p.cod_bar
@@ -189,7 +210,7 @@ Public Class FacturaExistenciaTests
     End Function
 
     ''' <summary>Agrega un pago en el diálogo de pagos: la forma de pago y el importe (el cheque, con banco y número).</summary>
-    Private Shared Sub Cobrar(frm As FrmFacturaExistencia, formaPagoId As Integer, importe As String)
+    Friend Shared Sub Cobrar(frm As FrmFacturaExistencia, formaPagoId As Integer, importe As String)
         Respondiendo(Sub() frm.btnAgregarPago2.PerformClick(),
                      Function(f)
                          If Not TypeOf f Is modTesoreria.FrmPago Then Return DialogResult.Yes
@@ -206,7 +227,7 @@ Public Class FacturaExistenciaTests
     ''' <summary>La venta de prueba al cliente, abierta bajo la ventana principal.</summary>
     Private Shared Function AbrirVenta(cli As cliente) As FrmFacturaExistencia
         Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, cli, True, Nothing, "", False))
-        Respondiendo(Sub() frm.Show())
+        Mostrar(frm)
         Return frm
     End Function
 
