@@ -588,7 +588,7 @@ Partial Public Class FrmFacturaClienteCantidad
         ' Una línea de promoción por el total, repartida entre las líneas en proporción a su importe.
         Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id, .descripcion = pl.descripcion,
-                                                                .precio = -ImportePromocion(pl, Cls.Factura.v_TotalFactura, 1)})
+                                                                .bonificacion = ImportePromocion(pl, Cls.Factura.v_TotalFactura, 1)})
         Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
         Refrescar()
     End Sub

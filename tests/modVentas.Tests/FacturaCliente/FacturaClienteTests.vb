@@ -353,4 +353,30 @@ Public Class FacturaClienteTests
         opcion("btnEliminarPago")
         Assert.Empty(pagos)
     End Sub
+
+    <Fact>
+    Public Sub PorCantidadesLaPromocionProporcionalALaFacturaSeGuarda()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO PROPORCION " & _azar.Next(1000000, 9999999)
+        Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "PORCENTAJE", .descuento = 10D}.Insert(conn, Nothing)
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaClienteCantidad(Cliente(), "VENTA", True, ClsVariablesSesion.Instancia), False), FrmFacturaClienteCantidad)
+        Mostrar(frm)
+        Dim responder = Sub(d As Form)
+                            If TypeOf d Is modStock.DlgPromocion Then CType(Campo(d, "txtBuscar"), TextBox).Text = desc
+                            If d.AcceptButton IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick() Else CType(Campo(d, "btnAceptar"), Button).PerformClick()
+                        End Sub
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarProducto"), ToolStripMenuItem).PerformClick(), responder)
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnTodoFacturaProporcion"), ToolStripMenuItem).PerformClick(), responder)
+        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick(), responder)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() CType(Campo(frm, "btnGuardar"), ToolStripButton).PerformClick())
+        Dim guardada As New factura
+        Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
+        Assert.Equal(135D, guardada.v_TotalFactura)
+        Assert.Equal(15D, guardada.lst_FacturaLinea.Single(Function(l) l.producto_id = 0).bonificacion)
+    End Sub
 End Class
