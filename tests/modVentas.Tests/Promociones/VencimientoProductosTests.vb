@@ -64,12 +64,12 @@ Public Class VencimientoProductosTests
 
         Dim lineas As List(Of factura_linea) = Nothing
         Dim entidad As entidad = Nothing
-        Using frm As New modVentas.FrmAdmVencimientoProductos
+        Using frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmAdmVencimientoProductos, False)
             frm.Show()
-            Clic(frm, "btnBuscar_Click")
+            Pulsar(frm, "btnBuscar")
             Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
             Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
-            ConDialogos(Sub() frm.GetType.GetMethod("btnFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Campo(Of ToolStripMenuItem)(frm, "btnFacturaPrueba"), EventArgs.Empty}),
+            ConDialogos(Sub() Pulsar(frm, "btnFacturaPrueba"),
                         Sub(d)
                             If TypeOf d Is modEntidad.DlgCliente Then
                                 d.Tag = cli
@@ -78,7 +78,7 @@ Public Class VencimientoProductosTests
                                 Dim cls = Campo(Of modVentas.ClsFacturaVta)(d, "Cls")
                                 lineas = cls.Factura.lst_FacturaLinea.ToList
                                 entidad = cls.Factura.Entidad
-                                d.Dispose()
+                                d.DialogResult = DialogResult.Cancel
                             End If
                         End Sub)
         End Using
@@ -113,17 +113,17 @@ Public Class VencimientoProductosTests
                         d.BeginInvoke(New Action(Sub() Campo(Of Button)(d, "btnAceptar").PerformClick()))
                     End Sub
         Try
-            Using frm As New modVentas.FrmAdmVencimientoProductos
+            Using frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmAdmVencimientoProductos, False)
                 frm.Show()
                 Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
-                Clic(frm, "btnBuscar_Click")
+                Pulsar(frm, "btnBuscar")
                 Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
-                ConDialogos(Sub() Clic(frm, "btnGenerarRemitoProveedor_Click"),
+                ConDialogos(Sub() Pulsar(frm, "btnGenerarRemitoProveedor"),
                             Sub(d)
                                 If TypeOf d Is modEntidad.DlgProveedor Then d.Tag = prov : d.DialogResult = DialogResult.OK Else sacar(d, "3")
                             End Sub)
                 Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
-                ConDialogos(Sub() frm.GetType.GetMethod("btnBajaDeStock_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Campo(Of ToolStripMenuItem)(frm, "btnBajaDeStock"), EventArgs.Empty}),
+                ConDialogos(Sub() Pulsar(frm, "btnBajaDeStock"),
                             Sub(d)
                                         If TypeOf d Is modFunciones.FrmIngresar Then
                                     Campo(Of ComboBox)(d, "cbxDato").SelectedIndex = 0
