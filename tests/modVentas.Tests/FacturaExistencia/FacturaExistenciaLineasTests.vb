@@ -117,25 +117,26 @@ Public Class FacturaExistenciaLineasTests
     <Fact>
     Public Sub LaGarantiaSeAgregaAlProductoDeLaLinea()
         BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim gar = NuevoServicio("GARANTIA EXTENDIDA " & Now.Ticks, "GARANTIA", 25D)
-        Dim p As New producto With {.cod_bar = "GA" & gar.id, .descripcion = "PRODUCTO CON GARANTIA", .precio_vta = 200D}
-        p.Insert(conn, Nothing)
-        Dim frm = Abrir("PRESUPUESTO", Nothing)
-        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        ' Sin una línea de producto elegida no hay a qué dar garantía.
-        Contestando(frm, "btnAgregarGarantia_Click", gar.descripcion, "25")
-        Assert.Empty(cls.Factura.lst_FacturaLinea)
+        Try
+            Dim frm = Abrir("PRESUPUESTO", Nothing)
+            Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+            ' Sin una línea de producto elegida no hay a qué dar garantía.
+            Contestando(frm, "btnAgregarGarantia_Click", gar.descripcion, "25")
+            Assert.Empty(cls.Factura.lst_FacturaLinea)
 
-        cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = cls.Factura, .moneda_id = 1, .Producto = p, .producto_id = p.id,
-                                                                .descripcion = p.descripcion, .cod_bar = p.cod_bar, .deposito_id = 1, .cantidad = 1, .precio = 200D})
-        frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-        Elegir(frm, 0)
-        Contestando(frm, "btnAgregarGarantia_Click", gar.descripcion, "30")
-        Dim fl = cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id = gar.id)
-        Assert.Equal(p.id, fl.vAdicGarantiaProductoID)
-        Assert.Equal(230D, cls.Factura.v_TotalFactura)
-        frm.Dispose()
+            Dim p = FacturaExistenciaTests.AgregarDeLaExistencia(frm, 200D)
+            Elegir(frm, 0)
+            Contestando(frm, "btnAgregarGarantia_Click", gar.descripcion, "30")
+            Dim fl = cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id = gar.id)
+            Assert.Equal(p.id, fl.vAdicGarantiaProductoID)
+            Assert.Equal(230D, cls.Factura.v_TotalFactura)
+            frm.Dispose()
+        Finally
+            ' Con más de un servicio de garantía, la factura de un contrato pide elegir uno.
+            gar.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
+            ClsEnumerados.Instancia.lstServicio = Nothing
+        End Try
     End Sub
 
     <Fact>
