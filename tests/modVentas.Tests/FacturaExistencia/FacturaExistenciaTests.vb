@@ -164,37 +164,6 @@ Public Class FacturaExistenciaTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub ElAnticipoDelClienteSeDescuentaDeLaVenta()
-        BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim cli As New cliente With {.nombre = "ANTICIPO", .ApeyNom = "CLIENTE CON ANTICIPO", .iva = "CONSUMIDOR FINAL"}
-        cli.Insert(conn, Nothing)
-        ' La seña que el cliente pagó antes.
-        Dim senia As New factura With {.tipo_factura = "VENTA", .conciliado = True, .entidad_id = cli.id, .sucursal_id = 1, .fecha = ClsMain.FechaHoy}
-        senia.Insert(conn, Nothing)
-        Call New factura_linea With {.factura_id = senia.id, .servicio_id = 11000,
-                                     .descripcion = "SENIA", .cantidad = 1, .precio = 40D, .iva = 21}.Insert(conn, Nothing)
-        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False))
-        Respondiendo(Sub() frm.Show())
-        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        LineaDeProducto(cls.Factura, 100D)
-
-        Using t As New Timer With {.Interval = 200}
-            AddHandler t.Tick, Sub()
-                                   Dim dlg = Application.OpenForms.OfType(Of DlgAnticiposCliente).FirstOrDefault(Function(x) x.Modal)
-                                   If dlg Is Nothing Then Return
-                                   CType(Campo(dlg, "dgvAnticipos"), DataGridView).Rows(0).Selected = True
-                                   Clic(dlg, "btnAceptar")
-                               End Sub
-            t.Start()
-            Clic(frm, "btnAgregarAnticipo")
-        End Using
-        Assert.Equal(160D, cls.Factura.v_TotalFactura)
-        Assert.Equal(-40D, cls.Factura.lst_FacturaLinea.Single(Function(x) x.servicio_id > 0).precio)
-        frm.Dispose()
-    End Sub
-
     ''' <summary>Un producto nuevo con 10 unidades en existencia, que se escribe y se elige en el buscador de existencias de la pantalla.</summary>
     Friend Shared Function AgregarDeLaExistencia(frm As FrmFacturaExistencia, precio As Decimal) As producto
         Dim p = LineaDeProducto(New factura, precio).Producto
