@@ -55,8 +55,9 @@ Public Class ClsEstilo
     End Sub
 
     Public Shared Sub EstiloGrilla(dgv As DataGridView)
-        ' Una grilla con columnas diseñadas muestra sólo ésas, no una más por cada propiedad de lo que lista.
-        If dgv.Columns.Count > 0 Then dgv.AutoGenerateColumns = False
+        ' Una grilla con columnas diseñadas muestra sólo ésas, no una más por cada propiedad de lo que lista;
+        ' la que ya está unida a una lista (no a un BindingSource del diseñador) generó sus columnas de ella.
+        If dgv.Columns.Count > 0 AndAlso (dgv.DataSource Is Nothing OrElse TypeOf dgv.DataSource Is BindingSource) Then dgv.AutoGenerateColumns = False
         dgv.EnableHeadersVisualStyles = False
         dgv.BackgroundColor = Color.White
         dgv.ColumnHeadersDefaultCellStyle.BackColor = ColorEncabezado
