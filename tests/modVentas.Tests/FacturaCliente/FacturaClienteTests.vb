@@ -197,32 +197,32 @@ Public Class FacturaClienteTests
     End Sub
 
     <Fact>
-    Public Sub ElConceptoBuscadoSeAgregaConSuImporteYSeQuita()
+    Public Sub ElConceptoBuscadoSeAgregaConSuImporteYSeQuitaConCantidadCero()
         BaseDatos.AbrirSesion()
         Dim desc = "FLETE " & _azar.Next(1000000, 9999999)
         Dim serv As New servicio With {.descripcion = desc, .tipo_credeb = "DEBITO", .aplicable = "CLIENTE", .importe = 300D, .iva = 21D, .cuenta_id = 1003}
         serv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim frm As New FrmFacturaCliente(Cliente(), True)
+        Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaCliente(Cliente(), True), False), FrmFacturaCliente)
         Mostrar(frm)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim dato = "250"
+        Dim responder = Sub(d As Form)
+                            CType(Campo(d, "txtDato"), TextBox).Text = dato
+                            CType(Campo(d, "btnAceptar"), Button).PerformClick()
+                        End Sub
         CType(Campo(frm, "txtServicio"), TextBox).Text = desc
-        Using t As New Timer With {.Interval = 200}
-            AddHandler t.Tick, Sub()
-                                   For Each dlg In Application.OpenForms.OfType(Of modFunciones.FrmIngresar).Where(Function(x) x.Modal).ToList
-                                       CType(Campo(dlg, "txtDato"), TextBox).Text = "250"
-                                       CType(Campo(dlg, "btnAceptar"), Button).PerformClick()
-                                   Next
-                               End Sub
-            t.Start()
-            Llamar(frm, "btnBuscarServicio_Click")
-        End Using
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarServicio").PerformClick(), responder)
         Dim fl = Assert.Single(cls.Factura.lst_FacturaLinea)
         Assert.Equal(serv.id, fl.servicio_id)
         Assert.Equal(250D, fl.precio)
 
         Dim dgv As DataGridView = Campo(frm, "dgvLineas")
         dgv.Rows(0).Selected = True
-        FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnEliminarLinea_Click"))
+        Dim cms As ContextMenuStrip = Campo(frm, "cmsLinea")
+        cms.Show(dgv, New Drawing.Point(5, 30))
+        cms.Close()
+        dato = "0"
+        Pantalla.ConDialogos(Sub() cms.Items("btnModificarCantidad").PerformClick(), responder)
         Assert.Empty(cls.Factura.lst_FacturaLinea)
     End Sub
 
