@@ -94,6 +94,46 @@ Public Class PedidosPantallaTests
     End Sub
 
     <Fact>
+    Public Sub EliminarElPedidoDesdeLaListaLoBorra()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
+        Using adm = DesdeElMenu(pedido)
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnEliminar").PerformClick(), Nothing)
+            Assert.DoesNotContain(Pantalla.Control(Of DataGridView)(adm, "dgvPedidos").Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, pedido).id = pedido.id)
+        End Using
+        Assert.False(New pedido().Fill(pedido.id, ClsVariablesSesion.Instancia.getConn))
+    End Sub
+
+    <Fact>
+    Public Sub ElRecargoDelPedidoModificadoDesdeLaListaAgregaSuLinea()
+        Dim cs As cliente_sucursal = Nothing
+        Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prom As New promocion With {.descripcion = "RECARGO PEDIDO " & pedido.id, .tipo = "RECARGO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "FLETE", .tipo = "IMPORTE", .descuento = -50D}
+        lin.Insert(conn, Nothing)
+        Dim hecho = False
+        Using adm = DesdeElMenu(pedido)
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnModificar").PerformClick(),
+                                 Sub(d)
+                                     If Not TypeOf d Is FrmPedido OrElse hecho Then Exit Sub
+                                     hecho = True
+                                     Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos").SelectAll()
+                                     Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(d, "mnuRecargo").PerformClick(),
+                                                          Sub(i)
+                                                              If TypeOf i Is FrmPedido Then Exit Sub
+                                                              If TypeOf i Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(i, "txtBuscar").Text = prom.descripcion
+                                                              Pantalla.Campo(Of Button)(i, "btnAceptar").PerformClick()
+                                                          End Sub)
+                                     Guardar(d)
+                                 End Sub)
+        End Using
+        Dim recargo = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", pedido.id).Single(Function(l) l.promocion_linea_id = lin.id)
+        Assert.Equal(-50D, recargo.bonificacion)
+    End Sub
+
+    <Fact>
     Public Sub ModificarElPedidoDesdeLaListaGuardaLaNuevaCantidad()
         Dim cs As cliente_sucursal = Nothing
         Dim id = PedidosTests.PedidoGuardado(cs).Pedido.id
