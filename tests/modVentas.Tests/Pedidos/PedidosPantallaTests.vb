@@ -165,17 +165,25 @@ Public Class PedidosPantallaTests
     Public Sub ElPedidoPendienteSeEligeEnDlgPedidosDesdeElPedidoNuevo()
         Dim cs As cliente_sucursal = Nothing
         Dim pendiente = PedidosTests.PedidoGuardado(cs).Pedido
-        Using frm As New FrmPedido(New cliente, False)
-            frm.Show()
-            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnBuscarPedido_Click"),
+        Dim nro = "", lineas = 0
+        Using adm = DesdeElMenu(pendiente)
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripDropDownButton)(adm, "btnAgregarPedido").PerformClick(),
                                  Sub(d)
-                                     Dim grilla = Pantalla.Control(Of DataGridView)(d, "dgvPedidos")
-                                     Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id))
-                                     Pantalla.Clic(d, "btnAceptar_Click")
+                                     If Not TypeOf d Is FrmPedido OrElse nro <> "" Then Exit Sub
+                                     Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(d, "btnBuscarPedido").PerformClick(),
+                                                          Sub(dlg)
+                                                              If Not TypeOf dlg Is DlgPedidos Then Exit Sub
+                                                              Dim grilla = Pantalla.Control(Of DataGridView)(dlg, "dgvPedidos")
+                                                              Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id))
+                                                              Pantalla.Control(Of Button)(dlg, "btnAceptar").PerformClick()
+                                                          End Sub)
+                                     nro = Pantalla.Control(Of Label)(d, "lblNro").Text
+                                     lineas = Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos").RowCount
+                                     d.Close()
                                  End Sub)
-            Assert.Equal("Nro. " & pendiente.nro, Pantalla.Control(Of Label)(frm, "lblNro").Text)
-            Assert.Equal(2, Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").RowCount)
         End Using
+        Assert.Equal("Nro. " & pendiente.nro, nro)
+        Assert.Equal(2, lineas)
     End Sub
 
     <Fact>
