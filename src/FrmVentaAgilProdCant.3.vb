@@ -213,7 +213,11 @@ Partial Public Class FrmVentaAgilProdCant
     End Sub
 
     Private Sub btnModificarCliente_Click(sender As Object, e As EventArgs) Handles btnModificarCliente.Click
-        If Cls.ModificarCliente(Cls.Factura.Cliente) Then MostrarCliente()
+        If Cls.ModificarCliente(Cls.Factura.Cliente) Then
+            ' The sale's entity is read again, as after a search, so the screen shows the change.
+            Cls.Factura.Entidad = Nothing
+            MostrarCliente()
+        End If
     End Sub
 #End Region
 

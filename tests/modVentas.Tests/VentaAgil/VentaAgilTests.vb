@@ -320,7 +320,7 @@ Public Class VentaAgilTests
         End Using
     End Sub
     <Fact>
-    Public Sub ElClienteBuscadoPorNombreQuedaEnLaVenta()
+    Public Sub ElClienteBuscadoPorNombreQuedaEnLaVentaYSeModifica()
         BaseDatos.AbrirSesion()
         Dim nombre = "CLIENTE AGIL " & _azar.Next(1000000, 9999999)
         Dim cli As New cliente With {.nombre = nombre, .ApeyNom = nombre, .iva = "CONSUMIDOR FINAL"}
@@ -330,6 +330,14 @@ Public Class VentaAgilTests
             CType(Campo(frm, "btnBuscarCliente"), Button).PerformClick()
             Assert.Equal(cli.id, CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.entidad_id)
             Assert.Equal(nombre, CType(Campo(frm, "lblCliente"), Label).Text)
+
+            ' El cliente se modifica desde la venta y la pantalla muestra el cambio.
+            ConDialogos(Sub() Boton(frm, "btnModificarCliente").PerformClick(),
+                        Sub(d)
+                            Campo(Of TextBox)(d, "txtApellido").Text = "MODIFICADO"
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        End Sub)
+            Assert.Equal("MODIFICADO " & nombre, CType(Campo(frm, "lblCliente"), Label).Text)
         End Using
     End Sub
 
