@@ -227,6 +227,26 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
+    Public Sub LaVentaDesdeOtroDepositoDescuentaSuStock()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(25D, 5D)
+        Call New producto_cantidad With {.producto_id = prod.id, .deposito_id = 5001, .cantidad = 7D}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Using frm = Pantalla()
+            ConDialogos(Sub() Boton(frm, "btnDeposito").PerformClick(),
+                        Sub(d)
+                            Dim cbx = Campo(Of ComboBox)(d, "cbxDato")
+                            cbx.SelectedItem = cbx.Items.Cast(Of deposito).Single(Function(x) x.id = 5001)
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        End Sub)
+            Assert.Equal("SALON DE VENTAS", CType(Campo(frm, "lblDeposito"), Label).Text)
+            Tipear(frm, prod.cod_bar)
+            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
+        End Using
+        Assert.Equal(6D, prod.v_ProductoCantidadSucursalDeposito(5001).cantidad)
+        Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+    End Sub
+
+    <Fact>
     Public Sub DescartarLaVentaLaRegistraYEmpiezaOtra()
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(10D, 5D)
