@@ -84,4 +84,46 @@ Public Class NotasPantallaTests
         Assert.Equal(1, pago.forma_pago_id)
         Assert.Equal(-242D, pago.importe)
     End Sub
+
+    <Fact>
+    Public Sub LaNotaEnElPuntoDeVentaHasarSeImprimeEnLaFiscalConSuLote()
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = "FISCAL NOTA", .conciliado = True, .fiscal = True, .orden = 99}
+        pv.setAdicional("COMPROBANTE", "FACTURA|NOTA DE CREDITO|NOTA DE DEBITO")
+        pv.Insert(conn, Nothing)
+        Dim fis As New fiscal With {.marca = "HASAR", .pto_vta_id = pv.id, .nombre = "HASAR NOTA " & pv.nro}
+        fis.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lstPtoVtaSucursal = Nothing
+        ClsEnumerados.Instancia.lst_Fiscal = Nothing
+        Dim frm = Abrir(New FrmNotaCD(fac, CType(True, Boolean?)))
+        ' Se cambia al punto de venta de la fiscal y se le abre un lote.
+        Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
+        cbx.SelectedItem = cbx.Items.Cast(Of pto_vta).Single(Function(p) p.id = pv.id)
+        Assert.Equal("00000001", Campo(Of TextBox)(frm, "txtNroFact").Text)
+        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of Button)(frm, "btnNuevoLoteFiscal").PerformClick(),
+            Function(f)
+                Dim fiscales As ComboBox = Campo(f, "cbxFiscal")
+                fiscales.SelectedItem = fiscales.Items.Cast(Of fiscal).Single(Function(x) x.id = fis.id)
+                Campo(Of Button)(f, "btnAceptar").PerformClick()
+                Return Nothing
+            End Function)
+        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of Button)(frm, "btnServicioFactura").PerformClick(),
+            Function(f)
+                Dim c As ComboBox = Campo(f, "cbxDato")
+                If c.Items.Count > 0 Then c.SelectedIndex = 0 Else Campo(Of TextBox)(f, "txtDato").Text = "150"
+                Campo(Of Button)(f, "btnAceptar").PerformClick()
+                Return Nothing
+            End Function)
+        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripMenuItem)(frm, "btnAgregarPago").PerformClick(), Pagando("EFECTIVO"))
+        Dim avisos As List(Of String) = Nothing
+        Dim nota = Guardar(frm, avisos)
+
+        Assert.True(nota.pto_vta_id = pv.id, String.Join(" | ", avisos))
+        Assert.Equal(pv.vNro & "-00000001", nota.nro_factura)
+        Assert.Equal(1, New modFiscal.ClsFiscal().getUltimoNroFactura(nota))
+        Assert.Equal(TablaDB.ClsEntidadAbstract.FillListBy(Of fiscal_lote)(conn, "fiscal_id", fis.id).Single.id, nota.FiscalLoteLinea.fiscal_lote_id)
+    End Sub
 End Class
