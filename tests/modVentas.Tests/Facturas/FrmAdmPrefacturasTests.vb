@@ -57,7 +57,7 @@ Public Class FrmAdmPrefacturasTests
                                        ocupado = True
                                        preparar?.Invoke(f)
                                        f.BeginInvoke(Sub()
-                                                         f.GetType.GetMethod("btnAceptar_ButtonClick", Flags).Invoke(f, {Nothing, EventArgs.Empty})
+                                                         CType(Pantalla.Campo(f, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
                                                          ocupado = False
                                                      End Sub)
                                    ElseIf f.GetType.Name = "FrmAutorizar" Then

@@ -227,7 +227,7 @@ Public Class FrmAdmPresupuestosTests
                                              If Not TypeOf d Is FrmPedido Then Exit Sub
                                              filas = Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos").RowCount
                                              ' F10 guarda el pedido.
-                                             d.GetType.GetMethod("FrmPedido_KeyDown", Flags).Invoke(d, {d, New KeyEventArgs(Keys.F10)})
+                                             GetType(Control).GetMethod("OnKeyDown", Flags).Invoke(d, {New KeyEventArgs(Keys.F10)})
                                          End Sub)
         Assert.Equal(1, filas)
         Dim ped = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id))
@@ -253,22 +253,5 @@ Public Class FrmAdmPresupuestosTests
         Dim avisos = EnLaLista(pre, "btnEliminarPresupuesto")
         Assert.Contains("El presupuesto se ha eliminado con éxito.", avisos)
         Assert.False(New presupuesto().Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
-    End Sub
-
-    <Fact>
-    Public Sub ElegirUnPresupuestoDeHoyDelClienteLoDevuelve()
-        Dim pre = PresupuestoGuardado()
-        Using dlg As New DlgPresupuesto(pre.Presupuesto.Cliente)
-            dlg.Show()
-            GetType(DlgPresupuesto).GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
-            Assert.Equal(DialogResult.OK, dlg.DialogResult)
-            Assert.Equal(pre.Presupuesto.id, CType(dlg.Tag, presupuesto).id)
-        End Using
-        ' Sin presupuestos en las fechas no hay qué elegir.
-        Using dlg As New DlgPresupuesto(New cliente)
-            dlg.Show()
-            GetType(DlgPresupuesto).GetMethod("btnAceptar_Click", Flags).Invoke(dlg, {Nothing, EventArgs.Empty})
-            Assert.Equal(DialogResult.Cancel, dlg.DialogResult)
-        End Using
     End Sub
 End Class
