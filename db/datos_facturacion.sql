@@ -11,9 +11,10 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
   ('DEPOSITO RESERVADOS', '1001', 'Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.', 1, 1, 'VENTA');
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('DEPOSITO RECEPCION PRODUCTOS', '1', 'Depósito para ingreso de productos.', 0, 0, '');
--- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas.
+-- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas; imprime sus
+-- facturas como comprobante de prueba (PROFORMA).
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
-  (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA');
+  (1001, 1, 2, 'PUNTO DE VENTA X', 0, 0, 2, 'COMPROBANTE=FACTURA|NOTA DE DEBITO|PREFACTURA,TIPO_REPORTE=PROFORMA');
 -- El rol de los vendedores, que tienen los usuarios 1 y 2: la lista de vendedores de la factura y del pedido.
 INSERT INTO rol (id, nombre, adicionales) VALUES (10000, 'VENDEDOR', 'PERMISOS=VENDEDOR');
 INSERT INTO usuario_rol (id, usuario_id, rol_id) VALUES (10000, 2, 10000), (10001, 1, 10000);

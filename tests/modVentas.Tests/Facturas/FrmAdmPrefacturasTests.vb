@@ -145,7 +145,12 @@ Public Class FrmAdmPrefacturasTests
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
         Dim avisos = EnLaLista(pre, "btnCargarFacturaPrueba")
-        Assert.False(FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos).Single.conciliado)
+        Dim fac = FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos).Single
+        Assert.False(fac.conciliado)
+        ' Se imprime como comprobante de prueba.
+        Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Assert.Equal("COMPROBANTE DE PRUEBA " & fac.v_PrefijoTipoNro, visor.ReportViewer1.Report.DocumentName)
+        End Using
         Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
             Assert.DoesNotContain(Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas").Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, prefactura).id = pre.Prefactura.id)
         End Using
