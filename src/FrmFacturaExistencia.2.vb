@@ -206,7 +206,7 @@ Partial Public Class FrmFacturaExistencia
         ' they go into the invoice that NuevaOperacionVenta left in place.
         If lstProdLote IsNot Nothing AndAlso lstProdLote.Any Then
             lstProductoLote = lstProdLote
-            Cls.CargarFacturaFromProductoLote(lstProductoLote, Nothing, Nothing, False, "")
+            Cls.CargarFacturaFromProductoLote(lstProductoLote, Nothing, Nothing, False, tipoComprobanteSeleccionado)
             ' The row state is forced to "N" after loading, so the preloaded invoice is marked as
             ' new whatever state the load left.
             Cls.Factura.EstadoFila = "N"c

@@ -146,7 +146,7 @@ Public Class ClsProductoCantidad
     ''' <summary>
     ''' Suma (INGRESO) o resta (EGRESO) la cantidad de cada elemento a la existencia de su producto y depósito, y registra
     ''' un movimiento_cantidad con el estado (o el tipo, si el estado viene vacío) ligado al comprobante (factura, prefactura
-    ''' o contrato). Todo en la conexión y transacción de la sesión. Un error se agrega a strErrores y se relanza.
+    ''' o contrato), y a la del lote que nombre (npProductoLoteId). Todo en la conexión y transacción de la sesión. Un error se agrega a strErrores y se relanza.
     ''' </summary>
     Public Shared Sub ActualizarStock(tipo As String, estado As String, esAjuste As Boolean, lst As List(Of producto_cantidad), comprobante As Object,
                                       Optional actualizaExistencia As Boolean = True, Optional origen_id As Integer = 0, Optional usaTrnSesion As Boolean = True,
@@ -161,6 +161,12 @@ Public Class ClsProductoCantidad
             For Each pc In lst
                 If pc.producto_id = 0 OrElse pc.cantidad = 0 Then Continue For
                 producto_cantidad.ActualizarStkCantidad(conn, trn, pc.producto_id, signo * pc.cantidad, pc.deposito_id)
+                ' El lote que nombra (npProductoLoteId) también suma o resta la cantidad.
+                Dim lote As New producto_lote
+                If pc.npProductoLoteId > 0 AndAlso lote.Fill(pc.npProductoLoteId, conn) Then
+                    lote.cantidad += signo * pc.cantidad
+                    lote.Update(conn, trn)
+                End If
                 Dim mc As New movimiento_cantidad With {
                     .producto_id = pc.producto_id,
                     .deposito_id = pc.deposito_id,

@@ -50,43 +50,49 @@ Public Class VencimientoProductosTests
 
         End Using
     End Sub
-    ''' <summary>Facturar los lotes elegidos: el cliente elegido y una línea por lote en la factura que se abre.</summary>
+    ''' <summary>Facturar de prueba los lotes elegidos: la factura guardada del cliente elegido, una línea por lote, y el lote y su existencia en cero.</summary>
     <Fact>
     Public Sub FacturaLosLotesElegidos()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim prod As New producto With {.descripcion = "MANTECA", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        ' El rubro del producto con la cuenta contable que pide la factura.
+        Dim c As New cuenta With {.descripcion = "VENTAS VENCIDOS", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
+        c.Insert(conn, Nothing)
+        Dim r As New rubro With {.descripcion = "RUBRO VENCIDOS", .cuenta_id = c.id}
+        r.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "MANTECA", .precio_vta = 121D, .rubro_id = r.id, .control_lote = True, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
         prod.Insert(conn, Nothing)
         Dim lote As New producto_lote With {.producto_id = prod.id, .deposito_id = 5000, .cantidad = 3D, .vencimiento = ClsVariablesSesion.Instancia.FechaHoy}
         lote.Insert(conn, Nothing)
-        Dim cli As New cliente With {.nombre = "ANA", .apellido = "LOTES", .ApeyNom = "LOTES, ANA"}
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, prod.id, 3D, 5000)
+        Dim cli As New cliente With {.nombre = "ANA", .apellido = "LOTES " & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
 
-        Dim lineas As List(Of factura_linea) = Nothing
-        Dim entidad As entidad = Nothing
+        Dim avisos As List(Of String)
         Using frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmAdmVencimientoProductos, False)
             frm.Show()
             Pulsar(frm, "btnBuscar")
             Dim grilla = Control(Of DataGridView)(frm, "dgvProductos")
-            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, producto_lote).id = lote.id))
-            ConDialogos(Sub() Pulsar(frm, "btnFacturaPrueba"),
+            Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(f) DirectCast(f.DataBoundItem, producto_lote).id = lote.id))
+            avisos = FrmAdmPresupuestosTests.Contestando(Sub() Pulsar(frm, "btnFacturaPrueba"),
                         Sub(d)
-                            If TypeOf d Is modEntidad.DlgCliente Then
-                                d.Tag = cli
-                                d.DialogResult = DialogResult.OK
-                            Else
-                                Dim cls = Campo(Of modVentas.ClsFacturaVta)(d, "Cls")
-                                lineas = cls.Factura.lst_FacturaLinea.ToList
-                                entidad = cls.Factura.Entidad
-                                d.DialogResult = DialogResult.Cancel
-                            End If
+                            If Not TypeOf d Is modEntidad.DlgCliente Then Exit Sub
+                            Campo(Of TextBox)(d, "txtBuscar").Text = cli.apellido
+                            Campo(Of Button)(d, "btnBuscar").PerformClick()
+                            Dim clientes = Campo(Of DataGridView)(d, "dgvClientes")
+                            Elegir(clientes, clientes.Rows(0))
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
                         End Sub)
         End Using
-        Assert.Equal(cli.id, entidad.id)
-        Dim linea = lineas.Single
-        Assert.Equal(prod.id, linea.producto_id)
-        Assert.Equal(3D, linea.cantidad)
-        Assert.Equal(5000, linea.deposito_id)
+        Dim fac = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(conn, "entidad_id", cli.id)
+        Assert.True(fac.Count = 1, String.Join(" | ", avisos))
+        Assert.False(fac(0).conciliado)
+        Dim linea = fac(0).lst_FacturaLinea.Single
+        Assert.Equal({prod.id, 5000}, {linea.producto_id, linea.deposito_id})
+        Assert.Equal({3D, 121D}, {linea.cantidad, linea.precio})
+        lote.Fill(lote.id, conn)
+        Assert.Equal(0D, lote.cantidad)
+        Assert.Equal(0D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(conn, "producto_id", prod.id, "deposito_id", 5000).Single.cantidad)
     End Sub
     ''' <summary>Remito al proveedor y baja de stock de parte de un lote vencido: el lote y la existencia bajan; una cantidad mayor que la del lote se rechaza.</summary>
     <Fact>
