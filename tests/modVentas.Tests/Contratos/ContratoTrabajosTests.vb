@@ -26,6 +26,7 @@ Public Class ContratoTrabajosTests
                                     Campo(Of TextBox)(d, "txtDato").Text = dato
                                     d.BeginInvoke(Sub() Campo(Of Button)(d, "btnAceptar").PerformClick())
                                 End If
+                                If TypeOf d Is modEntidad.FrmClienteSucursalNuevo Then d.AcceptButton.PerformClick()
                                 If hecho OrElse TypeOf d IsNot FrmContratoServicio Then Return
                                 hecho = True
                                 d.BeginInvoke(Sub()
@@ -132,12 +133,12 @@ Public Class ContratoTrabajosTests
         visor.Close()
     End Sub
 
-    ''' <summary>Con entregas en contratos (parámetro USA ENTREGA EN CONTRATO), la modalidad de entrega cargada al modificar el contrato se guarda.</summary>
+    ''' <summary>Con entregas en contratos (parámetro USA ENTREGA EN CONTRATO), la dirección de entrega agregada y la modalidad
+    ''' cargadas al modificar el contrato se guardan.</summary>
     <Fact>
     Public Sub LaEntregaDelContratoSeGuardaConSusDias()
         Dim cls = ContratosTests.ContratoGuardado(700D, 1)
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Call New cliente_sucursal With {.cliente_id = cls.Cliente.id, .direccion = "SAN MARTIN 100", .nombre = "CASA"}.Insert(conn, Nothing)
         parametro.GetValor("USA ENTREGA EN CONTRATO", "0", "")
         Dim usar = Sub(valor As String)
                        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'USA ENTREGA EN CONTRATO'", conn)
@@ -150,6 +151,7 @@ Public Class ContratoTrabajosTests
             Using frm = Pantalla(cls)
                 EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
                                         Sub(d)
+                                            Control(Of Button)(d, "btnAgregarClienteSuc").PerformClick()
                                             Control(Of ComboBox)(d, "cbxTipoPago").SelectedIndex = 0
                                             Control(Of CheckedListBox)(d, "clbDias").SetItemChecked(0, True)
                                             Control(Of TextBox)(d, "txtImporteEntr").Text = "150"
@@ -162,7 +164,7 @@ Public Class ContratoTrabajosTests
         Dim entrega = Assert.Single(Leido(cls).lstContratoEntrega)
         Assert.Equal(150D, entrega.importe)
         Assert.Equal(ClsEnumerados.Instancia.lstDiasSemana.First, entrega.modalidad)
-        Assert.Equal("SAN MARTIN 100", TablaDB.ClsEntidadAbstract.FillListBy(Of cliente_sucursal)(conn, "id", entrega.cliente_sucursal_id).Single.direccion)
+        Assert.Equal("Calle Ejemplo 100", TablaDB.ClsEntidadAbstract.FillListBy(Of cliente_sucursal)(conn, "id", entrega.cliente_sucursal_id).Single.direccion)
     End Sub
 
     ''' <summary>Toca el ítem del menú de FrmContrato; la factura que abre se cobra en efectivo y se guarda.</summary>
@@ -213,6 +215,14 @@ Public Class ContratoTrabajosTests
         Assert.Equal("GARANTIA", linea.Servicio.tipo)
         Assert.Equal(700D, linea.precio)
         Assert.True(Leido(cls).vTieneGarantiaFacturada)
+    End Sub
+
+    <Fact>
+    Public Sub PrefacturarLaGarantiaLaDejaPrefacturadaConElContrato()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Facturando(cls, "btnPreGarantia")
+        Assert.True(Leido(cls).vTieneGarantiaPrefacturada)
+        Assert.Equal(700D, Assert.Single(prefactura_linea.FillListWhere(Of prefactura_linea)(Nothing, "contrato_id = @p0", cls.Contrato.id)).precio)
     End Sub
 
     ''' <summary>Con productos en contratos (parámetro CONTRATOS DE PRODUCTOS), los productos prestados del depósito de alquiler
