@@ -204,6 +204,34 @@ End Class
 
 Partial Public Class factura
 
+    ''' <summary>El CUIT de la entidad del comprobante o, sin él, su documento.</summary>
+    Public ReadOnly Property v_cuitOdni As String
+        Get
+            Return If(Not String.IsNullOrWhiteSpace(Entidad.cuil), Entidad.cuil, If(Entidad.nro_documento > 0, CStr(Entidad.nro_documento), ""))
+        End Get
+    End Property
+
+    ''' <summary>La suma de las cantidades de las líneas.</summary>
+    Public ReadOnly Property vCantidadItemsLineas As Decimal
+        Get
+            Return lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Sum(Function(l) l.cantidad)
+        End Get
+    End Property
+
+    ''' <summary>Las descripciones de las líneas.</summary>
+    Public ReadOnly Property vDetalleLineas As String
+        Get
+            Return String.Join(", ", lst_FacturaLinea.Where(Function(l) l.EstadoFila <> "D").Select(Function(l) l.descripcion))
+        End Get
+    End Property
+
+    ''' <summary>Los nombres de las formas de pago de los pagos.</summary>
+    Public ReadOnly Property v_NombreFormaPago As String
+        Get
+            Return String.Join(", ", lst_Pago.Select(Function(p) p.Forma_pago.nombre).Distinct)
+        End Get
+    End Property
+
     ''' <summary>Por cliente, los números de los comprobantes no anulados con una línea del servicio fechados entre desde y hasta.</summary>
     Public Shared Function ComprobantesDelServicioEnPeriodo(servicio_id As Integer, desde As Date, hasta As Date, clienteIds As List(Of Integer), conn As MySqlConnection) As Dictionary(Of Integer, String)
         If clienteIds Is Nothing OrElse clienteIds.Count = 0 Then Return New Dictionary(Of Integer, String)

@@ -89,7 +89,8 @@ Public Class ContratosTests
                          Return DirectCast(Control(Of DataGridView)(frm, "dgvFacturas").DataSource, List(Of factura)).FindAll(Function(x) x.ticket_proforma = cls.Contrato.id)
                      End Function
         Dim f = Assert.Single(buscar())
-        Assert.Equal(2, Assert.Single(f.lst_Pago).forma_pago_id)
+        Dim fila = Control(Of DataGridView)(frm, "dgvFacturas").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.DataBoundItem Is f)
+        Assert.Equal({"1.00", "ABONO MENSUAL", "CUENTA CORRIENTE"}, {"colCantidad", "colDetalle", "colFormaPago"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
         ConDialogos(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick(), Nothing)
         Assert.Empty(buscar())
         frm.Close()
