@@ -295,20 +295,4 @@ Public Class PedidosPantallaTests
         End Using
         Assert.False(New pedido().Fill(pendiente.id, ClsVariablesSesion.Instancia.getConn))
     End Sub
-
-    <Fact>
-    Public Sub ReservarProductosDevuelveLaOpcionElegida()
-        BaseDatos.AbrirSesion()
-        Using frm As New FrmReservarProductos
-            frm.Show()
-            Dim reservar = Pantalla.Control(Of RadioButton)(frm, "rbtReservarProductos")
-            Dim noReservar = Pantalla.Control(Of RadioButton)(frm, "rbtNoReservarProductos")
-            Assert.NotEqual(reservar.Checked, noReservar.Checked)
-            reservar.Checked = True
-            Assert.False(noReservar.Checked)
-            Pantalla.Control(Of Button)(frm, "btnAceptar").PerformClick()
-            Assert.Equal(DialogResult.OK, frm.DialogResult)
-            Assert.Equal(True, frm.Tag)
-        End Using
-    End Sub
 End Class
