@@ -5,7 +5,16 @@ Partial Public Class factura
 
     Public Property fiscal_lote_linea_id As Integer
     Public Property devengamiento_proceso_id As Integer
+    Private _ayNentidad As String
+    ''' <summary>El nombre de la entidad del comprobante: el guardado o, si no lo tiene, el de su entidad.</summary>
     Public Property AyNentidad As String
+        Get
+            Return If(String.IsNullOrWhiteSpace(_ayNentidad) AndAlso entidad_id <> 0, Entidad.ApeyNom, _ayNentidad)
+        End Get
+        Set(value As String)
+            _ayNentidad = value
+        End Set
+    End Property
     Public Property Cliente As cliente
         Get
             Return Ref(Of cliente)(NameOf(entidad_id))

@@ -132,7 +132,7 @@ Public Class FacturaExistenciaGuardarTests
         Return frm
     End Function
 
-    Private Shared Sub CambiarParametro(nombre As String, valor As String)
+    Friend Shared Sub CambiarParametro(nombre As String, valor As String)
         parametro.GetValor(nombre, valor, "")
         Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @valor WHERE nombre = @nombre AND sucursal_id = 0", ClsVariablesSesion.Instancia.getConn)
             cmd.Parameters.AddWithValue("@valor", valor)

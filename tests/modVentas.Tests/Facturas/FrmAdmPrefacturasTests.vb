@@ -103,15 +103,6 @@ Public Class FrmAdmPrefacturasTests
         Return fac
     End Function
 
-    Private Shared Sub CambiarParametro(nombre As String, valor As String)
-        parametro.GetValor(nombre, valor, "")
-        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @valor WHERE nombre = @nombre AND sucursal_id = 0", ClsVariablesSesion.Instancia.getConn)
-            cmd.Parameters.AddWithValue("@valor", valor)
-            cmd.Parameters.AddWithValue("@nombre", nombre)
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     <Fact>
     Public Sub LaListaDelMenuMuestraLaPrefacturaPendienteConSusLineas()
         Dim prod As producto = Nothing
@@ -197,7 +188,7 @@ Public Class FrmAdmPrefacturasTests
     Public Sub FacturarConGarantiaSeparadaFiscalGuardaLaFacturaDeProductosAutorizada()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
-        CambiarParametro("FACTURAR GARANTIA SEPARADA", "1")
+        FacturaExistenciaGuardarTests.CambiarParametro("FACTURAR GARANTIA SEPARADA", "1")
         Try
             ' La de la pantalla de venta y la fiscal de sus productos, autorizada en ARCA; se apuntan una a la otra.
             Dim avisos = EnLaLista(pre, "btnFacturarConGarantiaSeparada/btnFacturarConGarantiaSeparadaFiscal")
@@ -206,7 +197,7 @@ Public Class FrmAdmPrefacturasTests
             Assert.True(facs(1).conciliado)
             Assert.NotEmpty(facs(1).getAdicional("fe_cae"))
         Finally
-            CambiarParametro("FACTURAR GARANTIA SEPARADA", "0")
+            FacturaExistenciaGuardarTests.CambiarParametro("FACTURAR GARANTIA SEPARADA", "0")
         End Try
     End Sub
 
@@ -234,7 +225,7 @@ Public Class FrmAdmPrefacturasTests
     Public Sub ImprimirLaPrefacturaYSuContratoAbreCadaReporte()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod, 2)
-        CambiarParametro("USA CONTRATO CTA CTE", "1")
+        FacturaExistenciaGuardarTests.CambiarParametro("USA CONTRATO CTA CTE", "1")
         Try
             For Each item In {"btnImprimir", "btnImprimirContrato"}
                 Dim antes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
@@ -243,7 +234,7 @@ Public Class FrmAdmPrefacturasTests
                 Assert.True(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count > antes, item & ": " & String.Join(" | ", avisos))
             Next
         Finally
-            CambiarParametro("USA CONTRATO CTA CTE", "0")
+            FacturaExistenciaGuardarTests.CambiarParametro("USA CONTRATO CTA CTE", "0")
         End Try
     End Sub
 End Class
