@@ -35,6 +35,17 @@ Public Class ClsFacturaVtaTests
         Return cls
     End Function
 
+    ''' <summary>La nota de crédito de toda la factura, guardada como la pantalla de venta (la mercadería vuelve al depósito 1).</summary>
+    Friend Shared Function NotaDeCredito(fac As factura) As ClsFacturaVta
+        Dim cls As New ClsFacturaVta
+        cls.NotaFromFactura("CREDITO", fac, True)
+        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
+        cls.IniciarTrn()
+        cls.PersistirNotaCredito()
+        cls.gettrn.Commit()
+        Return cls
+    End Function
+
     <Fact>
     Public Sub LaFacturaGuardaLineasPagoStockYAsiento()
         Dim prod As producto = Nothing
@@ -55,12 +66,7 @@ Public Class ClsFacturaVtaTests
         Dim prod As producto = Nothing
         Dim fac = Facturar(NuevaVenta(prod)).Factura
 
-        Dim cls As New ClsFacturaVta
-        cls.NotaFromFactura("CREDITO", fac, True)
-        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
-        cls.IniciarTrn()
-        cls.PersistirNotaCredito()
-        cls.gettrn.Commit()
+        Dim cls = NotaDeCredito(fac)
 
         Dim notas = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", fac.entidad_id, "tipo_factura", "NOTA DE CREDITO")
         Assert.Single(notas)

@@ -55,12 +55,7 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
     Public Sub ActualizarElvafenDeUnaNotaDeCreditoSinPedidoWebLaMarca()
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
-        Dim cls As New ClsFacturaVta
-        cls.NotaFromFactura("CREDITO", fac, True)
-        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
-        cls.IniciarTrn()
-        cls.PersistirNotaCredito()
-        cls.gettrn.Commit()
+        Dim cls = ClsFacturaVtaTests.NotaDeCredito(fac)
         Dim avisos As List(Of String)
         Using frm = ListaDesdeElMenu(cls.Factura)
             Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")

@@ -20,12 +20,7 @@ Public Class FrmAdmFacturasVtaPuntosTests
         Dim usuarioWeb = CInt(Cargar("/users", New With {.firstName = "Ana", .delicoins = 80})("Id"))
         venta.id_web = CStr(Cargar("/orders", New With {.CustomerId = usuarioWeb, .delicoinsSumados = 50, .orderStatus = "40"})("Id"))
         Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
-        Dim cls As New ClsFacturaVta
-        cls.NotaFromFactura("CREDITO", fac, True)
-        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
-        cls.IniciarTrn()
-        cls.PersistirNotaCredito()
-        cls.gettrn.Commit()
+        Dim cls = ClsFacturaVtaTests.NotaDeCredito(fac)
 
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)

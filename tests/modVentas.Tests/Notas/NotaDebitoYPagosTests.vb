@@ -85,12 +85,7 @@ Public Class NotaDebitoYPagosTests
     Public Sub LosPagosDeUnaNotaGuardadaSeCambian()
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
-        Dim cls As New ClsFacturaVta
-        cls.NotaFromFactura("CREDITO", fac, True)
-        cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
-        cls.IniciarTrn()
-        cls.PersistirNotaCredito()
-        cls.gettrn.Commit()
+        Dim cls = ClsFacturaVtaTests.NotaDeCredito(fac)
         Dim nota As New factura
         nota.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn)
         modFiscal.AFIP_Fe_Param.Url = Nothing
