@@ -351,6 +351,8 @@ Public Class FrmAdmPedidos
                     Catch ex As Exception
                         ClsFactPedidos.gettrn.Rollback()
                         MessageBox.Show("Ha ocurrido un error al intentar guardar los datos." & vbNewLine & ex.Message, "Error")
+                        ' Los pedidos se leen de nuevo: sus líneas quedaron vinculadas a facturas deshechas.
+                        btnBuscar_Click(Nothing, Nothing, Nothing)
                     End Try
 
 

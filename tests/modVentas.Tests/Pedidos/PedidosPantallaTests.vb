@@ -93,6 +93,44 @@ Public Class PedidosPantallaTests
         Assert.Equal(Math.Round(asiento.Sum(Function(x) x.haber), 2), Math.Round(asiento.Sum(Function(x) x.debe), 2))
     End Sub
 
+    ''' <summary>Tras un Cargar Factura fallido (sin stock), el segundo intento en la misma lista factura todas las líneas del pedido.</summary>
+    <Fact>
+    Public Sub FacturarDeNuevoTrasUnIntentoFallidoFacturaElPedido()
+        Dim cs As cliente_sucursal = Nothing
+        Dim cls = PedidosTests.PedidoGuardado(cs)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        For Each d In ClsEnumerados.Instancia.lst_Deposito
+            Call New producto_cantidad With {.producto_id = cls.Pedido.lst_Pedido_linea.First.producto_id, .deposito_id = d.id, .cantidad = 1D}.Insert(conn, Nothing)
+        Next
+        ' La segunda línea pide más que el stock: falla ya vinculada la primera.
+        cls.Pedido.lst_Pedido_linea.Last.cantidad = 2D
+        cls.Pedido.lst_Pedido_linea.Last.Update(conn, Nothing)
+        cls.Pedido.lst_Pedido_linea.First.cantidad = 1D
+        cls.Pedido.lst_Pedido_linea.First.Update(conn, Nothing)
+        parametro.GetValor("FACTURAR CON STOCK NEGATIVO", "SI", "")
+        Dim stockNegativo = Sub(v As String)
+                                Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'FACTURAR CON STOCK NEGATIVO'", conn)
+                                    cmd.Parameters.AddWithValue("@v", v)
+                                    cmd.ExecuteNonQuery()
+                                End Using
+                            End Sub
+        Using adm = DesdeElMenu(cls.Pedido)
+            Try
+                stockNegativo("NO")
+                Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnCargarFactura").PerformClick(),
+                                     Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
+            Finally
+                stockNegativo("SI")
+            End Try
+            Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
+            Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = cls.Pedido.id))
+            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnCargarFactura").PerformClick(),
+                                 Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
+        End Using
+        Dim fac = factura.FillListWhere(Of factura)(conn, "entidad_id = @p0", cs.cliente_id).Single
+        Assert.Equal(2, fac.lst_FacturaLinea.Count)
+    End Sub
+
     <Fact>
     Public Sub EliminarElPedidoDesdeLaListaLoBorra()
         Dim cs As cliente_sucursal = Nothing
