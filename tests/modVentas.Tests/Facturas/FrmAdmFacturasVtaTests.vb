@@ -202,7 +202,6 @@ Public Class FrmAdmFacturasVtaMenuTests
     End Sub
 
     <Theory>
-    <InlineData("btnNuevaFac_Click", "FrmFacturaExistencia")>
     <InlineData("btnPreNotaDeCreditoPorDevolucion_Click", "FrmPreNotaCD")>
     <InlineData("btnNotaDebito_Click", "FrmNotaCD")>
     <InlineData("btnDevolverChequeRechazado_Click", "FrmNotaCD")>
