@@ -24,6 +24,8 @@ Public Class FrmPago
     Protected EsVuelto As Boolean
     Protected EsPrefactura As Boolean
     Protected lstPagos As List(Of pago)
+    ''' <summary>-1: el pago de una nota de crédito, que se guarda negativo; se carga su importe sin signo.</summary>
+    Protected Signo As Integer = 1
 
     Protected cbxFormaPago As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
     Protected txtImporte As New TextBox With {.Width = 120}
@@ -57,6 +59,7 @@ Public Class FrmPago
         Me.EsPrefactura = esPrefactura
         Me.lstPagos = lstPagos
         Me.Cliente = cliente
+        Me.Signo = signo
         If fecha <> Date.MinValue Then Me.Fecha = fecha
     End Sub
 
@@ -81,6 +84,7 @@ Public Class FrmPago
     ''' <summary>Un pago de la factura dada: el pago dado, o uno nuevo por el total.</summary>
     Public Sub New(factura As factura, pago As pago, total As Decimal, esCobro As Boolean, signo As Integer)
         Iniciar(factura, pago, total)
+        Me.Signo = signo
     End Sub
 
     Private Sub Iniciar(factura As factura, pago As pago, total As Decimal)
@@ -303,7 +307,7 @@ Public Class FrmPago
         With Pago
             .Forma_pago = fp
             .forma_pago_id = fp.id
-            .importe = importe
+            .importe = importe * Signo
             .vuelto = EsVuelto
             If Factura IsNot Nothing Then .Factura = Factura
             Select Case True

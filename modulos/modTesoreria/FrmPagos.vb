@@ -64,10 +64,17 @@ Public Class FrmPagos
         End Get
     End Property
 
-    ''' <summary>Lo que falta pagar (0 si los pagos cubren el total).</summary>
+    ''' <summary>-1 en una nota de crédito: su total y sus pagos son negativos.</summary>
+    Private ReadOnly Property Signo As Integer
+        Get
+            Return If(Factura.tipo_factura = "NOTA DE CREDITO", -1, 1)
+        End Get
+    End Property
+
+    ''' <summary>Lo que falta pagar, sin signo (0 si los pagos cubren el total).</summary>
     Public ReadOnly Property Faltante As Decimal
         Get
-            Return Math.Max(0D, TotalComprobante - TotalPagos)
+            Return Math.Max(0D, Signo * (TotalComprobante - TotalPagos))
         End Get
     End Property
 
@@ -84,7 +91,7 @@ Public Class FrmPagos
     End Function
 
     Private Sub btnAgregar_Click(sender As Object, e As EventArgs) Handles btnAgregar.Click
-        Dim frm As New FrmPago(Factura, Nothing, Faltante, True, 1)
+        Dim frm As New FrmPago(Factura, Nothing, Faltante, True, Signo)
         If AbrirPago(frm) Then
             Dim p As pago = frm.Tag
             p.Factura = Factura
@@ -96,7 +103,7 @@ Public Class FrmPagos
     Private Sub btnModificar_Click(sender As Object, e As EventArgs) Handles btnModificar.Click
         Dim p = TryCast(bs.Current, pago)
         If p Is Nothing Then Exit Sub
-        If AbrirPago(New FrmPago(Factura, p, p.importe, True, 1)) Then MostrarTotales()
+        If AbrirPago(New FrmPago(Factura, p, p.importe, True, Signo)) Then MostrarTotales()
     End Sub
 
     Private Sub btnQuitar_Click(sender As Object, e As EventArgs) Handles btnQuitar.Click
