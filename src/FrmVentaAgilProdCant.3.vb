@@ -87,13 +87,15 @@ Partial Public Class FrmVentaAgilProdCant
         If Cls.tipoFactura = "NOTA DE CREDITO" Then
             Cls.NuevaNotaDeCredito()
             Text = $"Devolución de {Cls.FacturaDeNC.v_PrefijoTipoNro}"
+            txtObservaciones.Text = Cls.Factura.observacion
             tsAcciones.Visible = False
         Else
             Cls.NuevaFactura()
-            ' A test sale saves on a test point of sale and never talks to ARCA or a printer.
-            btnGuardarVentaPrueba = New Button With {.Text = "Prueba", .Font = btnCancelar.Font, .Size = btnCancelar.Size,
-                                                     .Anchor = btnCancelar.Anchor, .Location = New Point(btnCancelar.Left - btnCancelar.Width - 6, btnCancelar.Top)}
-            btnCancelar.Parent.Controls.Add(btnGuardarVentaPrueba)
+            ' A test sale saves on a test point of sale and never talks to ARCA or a printer. Its button
+            ' goes beside the actions menu, the free corner of the bar (Guardar and Descartar fill theirs).
+            btnGuardarVentaPrueba = New Button With {.Text = "Prueba", .Font = btnCancelar.Font, .Size = New Size(70, 26),
+                                                     .Anchor = tsAcciones.Anchor, .Location = New Point(tsAcciones.Right + 2, 0)}
+            tsAcciones.Parent.Controls.Add(btnGuardarVentaPrueba)
             AddHandler btnGuardarVentaPrueba.Click, AddressOf btnGuardarVenta_Click
         End If
 
@@ -101,6 +103,10 @@ Partial Public Class FrmVentaAgilProdCant
         btnLocal.Visible = usaComanda
         btnEnvio.Visible = usaComanda
         btnReserva.Visible = usaComanda
+        spcIzqAb.Panel2Collapsed = Not usaComanda
+        For Each l In {lblTotal, lblPagos, lblCambio}
+            l.Height = l.PreferredHeight
+        Next
         If Not usaComanda Then
             tsMenu.DropDownItems.Remove(btnReimprimirComanda)
             tsMenu.DropDownItems.Remove(btnConfigurarImpresoraComanda)
@@ -336,6 +342,8 @@ Partial Public Class FrmVentaAgilProdCant
 
     Private Sub UnirAccesos()
         For Each c As Control In flpProductos.Controls
+            ' Drawn as the designed tiles: on their colour, which shows a tile without a photo.
+            c.BackColor = SystemColors.GradientInactiveCaption
             AddHandler c.Click, AddressOf Acceso_Click
         Next
     End Sub
