@@ -80,11 +80,13 @@ Partial Public Class ClsFacturaVta
                 End Try
 
             ElseIf PagoNew.Forma_pago.tipo.ToUpper.Contains("CHEQUE") Then
-                ' The cheque is inserted first, and its returned id links the cheque movement.
-                PagoNew.ChequeMovimiento.cheque_id = PagoNew.ChequeMovimiento.Cheque.Insert(getConn, gettrn)
+                ' The cheque is inserted first, and its returned id links the cheque movement. A credit note
+                ' gives back the sale's cheque that it carries: an outgoing movement of that same cheque.
+                Dim devuelveCheque = Fac.tipo_factura = "NOTA DE CREDITO" AndAlso PagoNew.ChequeMovimiento.cheque_id > 0
+                If Not devuelveCheque Then PagoNew.ChequeMovimiento.cheque_id = PagoNew.ChequeMovimiento.Cheque.Insert(getConn, gettrn)
                 PagoNew.ChequeMovimiento.pago_id = PagoNew.id
                 PagoNew.ChequeMovimiento.sucursal_id = modEntities.ClsVariablesSesion.Instancia.Sucursal.id
-                PagoNew.ChequeMovimiento.movimiento_estado_id = modEntities.movimiento_estado.getIdEstado("INGRESO", "INGRESO")
+                PagoNew.ChequeMovimiento.movimiento_estado_id = If(devuelveCheque, modEntities.movimiento_estado.getIdEstado("EGRESO", "EGRESO"), modEntities.movimiento_estado.getIdEstado("INGRESO", "INGRESO"))
                 PagoNew.ChequeMovimiento.fechahora = dtFechaPago
                 PagoNew.ChequeMovimiento.caja_operacion_id = Fac.Proceso.caja_operacion_id
                 PagoNew.ChequeMovimiento.Insert(getConn, gettrn)

@@ -372,6 +372,8 @@ Partial Public Class ClsVentaAgilProdCant
                 pago_.importe *= -1
                 pago_.recargo = 0
                 pago_.PagoCtaCte.interes = 0
+                ' The sale's cheque, read while the payment still has the sale's id, goes back in a movement of its own.
+                pago_.ChequeMovimiento = New cheque_movimiento With {.Cheque = pago_.ChequeMovimiento.Cheque}
                 pago_.factura_id = 0
                 pago_.Factura = Factura
             Next
