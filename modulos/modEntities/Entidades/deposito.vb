@@ -29,6 +29,13 @@ Partial Public Class deposito
         End Get
     End Property
 
+    ''' <summary>El nombre con que se muestra el depósito en las listas para elegirlo.</summary>
+    Public ReadOnly Property v_NombreDesc As String
+        Get
+            Return nombre
+        End Get
+    End Property
+
     Public ReadOnly Property nro_deposito As Integer
         Get
             Return id
