@@ -280,6 +280,8 @@ Partial Public Class ClsFacturaVta
                                     factLinea.producto_id = unFact.producto_id
                                 End If
                                 factLinea.cantidad = unFact.cantidad
+                                factLinea.descripcion = unFact.descripcion
+                                factLinea.cod_bar = unFact.cod_bar
                                 factLinea.moneda_id = unFact.moneda_id
                                 factLinea.promocion_linea_id = unFact.promocion_linea_id
                                 If .tipo_factura = "NOTA DE CREDITO" Then factLinea.deposito_id = unFact.deposito_id
@@ -287,9 +289,10 @@ Partial Public Class ClsFacturaVta
                                 ' The note line carries the net unit price, which is the original
                                 ' price minus its unit discount plus its unit interest.
                                 factLinea.precio = unFact.precio - unFact.vBonificacionUnitaria + unFact.vInteresUnitario
-                                ' IVA and suntuario are copied only for reconciled notes;
-                                ' otherwise they keep the new line's defaults.
-                                If .conciliado Then
+                                ' IVA and suntuario are copied for reconciled notes and for a
+                                ' pre-note (no conciliado given), which keeps the invoice's lines;
+                                ' other notes keep the new line's defaults.
+                                If .conciliado OrElse conciliado Is Nothing Then
                                     factLinea.iva = unFact.iva
                                     factLinea.suntuario = unFact.suntuario
                                 End If

@@ -53,7 +53,8 @@ Public Class FrmPreNotaCD
 		Me.cbxTipo.Enabled = False
 
 		Dim x As New List(Of modEntities.pto_vta)
-		Dim a As New modEntities.pto_vta
+		' The branch's point of sale with the branch's number, the one the pre-note's number starts with.
+		Dim a As modEntities.pto_vta = If(modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(p) p.nro = modEntities.ClsVariablesSesion.Instancia.Sucursal.nro), New modEntities.pto_vta)
 		a.sucursal_id = modEntities.ClsVariablesSesion.Instancia.Sucursal.id
 		a.nro = a.Sucursal.nro
 
