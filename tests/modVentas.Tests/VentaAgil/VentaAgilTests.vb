@@ -146,8 +146,9 @@ Public Class VentaAgilTests
         Using frm = Pantalla()
             Contestando("3", Sub() Boton(frm, "btnCantidad").PerformClick())
             Tipear(frm, prod.cod_bar)
-            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
+            ConPagos(Boton(frm, "btnGuardarVenta"), "CHEQUE=100", "EFECTIVO")
             Assert.Equal(2D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+            Dim venta As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
             ' La nota de crédito se abre con lo vendido y sus pagos: se guarda y se aceptan los pagos tal como vienen.
             Dim pagos = Pagando()
             Dim vueltas = 0
@@ -164,8 +165,60 @@ Public Class VentaAgilTests
             Assert.True(devolucion.tipo_factura = "NOTA DE CREDITO", String.Join(" | ", avisos))
             Assert.Equal(3D, Assert.Single(devolucion.lst_FacturaLinea).cantidad)
             Assert.Equal(devolucion.v_TotalFactura, devolucion.vTotalPagos)
+            Assert.Equal($"Devolución de {venta.v_PrefijoTipoNro}.", devolucion.observacion)
+            ' El cheque de la venta sale con la devolución.
+            Dim cheque = Function(f As factura) f.lst_Pago.Single(Function(p) p.Forma_pago.nombre = "CHEQUE").ChequeMovimiento
+            Assert.Equal(cheque(venta).cheque_id, cheque(devolucion).cheque_id)
+            Assert.Equal("EGRESO", cheque(devolucion).Movimiento_estado.tipo)
         End Using
         Assert.Equal(5D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+    End Sub
+
+    <Fact>
+    Public Sub LaDevolucionParcialSePagaConElImporteDevuelto()
+        BaseDatos.AbrirSesion()
+        Dim prod = ProductoConStock(50D, 5D)
+        Using frm = Pantalla()
+            Contestando("2", Sub() Boton(frm, "btnCantidad").PerformClick())
+            Tipear(frm, prod.cod_bar)
+            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
+            ' Se devuelve 1 de los 2 y el pago en efectivo que trae la nota se modifica a lo devuelto.
+            Dim vueltas = 0, empezada = False, modificado = False
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnNCUltFac").PerformClick(),
+                Function(f)
+                    vueltas += 1
+                    If vueltas > 150 Then Return DialogResult.Cancel
+                    If TypeOf f Is modFunciones.FrmIngresar Then
+                        CType(Campo(f, "txtDato"), TextBox).Text = "1"
+                        CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                    ElseIf TypeOf f Is FrmVentaAgilProdCant Then
+                        If empezada OrElse CType(Campo(f, "txtNro"), TextBox).Text = "…" Then Return Nothing
+                        empezada = True
+                        f.BeginInvoke(New Action(Sub()
+                                                     CType(Campo(f, "dgvLineas"), DataGridView).Rows(0).Selected = True
+                                                     Menu(f, "btnModifCantLinea").PerformClick()
+                                                     Boton(f, "btnGuardarVenta").PerformClick()
+                                                 End Sub))
+                    ElseIf TypeOf f Is modTesoreria.FrmPago Then
+                        CType(Campo(f, "txtImporte"), TextBox).Text = "50"
+                        CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                    ElseIf TypeOf f Is modTesoreria.FrmPagos Then
+                        If Application.OpenForms.OfType(Of modTesoreria.FrmPago).Any Then Return Nothing
+                        Dim boton = If(modificado, "btnAceptar", "btnModificar")
+                        modificado = True
+                        f.BeginInvoke(New Action(Sub() CType(Campo(f, boton), Button).PerformClick()))
+                    Else
+                        Return DialogResult.Yes
+                    End If
+                    Return Nothing
+                End Function)
+            Dim devolucion As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
+            Assert.True(devolucion.tipo_factura = "NOTA DE CREDITO", String.Join(" | ", avisos))
+            Assert.Equal(1D, Assert.Single(devolucion.lst_FacturaLinea).cantidad)
+            Assert.Equal(-50D, devolucion.v_TotalFactura)
+            Assert.Equal(-50D, Assert.Single(devolucion.lst_Pago).importe)
+        End Using
+        Assert.Equal(4D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
     End Sub
 
     <Fact>
@@ -175,9 +228,19 @@ Public Class VentaAgilTests
         Using frm = Pantalla()
             Tipear(frm, prod.cod_bar)
             ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO=100")
-            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnAnularUltFac").PerformClick())
+            ' El motivo se escribe; el depósito de devolución se elige de la lista, que muestra los nombres.
+            Dim depositos As New List(Of String)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnAnularUltFac").PerformClick(),
+                Function(f)
+                    If TypeOf f IsNot modFunciones.FrmIngresar Then Return DialogResult.Yes
+                    Dim cbx As ComboBox = Campo(f, "cbxDato")
+                    If cbx.DataSource IsNot Nothing Then depositos.Add(cbx.Text) Else CType(Campo(f, "txtDato"), TextBox).Text = "PRUEBA"
+                    CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                    Return Nothing
+                End Function)
             Dim ultima As factura = Llamar(Campo(frm, "Cls"), "getUltimaFactura")
             Assert.True(ultima.anulado > 0, String.Join(" | ", avisos))
+            Assert.Equal({"DEPOSITO CENTRAL"}, depositos)
         End Using
         Assert.Equal(6D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
     End Sub
@@ -193,6 +256,24 @@ Public Class VentaAgilTests
             Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
             Assert.Equal(2000, fl.producto_id)
             Assert.Equal(150D, fl.precio)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LaPantallaMuestraElTotalLosAccesosYElBotonDePrueba()
+        BaseDatos.AbrirSesion()
+        Using frm = Pantalla()
+            Tipear(frm, ProductoConStock(20D, 5D).cod_bar)
+            ' Lo que se ve: el botón de prueba es lo que hay bajo su centro, el total cabe en su columna con su letra
+            ' y los accesos rápidos se pintan de su color sobre el panel.
+            Dim prueba = Boton(frm, "btnGuardarVentaPrueba")
+            Assert.Same(prueba, prueba.Parent.GetChildAtPoint(New Point(prueba.Left + prueba.Width \ 2, prueba.Top + prueba.Height \ 2)))
+            Dim total As Label = Campo(frm, "lblTotal")
+            Assert.Equal($"{20D:c}", total.Text)
+            Assert.True(total.Parent.ClientRectangle.Contains(total.Bounds) AndAlso total.Height >= total.PreferredHeight, total.Bounds.ToString)
+            Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
+            Assert.NotEmpty(flp.Controls)
+            Assert.All(flp.Controls.Cast(Of Control), Sub(c) Assert.NotEqual(flp.BackColor, c.BackColor))
         End Using
     End Sub
 
