@@ -103,6 +103,8 @@ Partial Public Class FrmVentaAgilProdCant
         btnLocal.Visible = usaComanda
         btnEnvio.Visible = usaComanda
         btnReserva.Visible = usaComanda
+        ' Without comanda its panel gives its room to the amounts' column, so the total fits in it; each amount
+        ' is as tall as its large font needs, or its text is not drawn.
         spcIzqAb.Panel2Collapsed = Not usaComanda
         For Each l In {lblTotal, lblPagos, lblCambio}
             l.Height = l.PreferredHeight
