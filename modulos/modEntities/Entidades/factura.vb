@@ -545,6 +545,54 @@ Partial Public Class factura
         End Get
     End Property
 
+    ''' <summary>La sucursal del cliente del comprobante (la columna o, si no la tiene, el adicional id_cliente_suc): nombre y dirección.</summary>
+    Public ReadOnly Property vClienteSucNombDirecc As String
+        Get
+            Return Cache(Function()
+                             Dim cs As New cliente_sucursal
+                             If Not cs.Fill(If(cliente_sucursal_id > 0, cliente_sucursal_id, CInt(Val(vIdClienteSucAdic))), ClsVariablesSesion.Instancia.getConn) Then Return ""
+                             Return String.Join(" - ", {cs.nombre, cs.direccion}.Where(Function(x) Not String.IsNullOrWhiteSpace(x)))
+                         End Function)
+        End Get
+    End Property
+
+    ''' <summary>Los nombres de las listas de precios de las líneas.</summary>
+    Public ReadOnly Property vListaPrecioNombre As String
+        Get
+            Return Cache(Function() String.Join(", ", FillListBy(Of lista_precio)(Nothing, "id", lst_FacturaLinea.Select(Function(l) l.vAdicListaPrecioId).Where(Function(x) x > 0).Distinct.ToList).Select(Function(lp) lp.nombre)))
+        End Get
+    End Property
+
+    ''' <summary>El nombre del vendedor (el usuario del comprobante).</summary>
+    Public ReadOnly Property v_ApeyNom As String
+        Get
+            Return Usuario.ApeyNom
+        End Get
+    End Property
+
+    ''' <summary>El nombre de la sucursal del comprobante.</summary>
+    Public ReadOnly Property v_SucursalNombreSimple As String
+        Get
+            Return Sucursal.nombre
+        End Get
+    End Property
+
+    ''' <summary>Los números de las órdenes de entrega no anuladas de las líneas.</summary>
+    Public ReadOnly Property v_NroDeOrdenDeEntrega As String
+        Get
+            Return String.Join(", ", lst_FacturaLinea.Select(Function(l) l.ordenEntregaLinea).Where(Function(o) o IsNot Nothing).Select(Function(o) o.Orden_entrega.nro_orden).Distinct)
+        End Get
+    End Property
+
+    ''' <summary>Los comprobantes relacionados por sus líneas: de una nota, las facturas que acredita o debita; de una factura, sus notas.</summary>
+    Public ReadOnly Property vNroFactRelacionada As String
+        Get
+            Return Cache(Function() String.Join(", ", FillListWhere(Of factura)(Nothing, "id IN (SELECT o.factura_id FROM cred_deb cd JOIN factura_linea n ON n.id = cd.cred_deb_linea_id " &
+                "JOIN factura_linea o ON o.id = cd.factura_linea_id WHERE n.factura_id = @p0 UNION SELECT n.factura_id FROM cred_deb cd JOIN factura_linea n ON n.id = cd.cred_deb_linea_id " &
+                "JOIN factura_linea o ON o.id = cd.factura_linea_id WHERE o.factura_id = @p0) ORDER BY id", id).Select(Function(f) f.v_PrefijoTipoNro)))
+        End Get
+    End Property
+
     ''' <summary>Si es una nota de crédito por devolución de productos (adicional tipo_nota DEVOLUCION).</summary>
     Public ReadOnly Property vEsDevolucion As Boolean
         Get
@@ -710,11 +758,11 @@ Partial Public Class factura
         End Get
     End Property
 
-    ''' <summary>El vencimiento del primer pago en cuenta corriente (dd/MM/yyyy), o "" si no tiene.</summary>
+    ''' <summary>El vencimiento del primer pago en cuenta corriente (fecha corta de la cultura actual, la que CDate lee), o "" si no tiene.</summary>
     Public ReadOnly Property vVencimientoCtaCte As String
         Get
             Dim p = vPrimerPagoCtaCte
-            Return If(p Is Nothing OrElse p.vencimiento <= #1/1/1900#, "", p.vencimiento.ToString("dd/MM/yyyy"))
+            Return If(p Is Nothing OrElse p.vencimiento <= #1/1/1900#, "", p.vencimiento.ToShortDateString)
         End Get
     End Property
 
