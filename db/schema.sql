@@ -1259,7 +1259,7 @@ CREATE TABLE `log` (
   `Log_categoria` VARCHAR(255) NULL,
   `clave` VARCHAR(255) NULL,
   `fechahora` DATETIME NULL,
-  `log` VARCHAR(255) NULL,
+  `log` TEXT NULL,
   `log_categoria_id` INT NOT NULL DEFAULT 0,
   `tabla` VARCHAR(255) NULL,
   `usuario_id` INT NOT NULL DEFAULT 0,
