@@ -157,7 +157,8 @@ Partial Public Class FrmAdmFacturasVta
         btnConciliarPrueba.Enabled = Not anulada AndAlso Not fac.conciliado
         btnAnularFactura.Enabled = Not anulada
         btnEnviarFiscal.Enabled = Not anulada AndAlso fac.conciliado
-        btnConvertirAFacturaElect.Enabled = Not anulada AndAlso fac.conciliado
+        ' Only a manual invoice (a point of sale neither fiscal nor electronic) is converted to an electronic one.
+        btnConvertirAFacturaElect.Enabled = Not anulada AndAlso fac.conciliado AndAlso Not fac.Pto_vta.vEsFiscal AndAlso Not fac.Pto_vta.v_FEWebService
 
         Dim motivo = ""
         btnActualizarPrecios.Enabled = Not anulada AndAlso ClsFV.sePuedeActualizarPrecios(fac, motivo)
