@@ -11,6 +11,10 @@ INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) 
   ('DEPOSITO RESERVADOS', '1001', 'Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.', 1, 1, 'VENTA');
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('DEPOSITO RECEPCION PRODUCTOS', '1', 'Depósito para ingreso de productos.', 0, 0, '');
+-- Los productos se venden por cantidad (producto_cantidad): la venta y la reserva mueven su stock, y eliminar la
+-- factura o modificar la prefactura lo devuelven.
+INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
+  ('USA PRODUCTO CANTIDAD', '1', 'Usa código humano de productos.', 0, 0, '');
 -- Un punto de venta no conciliado (comprobantes X), el que ofrecen las prefacturas y prenotas; imprime sus
 -- facturas como comprobante de prueba (PROFORMA).
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
