@@ -132,6 +132,97 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LasColumnasMuestranSucursalDelClienteListaVendedorSucursalOrdenYNota()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cs As New cliente_sucursal With {.cliente_id = venta.entidad_id, .nombre = "CASA CENTRAL", .direccion = "SAN MARTIN 100"}
+        cs.Insert(conn, Nothing)
+        Dim lp As New lista_precio With {.nombre = "LISTA MAYORISTA"}
+        lp.Insert(conn, Nothing)
+        venta.cliente_sucursal_id = cs.id
+        venta.lst_FacturaLinea(0).vAdicListaPrecioId = lp.id
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Dim oe As New orden_entrega With {.nro_orden = "OE-" & fac.id, .entidad_id = fac.entidad_id}
+        oe.Insert(conn, Nothing)
+        Dim oel As New orden_entrega_linea With {.Orden_entrega_id = oe.id, .factura_linea_id = fac.lst_FacturaLinea(0).id, .producto_id = prod.id, .cantidad = 2D}
+        oel.Insert(conn, Nothing)
+        Dim nc = ClsFacturaVtaTests.NotaDeCredito(fac).Factura
+        Using frm = ListaDesdeElMenu(fac)
+            Dim fila = Control(Of DataGridView)(frm, "dgvFacturas").CurrentRow
+            Assert.Equal("CASA CENTRAL - SAN MARTIN 100", fila.Cells("colClienteSucursal").Value)
+            Assert.Equal("LISTA MAYORISTA", fila.Cells("colListaPrecios").Value)
+            Assert.Equal("ADMINISTRADOR", fila.Cells("UsuarioNombre").Value)
+            Assert.Equal(ClsVariablesSesion.Instancia.Sucursal.nombre, fila.Cells("colFacSucursal").Value)
+            Assert.Equal(oe.nro_orden, fila.Cells("colOE").Value)
+            Assert.Equal(nc.v_PrefijoTipoNro, fila.Cells("colFacturaRelacionada").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CambiarLasFormasDePagoConCuentaCorrienteGuardaSuVencimiento()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        ' Un día 15: leído como mes/día no es una fecha.
+        Dim vto = New Date(ClsMain.FechaHoy.Year + 1, 1, 15)
+        venta.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 2, .importe = 242D, .PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = vto}}}
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            Using t = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f IsNot modTesoreria.FrmPagos Then Return False
+                                                     If Not CType(f, modTesoreria.FrmPagos).Aceptar() Then f.DialogResult = DialogResult.Cancel
+                                                     Return True
+                                                 End Function)
+                CType(grilla.ContextMenuStrip.Items("ToolStripMenuItem1"), ToolStripMenuItem).DropDownItems("btnModifFormaPago").PerformClick()
+            End Using
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Dim g As New factura
+        g.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(vto, g.vencimiento)
+        Assert.Equal(vto, g.lst_Pago.Single.PagoCtaCte.vencimiento)
+    End Sub
+
+    <Fact>
+    Public Sub ConvertirAElectronicaSoloSeOfreceEnLaFacturaManual()
+        Dim prod As producto = Nothing
+        Dim manual As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = "MANUAL", .conciliado = True}
+        manual.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        For Each ptoVta In {manual.id, 1}
+            Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+            venta.pto_vta_id = ptoVta
+            Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+            Using frm = ListaDesdeElMenu(fac)
+                Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+                grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+                Dim modificar = CType(grilla.ContextMenuStrip.Items("ToolStripMenuItem1"), ToolStripMenuItem)
+                ' El punto 1 es electrónico: su factura ya está autorizada.
+                Assert.Equal(ptoVta = manual.id, modificar.DropDownItems("btnConvertirAFacturaElect").Enabled)
+                grilla.ContextMenuStrip.Close()
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub EliminarLaFacturaDevuelveElStock()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            Using t = DialogosFacturas.Contestar()
+                grilla.ContextMenuStrip.Items("btnEliminarFactura").PerformClick()
+            End Using
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "id", fac.id))
+        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+    End Sub
+
     ''' <summary>La barra y el menú de la lista abren sus pantallas como diálogo dentro de la ventana principal.</summary>
     <Theory>
     <InlineData("btnNuevaFac", "FrmFacturaExistencia conciliada True real True")>

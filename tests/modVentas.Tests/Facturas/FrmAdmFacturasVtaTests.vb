@@ -170,7 +170,9 @@ Public Class FrmAdmFacturasVtaMenuTests
             cmd.ExecuteNonQuery()
         End Using
         Dim vto = ClsMain.FechaHoy.AddDays(30)
-        For Each p In {"btnModificarObservacion_Click|NO SE ENTREGA", "btnModificarVencimiento_Click|" & vto.ToString("d"),
+        ' Una observación larga, que se pide imprimir (Sí): el registro del cambio la lleva entera.
+        Dim obs = "NO SE ENTREGA: " & String.Join(" ", Enumerable.Repeat("RETIRA EN EL DEPOSITO.", 12))
+        For Each p In {"btnModificarObservacion_Click|" & obs, "btnModificarVencimiento_Click|" & vto.ToString("d"),
                        "btnFacModificarVendedor_Click|", "btnCzModificarLegajo_Click|L-77"}
             Dim h = p.Split("|"c)
             Using frm = ListaDe(fac), t = DialogosFacturas.Contestar(Function(f) Ingresar(f, h(1)))
@@ -178,7 +180,8 @@ Public Class FrmAdmFacturasVtaMenuTests
             End Using
         Next
         Dim g = Guardada(fac)
-        Assert.Equal("NO SE ENTREGA", g.observacion)
+        Assert.Equal(obs, g.observacion)
+        Assert.True(g.vAdicImprimirObservaciones)
         Assert.Equal(vto, g.vencimiento)
         Assert.NotEqual(vendedores.Last.id, vendedores(0).id)
         Assert.Equal(vendedores(0).id, g.usuario_id)
