@@ -124,12 +124,12 @@ Public Class ClsProductoCantidad
 
     ''' <summary>
     ''' Mueve el stock de las líneas de la prefactura: con usarDeposito las mueve en deposito_id, si no en el depósito de cada línea.
-    ''' tipo vacío es el reingreso (lo inverso de la venta).
+    ''' tipo vacío es el reingreso (lo inverso de la venta). Las líneas ya borradas también se mueven: es lo que la prefactura reservaba.
     ''' </summary>
     Public Sub ActualizarStockYMovimientosPrefactura(accion As String, deposito_id As Integer, usarDeposito As Boolean, tipo As String)
         If String.IsNullOrEmpty(tipo) Then tipo = "INGRESO"
         Dim lst As New List(Of producto_cantidad)
-        For Each pl In Prefactura.lst_PrefacturaLinea.FindAll(Function(x) x.EstadoFila <> "D" AndAlso x.producto_id > 0)
+        For Each pl In Prefactura.lst_PrefacturaLinea.FindAll(Function(x) x.producto_id > 0)
             Dim dep = If(usarDeposito, deposito_id, pl.deposito_id)
             If dep = 0 Then dep = DepositoPorDefecto()
             lst.Add(New producto_cantidad With {.producto_id = pl.producto_id, .deposito_id = dep, .cantidad = pl.cantidad, .v_prefactura_linea_id = pl.id})
