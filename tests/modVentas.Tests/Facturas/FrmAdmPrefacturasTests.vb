@@ -216,6 +216,9 @@ Public Class FrmAdmPrefacturasTests
             Assert.Equal(pre.Factura.entidad_id, guardada.entidad_id)
             Dim l = guardada.lst_PrefacturaLinea.Single
             Assert.Equal({2D, 121D}, {l.cantidad, l.precio})
+            ' La reserva anterior se deshace antes de la nueva: las dos unidades siguen una sola vez en el depósito de reservados.
+            Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
+            Assert.Equal(2D, TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(Nothing, "producto_id", prod.id, "deposito_id", 1001).Single.cantidad)
         Finally
             BaseDatos.AbrirSesion()
         End Try
