@@ -6,8 +6,11 @@ INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES (2000, 'CONSUMID
 INSERT INTO cliente (id) VALUES (2000);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('ID CLIENTE CONSUMIDOR FINAL', '2000', 'ID del cliente CONSUMIDOR FINAL.', 0, 0, 'VENTA');
--- Un rubro del acceso rápido de la venta rápida, con un producto con precio y existencia.
-INSERT INTO rubro (id, descripcion, orden, adicionales) VALUES (2000, 'BEBIDAS', 1, 'acceso_rapido=1');
+-- Un rubro del acceso rápido de la venta rápida, con un producto con precio y existencia. La cuenta del rubro
+-- (mercaderías) lleva la cuenta del costo de lo vendido (acobrar) y la de ventas (ingreso) que asienta la factura.
+INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES
+  (2000, 'MERCADERIAS', 0, 1, 2001, 1003), (2001, 'COSTO DE MERCADERIAS VENDIDAS', 0, 1, 0, 0);
+INSERT INTO rubro (id, descripcion, orden, adicionales, cuenta_id) VALUES (2000, 'BEBIDAS', 1, 'acceso_rapido=1', 2000);
 INSERT INTO producto (id, cod_bar, descripcion, rubro_id, precio_vta) VALUES (2000, '7790000002000', 'AGUA MINERAL 500 ML', 2000, 150);
 INSERT INTO producto_cantidad (id, producto_id, deposito_id, cantidad) VALUES (2000, 2000, 1, 1000);
 -- Un punto de venta interno (no conciliado) para prefacturas, presupuestos y ventas de prueba.
