@@ -3,6 +3,10 @@
 INSERT INTO cuenta (id, descripcion, ingreso, acobrar, moneda_id) VALUES
   (1001, 'CAJA', 0, 0, 1), (1002, 'DEUDORES POR VENTAS', 0, 0, 1),
   (1003, 'VENTAS', 1003, 0, 1), (1004, 'IVA DEBITO FISCAL', 0, 0, 1);
+-- Las cuentas corrientes de clientes cuelgan de una cuenta madre: la deuda de los clientes (devengamiento de punitorios,
+-- convenios con bancos) se busca en las cuentas hijas de la madre de la cuenta de sus formas de pago CTA CTE.
+INSERT INTO cuenta (id, descripcion, ingreso, acobrar, moneda_id) VALUES (1000, 'CREDITOS POR VENTAS', 0, 0, 1);
+UPDATE cuenta SET madre_id = 1000 WHERE id = 1002;
 UPDATE forma_pago SET cuenta_id = IF(tipo = 'CTA CTE', 1002, 1001) WHERE id BETWEEN 1 AND 5;
 INSERT INTO impuesto (id, nombre, descripcion, tipo, porcentaje, valor, cuenta_id) VALUES
   (1001, 'IVA', 'IVA 21%', 'DEBITO', 21, 21, 1004);
