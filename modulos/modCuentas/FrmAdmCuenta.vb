@@ -1,8 +1,8 @@
 Imports modEntities
 
 ''' <summary>
-''' La cuenta corriente de un cliente: sus comprobantes a cuenta corriente (debe) y sus recibos (haber) con el
-''' saldo acumulado. Se muestra en la pestaña tbpCuenta, que otra pantalla incorpora (Pestaña).
+''' La cuenta corriente de un cliente: los asientos de sus comprobantes a cuenta corriente (debe) y de sus recibos (haber)
+''' con el saldo acumulado. Se muestra en la pestaña tbpCuenta, que otra pantalla incorpora (Pestaña).
 ''' </summary>
 Public Class FrmAdmCuenta
     Inherits Form
@@ -40,21 +40,14 @@ Public Class FrmAdmCuenta
         End Get
     End Property
 
-    ''' <summary>Lee los movimientos de la cuenta del cliente.</summary>
+    ''' <summary>Lee los movimientos de la cuenta del cliente: los asientos que suma el saldo del cliente (cliente.Saldo).</summary>
     Public Sub Iniciar()
         Dim lst As New List(Of Movimiento)
         If Cliente IsNot Nothing AndAlso Cliente.id <> 0 Then
-            For Each f In TablaDB.ClsEntidadAbstract.FillListWhere(Of factura)(Nothing, "entidad_id = @p0 AND anulado = 0", Cliente.id)
-                Dim ctaCte = f.lst_Pago.Where(Function(p) p.Forma_pago.tipo.ToUpper = "CTA CTE").Sum(Function(p) p.importe)
-                If ctaCte = 0 Then Continue For
-                Dim signo = If(f.tipo_factura = "NOTA DE CREDITO", -1, 1)
-                lst.Add(New Movimiento With {.Fecha = f.fecha, .Comprobante = f.tipo_factura & " " & f.nro_factura, .Debe = If(signo > 0, ctaCte, 0), .Haber = If(signo < 0, ctaCte, 0)})
-            Next
-            For Each r In TablaDB.ClsEntidadAbstract.FillListWhere(Of recibo)(Nothing, "cliente_id = @p0 AND anulado = 0", Cliente.id)
-                lst.Add(New Movimiento With {.Fecha = r.fecha, .Comprobante = "RECIBO " & r.nro_recibo, .Haber = r.v_total})
+            For Each l In Cliente.MovimientosCtaCte()
+                lst.Add(New Movimiento With {.Fecha = l.fecha, .Comprobante = l.comprobante, .Debe = l.debe, .Haber = l.haber})
             Next
         End If
-        lst = lst.OrderBy(Function(m) m.Fecha).ToList
         Dim saldo = 0D
         For Each m In lst
             saldo += m.Debe - m.Haber

@@ -134,6 +134,9 @@ Partial Public Class cliente
         Return getAdicional("bloqueado") = "1"
     End Function
 
+    ''' <summary>Los asientos de la cuenta corriente del cliente: los de la entidad en las cuentas de las formas de pago CTA CTE.</summary>
+    Private Const AsientosCtaCte = "entidad_id = @p0 AND cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p5 AND cuenta_id <> 0)"
+
     ''' <summary>
     ''' El saldo del cliente en su cuenta corriente (debe menos haber de sus asientos en las cuentas de las formas de pago CTA CTE):
     ''' positivo es deuda, negativo crédito a favor.
@@ -141,8 +144,7 @@ Partial Public Class cliente
     ''' </summary>
     Public Function Saldo(Optional hasta As Date = Nothing, Optional conciliado As Boolean? = Nothing, Optional lstSucursalId As List(Of Integer) = Nothing,
                           Optional desde As Date = Nothing) As Decimal
-        Dim where = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE entidad_id = @p0" &
-                    " AND cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p5 AND cuenta_id <> 0)"
+        Dim where = "SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE " & AsientosCtaCte
         If hasta > #1/1/1900# AndAlso hasta <> Date.MaxValue Then where &= " AND fecha <= @p1"
         If desde > #1/1/1900# Then where &= " AND fecha >= @p2"
         If conciliado.HasValue Then where &= " AND conciliado = @p3"
@@ -151,6 +153,12 @@ Partial Public Class cliente
                             {id, hasta, desde, conciliado.GetValueOrDefault, If(lstSucursalId, New List(Of Integer)), "CTA CTE"})
             Return CDec(cmd.ExecuteScalar)
         End Using
+    End Function
+
+    ''' <summary>Los asientos que suma Saldo() sin filtros, por fecha: los movimientos de la cuenta corriente del cliente.</summary>
+    Public Function MovimientosCtaCte() As List(Of libro_diario)
+        Return FillListWhere(Of libro_diario)(ClsVariablesSesion.Instancia.getConn, AsientosCtaCte & " AND (debe <> 0 OR haber <> 0) ORDER BY fecha, id",
+                                              id, Nothing, Nothing, Nothing, Nothing, "CTA CTE")
     End Function
 
     ''' <summary>El saldo en cuenta corriente del cliente.</summary>
