@@ -77,6 +77,7 @@ Public Class FrmAsociado
             .ApeyNom = (.apellido & " " & .nombre).Trim
             .nro_documento = doc
             .cuil = txtCuil.Text.Trim
+            .cuitOdni = .cuil
             .domicilio = txtDomicilio.Text.Trim
             .iva = cbxIva.Text
             .baja = chkBaja.Checked
