@@ -9,3 +9,5 @@ INSERT INTO gasto_tipo (id, pertenece, descripcion, cuenta_id) VALUES (16000, 'G
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (16001, 'PROMOCIONES VENTAS', 0, 1, 0, 0);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('CUENTA PROMOCIONES VENTAS', '16001', 'Cuenta contable para las promociones creadas de manera simple.', 0, 1, 'VENTAS');
+-- La característica con que la factura de un presupuesto lo marca facturado: deja de estar pendiente.
+INSERT INTO caracteristica (id, descripcion, activo, tipo) VALUES (48000, 'FACTURADO', 1, 'PRESUPUESTO.FACTURADO');

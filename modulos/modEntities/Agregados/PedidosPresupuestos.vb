@@ -294,10 +294,11 @@ Partial Public Class presupuesto_linea
         End Get
     End Property
 
-    ''' <summary>Pendiente: sin facturar y sin órdenes activas.</summary>
+    ''' <summary>Pendiente: sin facturar (ni su presupuesto con la característica PRESUPUESTO.FACTURADO que deja la factura) y sin órdenes activas.</summary>
     Public ReadOnly Property vPendiente As Boolean
         Get
-            Return id = 0 OrElse (Not lstFacturaLinea.Any AndAlso vLstOrdenProductoActivos.Count = 0 AndAlso vLstOrdenTrabajoActivos.Count = 0)
+            Return id = 0 OrElse (Not lstFacturaLinea.Any AndAlso Not Presupuesto.lst_PresupuestoCaracteristica.Exists(Function(c) c.Caracteristica.tipo = "PRESUPUESTO.FACTURADO") AndAlso
+                                  vLstOrdenProductoActivos.Count = 0 AndAlso vLstOrdenTrabajoActivos.Count = 0)
         End Get
     End Property
 
