@@ -183,16 +183,22 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
-    Public Sub ElAccesoRapidoAgregaElProductoDelRubro()
+    Public Sub ElAccesoRapidoVendeElProductoDelRubroConSuCae()
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
             Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
             Dim clic = Sub(c As Control) GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
             clic(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
             clic(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
-            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
+            Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
+            Dim fl = Assert.Single(venta.lst_FacturaLinea)
             Assert.Equal(2000, fl.producto_id)
             Assert.Equal(150D, fl.precio)
+            ' El producto de los datos de db/ se vende: su rubro tiene cuenta contable.
+            Dim avisos = ConPagos(Campo(frm, "btnGuardarVenta"), "EFECTIVO")
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(venta.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+            Assert.NotEmpty(guardada.getAdicional("fe_cae"))
         End Using
     End Sub
 
