@@ -7,18 +7,34 @@ Imports Xunit
 <Collection("BaseDatos")>
 Public Class DevengamientosTests
 
-    ''' <summary>Un cliente que devenga punitorios (característica de datos_contratos.sql), con una deuda vencida en cuenta corriente.</summary>
+    ''' <summary>
+    ''' Un cliente que devenga punitorios (característica de datos_contratos.sql), con una factura vencida hace 40 días
+    ''' pagada en cuenta corriente, guardada como la guarda la pantalla de venta.
+    ''' </summary>
     Private Shared Function DeudorVencido(deuda As Decimal, devengaPunitorios As Boolean) As cliente
-        BaseDatos.AbrirSesion()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim venc = ClsMain.FechaHoy.AddDays(-40)
+        venta.fecha = venc
+        venta.vencimiento = venc
+        venta.lst_FacturaLinea(0).precio = deuda / 2
+        venta.lst_Pago(0).forma_pago_id = 2 ' CUENTA CORRIENTE
+        venta.lst_Pago(0).importe = deuda
+        venta.lst_Pago(0).PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = venc}
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim cli As New cliente With {.nombre = "DEUDOR", .ApeyNom = "CLIENTE DEUDOR", .iva = "CONSUMIDOR FINAL"}
-        cli.Insert(conn, Nothing)
+        Dim cli As New cliente
+        cli.Fill(ClsFacturaVtaTests.Facturar(venta).Factura.entidad_id, conn)
+        cli.ApeyNom = "CLIENTE DEUDOR"
+        cli.Update(conn, Nothing)
         If devengaPunitorios Then
             Call New entidad_caracteristica With {.caracteristica_id = 4000, .cliente_id = cli.id, .valor = "SI"}.Insert(conn, Nothing)
         End If
-        Dim venc = ClsMain.FechaHoy.AddDays(-40)
-        Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .proceso_id = 900000 + cli.id}.Insert(conn, Nothing)
         Return cli
+    End Function
+
+    ''' <summary>La nota de débito del cliente.</summary>
+    Private Shared Function NotaDeDebito(cli As cliente) As factura
+        Return Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0 AND tipo_factura = @p1", cli.id, "NOTA DE DEBITO"))
     End Function
 
     <Fact>
@@ -36,8 +52,7 @@ Public Class DevengamientosTests
         Dim ptoVta = ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(x) x.id = 4000)
         cls.GenerarNDebitoDevengamiento(hoy, concepto, ptoVta, True)
 
-        Dim nd = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", deudor.id))
-        Assert.Equal("NOTA DE DEBITO", nd.tipo_factura)
+        Dim nd = NotaDeDebito(deudor)
         Assert.Equal(300D, Assert.Single(nd.lst_FacturaLinea).precio)
         Dim yaDevengados = cls.getClientesDevengados(hoy).Select(Function(x) x.id).ToList
         Assert.Contains(deudor.id, yaDevengados)
@@ -57,8 +72,7 @@ Public Class DevengamientosTests
         Assert.Equal({"CLIENTE DEUDOR", "362-4111111", "DEUDORES POR VENTAS"}, {"clmCliente", "clmTelefono", "clmCuenta"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
         Pantalla.ConDialogos(Sub() ContratosTests.Control(Of Button)(frm, "btnConfirmar").PerformClick(), Sub(d) d.DialogResult = DialogResult.Yes)
         frm.Close()
-        Dim nd = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", deudor.id))
-        Assert.Equal("NOTA DE DEBITO", nd.tipo_factura)
+        Dim nd = NotaDeDebito(deudor)
         Assert.Equal(60D, Assert.Single(nd.lst_FacturaLinea).precio)
     End Sub
 
