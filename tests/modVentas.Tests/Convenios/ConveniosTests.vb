@@ -9,13 +9,23 @@ Public Class ConveniosTests
 
     Private Shared ReadOnly _azar As New Random
 
-    ''' <summary>Un asociado con deuda vencida en cuenta corriente y, si se da, su cuenta del banco (CBU que empieza con 311).</summary>
+    ''' <summary>
+    ''' Un asociado dado de alta con el diálogo de cliente (documento y CUIL), con deuda vencida en cuenta corriente y, si se da,
+    ''' su cuenta del banco (CBU que empieza con 311).
+    ''' </summary>
     Private Shared Function Asociado(deuda As Decimal, cbu As String) As cliente
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim dni = _azar.Next(10000000, 99999999)
-        Dim cli As New cliente With {.nombre = "ASOCIADO", .ApeyNom = "ASOCIADO CONVENIO", .iva = "CONSUMIDOR FINAL", .nro_documento = dni, .cuitOdni = "20" & dni & "9", .cuil = "20" & dni & "9"}
-        cli.Insert(conn, Nothing)
+        Dim cli As cliente
+        Using alta As New modEntidad.FrmCliente
+            alta.Show()
+            For Each c In {"txtApellido=ASOCIADO CONVENIO", "txtDocumento=" & dni, "txtCuil=20" & dni & "9"}
+                CType(Pantalla.Campo(alta, c.Split("="c)(0)), TextBox).Text = c.Split("="c)(1)
+            Next
+            CType(Pantalla.Campo(alta, "btnAceptar"), Button).PerformClick()
+            cli = alta.Tag
+        End Using
         If cbu <> "" Then Call New entidad_cuenta With {.entidad_id = cli.id, .cbu = cbu}.Insert(conn, Nothing)
         Dim venc = ClsMain.FechaHoy.AddDays(-5)
         Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id, .entidad_id = cli.id, .debe = deuda, .moneda_id = 1, .sucursal_id = 1, .fecha = venc, .vencimiento = venc, .cuota = 1, .cuotas = 1, .conciliado = True, .reg_real = True}.Insert(conn, Nothing)
