@@ -158,7 +158,7 @@ Public Class FrmAdmPresupuestosTests
     End Sub
 
     <Fact>
-    Public Sub FacturarElPresupuestoFiscalLaAutorizaEnArca()
+    Public Sub FacturarElPresupuestoFiscalLaAutorizaEnArcaYDejaDeEstarPendiente()
         Dim pre = PresupuestoGuardado()
         Dim avisos = EnLaLista(pre, "btnCargarFactura")
         Dim fac = Facturas(pre)
@@ -167,6 +167,10 @@ Public Class FrmAdmPresupuestosTests
         ComoElPresupuesto(pre, fac(0).entidad_id, l.producto_id, l.cantidad, l.precio)
         Assert.True(fac(0).conciliado)
         Assert.NotEmpty(fac(0).getAdicional("fe_cae"))
+        ' Facturado, deja de estar pendiente.
+        Dim facturado As New presupuesto
+        facturado.Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.False(facturado.vPendiente)
     End Sub
 
     <Fact>
