@@ -710,11 +710,11 @@ Partial Public Class factura
         End Get
     End Property
 
-    ''' <summary>El vencimiento del primer pago en cuenta corriente (dd/MM/yyyy), o "" si no tiene.</summary>
+    ''' <summary>El vencimiento del primer pago en cuenta corriente (fecha corta de la cultura, la que leen CType y CDate), o "" si no tiene.</summary>
     Public ReadOnly Property vVencimientoCtaCte As String
         Get
             Dim p = vPrimerPagoCtaCte
-            Return If(p Is Nothing OrElse p.vencimiento <= #1/1/1900#, "", p.vencimiento.ToString("dd/MM/yyyy"))
+            Return If(p Is Nothing OrElse p.vencimiento <= #1/1/1900#, "", p.vencimiento.ToShortDateString)
         End Get
     End Property
 
