@@ -12,10 +12,12 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
 INSERT INTO caracteristica (id, descripcion, activo, tipo) VALUES (4000, 'SI', 1, 'CLIENTE.DEVENGA PUNITORIOS');
 INSERT INTO pto_vta (id, sucursal_id, nro, descripcion, conciliado, fiscal, orden, adicionales) VALUES
   (4000, 1, 40, 'NOTAS DE DEBITO', 0, 0, 40, 'COMPROBANTE=NOTA DE DEBITO');
--- Convenio con el banco: la cuenta donde se acredita la rendición.
+-- Convenio con el banco: la cuenta donde se acredita la rendición y el código de convenio que encabeza el archivo de
+-- débito automático (DA).
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (4004, 'BANCO NBCH', 0, 1, 0, 0);
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id) VALUES
-  ('CTA_CREDITO_NBCH', '4004', 'CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION', 0);
+  ('CTA_CREDITO_NBCH', '4004', 'CUENTA CREDITO BANCO NUEVO BANCO DEL CHACO PARA LA RENDICION', 0),
+  ('CODIGO CONVENIO NBCH', '0007', 'Código de convenio del banco para débito directo.', 0);
 -- El formato con que se imprime el contrato al guardarlo y al reimprimirlo.
 UPDATE pto_vta SET adicionales = CONCAT(adicionales, ',comprobante_contrato=CONTRATO ELNERA') WHERE id = 1;
 -- El servicio con que se factura la garantía de un contrato.
