@@ -109,6 +109,7 @@ Public Class FrmConfigurarComisionObjetivo
         ' is read again. This lets searches and the refresh after a save or delete reflect what
         ' was just persisted.
         LimpiarEnumerados()
+        dgvComision.DataSource = Nothing
         If txtbuscar.TextLength > 0 Then
             ' The match is case-insensitive and keeps the source order. The branch ordering only
             ' applies when the search text is empty.
@@ -117,6 +118,7 @@ Public Class FrmConfigurarComisionObjetivo
             bgsComision.DataSource = ClsEnumerados.Instancia.lstComision.OrderBy(Function(c) c.vStrSucursal).ToList
         End If
         bgsComision.ResetBindings(False)
+        dgvComision.DataSource = bgsComision
     End Sub
 
     Private Sub dgvComision_SelectionChanged(sender As Object, e As EventArgs) Handles dgvComision.SelectionChanged

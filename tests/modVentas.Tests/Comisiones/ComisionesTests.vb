@@ -256,14 +256,16 @@ Public Class ComisionesTests
         Assert.Equal(padre.descripcion & ", ACEITES", fila.Cells("colStrRubro").FormattedValue)
         Assert.Equal(ClsVariablesSesion.Instancia.Sucursal.nombre, fila.Cells("colSucursal").FormattedValue)
         Assert.Equal(2000D.ToString("N2"), fila.Cells("colObjetivo").FormattedValue)
-        ' Se borra la fila en que está la grilla, y es la que nombra el aviso.
+        ' Se borra la fila elegida con el ratón, y es la que nombra el aviso; luego se elige otra.
         Dim filas = grilla.RowCount
+        ClicEnFila(grilla, 1)
         Dim elegida As comision = grilla.CurrentRow.DataBoundItem
         Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Pulsar(frm, "btnEliminar"))
         Assert.Contains("Comisión " & elegida.nombre & "?", avisos.Single)
         Assert.Null(Leer(Of comision)(elegida.id))
         Assert.Equal(filas - 1, grilla.RowCount)
-        Elegir(grilla, grilla.Rows(grilla.RowCount - 1))
+        ClicEnFila(grilla, 0)
+        Assert.Same(grilla.Rows(0).DataBoundItem, Campo(Of ClsComision)(frm, "Cls").Comision)
         frm.Close()
     End Sub
 End Class

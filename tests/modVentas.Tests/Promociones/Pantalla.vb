@@ -34,6 +34,15 @@ Public Module Pantalla
         grilla.CurrentCell = fila.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
     End Sub
 
+    ''' <summary>Elige la fila con el ratón: el botón baja y sube sobre su primera celda visible.</summary>
+    Public Sub ClicEnFila(grilla As DataGridView, fila As Integer)
+        Dim r = grilla.GetCellDisplayRectangle(grilla.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.Visible).Index, fila, False)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)
+        For Each m In {"OnMouseDown", "OnMouseUp"}
+            GetType(DataGridView).GetMethod(m, Privado).Invoke(grilla, {e})
+        Next
+    End Sub
+
     ''' <summary>Hace la acción contestando cada diálogo que se abre: llenar los del programa, y "Sí" o cerrar los avisos.</summary>
     Public Sub ConDialogos(accion As Action, llenar As Action(Of Form))
         Using t As New Timer With {.Interval = 300}
