@@ -212,14 +212,11 @@ Public Class FrmAdmPrefacturas
                 ClsFV.CargarPrefacturasDeEntidad(dtpDesde.Value, dtpHasta.Value, cbxSucursal.SelectedValue, Integer.MaxValue, ClsFV.CajaOperacionFiltro.id)
             End If
 
-            ' The filtered path binds a SortList over LstPreFacturas. The pending path goes
-            ' through bgsPrefactura.
-            dgvPreFacturas.DataSource = New SortList(Of prefactura)(ClsFV.LstPreFacturas)
         Else
             ClsFV.CargarPrefacturasPendientes(soloPropias)
-            bgsPrefactura.DataSource = ClsFV.LstPreFacturas
-            dgvPreFacturas.DataSource = bgsPrefactura
         End If
+        ' Both paths bind a new SortList over LstPreFacturas.
+        dgvPreFacturas.DataSource = New SortList(Of prefactura)(ClsFV.LstPreFacturas)
         ' Called explicitly so ClsFV.Prefactura and the line and payment grids follow the newly
         ' bound list.
         dgvPreFacturas_SelectionChanged(Nothing, Nothing)

@@ -124,11 +124,20 @@ Public Class FrmAdmPrefacturasTests
     Public Sub AnularLaPrefacturaDevuelveLaMercaderia()
         Dim prod As producto = Nothing
         Dim pre = PrefacturaGuardada(prod)
-        Dim avisos = EnLaLista(pre, "btnAnularPrefactura")
-        Dim anulada As New prefactura
-        anulada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
-        Assert.True(anulada.anulada > New Date(1900, 1, 2), String.Join(" | ", avisos))
-        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+        Dim otra = PrefacturaGuardada(New producto)
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
+            Dim lista = Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas")
+            Dim fila = Function(p As ClsFacturaVta) lista.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, prefactura).id = p.Prefactura.id).Index
+            Pantalla.ClicEnFila(lista, fila(pre))
+            Dim avisos = FrmAdmPresupuestosTests.DelMenuContextual(lista, pre.Prefactura.id, "btnAnularPrefactura")
+            Dim anulada As New prefactura
+            anulada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+            Assert.True(anulada.anulada > New Date(1900, 1, 2), String.Join(" | ", avisos))
+            Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+            ' Luego se elige con el ratón otra de las que quedan.
+            Pantalla.ClicEnFila(lista, fila(otra))
+            Assert.Equal(otra.Prefactura.id, Pantalla.Campo(Of ClsFacturaVta)(frm, "ClsFV").Prefactura.id)
+        End Using
     End Sub
 
     <Fact>
