@@ -412,7 +412,7 @@ Partial Public Class FrmFacturaExistencia
 
     ''' <summary>Un contrato del cliente se factura con su cuota.</summary>
     Private Sub btnContrato_Click(sender As Object, e As EventArgs) Handles btnContrato.Click
-        Dim lst = TablaDB.ClsEntidadAbstract.FillListBy(Of contrato)(ClsVariablesSesion.Instancia.getConn, "entidad_id", Cls.Factura.entidad_id)
+        Dim lst = TablaDB.ClsEntidadAbstract.FillListBy(Of contrato)(ClsVariablesSesion.Instancia.getConn, "cliente_id", Cls.Factura.entidad_id)
         If lst.Count = 0 Then
             MessageBox.Show("El cliente no tiene contratos.", "Contratos", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub

@@ -24,11 +24,11 @@ Partial Public Class rubro
     End Property
     Public Property rubro_padre_id As Integer
     <TablaDB.NoColumna>
-    Public Property vModificarDescripcionAdic As String
+    Public Property vModificarDescripcionAdic As Decimal
         Get
-            Return getAdicional("modificar_descripcion")
+            Return CDec(Val(getAdicional("modificar_descripcion")))
         End Get
-        Set(value As String)
+        Set(value As Decimal)
             setAdicional("modificar_descripcion", value)
         End Set
     End Property

@@ -97,6 +97,32 @@ Public Class FacturaExistenciaLineasTests
     End Sub
 
     <Fact>
+    Public Sub ElContratoElegidoDelClienteTraeSuAbono()
+        Dim contrato = ContratosTests.ContratoGuardado(1000D)
+        Dim frm = Abrir("FACTURA", contrato.Cliente)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+
+        Contestando(frm, "btnContrato_Click", contrato.Contrato.numero)
+        Assert.Equal("ABONO MENSUAL", Assert.Single(cls.Factura.lst_FacturaLinea).descripcion)
+        Assert.Equal(1000D, cls.Factura.v_TotalFactura)
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>Modificar Descripción en la línea de un producto cuyo rubro no dice si se puede: la línea elegida con el ratón toma la nueva.</summary>
+    <Fact>
+    Public Sub LaDescripcionDeLaLineaDeProductoSeModifica()
+        BaseDatos.AbrirSesion()
+        Dim frm = Abrir("FACTURA", Nothing)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        FacturaExistenciaTests.AgregarDeLaExistencia(frm, 150D)
+
+        Pantalla.ClicEnFila(Campo(frm, "dgvLineas"), 0)
+        Contestando(frm, "btnAgregarDesc_Click", "AGUA SIN GAS")
+        Assert.Equal("AGUA SIN GAS", Assert.Single(cls.Factura.lst_FacturaLinea).descripcion)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub ElTrabajoSeBuscaPorSuCodigo()
         BaseDatos.AbrirSesion()
         Dim s = NuevoServicio("ALINEADO " & Now.Ticks, "TRABAJO", 70D)
