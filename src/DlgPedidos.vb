@@ -24,7 +24,6 @@ Public Class DlgPedidos
         'CARGA inicial de datos
         dgvPedidos.AutoGenerateColumns = False
         dgvLineasPedido.AutoGenerateColumns = False
-        dgvPedidos.DataSource = bgsPedido
         ' Orders are fetched only when the caller passed an empty list; a non-empty list is shown
         ' exactly as given.
         If (Cls.lstPedido.Count = 0) Then
@@ -32,6 +31,7 @@ Public Class DlgPedidos
         End If
         bgsPedido.DataSource = Cls.lstPedido
         bgsPedido.ResetBindings(False)
+        dgvPedidos.DataSource = bgsPedido
     End Sub
 
 

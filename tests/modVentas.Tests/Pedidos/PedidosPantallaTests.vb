@@ -203,16 +203,21 @@ Public Class PedidosPantallaTests
     Public Sub ElPedidoPendienteSeEligeEnDlgPedidosDesdeElPedidoNuevo()
         Dim cs As cliente_sucursal = Nothing
         Dim pendiente = PedidosTests.PedidoGuardado(cs).Pedido
-        Dim nro = "", lineas = 0
+        Dim nro = "", lineas = 0, aLaVista = False, mostrado = ""
         Using adm = DesdeElMenu(pendiente)
             Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripDropDownButton)(adm, "btnAgregarPedido").PerformClick(),
                                  Sub(d)
                                      If Not TypeOf d Is FrmPedido OrElse nro <> "" Then Exit Sub
-                                     Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(d, "btnBuscarPedido").PerformClick(),
+                                     ' Ningún otro control tapa el botón.
+                                     Dim boton = Pantalla.Control(Of Button)(d, "btnBuscarPedido")
+                                     aLaVista = boton.Parent.GetChildAtPoint(New Drawing.Point(boton.Left + boton.Width \ 2, boton.Top + boton.Height \ 2)) Is boton
+                                     Pantalla.ConDialogos(Sub() boton.PerformClick(),
                                                           Sub(dlg)
                                                               If Not TypeOf dlg Is DlgPedidos Then Exit Sub
                                                               Dim grilla = Pantalla.Control(Of DataGridView)(dlg, "dgvPedidos")
-                                                              Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id))
+                                                              Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = pendiente.id)
+                                                              mostrado = CStr(fila.Cells("colNroPediro").FormattedValue)
+                                                              Pantalla.ClicEnFila(grilla, fila.Index)
                                                               Pantalla.Control(Of Button)(dlg, "btnAceptar").PerformClick()
                                                           End Sub)
                                      nro = Pantalla.Control(Of Label)(d, "lblNro").Text
@@ -220,6 +225,8 @@ Public Class PedidosPantallaTests
                                      d.Close()
                                  End Sub)
         End Using
+        Assert.True(aLaVista)
+        Assert.Equal(pendiente.nro, mostrado)
         Assert.Equal("Nro. " & pendiente.nro, nro)
         Assert.Equal(2, lineas)
     End Sub
