@@ -177,7 +177,9 @@ Partial Public Class FrmContrato
             ' Checking narrows the list already loaded, so with both boxes checked the filters
             ' combine. Unchecking runs the search again instead of restoring the earlier list.
             Cls.lstContratos = Cls.lstContratos.FindAll(Function(x) x.vProximoAVencer)
+            dgvContratos.DataSource = Nothing
             bgsContratos.DataSource = Cls.lstContratos
+            dgvContratos.DataSource = bgsContratos
         Else
             btnContrBuscar_Click(Nothing, Nothing)
         End If
@@ -186,7 +188,9 @@ Partial Public Class FrmContrato
     Private Sub chkCuotasImpagas_CheckedChanged(sender As Object, e As EventArgs) Handles chkCuotasImpagas.CheckedChanged
         If chkCuotasImpagas.Checked Then
             Cls.lstContratos = Cls.lstContratos.FindAll(Function(x) x.vTieneCuotasImpagas)
+            dgvContratos.DataSource = Nothing
             bgsContratos.DataSource = Cls.lstContratos
+            dgvContratos.DataSource = bgsContratos
         Else
             btnContrBuscar_Click(Nothing, Nothing)
         End If

@@ -48,6 +48,26 @@ Public Class ContratosTests
         Assert.Equal(ClsMain.FechaHoy, leido.fecha_baja.Date)
     End Sub
 
+    ''' <summary>Los filtros de la lista del menú, con la última fila elegida con el ratón: Cuotas impagas deja el contrato que debe
+    ''' y quita el que empieza mañana, que tampoco está próximo a vencer; destildar vuelve a buscar.</summary>
+    <Fact>
+    Public Sub LosFiltrosDeLaListaDejanSoloLosContratosQueLosCumplen()
+        Dim debe = ContratoGuardado(1000D, 0)
+        Dim alDia = ContratoGuardado(1000D, 1)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
+        frm.Show()
+        Dim grilla = Control(Of DataGridView)(frm, "dgvContratos")
+        Dim listados = Function() grilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) DirectCast(r.DataBoundItem, contrato).id).ToList
+        For Each filtro In {"chkCuotasImpagas", "chkProximosVencer"}
+            Pantalla.ClicEnFila(grilla, listados().IndexOf(alDia.Contrato.id))
+            Control(Of CheckBox)(frm, filtro).Checked = True
+            Assert.DoesNotContain(alDia.Contrato.id, listados())
+            Assert.Equal(filtro = "chkCuotasImpagas", listados().Contains(debe.Contrato.id))
+            Control(Of CheckBox)(frm, filtro).Checked = False
+        Next
+        frm.Close()
+    End Sub
+
     ''' <summary>La lista de contratos del menú y la pantalla que abre Modificar muestran en sus grillas el cliente, su teléfono,
     ''' la forma de pago, las cuotas a hoy, el precio y el subtotal de cada servicio y el total.</summary>
     <Fact>
