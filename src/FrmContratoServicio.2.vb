@@ -419,6 +419,7 @@ Partial Public Class FrmContratoServicio
         ' quantities.
         bgsServicios.DataSource() = Cls.Contrato.lstContratoServicio.FindAll(Function(x) x.EstadoFila <> "D").ToList
         bgsServicios.ResetBindings(False)
+        Total()
     End Sub
 
     Private Sub dgvServicios_SelectionChanged(sender As Object, e As EventArgs) Handles dgvServicios.SelectionChanged

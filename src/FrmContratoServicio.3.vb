@@ -28,6 +28,7 @@ Partial Public Class FrmContratoServicio
             ' change. Rows marked "D" stay hidden but remain in lstContratoServicio.
             bgsServicios.DataSource = Cls.Contrato.lstContratoServicio.FindAll(Function(x) x.EstadoFila <> "D").ToList
             bgsServicios.ResetBindings(False)
+            Total()
         End If
     End Sub
 

@@ -48,6 +48,40 @@ Public Class ContratosTests
         Assert.Equal(ClsMain.FechaHoy, leido.fecha_baja.Date)
     End Sub
 
+    ''' <summary>Nuevo en la lista del menú, para el cliente elegido: el total del contrato suma sus dos servicios.</summary>
+    <Fact>
+    Public Sub ElTotalDelContratoNuevoSumaSusServicios()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "CLIENTE", .apellido = "TOTAL " & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim mantenimiento As New servicio With {.codigo = "MANT", .descripcion = "MANTENIMIENTO", .tipo = "CONTRATO", .aplicable = "CLIENTE", .importe = 3500D, .iva = 21, .cuenta_id = 4003}
+        mantenimiento.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
+        frm.Show()
+        Dim total = ""
+        ConDialogos(Sub() Control(Of Button)(frm, "btnNuevoContrato").PerformClick(),
+                    Sub(d)
+                        If TypeOf d Is modEntidad.DlgCliente AndAlso d.Tag Is Nothing Then
+                            Campo(Of TextBox)(d, "txtBuscar").Text = cli.apellido
+                            Campo(Of Button)(d, "btnBuscar").PerformClick()
+                            Pantalla.ClicEnFila(Campo(Of DataGridView)(d, "dgvClientes"), 0)
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        ElseIf TypeOf d Is FrmContratoServicio AndAlso total = "" Then
+                            Dim servicios = Control(Of ComboBox)(d, "cbxTipoServicio")
+                            For Each id In {ServicioAbono, mantenimiento.id}
+                                servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = id)
+                                Control(Of Button)(d, "btnAgregarServicio").PerformClick()
+                            Next
+                            total = Control(Of Label)(d, "lblTotal").Text
+                            d.DialogResult = DialogResult.Cancel
+                        End If
+                    End Sub)
+        frm.Close()
+        Assert.Equal(String.Format("Total: {0:c}", 4500D), total)
+    End Sub
+
     ''' <summary>Los filtros de la lista del menú, con la última fila elegida con el ratón: Cuotas impagas deja el contrato que debe
     ''' y quita el que empieza mañana, que tampoco está próximo a vencer; destildar vuelve a buscar.</summary>
     <Fact>
