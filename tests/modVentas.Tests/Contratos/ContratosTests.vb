@@ -48,6 +48,60 @@ Public Class ContratosTests
         Assert.Equal(ClsMain.FechaHoy, leido.fecha_baja.Date)
     End Sub
 
+    ''' <summary>Nuevo en la lista del menú, para el cliente elegido: el total del contrato suma sus dos servicios.</summary>
+    <Fact>
+    Public Sub ElTotalDelContratoNuevoSumaSusServicios()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "CLIENTE", .apellido = "TOTAL " & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper, .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim mantenimiento As New servicio With {.codigo = "MANT", .descripcion = "MANTENIMIENTO", .tipo = "CONTRATO", .aplicable = "CLIENTE", .importe = 3500D, .iva = 21, .cuenta_id = 4003}
+        mantenimiento.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
+        frm.Show()
+        Dim total = ""
+        ConDialogos(Sub() Control(Of Button)(frm, "btnNuevoContrato").PerformClick(),
+                    Sub(d)
+                        If TypeOf d Is modEntidad.DlgCliente AndAlso d.Tag Is Nothing Then
+                            Campo(Of TextBox)(d, "txtBuscar").Text = cli.apellido
+                            Campo(Of Button)(d, "btnBuscar").PerformClick()
+                            Pantalla.ClicEnFila(Campo(Of DataGridView)(d, "dgvClientes"), 0)
+                            Campo(Of Button)(d, "btnAceptar").PerformClick()
+                        ElseIf TypeOf d Is FrmContratoServicio AndAlso total = "" Then
+                            Dim servicios = Control(Of ComboBox)(d, "cbxTipoServicio")
+                            For Each id In {ServicioAbono, mantenimiento.id}
+                                servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = id)
+                                Control(Of Button)(d, "btnAgregarServicio").PerformClick()
+                            Next
+                            total = Control(Of Label)(d, "lblTotal").Text
+                            d.DialogResult = DialogResult.Cancel
+                        End If
+                    End Sub)
+        frm.Close()
+        Assert.Equal(String.Format("Total: {0:c}", 4500D), total)
+    End Sub
+
+    ''' <summary>Los filtros de la lista del menú, con la última fila elegida con el ratón: Cuotas impagas deja el contrato que debe
+    ''' y quita el que empieza mañana, que tampoco está próximo a vencer; destildar vuelve a buscar.</summary>
+    <Fact>
+    Public Sub LosFiltrosDeLaListaDejanSoloLosContratosQueLosCumplen()
+        Dim debe = ContratoGuardado(1000D, 0)
+        Dim alDia = ContratoGuardado(1000D, 1)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
+        frm.Show()
+        Dim grilla = Control(Of DataGridView)(frm, "dgvContratos")
+        Dim listados = Function() grilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) DirectCast(r.DataBoundItem, contrato).id).ToList
+        For Each filtro In {"chkCuotasImpagas", "chkProximosVencer"}
+            Pantalla.ClicEnFila(grilla, listados().IndexOf(alDia.Contrato.id))
+            Control(Of CheckBox)(frm, filtro).Checked = True
+            Assert.DoesNotContain(alDia.Contrato.id, listados())
+            Assert.Equal(filtro = "chkCuotasImpagas", listados().Contains(debe.Contrato.id))
+            Control(Of CheckBox)(frm, filtro).Checked = False
+        Next
+        frm.Close()
+    End Sub
+
     ''' <summary>La lista de contratos del menú y la pantalla que abre Modificar muestran en sus grillas el cliente, su teléfono,
     ''' la forma de pago, las cuotas a hoy, el precio y el subtotal de cada servicio y el total.</summary>
     <Fact>
