@@ -173,8 +173,9 @@ Partial Public Class FrmContratoServicio
         End If
 
         ' This runs after cargarContrato, which may remove every tab depending on the parameters.
-        ' Moving it earlier would leave an empty panel showing.
-        If tbcContrato.TabPages.Count = 0 Then spcTodo.Panel2Collapsed = True
+        ' Moving it earlier would leave an empty panel showing. Mono leaves hidden the page that
+        ' takes the place of a removed selected page, so the selected page is shown.
+        If tbcContrato.TabPages.Count = 0 Then spcTodo.Panel2Collapsed = True Else tbcContrato.SelectedTab.Show()
 
         If Not modPermisos.ClsPermisos.EstaAutorizadoPara(Instancia.Usuario, "MODIFICAR FECHA INICIO CONTRATO", False, "", "Creado dinamicamente, agregar descripcion") Then
             dtpFechaInicio.Enabled = False
