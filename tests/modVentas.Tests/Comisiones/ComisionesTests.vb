@@ -121,9 +121,9 @@ Public Class ComisionesTests
             f.Show()
             Dim control = Function(nombre As String) f.GetType.GetProperty(nombre, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
             Dim antes = ClsEnumerados.Instancia.lstCondicion.Count
-            CType(control("btnNuevo"), ToolStripButton).PerformClick()
+            Clic(f, "btnNuevo")
             CType(control("txtNombre"), TextBox).Text = "  "
-            CType(control("btnGuardar"), ToolStripButton).PerformClick()
+            Clic(f, "btnGuardar")
             Assert.Equal("Debe ingresar un Nombre", CType(control("ErrorProvider1"), ErrorProvider).GetError(CType(control("txtNombre"), TextBox)))
             Assert.Equal(antes, ClsEnumerados.Instancia.lstCondicion.Count)
         End Using

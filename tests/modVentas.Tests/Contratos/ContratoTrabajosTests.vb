@@ -193,7 +193,7 @@ Public Class ContratoTrabajosTests
                                        Next
                                    End Sub
                 t.Start()
-                Campo(Of ToolStripMenuItem)(frm, item).PerformClick()
+                Clic(frm, item)
             End Using
         End Using
     End Sub
@@ -246,7 +246,7 @@ Public Class ContratoTrabajosTests
         Try
             Using frm = Pantalla(cls)
                 EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
-                                        Sub(d) ConDialogos(Sub() Clic(d, "btnProducto_Click"), Sub(dlg)
+                                        Sub(d) ConDialogos(Sub() Clic(d, "btnBuscarProd"), Sub(dlg)
                                                                                                   dlg.Tag = New List(Of npProductoExistencia) From {New npProductoExistencia(pc) With {.cantidad = 2}}
                                                                                                   dlg.DialogResult = DialogResult.OK
                                                                                               End Sub))

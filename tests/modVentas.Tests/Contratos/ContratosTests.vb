@@ -12,6 +12,9 @@ Public Class ContratosTests
     ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
     Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1) As ClsContrato
         BaseDatos.AbrirSesion()
+        ' La instalación permite modificar contratos y usa PayPertic: sin esos parámetros el menú de la lista no los ofrece.
+        FacturaExistenciaGuardarTests.CambiarParametro("USA MODIFICAR CONTRATO", "1")
+        FacturaExistenciaGuardarTests.CambiarParametro("USA_PAYPERTIC", "1")
         Dim cli As New cliente With {.nombre = "CONTRATO", .ApeyNom = "CLIENTE CONTRATO", .iva = "CONSUMIDOR FINAL"}
         cli.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim cls As New ClsContrato With {.Cliente = cli}
@@ -40,7 +43,7 @@ Public Class ContratosTests
     Public Sub FinalizarElContratoDesdeLaListaLoPasaANoVigentes()
         Dim cls = ContratoGuardado(1000D, 1)
         Dim frm = ContratoTrabajosTests.Pantalla(cls)
-        ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(frm, "btnFinalizarContrato").PerformClick(), Nothing)
+        ConDialogos(Sub() Pantalla.Clic(frm, "btnFinalizarContrato"), Nothing)
         Assert.DoesNotContain(Control(Of DataGridView)(frm, "dgvContratos").Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id)
         frm.Close()
         Dim leido As New contrato
@@ -63,7 +66,7 @@ Public Class ContratosTests
         Pantalla.Elegir(grilla, fila)
         Assert.Equal(2000D, CDec(Control(Of DataGridView)(frm, "dgvContratoServicios").Rows(0).Cells("dgvColSubtotal").Value))
         Dim precio, subtotal As Object, total = ""
-        ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(frm, "btnModificar").PerformClick(),
+        ConDialogos(Sub() Pantalla.Clic(frm, "btnModificar"),
                     Sub(d)
                         Dim servicio = Control(Of DataGridView)(d, "dgvServicios").Rows(0)
                         precio = servicio.Cells("costo").Value
@@ -157,7 +160,7 @@ Public Class ContratosTests
         Dim descripcion = "SERVICIO " & Now.ToString("HHmmssfff")
         Using frm = modPermisos.ClsPermisos.loadForm(New FrmServicios, False)
             frm.Show()
-            Control(Of ToolStripButton)(frm, "btnNuevo").PerformClick()
+            Clic(frm, "btnNuevo")
             Control(Of TextBox)(frm, "txtDescripcion").Text = descripcion
             Dim tipos = Control(Of CheckedListBox)(frm, "clbTipo")
             tipos.SetItemChecked(tipos.Items.IndexOf("CONTRATO"), True)
@@ -169,7 +172,7 @@ Public Class ContratosTests
                                                                                              d.Tag = cuenta
                                                                                              d.DialogResult = DialogResult.OK
                                                                                          End Sub)
-            Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+            Aceptando(Sub() Clic(frm, "btnGuardar"))
             Dim s = Assert.Single(ClsEnumerados.Instancia.lstServicio, Function(x) x.descripcion = descripcion)
             Assert.Equal(500D, s.importe)
             Assert.True(s.vEsTipo("CONTRATO"))
@@ -178,10 +181,10 @@ Public Class ContratosTests
             cs.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
 
             Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = descripcion
-            Control(Of ToolStripButton)(frm, "btnBuscar").PerformClick()
-            Control(Of ToolStripButton)(frm, "btnModificar").PerformClick()
+            Clic(frm, "btnBuscar")
+            Clic(frm, "btnModificar")
             Control(Of TextBox)(frm, "txtImporte").Text = "650"
-            Aceptando(Sub() Control(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+            Aceptando(Sub() Clic(frm, "btnGuardar"))
             Assert.Equal(650D, ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = s.id).importe)
             Assert.Equal(500D, Assert.Single(servicio_precio_historico.FillListWhere(Of servicio_precio_historico)(Nothing, "servicio_id = @p0", s.id)).importe)
             ' A la pregunta de llevar el precio a los contratos vigentes se contestó que sí.

@@ -82,10 +82,10 @@ Public Class DevengamientosTests
             Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
             grilla.ClearSelection()
             fila.Selected = True
-            ContratosTests.Control(Of ToolStripMenuItem)(frm, "btnQuitar").PerformClick()
+            Clic(frm, "btnQuitar")
             Assert.DoesNotContain(grilla.Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, libro_diario).entidad_id = deudor.id)
 
-            GetType(FrmDevengamientoIntPunitorios).GetMethod("pbxInfoDevengamiento_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Clic(frm, "pbxInfoDevengamiento")
             Dim ayuda = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Text = "Ayuda")
             ayuda.Close()
         End Using

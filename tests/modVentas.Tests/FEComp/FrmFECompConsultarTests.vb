@@ -60,7 +60,7 @@ Public Class FrmFECompConsultarTests
             tipo.SelectedItem = DirectCast(tipo.DataSource, List(Of afip_tablas)).First(Function(x) x.codigo = "11")
             Control(Of TextBox)(frm, "txtNroDesde").Text = "1"
             Control(Of TextBox)(frm, "txtNroHasta").Text = "3"
-            GetType(FrmFECompConsultar).GetMethod("btnConsultar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Clic(frm, "btnConsultar")
             Dim dgv = Control(Of DataGridView)(frm, "dgvFacturas")
             Assert.Equal(2, dgv.RowCount)
             Assert.Equal("# No Registradas en la BD: 2", Control(Of Label)(frm, "lblCantNoBD").Text)

@@ -31,7 +31,7 @@ Public Class FacturaClienteLineasTests
     End Sub
 
     Private Shared Sub Llamar(frm As Form, metodo As String)
-        frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        Clic(frm, metodo)
     End Sub
 
     Private Shared Function Promocion(tipo As String, valor As Decimal) As String
@@ -77,6 +77,8 @@ Public Class FacturaClienteLineasTests
     <Fact>
     Public Sub ElPrecioDeLaLineaSeCambiaYSuDescuentoSeQuita()
         BaseDatos.AbrirSesion()
+        ' El precio se cambia en los productos de los rubros que nombra el parámetro.
+        FacturaExistenciaGuardarTests.CambiarParametro("RUBROS PRODUCTOS MODIFICABLES", "1001")
         Dim fl As factura_linea = Nothing
         Dim frm = FacturaConLinea(fl)
         Contestando(Sub() Llamar(frm, "btnModificarImporte_Click"), "80")
@@ -146,7 +148,7 @@ Public Class FacturaClienteLineasTests
                                                 .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
         Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
@@ -167,7 +169,7 @@ Public Class FacturaClienteLineasTests
         cls.Factura.Cliente.cuil = "20-12345678-6"
 
         Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
         Dim nc As New factura
         Assert.True(nc.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
@@ -201,7 +203,7 @@ Public Class FacturaClienteLineasTests
         End Using
 
         Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
@@ -220,7 +222,7 @@ Public Class FacturaClienteLineasTests
                                                 .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty))
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Assert.True(cls.Factura.id > 0, String.Join(" | ", avisos))
         Assert.StartsWith("0003-", cls.Factura.nro_factura)
         Dim visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
@@ -243,7 +245,7 @@ Public Class FacturaClienteLineasTests
                                                 .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty))
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
         Assert.Equal("0020-" & modFunciones.FuncUtiles.CerosAIzq(New modFiscal.ClsFiscal().getUltimoNroFactura(guardada), 8, "0", True), guardada.nro_factura)

@@ -8,7 +8,7 @@ Public Class FacturaClienteTests
     Private Shared ReadOnly _azar As New Random
 
     Private Shared Sub Llamar(frm As Form, metodo As String)
-        frm.GetType.GetMethod(metodo, Flags).Invoke(frm, {Nothing, EventArgs.Empty})
+        Clic(frm, metodo)
     End Sub
 
     ''' <summary>Muestra la pantalla en el punto de venta 1: el primero de la lista puede ser el fiscal que dejó otra prueba.</summary>
@@ -51,7 +51,7 @@ Public Class FacturaClienteTests
         Pagar(cls.Factura)
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
 
-        Dim guardar = Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)
+        Dim guardar = Sub() Clic(frm, "btnGuardar")
         FacturaExistenciaTests.Respondiendo(guardar)
         Assert.Equal(0, cls.Factura.id)
         Assert.StartsWith("Verifique que el cliente tenga cargado el CUIT", CType(Campo(frm, "erpError"), ErrorProvider).GetError(Campo(frm, "chkConsumidorFinal")))
@@ -140,7 +140,7 @@ Public Class FacturaClienteTests
         End Using
 
         Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() frm.btnGuardar_Click(Nothing, EventArgs.Empty)))
+        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
@@ -287,8 +287,8 @@ Public Class FacturaClienteTests
         Pantalla.Control(Of TextBox)(frm, "txtServicio").Text = "SERVICIO TECNICO"
         contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarServicio").PerformClick())
         Assert.Equal(2, Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows.Count)
-        contestar(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick())
-        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() CType(Campo(frm, "btnGuardar"), ToolStripButton).PerformClick()))
+        contestar(Sub() Clic(frm, "btnAgregarPago"))
+        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() Clic(frm, "btnGuardar")))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
 
         Dim guardada As New factura
@@ -296,7 +296,7 @@ Public Class FacturaClienteTests
         Assert.Equal(cli.id, guardada.entidad_id)
         Assert.Equal({p.id, 0}, guardada.lst_FacturaLinea.OrderBy(Function(l) l.servicio_id).Select(Function(l) l.producto_id))
         Assert.Equal(13003, guardada.lst_FacturaLinea.Max(Function(l) l.servicio_id))
-        contestar(Sub() CType(Campo(frm, "btnSalir"), ToolStripButton).PerformClick())
+        contestar(Sub() Clic(frm, "btnSalir"))
         Assert.True(frm.IsDisposed)
     End Sub
 
@@ -313,7 +313,7 @@ Public Class FacturaClienteTests
         Dim frm = mdi.MdiChildren.OfType(Of FrmFacturaClienteCantidad).Last
         Assert.Equal("A", Pantalla.Control(Of Label)(frm, "lblTipoFactura").Text)
         Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
-        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarProducto"), ToolStripMenuItem).PerformClick(), elegir)
+        Pantalla.ConDialogos(Sub() Clic(frm, "btnBuscarProducto"), elegir)
         Dim fila = Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows(0)
         Assert.Equal(21D, CDec(fila.Cells("IVA").Value))
         Assert.Equal("DEPOSITO CENTRAL", fila.Cells("colDeposito").Value)
@@ -325,7 +325,7 @@ Public Class FacturaClienteTests
         Dim frm = CType(modPermisos.ClsPermisos.loadForm(New FrmFacturaClienteCantidad(Cliente(), "VENTA", True, ClsVariablesSesion.Instancia), False), FrmFacturaClienteCantidad)
         frm.Show()
         Pantalla.Control(Of TextBox)(frm, "txtDescripcion").Text = "SERVICIO TECNICO"
-        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarServicio"), ToolStripMenuItem).PerformClick(), Sub(d) CType(Campo(d, "btnAceptar"), Button).PerformClick())
+        Pantalla.ConDialogos(Sub() Clic(frm, "btnBuscarServicio"), Sub(d) CType(Campo(d, "btnAceptar"), Button).PerformClick())
         Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_FacturaLinea)
         Assert.Equal(13003, fl.servicio_id)
         Assert.Equal(1000D, fl.precio)
@@ -369,11 +369,11 @@ Public Class FacturaClienteTests
                             If d.AcceptButton IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick() Else CType(Campo(d, "btnAceptar"), Button).PerformClick()
                         End Sub
         Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
-        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnBuscarProducto"), ToolStripMenuItem).PerformClick(), responder)
-        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnTodoFacturaProporcion"), ToolStripMenuItem).PerformClick(), responder)
-        Pantalla.ConDialogos(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick(), responder)
+        Pantalla.ConDialogos(Sub() Clic(frm, "btnBuscarProducto"), responder)
+        Pantalla.ConDialogos(Sub() Clic(frm, "btnTodoFacturaProporcion"), responder)
+        Pantalla.ConDialogos(Sub() Clic(frm, "btnAgregarPago"), responder)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() CType(Campo(frm, "btnGuardar"), ToolStripButton).PerformClick())
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
         Assert.Equal(135D, guardada.v_TotalFactura)

@@ -28,7 +28,7 @@ Public Class FacturaExistenciaNotasTests
         Using frm As New FrmPreNotaCD("CREDITO", fac)
             frm.Show()
             Dim nota = CType(GetType(FrmNotaCD).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
-            Dim avisosNota = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "tsbGuardar_Click"))
+            Dim avisosNota = FacturaExistenciaTests.Respondiendo(Sub() Pantalla.Clic(frm, "btnGuardar"))
             Assert.True(nota.Prefactura.id > 0, String.Join(" | ", avisosNota))
         End Using
         Dim cli As New cliente
@@ -36,7 +36,7 @@ Public Class FacturaExistenciaNotasTests
         Dim avisos As List(Of String)
         Using frm As New FrmAdmPrefacturas(cli)
             frm.Show()
-            avisos = FrmAdmPrefacturasTests.GuardandoLaVenta(Sub() GetType(FrmAdmPrefacturas).GetMethod("btnCargarFactura_Click", Flags).Invoke(frm, {Nothing, EventArgs.Empty}))
+            avisos = FrmAdmPrefacturasTests.GuardandoLaVenta(Sub() Clic(frm, "btnCargarFactura"))
         End Using
         Dim nc = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", cli.id).Where(Function(f) f.tipo_factura = "NOTA DE CREDITO").ToList
         Assert.True(nc.Count = 1, String.Join(" | ", avisos))

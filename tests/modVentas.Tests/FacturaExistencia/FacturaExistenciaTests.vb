@@ -43,16 +43,7 @@ Public Class FacturaExistenciaTests
 
     ''' <summary>Hace clic en el botón, menú o imagen de la pantalla con ese nombre, como el usuario (nada si no está habilitado).</summary>
     Friend Shared Sub Clic(frm As Object, nombre As String)
-        Dim c = Campo(frm, nombre)
-        If TypeOf c Is ToolStripSplitButton Then
-            CType(c, ToolStripSplitButton).PerformButtonClick()
-        ElseIf TypeOf c Is ToolStripItem Then
-            CType(c, ToolStripItem).PerformClick()
-        ElseIf TypeOf c Is Button Then
-            CType(c, Button).PerformClick()
-        ElseIf CType(c, Control).Enabled Then
-            GetType(Control).GetMethod("OnClick", Flags).Invoke(c, {EventArgs.Empty})
-        End If
+        Pantalla.Clic(frm, nombre)
     End Sub
 
     ''' <summary>La pantalla como la abren el menú y las listas: hija de la ventana principal.</summary>
@@ -240,7 +231,7 @@ Public Class FacturaExistenciaTests
         Pantalla.Elegir(dgv, dgv.Rows(2))
         CType(Campo(frm, "btnArriba"), Button).PerformClick()
         Pantalla.Elegir(dgv, dgv.Rows(0))
-        Respondiendo(Sub() CType(Campo(frm, "btnEliminarLinea"), ToolStripMenuItem).PerformClick())
+        Respondiendo(Sub() Clic(frm, "btnEliminarLinea"))
         Cobrar(frm, 1, "50")
         Dim avisos = Respondiendo(Sub() Guardar(frm))
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")

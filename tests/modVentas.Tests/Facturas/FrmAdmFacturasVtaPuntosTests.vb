@@ -28,7 +28,7 @@ Public Class FrmAdmFacturasVtaPuntosTests
             frm.Show()
             Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
             grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).First(Function(r) CType(r.DataBoundItem, factura).id = cls.Factura.id).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-            Dim msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnActualizarElvafen"), ToolStripMenuItem).PerformClick())
+            Dim msjs = Respuestas.Responder(Sub() Clic(frm, "btnActualizarElvafen"))
             Assert.Single(msjs)
         End Using
         Assert.Equal(30D, CDec(Cargar($"/users/{usuarioWeb}/delicoins", New With {.delicoins = 0})("delicoins")))

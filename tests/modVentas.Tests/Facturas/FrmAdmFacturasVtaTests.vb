@@ -32,10 +32,9 @@ Public Class FrmAdmFacturasVtaAnularTests
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
         Using frm As New FrmAdmFacturasVta(cli), responder = DialogosFacturas.ResponderTodo()
             frm.Show()
-            Dim anular = GetType(FrmAdmFacturasVta).GetMethod("btnAnularFactura_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            anular.Invoke(frm, {Nothing, EventArgs.Empty})
-            ' Anularla otra vez sólo avisa que ya está anulada: el stock no vuelve dos veces.
-            anular.Invoke(frm, {Nothing, EventArgs.Empty})
+            Clic(frm, "btnAnularFactura")
+            ' Anulada, el menú ya no ofrece anularla: el stock no vuelve dos veces.
+            Clic(frm, "btnAnularFactura")
         End Using
         Dim anulada As New factura
         anulada.FillByfactura(fac.id, ClsVariablesSesion.Instancia.getConn)
@@ -54,10 +53,6 @@ Public Class FrmAdmFacturasVtaMenuTests
         frm.Show()
         Return frm
     End Function
-
-    Friend Shared Sub Clic(frm As Form, handler As String)
-        frm.GetType.GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
-    End Sub
 
     Private Shared Function Guardada(fac As factura) As factura
         Dim g As New factura
@@ -170,6 +165,8 @@ Public Class FrmAdmFacturasVtaMenuTests
             cmd.ExecuteNonQuery()
         End Using
         Dim vto = ClsMain.FechaHoy.AddDays(30)
+        ' Modificar Legajo está en el menú "Dist. Curuzú", que sólo ve el proyecto DIST_BELVITIX.
+        FacturaExistenciaGuardarTests.CambiarParametro("PROYECTO", "DIST_BELVITIX")
         For Each p In {"btnModificarObservacion_Click|NO SE ENTREGA", "btnModificarVencimiento_Click|" & vto.ToString("d"),
                        "btnFacModificarVendedor_Click|", "btnCzModificarLegajo_Click|L-77"}
             Dim h = p.Split("|"c)
@@ -177,6 +174,7 @@ Public Class FrmAdmFacturasVtaMenuTests
                 Clic(frm, h(0))
             End Using
         Next
+        FacturaExistenciaGuardarTests.CambiarParametro("PROYECTO", "ESTANDAR")
         Dim g = Guardada(fac)
         Assert.Equal("NO SE ENTREGA", g.observacion)
         Assert.Equal(vto, g.vencimiento)
@@ -203,7 +201,7 @@ Public Class FrmAdmFacturasVtaMenuTests
 
     <Theory>
     <InlineData("btnPreNotaDeCreditoPorDevolucion_Click", "FrmPreNotaCD")>
-    <InlineData("btnNotaDebito_Click", "FrmNotaCD")>
+    <InlineData("btnFacNotaDebito_Click", "FrmNotaCD")>
     <InlineData("btnDevolverChequeRechazado_Click", "FrmNotaCD")>
     Public Sub LosComprobantesNuevosAbrenSuPantallaParaElCliente(handler As String, pantalla As String)
         Dim prod As producto = Nothing

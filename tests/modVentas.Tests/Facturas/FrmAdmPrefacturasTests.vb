@@ -57,7 +57,7 @@ Public Class FrmAdmPrefacturasTests
                                        ocupado = True
                                        preparar?.Invoke(f)
                                        f.BeginInvoke(Sub()
-                                                         CType(Pantalla.Campo(f, "btnAceptar"), ToolStripSplitButton).PerformButtonClick()
+                                                         Pantalla.Clic(f, "btnAceptar")
                                                          ocupado = False
                                                      End Sub)
                                    ElseIf f.GetType.Name = "FrmAutorizar" Then

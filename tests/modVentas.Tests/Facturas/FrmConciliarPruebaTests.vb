@@ -57,7 +57,7 @@ Public Class FrmConciliarPruebaTests
                                End Sub
             frm.Show()
             t.Start()
-            FrmAdmFacturasVtaMenuTests.Clic(frm, "btnConciliarPrueba_Click")
+            Clic(frm, "btnConciliarPrueba_Click")
         End Using
         Assert.Equal("00000008", propuesto)
         Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.Contains("ya se encuentra guardado"))

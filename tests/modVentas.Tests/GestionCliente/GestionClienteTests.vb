@@ -124,9 +124,8 @@ Public Class GestionClienteTests
             leido.Fill(cobro.Recibo.id, conn)
             Assert.True(leido.anulado > 0)
             Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, recibo).id = cobro.Recibo.id))
-            Dim otraVez = Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click"))
-            Assert.Equal(2, otraVez.Count)
-            Assert.DoesNotContain(otraVez, Function(m) m.Contains("Recibo Anulado"))
+            ' Anulado, el menú ya no ofrece anularlo.
+            Assert.Empty(Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click")))
         End Using
     End Sub
 End Class
@@ -152,8 +151,8 @@ Public Class OrdenesBeneficioTests
             Dim menu = CType(Ctl(frm, "cmsOrdenes"), ContextMenuStrip)
             frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
             ' El mismo texto no cambia nada; uno nuevo se guarda y se avisa.
-            Assert.Empty(Respuestas.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ANTES"))
-            Assert.Single(Respuestas.Responder(Sub() CType(Ctl(frm, "btnModificarObservacion"), ToolStripItem).PerformClick(), "ENTREGADA"))
+            Assert.Empty(Respuestas.Responder(Sub() Clic(frm, "btnModificarObservacion"), "ANTES"))
+            Assert.Single(Respuestas.Responder(Sub() Clic(frm, "btnModificarObservacion"), "ENTREGADA"))
         End Using
         Dim leida As New factura
         leida.Fill(orden.id, conn)
@@ -181,7 +180,7 @@ Public Class OrdenesBeneficioTests
             Dim sobre = Function(accion As String, dato As String)
                             grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.Tag, factura).id = ordenes(0).id).Cells(0)
                             frm.GetType.GetMethod("cmsOrdenes_Opening", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {menu, New ComponentModel.CancelEventArgs})
-                            Return Respuestas.Responder(Sub() CType(Ctl(frm, accion), ToolStripItem).PerformClick(), dato)
+                            Return Respuestas.Responder(Sub() Clic(frm, accion), dato)
                         End Function
             Assert.Single(sobre("btnModificarNro", CStr(base + 1)))
             Assert.Equal(2, sobre("btnModificarNro", CStr(base + 5)).Count)
@@ -216,7 +215,7 @@ Public Class OrdenesBeneficioTests
     Public Sub ElVendedorDeLaOrdenSeCambia()
         Dim orden As factura = Nothing
         Using frm = OrdenElegida(orden)
-            ConDialogos(Sub() CType(Ctl(frm, "btnModificarVendedor"), ToolStripItem).PerformClick(),
+            ConDialogos(Sub() Clic(frm, "btnModificarVendedor"),
                         Sub(d)
                             Campo(Of ComboBox)(d, "cbxDato").SelectedValue = 2
                             Campo(Of Button)(d, "btnAceptar").PerformClick()
@@ -231,7 +230,7 @@ Public Class OrdenesBeneficioTests
     Public Sub LaOrdenSeImprime()
         Dim orden As factura = Nothing
         Using frm = OrdenElegida(orden)
-            CType(Ctl(frm, "btnImprimir"), ToolStripItem).PerformClick()
+            Clic(frm, "btnImprimir")
         End Using
         Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
             Assert.StartsWith("ORDEN DE BENEFICIO", visor.ReportViewer1.Report.DocumentName)

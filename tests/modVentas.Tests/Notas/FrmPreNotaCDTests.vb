@@ -11,7 +11,7 @@ Public Class FrmPreNotaCDTests
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
         Dim frm = NotasPantallaTests.Abrir(New FrmPreNotaCD("CREDITO", fac))
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
 
         Dim pre As New prefactura
         pre.FillByprefactura(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn)

@@ -103,7 +103,7 @@ Public Class NotaDebitoYPagosTests
                                                  Campo(Of DataGridView)(f, "dgvPago").SelectAll()
                                                  Menu(f, "btnEliminarPago").PerformClick()
                                                  FacturaExistenciaTests.Respondiendo(Sub() Menu(f, "btnAgregarPago").PerformClick(), pagar)
-                                                 FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripButton)(f, "btnGuardar").PerformClick())
+                                                 FacturaExistenciaTests.Respondiendo(Sub() Clic(f, "btnGuardar"))
                                                  If f.Visible Then f.Close()
                                              End Sub))
                 End If

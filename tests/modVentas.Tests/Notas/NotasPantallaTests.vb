@@ -28,7 +28,7 @@ Public Class NotasPantallaTests
 
     ''' <summary>Guarda la nota con su botón, contestando Sí; devuelve la nota guardada y los textos de los diálogos.</summary>
     Friend Shared Function Guardar(frm As FrmNotaCD, ByRef avisos As List(Of String)) As factura
-        avisos = FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripButton)(frm, "btnGuardar").PerformClick())
+        avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim nota As New factura
         nota.FillByfactura(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.id, ClsVariablesSesion.Instancia.getConn)
         Return nota
@@ -50,7 +50,7 @@ Public Class NotasPantallaTests
                 Campo(Of Button)(f, "btnAceptar").PerformClick()
                 Return Nothing
             End Function)
-        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripMenuItem)(frm, "btnAgregarPago").PerformClick(), Pagando("EFECTIVO"))
+        FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnAgregarPago"), Pagando("EFECTIVO"))
         Dim avisos As List(Of String) = Nothing
         Dim nota = Guardar(frm, avisos)
 
@@ -117,7 +117,7 @@ Public Class NotasPantallaTests
                 Campo(Of Button)(f, "btnAceptar").PerformClick()
                 Return Nothing
             End Function)
-        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of ToolStripMenuItem)(frm, "btnAgregarPago").PerformClick(), Pagando("EFECTIVO"))
+        FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnAgregarPago"), Pagando("EFECTIVO"))
         Dim avisos As List(Of String) = Nothing
         Dim nota = Guardar(frm, avisos)
 

@@ -12,7 +12,7 @@ Public Class PedidosPantallaTests
         For Each estado In Pantalla.Control(Of Telerik.WinControls.UI.RadCheckedDropDownList)(adm, "cbxRadEstado").Items.OfType(Of Telerik.WinControls.UI.RadCheckedListDataItem)
             estado.Checked = True
         Next
-        adm.btnBuscar_Click(Nothing, Nothing)
+        Clic(adm, "btnBuscar")
         Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
         grilla.Rows(0).Selected = True
         Return adm
@@ -42,12 +42,12 @@ Public Class PedidosPantallaTests
         Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
         Dim total = "", lineas = ""
         Using adm = DesdeElMenu(pedido)
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnModificar").PerformClick(),
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnModificar"),
                                  Sub(d)
                                      If Not TypeOf d Is FrmPedido OrElse total <> "" Then Exit Sub
                                      Dim grilla = Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos")
                                      Pantalla.Elegir(grilla, grilla.Rows(1))
-                                     Pantalla.Campo(Of ToolStripMenuItem)(d, "btnEliminar").PerformClick()
+                                     Pantalla.Clic(d, "btnEliminar")
                                      total = Pantalla.Control(Of Label)(d, "lblSubTotalRedondeo").Text
                                      lineas = Pantalla.Control(Of Label)(d, "lblCantidadDeProductosCargados").Text
                                      Guardar(d)
@@ -84,7 +84,7 @@ Public Class PedidosPantallaTests
         cls.Pedido.lst_Pedido_linea.First.bonificacion = 10D
         cls.Pedido.lst_Pedido_linea.First.Update(conn, Nothing)
         Using adm = DesdeElMenu(cls.Pedido)
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnCargarFactura").PerformClick(),
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura"),
                                  Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
         End Using
         Dim fac = factura.FillListWhere(Of factura)(conn, "entidad_id = @p0", cs.cliente_id).Single
@@ -117,14 +117,14 @@ Public Class PedidosPantallaTests
         Using adm = DesdeElMenu(cls.Pedido)
             Try
                 stockNegativo("NO")
-                Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnCargarFactura").PerformClick(),
+                Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura"),
                                      Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
             Finally
                 stockNegativo("SI")
             End Try
             Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
             Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = cls.Pedido.id))
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnCargarFactura").PerformClick(),
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura"),
                                  Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
         End Using
         Dim fac = factura.FillListWhere(Of factura)(conn, "entidad_id = @p0", cs.cliente_id).Single
@@ -136,7 +136,7 @@ Public Class PedidosPantallaTests
         Dim cs As cliente_sucursal = Nothing
         Dim pedido = PedidosTests.PedidoGuardado(cs).Pedido
         Using adm = DesdeElMenu(pedido)
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnEliminar").PerformClick(), Nothing)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnEliminar"), Nothing)
             Assert.DoesNotContain(Pantalla.Control(Of DataGridView)(adm, "dgvPedidos").Rows.Cast(Of DataGridViewRow), Function(r) DirectCast(r.DataBoundItem, pedido).id = pedido.id)
         End Using
         Assert.False(New pedido().Fill(pedido.id, ClsVariablesSesion.Instancia.getConn))
@@ -153,12 +153,12 @@ Public Class PedidosPantallaTests
         lin.Insert(conn, Nothing)
         Dim hecho = False
         Using adm = DesdeElMenu(pedido)
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(adm, "btnModificar").PerformClick(),
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnModificar"),
                                  Sub(d)
                                      If Not TypeOf d Is FrmPedido OrElse hecho Then Exit Sub
                                      hecho = True
                                      Pantalla.Control(Of DataGridView)(d, "dgvLnPedidos").SelectAll()
-                                     Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripMenuItem)(d, "mnuRecargo").PerformClick(),
+                                     Pantalla.ConDialogos(Sub() Pantalla.Clic(d, "mnuRecargo"),
                                                           Sub(i)
                                                               If TypeOf i Is FrmPedido Then Exit Sub
                                                               If TypeOf i Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(i, "txtBuscar").Text = prom.descripcion
@@ -205,7 +205,7 @@ Public Class PedidosPantallaTests
         Dim pendiente = PedidosTests.PedidoGuardado(cs).Pedido
         Dim nro = "", lineas = 0
         Using adm = DesdeElMenu(pendiente)
-            Pantalla.ConDialogos(Sub() Pantalla.Campo(Of ToolStripDropDownButton)(adm, "btnAgregarPedido").PerformClick(),
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnAgregarPedido"),
                                  Sub(d)
                                      If Not TypeOf d Is FrmPedido OrElse nro <> "" Then Exit Sub
                                      Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(d, "btnBuscarPedido").PerformClick(),
@@ -228,6 +228,8 @@ Public Class PedidosPantallaTests
     Public Sub ReimprimirElPedidoMuestraSuComprobante()
         Dim cs As cliente_sucursal = Nothing
         PedidosTests.PedidoGuardado(cs)
+        ' La lista ofrece reimprimir donde se usa el comprobante de pedido.
+        FacturaExistenciaGuardarTests.CambiarParametro("USA COMPROBANTE PEDIDO", "1")
         Dim reporte As Object = Nothing
         Using adm = Lista(cs)
             Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnReimprimir_Click"),

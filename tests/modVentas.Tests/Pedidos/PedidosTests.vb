@@ -105,8 +105,8 @@ Public Class PedidosTests
             For Each estado In CType(adm.Controls.Find("cbxRadEstado", True)(0), Telerik.WinControls.UI.RadCheckedDropDownList).Items.OfType(Of Telerik.WinControls.UI.RadCheckedListDataItem)
                 estado.Checked = True
             Next
-            adm.btnBuscar_Click(Nothing, Nothing)
-            adm.btnBuscar_Click(Nothing, Nothing)
+            Clic(adm, "btnBuscar")
+            Clic(adm, "btnBuscar")
             Assert.Equal(1, CType(adm.Controls.Find("dgvPedidos", True)(0), DataGridView).Rows.Count)
         End Using
     End Sub

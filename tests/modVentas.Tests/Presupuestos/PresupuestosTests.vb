@@ -88,6 +88,8 @@ Public Class PresupuestosTests
         prod.Insert(conn, Nothing)
         Dim trabajo As New trabajo_precio With {.nro_trabajo = _azar.Next(100000, 999999), .marca = "FORD", .descripcion = "CAMBIO DE ACEITE", .precio = 500D, .moneda_id = 1}
         trabajo.Insert(conn, Nothing)
+        ' Los trabajos se presupuestan donde la instalación no los oculta.
+        FacturaExistenciaGuardarTests.CambiarParametro("OCULTAR_PRESUPUESTO_TRABAJO", "0")
         ' La cantidad que pide la pantalla se contesta 2; el aviso de éxito se cierra.
         Using dialogos As New Timer With {.Interval = 300}
             AddHandler dialogos.Tick, Sub()
@@ -109,6 +111,7 @@ Public Class PresupuestosTests
                 Assert.Equal(0, CType(frm.Controls.Find("dgvPresupuestoLinea", True)(0), DataGridView).Rows.Count)
             End Using
         End Using
+        FacturaExistenciaGuardarTests.CambiarParametro("OCULTAR_PRESUPUESTO_TRABAJO", "1")
         Dim guardado = Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id))
         Assert.Equal(242D + 1000D, guardado.vPrecioTotal)
         Assert.Equal("FORD CAMBIO DE ACEITE", guardado.lstPresupuestoLinea.Single(Function(l) l.trabajo_precio_id = trabajo.id).descripcion)

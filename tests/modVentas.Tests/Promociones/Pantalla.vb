@@ -8,14 +8,39 @@ Public Module Pantalla
         Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
     End Function
 
-    Public Sub Clic(frm As Form, metodo As String)
-        frm.GetType.GetMethod(metodo, Privado).Invoke(frm, {Nothing, EventArgs.Empty})
+    ''' <summary>Pulsa, como el usuario, el botón, menú o imagen de la pantalla con ese nombre o con el de su manejador (btnXxx_Click).</summary>
+    Public Sub Clic(frm As Object, nombre As String)
+        Pulsar(Campo(frm, Text.RegularExpressions.Regex.Replace(nombre, "_(Button)?Click$", "")))
     End Sub
 
-    ''' <summary>Pulsa el botón de la pantalla o de su barra (PerformClick).</summary>
+    ''' <summary>Pulsa el botón de la pantalla o de su barra.</summary>
     Public Sub Pulsar(frm As Form, boton As String)
-        Dim b = Campo(frm, boton)
-        If TypeOf b Is ToolStripItem Then DirectCast(b, ToolStripItem).PerformClick() Else DirectCast(b, IButtonControl).PerformClick()
+        Pulsar(Campo(frm, boton))
+    End Sub
+
+    ''' <summary>Pulsa el control como el usuario: nada si él o el menú que lo abre no se ve o no está habilitado
+    ''' (el PerformClick de un ToolStripButton de Mono pulsa aunque esté deshabilitado u oculto). El menú contextual
+    ''' se abre antes, como con el botón derecho: su Opening habilita, muestra u oculta sus ítems, o no lo abre.</summary>
+    Public Sub Pulsar(c As Object)
+        If TypeOf c Is ToolStripItem Then
+            Dim i = DirectCast(c, ToolStripItem)
+            Do While i.OwnerItem IsNot Nothing
+                i = i.OwnerItem
+            Loop
+            Dim abrir As New ComponentModel.CancelEventArgs
+            If TypeOf i.Owner Is ContextMenuStrip Then GetType(ToolStripDropDown).GetMethod("OnOpening", Privado).Invoke(i.Owner, {abrir})
+            If abrir.Cancel OrElse i.Owner Is Nothing OrElse Not (TypeOf i.Owner Is ToolStripDropDown OrElse i.Owner.Visible) Then Return
+            i = DirectCast(c, ToolStripItem)
+            Do While i IsNot Nothing
+                If Not (i.Enabled AndAlso i.Available) Then Return
+                i = i.OwnerItem
+            Loop
+            If TypeOf c Is ToolStripSplitButton Then DirectCast(c, ToolStripSplitButton).PerformButtonClick() Else DirectCast(c, ToolStripItem).PerformClick()
+        ElseIf TypeOf c Is IButtonControl Then
+            DirectCast(c, IButtonControl).PerformClick()
+        ElseIf DirectCast(c, Control).Visible AndAlso DirectCast(c, Control).Enabled Then
+            GetType(Control).GetMethod("OnClick", Privado).Invoke(c, {EventArgs.Empty})
+        End If
     End Sub
 
     Public Function Campo(Of T)(obj As Object, nombre As String) As T

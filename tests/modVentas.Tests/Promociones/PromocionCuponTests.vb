@@ -4,10 +4,6 @@ Imports Xunit
 
 ''' <summary>Promociones con cupón desde su pantalla: alta con su código; sin descripción no se guarda, y el código que ya usa otra promoción vigente se rechaza.</summary>
 Public Class PromocionCuponTests
-    Private Shared Sub Clic(frm As Form, metodo As String)
-        frm.GetType.GetMethod(metodo, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
-    End Sub
-
     Private Shared Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
         Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
     End Function

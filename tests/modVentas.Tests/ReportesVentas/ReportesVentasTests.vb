@@ -148,7 +148,7 @@ Public Class ComisionesExportarTests
                                        Next
                                    End Sub
                 t.Start()
-                CType(Ctl(frm, "btnModificarComision"), ToolStripItem).PerformClick()
+                Clic(frm, "btnModificarComision")
             End Using
             Assert.Equal((242D * 5 / 100).ToString("C2"), grilla.Rows(0).Cells(Ctl(frm, "vValorComision").Index).Value)
             CType(Ctl(frm, "btnExportarPDF"), Object).PerformClick()
@@ -216,7 +216,7 @@ Public Class RetencionesTests
             Assert.Single(msjs)
             Assert.NotEqual("", marcado())
             frm.UbicarPagoRetencion(pr)
-            CType(Ctl(frm, "btnMarcar"), ToolStripItem).PerformClick()
+            Clic(frm, "btnMarcar")
             Assert.Equal("", marcado())
         End Using
     End Sub

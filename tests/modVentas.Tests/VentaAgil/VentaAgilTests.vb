@@ -112,7 +112,7 @@ Public Class VentaAgilTests
         Dim desc = "PROMO AGIL " & _azar.Next(1000000, 9999999)
         Dim nueva As Form = modPermisos.ClsPermisos.loadForm(New FrmPromocionNueva, False)
         nueva.Show()
-        ConDialogos(Sub() Campo(Of ToolStripMenuItem)(nueva, "btnNuevaPromocionLinea").PerformClick(),
+        ConDialogos(Sub() Clic(nueva, "btnNuevaPromocionLinea"),
                     Sub(d)
                         Campo(Of TextBox)(d, "txtDescripcion").Text = "10% EN TODO"
                         Campo(Of NumericUpDown)(d, "nudValor").Value = 10
@@ -187,9 +187,8 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
             Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
-            Dim clic = Sub(c As Control) GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-            clic(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
-            clic(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
+            Pulsar(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
+            Pulsar(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
             Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
             Assert.Equal(2000, fl.producto_id)
             Assert.Equal(150D, fl.precio)
@@ -473,7 +472,7 @@ Public Class VentaAgilTests
                                         intentos += 1
                                         If intentos > 5 Then f.DialogResult = DialogResult.Cancel : Return True
                                         CType(Campo(f, "txtBuscar"), ToolStripTextBox).Text = desc
-                                        CType(Campo(f, "btnBuscar"), ToolStripButton).PerformClick()
+                                        Clic(f, "btnBuscar")
                                         CType(Campo(f, "txtImporte"), TextBox).Text = "75"
                                         CType(Campo(f, "btnAceptar"), Button).PerformClick()
                                         Return True

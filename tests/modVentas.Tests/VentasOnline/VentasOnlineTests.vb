@@ -140,14 +140,14 @@ Public Class VentasOnlineTests
             Dim grilla = CType(Ctl(frm, "dgvCarritos"), DataGridView)
             Dim elegir = Sub(id As Integer) grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells(Ctl(frm, "id").Index).Value) = id).Cells(Ctl(frm, "id").Index)
             elegir(c.id)
-            Assert.Empty(Respuestas.Responder(Sub() CType(Ctl(frm, "btnImprimirComprobante"), ToolStripItem).PerformClick()))
+            Assert.Empty(Respuestas.Responder(Sub() Clic(frm, "btnImprimirComprobante")))
             Using rep = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
                 Dim texto = String.Join(vbLf, UglyToad.PdfPig.PdfDocument.Open(modReportes.ClsReportes.DocumentoToPDFBytes(rep.ReportViewer1.Report, "", False)).GetPages().Select(Function(p) p.Text))
                 Assert.Contains(fac.nro_factura, texto)
             End Using
             elegir(sinFactura.id)
             Dim reportes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
-            Assert.Single(Respuestas.Responder(Sub() CType(Ctl(frm, "btnImprimirComprobante"), ToolStripItem).PerformClick()))
+            Assert.Single(Respuestas.Responder(Sub() Clic(frm, "btnImprimirComprobante")))
             Assert.Equal(reportes, Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count)
         End Using
     End Sub
@@ -167,7 +167,7 @@ Public Class VentasOnlineTests
         Dim carpeta = parametro.GetValor("MAIL CARPETA RECOGIDA", "", "")
         Dim antes = If(IO.Directory.Exists(carpeta), IO.Directory.GetFiles(carpeta).Length, 0)
         Using frm = Abrir(n, "Facturado")
-            Respuestas.Responder(Sub() CType(Ctl(frm, "btnEnviarMail"), ToolStripItem).PerformClick(), n.ToLower & "@prueba.com")
+            Respuestas.Responder(Sub() Clic(frm, "btnEnviarMail"), n.ToLower & "@prueba.com")
         End Using
         Assert.Equal(antes + 1, IO.Directory.GetFiles(carpeta).Length)
     End Sub

@@ -12,6 +12,8 @@ Public Class DlgTrabajosTests
         cli.Insert(conn, Nothing)
         Dim trabajo As New trabajo_precio With {.descripcion = "ALINEADO " & Guid.NewGuid.ToString("N").Substring(0, 10).ToUpper, .precio = 700D, .moneda_id = 1}
         trabajo.Insert(conn, Nothing)
+        ' Los trabajos se presupuestan donde la instalación no los oculta.
+        FacturaExistenciaGuardarTests.CambiarParametro("OCULTAR_PRESUPUESTO_TRABAJO", "0")
         Using frm As New FrmPresupuesto(cli)
             frm.Show()
             Control(Of TextBox)(frm, "txtTrabajo").Text = trabajo.descripcion.Substring(3)
@@ -24,5 +26,6 @@ Public Class DlgTrabajosTests
             Assert.Equal(2D, linea.cantidad)
             Assert.Equal(700D, linea.precio)
         End Using
+        FacturaExistenciaGuardarTests.CambiarParametro("OCULTAR_PRESUPUESTO_TRABAJO", "1")
     End Sub
 End Class
