@@ -77,6 +77,8 @@ Partial Public Class FrmContrato
         Dim usaEntrega As Boolean = parametro.GetValor("USA ENTREGA EN CONTRATO", "0", "Si usa entrega en un contrato o no.")
         If Not usaEntrega Then TabControl3.TabPages.Remove(tbpEntrega)
         If Not cfg_Configuracion.Param_CONTRATOS_DE_ENTIDADES Then TabControl3.TabPages.Remove(tbpEntidades)
+        ' Mono leaves hidden the page that takes the place of a removed selected page.
+        If TabControl3.TabCount > 0 Then TabControl3.SelectedTab.Show()
 
         ' Read after AplicarEstilo, so these hold the styled grid colours, not the designer
         ' defaults.
