@@ -577,6 +577,8 @@ Partial Public Class FrmFacturaCliente
         Total = Cls.Factura.v_TotalFactura
 
         lblTotalFactura.Text = String.Format("Total: {0:c}", Total)
+        ' Guardar sigue a las líneas de la factura, no sólo a los eventos de filas de la grilla.
+        btnGuardar.Enabled = Cls.Factura.lst_FacturaLinea.Exists(Function(l) l.EstadoFila <> "D")
 
         TotalPedido = Total
 
