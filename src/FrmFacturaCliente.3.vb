@@ -345,6 +345,14 @@ Partial Public Class FrmFacturaCliente
 
     End Sub
 
+    ''' <summary>
+    ''' Cerrar no espera a las validaciones (AutoValidate EnableAllowFocusChange): en Mono el cierre valida todos los
+    ''' controles, y el de Consumidor Final sin un cliente con CUIT lo cancelaría.
+    ''' </summary>
+    Private Sub FrmFacturaCliente_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        e.Cancel = False
+    End Sub
+
     Private Sub FrmFacturaCliente_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The shared posnet list is cleared when this form closes.
         ClsEnumerados.Instancia.lst_Posnet = Nothing
