@@ -254,6 +254,7 @@ Partial Public Class FrmFacturaClienteCantidad
         dgvLineas.AutoGenerateColumns = False
         dgvPago.AutoGenerateColumns = False
         dgvFacturaImpuesto.AutoGenerateColumns = False
+        colImpuestoImporte.Visible = True
         bgsFacturaLinea.DataSource = Cls.Factura.lst_FacturaLinea
         dgvLineas.DataSource = bgsFacturaLinea
         bgsPagos.DataSource = Cls.Factura.lst_Pago

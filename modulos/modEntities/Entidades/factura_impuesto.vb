@@ -62,4 +62,11 @@ Partial Public Class factura_impuesto
     Public Const vNombreAdicImporteFinanciado As String = "importe_financiado"
     Public Const vNombreAdicPorcInteres As String = "porc_interes"
     Public Property nro_comprobante As String
+
+    ''' <summary>El impuesto y su importe (columna Impuesto de la grilla de recargos y bonificaciones generales).</summary>
+    Public ReadOnly Property v_ImpuestoImporte As String
+        Get
+            Return Impuesto.descripcion & ": " & importe.ToString("c")
+        End Get
+    End Property
 End Class
