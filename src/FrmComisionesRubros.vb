@@ -25,6 +25,7 @@ Public Class FrmComisionesRubros
     FiltrarUsuarios()
     FiltrarComisiones()
     ' Only the user commissions tab is left, and it is the one tab btnAgregarRubro_Click acts on.
+    tbcComisiones.SelectedTab = tbpUsuarios
     tbcComisiones.TabPages.Remove(tbpComisiones)
     tbcComisiones.TabPages.Remove(tbpRubros)
 
@@ -186,7 +187,7 @@ Public Class FrmComisionesRubros
 
     ' There is one row per rubro, and its commissions are joined with ", ", e.g. two commissions A
     ' and B show as "A, B".
-    dgvComisionesUsuario.DataSource = (From cr In lstComRubro Group By cr.rubro_id Into Group Select vRubro = Group.First.Rubro.v_NombreRubrosPadres, vComision = String.Join(", ", From crr In Group Select crr.Comision.vNombreTipoValor)).ToList
+    dgvComisionesUsuario.DataSource = (From cr In lstComRubro Group By cr.rubro_id Into Group Select vRubro = Group.First.Rubro.v_NombreRubrosPadres, vComisiones = String.Join(", ", From crr In Group Select crr.Comision.vNombreTipoValor)).ToList
   End Sub
 
 

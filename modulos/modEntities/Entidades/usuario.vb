@@ -41,6 +41,13 @@ Partial Public Class usuario
         End Set
     End Property
 
+    ''' <summary>Los nombres de los roles del usuario, separados por coma (columna Rol de la lista de usuarios).</summary>
+    Public ReadOnly Property vRoles As String
+        Get
+            Return String.Join(", ", lst_UsuarioRol.Select(Function(ur) ur.Rol.nombre))
+        End Get
+    End Property
+
     ''' <summary>Si el usuario puede operar con caja: no hace falta si no se controla la caja; si no, debe tener una abierta.</summary>
     Public Function CajaValida(Optional mostrarMensaje As Boolean = False) As Boolean
         If cfg_Configuracion.Param_USA_CONTROL_DE_CAJA <> "1" Then Return True

@@ -1,7 +1,7 @@
 Imports modEntities
 Imports Xunit
 
-''' <summary>Las comisiones por rubro de un usuario desde FrmComisionesRubros: la comisión elegida queda vinculada al usuario elegido.</summary>
+''' <summary>Las comisiones por rubro de un usuario desde FrmComisionesRubros: abiertas desde el menú, la comisión elegida queda vinculada al usuario elegido y se ve con sus rubros.</summary>
 Public Class ComisionesRubrosTests
     <Fact>
     Public Sub ElUsuarioElegidoRecibeLaComisionConSusRubros()
@@ -15,21 +15,28 @@ Public Class ComisionesRubrosTests
         Dim vendedor As New usuario With {.usuario = "a" & Guid.NewGuid.ToString("N").Substring(0, 8), .ApeyNom = "VENDEDOR RUBROS"}
         vendedor.Insert(conn, Nothing)
         Call New usuario_sucursal With {.usuario_id = vendedor.id, .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id}.Insert(conn, Nothing)
+        Call New usuario_rol With {.usuario_id = vendedor.id, .rol_id = 10000}.Insert(conn, Nothing)
         ClsEnumerados.Instancia.lstComision = Nothing
 
-        Using frm As New modVentas.FrmComisionesRubros
-            frm.Show()
-            Dim usuarios = Control(Of DataGridView)(frm, "dgvUsuarios")
-            Elegir(usuarios, usuarios.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, usuario).id = vendedor.id))
-            ConDialogos(Sub() Clic(frm, "btnAgregarRubro_Click"), Sub(d)
-                                                                     Dim g = Campo(Of DataGridView)(d, "dgvComisiones")
-                                                                     Elegir(g, g.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, comision).id = com.id))
-                                                                     Clic(d, "btnAceptar_Click")
-                                                                 End Sub)
-            Dim vinculo = usuario_comision.FillListByUsuCom(com.id, vendedor.id, conn).Single
-            Assert.False(vinculo.vBaja)
-            Dim filas = Control(Of DataGridView)(frm, "dgvComisionesUsuario").Rows.Cast(Of DataGridViewRow).ToList
-            Assert.Equal(rub.v_NombreRubrosPadres, filas.Single.Cells(0).Value)
-        End Using
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Comisiones por rubro").PerformClick()
+        Dim frm = mdi.MdiChildren.OfType(Of modVentas.FrmComisionesRubros).Last
+        Dim usuarios = Control(Of DataGridView)(frm, "dgvUsuarios")
+        Dim fila = usuarios.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, usuario).id = vendedor.id)
+        Assert.Equal("VENDEDOR", fila.Cells("colUsuRol").Value)
+        Elegir(usuarios, fila)
+        ConDialogos(Sub() Control(Of Button)(frm, "btnAgregarRubro").PerformClick(), Sub(d)
+                                                                                        Dim g = Campo(Of DataGridView)(d, "dgvComisiones")
+                                                                                        Elegir(g, g.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, comision).id = com.id))
+                                                                                        Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                                                                    End Sub)
+        Dim vinculo = usuario_comision.FillListByUsuCom(com.id, vendedor.id, conn).Single
+        Assert.False(vinculo.vBaja)
+        Dim comisiones = Control(Of DataGridView)(frm, "dgvComisionesUsuario")
+        Assert.True(comisiones.Visible)
+        Dim filaCom = comisiones.Rows.Cast(Of DataGridViewRow).Single
+        Assert.Equal(rub.v_NombreRubrosPadres, filaCom.Cells("colComUsuRubro").Value)
+        Assert.Equal(com.vNombreTipoValor, filaCom.Cells("colComUsuComisiones").Value)
+        frm.Close()
     End Sub
 End Class
