@@ -321,20 +321,56 @@ Partial Public Class tarjeta_cobro
 End Class
 
 Partial Public Class pago_retencion
-    ''' <summary>Las retenciones entre las fechas; deVenta deja las de facturas. Leídas de la conexión dada (Nothing: la de la sesión).</summary>
+    ''' <summary>
+    ''' Las retenciones entre las fechas; deVenta deja las de facturas: las que la nombran o cuyo pago es de una factura
+    ''' (la venta guarda la retención sólo con su pago). Leídas de la conexión dada (Nothing: la de la sesión).
+    ''' </summary>
     Public Shared Function FillListByParameters(desde As Date, hasta As Date, deVenta As Boolean, conn As MySqlConnection) As List(Of pago_retencion)
-        Return FillListWhere(Of pago_retencion)(conn, "fecha >= @p0 AND fecha < @p1 AND (@p2 = 0 OR factura_id > 0) ORDER BY fecha, id",
+        Return FillListWhere(Of pago_retencion)(conn, "fecha >= @p0 AND fecha < @p1 AND (@p2 = 0 OR factura_id > 0 OR pago_id IN (SELECT id FROM pago WHERE factura_id > 0)) ORDER BY fecha, id",
                                                 desde.Date, hasta.Date.AddDays(1), If(deVenta, 1, 0))
     End Function
 
-    ''' <summary>Lee de una vez las facturas de las retenciones.</summary>
+    ''' <summary>Lee de una vez las facturas de las retenciones: la suya o, si no la nombra, la de su pago.</summary>
     Public Shared Sub CargarRelacion(lst As List(Of pago_retencion))
-        Dim facs = factura.FillListByIds(lst.Select(Function(r) r.factura_id).Where(Function(i) i > 0).Distinct.ToList, ClsVariablesSesion.Instancia.getConn)
+        Dim facturaId = Function(r As pago_retencion) If(r.factura_id > 0, r.factura_id, r.Pago.factura_id)
+        Dim facs = factura.FillListByIds(lst.Select(facturaId).Where(Function(i) i > 0).Distinct.ToList, ClsVariablesSesion.Instancia.getConn)
         For Each r In lst
-            Dim f = facs.Find(Function(x) x.id = r.factura_id)
+            Dim f = facs.Find(Function(x) x.id = facturaId(r))
             If f IsNot Nothing Then r.Factura = f
         Next
     End Sub
+
+    ''' <summary>El comprobante de la retención: su factura o, si no la nombra, la de su pago.</summary>
+    Private ReadOnly Property vFactura As factura
+        Get
+            Return If(factura_id > 0, Factura, Pago.Factura)
+        End Get
+    End Property
+
+    ''' <summary>Columnas de la lista de retenciones: la retención, el comprobante, su cliente y la marca.</summary>
+    Public ReadOnly Property v_RetencionNombre As String
+        Get
+            Return Retencion.nombre
+        End Get
+    End Property
+
+    Public ReadOnly Property v_Comprobante As String
+        Get
+            Return vFactura.nro_factura
+        End Get
+    End Property
+
+    Public ReadOnly Property v_Cliente As String
+        Get
+            Return vFactura.vEntidadApeYNom
+        End Get
+    End Property
+
+    Public ReadOnly Property v_Marcado As String
+        Get
+            Return getAdicional("marcado")
+        End Get
+    End Property
 End Class
 
 Partial Public Class planes_financiacion
