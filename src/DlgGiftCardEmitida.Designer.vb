@@ -56,6 +56,7 @@ Partial Class DlgGiftCardEmitida
         Me.dgvTarjetas.MultiSelect = False
         Me.dgvTarjetas.Name = "dgvTarjetas"
         Me.dgvTarjetas.ReadOnly = True
+        Me.dgvTarjetas.RowTemplate.Height = 34
         Me.dgvTarjetas.RowHeadersVisible = False
         Me.dgvTarjetas.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgvTarjetas.Size = New System.Drawing.Size(430, 150)

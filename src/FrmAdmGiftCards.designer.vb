@@ -210,6 +210,7 @@ Partial Class FrmAdmGiftCards
         Me.dgvGiftCards.MultiSelect = False
         Me.dgvGiftCards.Name = "dgvGiftCards"
         Me.dgvGiftCards.ReadOnly = True
+        Me.dgvGiftCards.RowTemplate.Height = 26
         Me.dgvGiftCards.RowHeadersVisible = False
         Me.dgvGiftCards.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.dgvGiftCards.Size = New System.Drawing.Size(940, 240)
