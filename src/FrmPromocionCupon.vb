@@ -176,6 +176,8 @@ Public Class FrmPromocionCupon
 
         With pl
             txtCodigo.Text = .codigo
+            ' El cupón que se modifica muestra su tipo; uno nuevo deja el tipo elegido.
+            If .tipo <> "" Then cbxTipoDescuento.SelectedItem = .tipo
             txtDescuento.Text = .descuento
             txtTope.Text = .tope
             txtCantUsoTotal.Text = .vLimiteUsoTotalAdic
