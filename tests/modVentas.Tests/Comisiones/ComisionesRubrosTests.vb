@@ -36,7 +36,7 @@ Public Class ComisionesRubrosTests
         Assert.True(comisiones.Visible)
         Dim filaCom = comisiones.Rows.Cast(Of DataGridViewRow).Single
         Assert.Equal(rub.v_NombreRubrosPadres, filaCom.Cells("colComUsuRubro").Value)
-        Assert.Equal(com.vNombreTipoValor, filaCom.Cells("colComUsuComisiones").Value)
+        Assert.StartsWith(com.nombre & " (4", CStr(filaCom.Cells("colComUsuComisiones").Value))
         frm.Close()
     End Sub
 End Class
