@@ -255,6 +255,7 @@ Partial Public Class FrmFacturaClienteCantidad
         dgvPago.AutoGenerateColumns = False
         dgvFacturaImpuesto.AutoGenerateColumns = False
         colImpuestoImporte.Visible = True
+        colImpuestoImporte.AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         bgsFacturaLinea.DataSource = Cls.Factura.lst_FacturaLinea
         dgvLineas.DataSource = bgsFacturaLinea
         bgsPagos.DataSource = Cls.Factura.lst_Pago
