@@ -804,16 +804,17 @@ Public Class FrmPromocionCupon
     End Sub
 
     Private Sub gbxLimites_Enter(sender As Object, e As EventArgs) Handles gbxLimites.Enter
-        txtTope.Select()
+        BeginInvoke(New MethodInvoker(AddressOf txtTope.Select))
     End Sub
 
     Private Sub spcBotonesLineas_Enter(sender As Object, e As EventArgs) Handles spcBotonesLineas.Enter
         ' btnLineaNueva is not visible while its panel is collapsed, so focus goes to whichever
-        ' button set is shown.
+        ' button set is shown. The focus moves once the entry is over: selecting a control inside the
+        ' panel while it is being entered enters it again.
         If btnLineaNueva.Visible Then
-            btnLineaNueva.Select()
+            BeginInvoke(New MethodInvoker(AddressOf btnLineaNueva.Select))
         Else
-            btnLineaConfirmar.Select()
+            BeginInvoke(New MethodInvoker(AddressOf btnLineaConfirmar.Select))
         End If
     End Sub
 
