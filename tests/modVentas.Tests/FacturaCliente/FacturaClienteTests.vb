@@ -254,7 +254,7 @@ Public Class FacturaClienteTests
     End Sub
 
     <Fact>
-    Public Sub DesdeElMenuElClienteElegidoFacturaUnProductoYUnConceptoYVolverCierra()
+    Public Sub DesdeElMenuElClienteElegidoFacturaUnProductoYDosConceptosConDosPagosYVolverCierra()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim cli As New cliente With {.nombre = "SUR SA", .apellido = "FERRETERIA DEL", .ApeyNom = "FERRETERIA DEL SUR SA", .iva = "RESPONSABLE INSCRIPTO", .cuil = "30-71234567-1"}
@@ -262,10 +262,12 @@ Public Class FacturaClienteTests
         Dim p As New producto With {.cod_bar = "MN" & _azar.Next(1000000, 9999999), .descripcion = "PRODUCTO MENU", .precio_vta = 50D, .rubro_id = 1001}
         p.Insert(conn, Nothing)
         producto_cantidad.ActualizarStkCantidad(conn, Nothing, p.id, 5D, 1)
+        Dim importePago = ""
         Dim contestar = Sub(accion As Action) Pantalla.ConDialogos(accion, Sub(d)
                                                                               If TypeOf d Is modEntidad.DlgCliente Then
                                                                                   d.Tag = cli : d.DialogResult = DialogResult.OK
                                                                               ElseIf TypeOf d Is modFunciones.FrmIngresar OrElse TypeOf d Is modTesoreria.FrmPago Then
+                                                                                  If TypeOf d Is modTesoreria.FrmPago AndAlso importePago <> "" Then CType(Campo(d, "txtImporte"), TextBox).Text = importePago
                                                                                   CType(Campo(d, "btnAceptar"), Button).PerformClick()
                                                                               Else
                                                                                   CType(d.AcceptButton, Button).PerformClick()
@@ -284,19 +286,45 @@ Public Class FacturaClienteTests
         Pantalla.Control(Of ComboBox)(frm, "cbxPtoVta").SelectedValue = 1
         Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = p.cod_bar
         contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick())
-        Pantalla.Control(Of TextBox)(frm, "txtServicio").Text = "SERVICIO TECNICO"
-        contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarServicio").PerformClick())
-        Assert.Equal(2, Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows.Count)
+        For i = 1 To 2
+            Pantalla.Control(Of TextBox)(frm, "txtServicio").Text = "SERVICIO TECNICO"
+            contestar(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarServicio").PerformClick())
+        Next
+        Assert.Equal(3, Pantalla.Control(Of DataGridView)(frm, "dgvLineas").Rows.Count)
+        ' Dos pagos: uno por una parte y otro por lo que falta.
+        importePago = "100"
         contestar(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick())
-        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() CType(Campo(frm, "btnGuardar"), ToolStripButton).PerformClick()))
+        importePago = ""
+        contestar(Sub() CType(Campo(frm, "btnAgregarPago"), ToolStripMenuItem).PerformClick())
+        ' Mono pulsa un ToolStripButton aunque esté deshabilitado: el usuario sólo puede si está habilitado.
+        Dim guardar As ToolStripButton = Campo(frm, "btnGuardar")
+        Assert.True(guardar.Enabled)
+        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() guardar.PerformClick()))
         If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
 
         Dim guardada As New factura
         Assert.True(guardada.Fill(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.id, conn))
         Assert.Equal(cli.id, guardada.entidad_id)
-        Assert.Equal({p.id, 0}, guardada.lst_FacturaLinea.OrderBy(Function(l) l.servicio_id).Select(Function(l) l.producto_id))
+        Assert.Equal({p.id, 0, 0}, guardada.lst_FacturaLinea.OrderBy(Function(l) l.servicio_id).Select(Function(l) l.producto_id))
+        Assert.Equal(2, guardada.lst_Pago.Count)
         Assert.Equal(13003, guardada.lst_FacturaLinea.Max(Function(l) l.servicio_id))
         contestar(Sub() CType(Campo(frm, "btnSalir"), ToolStripButton).PerformClick())
+        Assert.True(frm.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub DesdeElMenuSinClienteElegidoLaPantallaSeCierra()
+        BaseDatos.AbrirSesion()
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        Dim frm As FrmFacturaCliente = Nothing
+        Pantalla.ConDialogos(Sub()
+                                 mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Factura de cliente").PerformClick()
+                                 frm = mdi.MdiChildren.OfType(Of FrmFacturaCliente).Last
+                                 Dim hasta = Now.AddSeconds(10)
+                                 Do Until frm.IsDisposed OrElse Now > hasta
+                                     Application.DoEvents()
+                                 Loop
+                             End Sub, Sub(d) If TypeOf d Is modEntidad.DlgCliente Then Campo(Of Button)(d, "btnCancelar").PerformClick())
         Assert.True(frm.IsDisposed)
     End Sub
 
