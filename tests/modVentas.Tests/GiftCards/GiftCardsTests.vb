@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports modEntities
 Imports Xunit
 
-''' <summary>Las gift cards desde sus pantallas: la lista con sus movimientos, la reimpresión, la anulación y la configuración.</summary>
+''' <summary>Las gift cards desde sus pantallas: la lista con sus movimientos y sus códigos a la vista, la reimpresión, la anulación y la configuración.</summary>
 Public Class GiftCardsTests
     Private Shared Function Control(Of T As Windows.Forms.Control)(frm As Form, nombre As String) As T
         Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
@@ -28,6 +28,21 @@ Public Class GiftCardsTests
         Return DirectCast(Control(Of DataGridView)(frm, "dgvGiftCards").DataSource, DataTable)
     End Function
 
+    ''' <summary>Si el código de la primera fila se ve: la grilla dibujada tiene en esa celda más colores que su fondo.</summary>
+    Private Shared Function CodigoDibujado(dgv As DataGridView) As Boolean
+        Dim r = dgv.GetCellDisplayRectangle(0, 0, False)
+        Using bmp As New Drawing.Bitmap(dgv.Width, dgv.Height)
+            dgv.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, dgv.Width, dgv.Height))
+            Dim colores As New HashSet(Of Integer)
+            For x = r.Left + 2 To r.Right - 3
+                For y = r.Top + 2 To r.Bottom - 3
+                    colores.Add(bmp.GetPixel(x, y).ToArgb)
+                Next
+            Next
+            Return colores.Count > 1
+        End Using
+    End Function
+
     <Fact>
     Public Sub ListaLaGiftCardConSusMovimientosYLaReimprime()
         BaseDatos.AbrirSesion()
@@ -39,15 +54,22 @@ Public Class GiftCardsTests
         Using frm As New modVentas.FrmAdmGiftCards
             frm.Show()
             Assert.Equal(1, Buscar(frm, gc.codigo).Rows.Count)
+            Assert.True(CodigoDibujado(Control(Of DataGridView)(frm, "dgvGiftCards")))
             Assert.Contains("Pendiente de usar: " & 400D.ToString("C2"), Control(Of Label)(frm, "lblTotales").Text)
             Dim movs = DirectCast(Control(Of DataGridView)(frm, "dgvMovimientos").DataSource, DataTable)
             Assert.Equal({"EMISION", "CONSUMO"}, movs.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("tipo"))))
             Assert.Equal(400D, CDec(movs.Rows(1)("saldo")))
 
             Dim codigos As New List(Of Object)
+            Dim dibujado As Boolean
             ConDialogos(Sub() Control(Of Button)(frm, "btnImprimir").PerformClick(),
-                        Sub(d) codigos.AddRange(Control(Of DataGridView)(d, "dgvTarjetas").Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value)))
+                        Sub(d)
+                            Dim tarjetas = Control(Of DataGridView)(d, "dgvTarjetas")
+                            codigos.AddRange(tarjetas.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
+                            dibujado = CodigoDibujado(tarjetas)
+                        End Sub)
             Assert.Equal({gc.codigo}, codigos)
+            Assert.True(dibujado)
         End Using
     End Sub
 
