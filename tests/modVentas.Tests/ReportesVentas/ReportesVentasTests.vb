@@ -189,6 +189,32 @@ End Class
 
 Public Class RetencionesTests
 
+    ''' <summary>La venta guarda la retención con su pago, sin la factura: Ventas → Retenciones la lista con su comprobante y sus importes.</summary>
+    <Fact>
+    Public Sub DesdeElMenuListaLaRetencionDeUnaVentaPorSuPago()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .pto_vta_id = 1, .sucursal_id = 1, .usuario_id = 1, .entidad_id = 2000,
+                                     .nro_factura = "RET-" & Guid.NewGuid.ToString("N").Substring(0, 6), .fecha = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Dim pg As New pago With {.factura_id = fac.id, .forma_pago_id = 20000, .importe = 100D}
+        pg.Insert(conn, Nothing)
+        Dim pr As New pago_retencion With {.pago_id = pg.id, .retencion_id = 20000, .fecha = ClsMain.FechaHoy, .nro_retencion = fac.nro_factura,
+                                           .importe_retenido = 100D, .importe_neto = 5000D}
+        pr.Insert(conn, Nothing)
+
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Retenciones").PerformClick()
+        Dim frm = mdi.MdiChildren.OfType(Of FrmRetencionesMostrar).Last
+        CType(Ctl(frm, "btnBuscarRetenciones"), Button).PerformClick()
+        Dim fila = CType(Ctl(frm, "dgvRetenciones"), DataGridView).Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, pago_retencion).id = pr.id)
+        Assert.Equal(fac.nro_factura, fila.Cells("colComprobante").Value)
+        Assert.Equal("CONSUMIDOR FINAL", fila.Cells("colCliente").Value)
+        Assert.Equal("RETENCION INGRESOS BRUTOS", fila.Cells("colNombreRetencion").Value)
+        Assert.Equal(100D, CDec(fila.Cells("colRetenido").Value))
+        frm.Close()
+    End Sub
+
     <Fact>
     Public Sub LaRetencionSeBuscaSeMarcaYSeDesmarca()
         BaseDatos.AbrirSesion()
