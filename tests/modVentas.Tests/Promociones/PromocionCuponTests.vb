@@ -89,6 +89,54 @@ Public Class PromocionCuponTests
         End Using
     End Sub
 
+    ''' <summary>Desde el menú, un cupón de importe modificado sigue siendo de importe aunque antes se haya elegido porcentaje para otro.</summary>
+    <Fact>
+    Public Sub ElCuponDeImporteModificadoSigueDeImporte()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim codigo = "IMP" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper
+        Dim prom As New promocion With {.descripcion = "PRUEBA " & codigo, .tipo = "NORMAL", .fecha_inicio = ClsVariablesSesion.Instancia.FechaHoy.AddDays(-3),
+                                        .fecha_fin = ClsVariablesSesion.Instancia.FechaHoy.AddDays(3)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .codigo = codigo, .descuento = 500D, .tipo = "IMPORTE", .aplicable = "FACTURA CLIENTE"}
+        lin.Insert(conn, Nothing)
+
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Promociones con cupón").PerformClick()
+        Dim frm = mdi.MdiChildren.OfType(Of modVentas.FrmPromocionCupon).Last
+        Control(Of TextBox)(frm, "txtBusTexto").Text = codigo
+        Control(Of Button)(frm, "btnBuscar").PerformClick()
+        Dim pulsar = Sub(nombre As String)
+                         Dim b = DirectCast(Pantalla.Campo(frm, nombre), ToolStripItem)
+                         Assert.True(b.Enabled)
+                         b.PerformClick()
+                     End Sub
+        pulsar("btnPromModificar")
+        ' Un cupón nuevo de porcentaje, que se cancela.
+        Control(Of Button)(frm, "btnLineaNueva").PerformClick()
+        Control(Of ComboBox)(frm, "cbxTipoDescuento").SelectedItem = "PORCENTAJE"
+        Control(Of Button)(frm, "btnLineaCancelar").PerformClick()
+
+        Dim lineas = Control(Of DataGridView)(frm, "dgvLineas")
+        Pantalla.Elegir(lineas, lineas.Rows(0))
+        Dim cms = lineas.ContextMenuStrip
+        cms.Show(lineas, New Drawing.Point(5, 30))
+        cms.Close()
+        cms.Items("btnLinModificar").PerformClick()
+        Control(Of TextBox)(frm, "txtDescuento").Text = "600"
+        ' El clic del usuario lleva el foco al botón antes de pulsarlo.
+        Dim confirmar = Control(Of Button)(frm, "btnLineaConfirmar")
+        confirmar.Select()
+        Application.DoEvents()
+        confirmar.PerformClick()
+        pulsar("btnPromGuardar")
+        frm.Close()
+
+        Dim leida = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion_linea)(conn, "codigo", codigo).Single
+        Assert.Equal(600D, leida.descuento)
+        Assert.Equal("IMPORTE", leida.tipo)
+    End Sub
+
     ''' <summary>Cambiar una promoción con cupón: se modifica su descripción, se da de baja y se reactiva.</summary>
     <Fact>
     Public Sub ModificaDaDeBajaYReactivaLaPromocion()
