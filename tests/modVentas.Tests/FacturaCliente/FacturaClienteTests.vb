@@ -148,7 +148,7 @@ Public Class FacturaClienteTests
     End Sub
 
     <Fact>
-    Public Sub ElImpuestoAgregadoALaFacturaPorCantidadesSeCobraYSeGuarda()
+    Public Sub ElImpuestoAgregadoALaFacturaPorCantidadesSeVeSeCobraYSeGuarda()
         BaseDatos.AbrirSesion()
         Dim frm As New FrmFacturaClienteCantidad(Cliente(), "VENTA", True, ClsVariablesSesion.Instancia)
         Mostrar(frm)
@@ -162,8 +162,12 @@ Public Class FacturaClienteTests
                                    Next
                                End Sub
             t.Start()
-            Llamar(frm, "btnFacturaImpuesto_Click")
+            Pantalla.Control(Of Button)(frm, "btnFacturaImpuesto").PerformClick()
         End Using
+        ' La grilla de recargos y bonificaciones generales muestra el impuesto con su importe.
+        Dim celda = Pantalla.Control(Of DataGridView)(frm, "dgvFacturaImpuesto").Rows(0).Cells("colImpuestoImporte")
+        Assert.True(celda.Visible)
+        Assert.EndsWith(15D.ToString("c"), CStr(celda.FormattedValue))
         Pagar(cls.Factura)
 
         Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Llamar(frm, "btnGuardar_Click"))
