@@ -188,6 +188,8 @@ Public Class FrmComisionesRubros
     ' There is one row per rubro, and its commissions are joined with ", ", e.g. two commissions A
     ' and B show as "A, B".
     dgvComisionesUsuario.DataSource = (From cr In lstComRubro Group By cr.rubro_id Into Group Select vRubro = Group.First.Rubro.v_NombreRubrosPadres, vComisiones = String.Join(", ", From crr In Group Select crr.Comision.vNombreTipoValor)).ToList
+    ' The columns size to their cells (AllCells) after each new list, which Mono does not do by itself.
+    dgvComisionesUsuario.AutoResizeColumns()
   End Sub
 
 
