@@ -109,6 +109,8 @@ Public Class FrmRetencionesMostrar
         Cursor = Cursors.WaitCursor
         Cls.CargarRetenciones(dtpDesde.Value, dtpHasta.Value, CType(cbxSucursales.SelectedItem, sucursal))
         dgvRetenciones.DataSource = New SortList(Of pago_retencion)(Cls.lstPagoRetencion)
+        ' The columns size to their cells after each search, which Mono does not do by itself.
+        dgvRetenciones.AutoResizeColumns()
         Cursor = Cursors.Default
     End Sub
 
