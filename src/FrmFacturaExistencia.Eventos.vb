@@ -22,8 +22,13 @@ Partial Public Class FrmFacturaExistencia
         topOrgspcArriba = spcArriba.Top
         lstNombrePropiedad = vNombrePropiedad.Split(","c).Select(Function(x) x.Trim).Where(Function(x) x <> "").ToList
         chkObservaciones_CheckedChanged(chkObservaciones, EventArgs.Empty)
+        ' El encabezado muestra el documento que cargó el constructor (presupuesto, prefactura o cliente dado).
+        txtObservacion.Text = Cls.Factura.observacion
+        If Cls.Presupuesto.forma_pago_id > 0 Then cbxFormasPagoPres.SelectedValue = Cls.Presupuesto.forma_pago_id
         If Cls.Factura.entidad_id = 0 OrElse Cls.Factura.entidad_id = Cls.GetClienteDefectoId Then
             If Not precargarConsumidorFinal AndAlso Not soloPagos Then tmrAbrir.Start()
+        Else
+            AsignarCliente(Cls.Factura.Cliente)
         End If
         ActualizarLineas()
         PrincipalPanel.Enabled = True
@@ -583,7 +588,8 @@ Partial Public Class FrmFacturaExistencia
         Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
         Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id,
-                                                                .descripcion = pl.descripcion, .bonificacion = importe})
+                                                                .descripcion = pl.descripcion, .bonificacion = importe,
+                                                                .iva = If(Cls.Factura.conciliado, cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO, 0), .vTipoIvaAdic = "G"})
         Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
         ActualizarLineas()
     End Sub

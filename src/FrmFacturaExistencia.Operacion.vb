@@ -72,6 +72,10 @@ Partial Public Class FrmFacturaExistencia
         listaPrecioIdAnterior = listaPrecioDefectoId
         refrescarListaPrecio = True
 
+        cbxFormasPagoPres.DisplayMember = "nombre"
+        cbxFormasPagoPres.ValueMember = "id"
+        cbxFormasPagoPres.DataSource = ClsEnumerados.Instancia.Formas_Pago.FindAll(Function(f) f.aplicable.ToUpper.Contains("CLIENTE"))
+
         dgvLineas.AutoGenerateColumns = False
         dgvPago.AutoGenerateColumns = False
         bgsPagos.DataSource = Cls.Factura.lst_Pago
@@ -166,11 +170,15 @@ Partial Public Class FrmFacturaExistencia
 
             Dim lst = ClsEnumerados.Instancia.lstPtoVtaSucursal.FindAll(Function(pv) Not pv.v_Baja AndAlso pv.conciliado = (Cls.Factura.conciliado AndAlso tipoComprobanteSeleccionado = "FACTURA"))
             If lst.Exists(Function(pv) pv.hasAdicional("COMPROBANTE", tipoComprobanteSeleccionado)) Then lst = lst.FindAll(Function(pv) pv.hasAdicional("COMPROBANTE", tipoComprobanteSeleccionado))
+            ' Al modificar o duplicar queda el punto de venta del número guardado ("0001-00000002"), aunque la lista no lo ofrezca.
+            Dim pvGuardado = If(ModificarDuplicar, ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(pv) NroGuardado.StartsWith(pv.vNro & "-")), Nothing)
+            If pvGuardado IsNot Nothing AndAlso Not lst.Contains(pvGuardado) Then lst.Add(pvGuardado)
             With cbxPtoVta
                 .ValueMember = "id"
                 .DisplayMember = "vNro"
                 .DataSource = lst
                 If Cls.Factura.pto_vta_id > 0 AndAlso lst.Exists(Function(pv) pv.id = Cls.Factura.pto_vta_id) Then .SelectedValue = Cls.Factura.pto_vta_id
+                If pvGuardado IsNot Nothing Then .SelectedItem = pvGuardado
                 FuncUtiles.cbxAjustaAncho(cbxPtoVta)
             End With
         Finally
@@ -186,11 +194,17 @@ Partial Public Class FrmFacturaExistencia
             ObtenerUltimoNro()
         ElseIf ModificarDuplicar Then
             ' Al modificar queda el número del comprobante guardado ("0002-00000016").
-            Dim nro As String = If(tipoComprobanteSeleccionado = "PREFACTURA", Cls.Prefactura.nro_prefactura, If(tipoComprobanteSeleccionado = "PRESUPUESTO", Cls.Presupuesto.nro_presupuesto, Cls.Factura.nro_factura))
-            txtNroFact.Text = nro.Substring(nro.IndexOf("-") + 1)
+            txtNroFact.Text = NroGuardado.Substring(NroGuardado.IndexOf("-") + 1)
         End If
         adecuarConsumidorFinal()
     End Sub
+
+    ''' <summary>El número guardado del comprobante que se modifica o duplica.</summary>
+    Private ReadOnly Property NroGuardado As String
+        Get
+            Return If(If(tipoComprobanteSeleccionado = "PREFACTURA", Cls.Prefactura.nro_prefactura, If(tipoComprobanteSeleccionado = "PRESUPUESTO", Cls.Presupuesto.nro_presupuesto, Cls.Factura.nro_factura)), "")
+        End Get
+    End Property
 
     ''' <summary>Propone el número siguiente al último del punto de venta, según el tipo de comprobante.</summary>
     Private Sub ObtenerUltimoNro()

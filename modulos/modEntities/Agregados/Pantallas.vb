@@ -351,7 +351,7 @@ Partial Public Class ClsGiftCard
         Dim hecho As New List(Of String)
         Dim srv = ServicioEmision
         If srv Is Nothing Then
-            srv = New servicio With {.descripcion = "GIFT CARD", .detalle = "Emisión de gift cards", .tipo = "GIFT CARD", .aplicable = True, .cuenta_id = cuenta_id}
+            srv = New servicio With {.descripcion = "GIFT CARD", .detalle = "Emisión de gift cards", .tipo = "GIFT CARD", .aplicable = "CLIENTE", .cuenta_id = cuenta_id, .iva = cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO}
             srv.id = srv.Insert(conn, trn)
             GuardarParametro("GIFT CARD SERVICIO EMISION", srv.id.ToString, conn, trn)
             hecho.Add("Se creó el servicio de emisión " & srv.id & ".")

@@ -30,11 +30,13 @@ Public Class FrmAdmPresupuestosTests
         Dim cls As New ClsPresupuesto
         With cls.Presupuesto
             .Cliente = cli
-            .nro_presupuesto = "0002-" & New Random().Next(10000000, 99999999)
+            ' Del último punto de venta de presupuestos, no del que la pantalla propone primero.
+            .nro_presupuesto = ClsEnumerados.Instancia.lstPtoVtaSucursal.Last(Function(pv) Not pv.conciliado).vNro & "-" & New Random().Next(10000000, 99999999)
             .fechahora = ClsMain.FechaHora
             .sucursal_id = 1
             .usuario_id = 1
             .forma_pago_id = 1
+            .observaciones = "ENTREGA EN OBRA"
             .lstPresupuestoLinea.Add(New presupuesto_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D})
         End With
         cls.IniciarTrn()
@@ -155,6 +157,10 @@ Public Class FrmAdmPresupuestosTests
         Dim l = fac(0).lst_FacturaLinea.Single
         ComoElPresupuesto(pre, fac(0).entidad_id, l.producto_id, l.cantidad, l.precio)
         Assert.False(fac(0).conciliado)
+        ' Es del cliente del presupuesto, no del consumidor final, con su observación y su forma de pago.
+        Assert.False(fac(0).vConsumidorFinal)
+        Assert.Equal("ENTREGA EN OBRA", fac(0).observacion)
+        Assert.Equal(1, fac(0).lst_Pago.Single.forma_pago_id)
     End Sub
 
     <Fact>
@@ -189,10 +195,17 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub ModificarElPresupuestoGuardaElCambioConSuNumero()
         Dim pre = PresupuestoGuardado()
-        Dim avisos = EnLaLista(pre, "btnModificar", Sub(f) If TypeOf f Is FrmFacturaExistencia Then f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADO")
+        Dim cliente = ""
+        Dim avisos = EnLaLista(pre, "btnModificar", Sub(f)
+                                                        If Not TypeOf f Is FrmFacturaExistencia Then Exit Sub
+                                                        cliente = f.Controls.Find("lblDatosCliente", True).First.Text
+                                                        f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADO"
+                                                    End Sub)
+        Assert.Equal("CLIENTE DEL PRESUPUESTO", cliente)
         Dim lista = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
         Assert.True(lista.Count = 1 AndAlso lista(0).observaciones = "MODIFICADO", String.Join(" | ", avisos))
         Assert.Equal(pre.Presupuesto.nro_presupuesto, lista(0).nro_presupuesto)
+        Assert.Equal(1, lista(0).forma_pago_id)
         Dim l = lista(0).lstPresupuestoLinea.Single
         ComoElPresupuesto(pre, lista(0).entidad_id, l.producto_id, l.cantidad, l.precio)
     End Sub
