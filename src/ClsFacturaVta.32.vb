@@ -364,6 +364,9 @@ Partial Public Class ClsFacturaVta
 
         Next
 
+        ' Las líneas y los pagos recién guardados se vuelven a leer (al imprimirla, por ejemplo).
+        Prefactura.lst_PrefacturaLinea = Nothing
+        Prefactura.lst_PrefacturaPago = Nothing
     End Sub
 #End Region
 

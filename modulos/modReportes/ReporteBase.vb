@@ -36,6 +36,10 @@ Public MustInherit Class ReporteBase
         Parametro("Fecha", f.fecha)
         Parametro("Cliente", f.Cliente.ApeyNom)
         If Not String.IsNullOrWhiteSpace(f.observacion) Then Parametro("Observación", f.observacion)
+        If Not String.IsNullOrWhiteSpace(f.v_CAE) Then
+            Parametro("CAE", f.v_CAE)
+            Parametro("Vto. CAE", f.getAdicional("fe_cae_vto"))
+        End If
         If conPrecios Then
             For Each p In f.lst_Pago
                 Parametro($"Pago {p.NombreFormaPago}", p.importe)
@@ -72,7 +76,7 @@ Public MustInherit Class ReporteBase
         Dim saltar = If(copias.Length > 1, 0, 1)
         Filas({"Copia", "Pedido"}.Concat(ColumnasLinea).Skip(saltar).ToArray(),
               From c In copias From p In pedidos From l In p.lst_Pedido_linea
-              Select New Object() {c, p.nro, l.descripcion, l.cantidad, l.precio, l.cantidad * l.precio}.Skip(saltar).ToArray())
+              Select New Object() {c, p.nro, l.descripcion, l.cantidad, l.precio, l.v_SubTotal}.Skip(saltar).ToArray())
     End Sub
 
     ''' <summary>A quote: number, customer, total and lines.</summary>

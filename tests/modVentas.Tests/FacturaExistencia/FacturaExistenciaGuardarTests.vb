@@ -104,6 +104,19 @@ Public Class FacturaExistenciaGuardarTests
         Dim propuesto = CType(Campo(frm, "txtNroFact"), TextBox).Text
         FacturaExistenciaTests.LineaDeProducto(cls.Factura, 100D, 1)
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
+        ' Con una promoción general del 10%, que la factura oficial admite.
+        Dim desc = "PROMO OFICIAL " & _azar.Next(1000000, 9999999)
+        Dim prom As New promocion With {.descripcion = desc, .fecha_inicio = Today.AddDays(-1)}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .descripcion = desc, .tipo = "PORCENTAJE", .descuento = 10D}.Insert(conn, Nothing)
+        FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Clic(frm, "btnPromocion"),
+                                            Function(f)
+                                                If Not TypeOf f Is modStock.DlgPromocion Then Return DialogResult.OK
+                                                CType(Campo(f, "txtBuscar"), TextBox).Text = desc
+                                                CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                                Return Nothing
+                                            End Function)
+        Assert.Equal(90D, Math.Round(cls.Factura.v_TotalFactura, 2))
         PagarEnEfectivo(frm)
         Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
         IO.Directory.CreateDirectory(carpeta)
@@ -115,7 +128,10 @@ Public Class FacturaExistenciaGuardarTests
         Assert.Equal(pv.vNro & "-" & propuesto, guardada.nro_factura)
         Assert.False(String.IsNullOrEmpty(guardada.v_CAE))
         ' El comprobante queda a la vista para imprimirlo, y el mail con el PDF para el cliente.
-        Assert.Contains(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports), Function(r) r.ReportViewer1.Report IsNot Nothing)
+        Dim impresa = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last(Function(r) r.ReportViewer1.Report IsNot Nothing)
+        Dim libro = TryCast(impresa.ReportViewer1.Report, Telerik.Reporting.ReportBook)
+        Dim rpt = If(libro Is Nothing, CType(impresa.ReportViewer1.Report, Telerik.Reporting.Report), libro.Reports.First)
+        Assert.Equal(guardada.v_CAE, rpt.ReportParameters("CAE").Value)
         Dim mails = IO.Directory.GetFiles(carpeta).Select(Function(x) IO.File.ReadAllText(x)).Where(Function(x) x.Contains(dir)).ToList
         Assert.Contains("application/pdf", Assert.Single(mails))
         For Each r In Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).ToList : r.Dispose() : Next

@@ -146,6 +146,12 @@ Public Class FacturaExistenciaTests
         Assert.True(guardada.Fill(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardada.entidad_id)
         Assert.Equal(1D, Assert.Single(guardada.lst_PrefacturaLinea).cantidad)
+        ' La prefactura impresa al guardar muestra su línea y su total.
+        Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
+            Dim rpt As Telerik.Reporting.Report = visor.ReportViewer1.Report
+            Assert.Equal(1, CType(rpt.DataSource, DataTable).Rows.Count)
+            Assert.Equal(60D, CDec(rpt.ReportParameters("Total").Value))
+        End Using
         frm.Dispose()
     End Sub
 

@@ -100,6 +100,9 @@ Public Class GiftCardsTests
             ConDialogos(Sub() Control(Of Button)(frm, "btnConfigurar").PerformClick(), Sub(d) titulos.Add(d.Text))
             Assert.Equal("Configuración aplicada", titulos.Last)
             Assert.Equal(cta.id, ClsGiftCard.ServicioEmision.cuenta_id)
+            ' El servicio es para clientes y con el IVA de venta, que la factura oficial admite.
+            Assert.Equal("CLIENTE", ClsGiftCard.ServicioEmision.aplicable)
+            Assert.Equal(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO, ClsGiftCard.ServicioEmision.iva)
             Assert.True(ClsGiftCard.Operativo)
             Assert.Equal(cta.v_IdDescripcion, Control(Of TextBox)(frm, "txtCuenta").Text)
             Assert.Contains("Estado: OPERATIVO", Control(Of ListBox)(frm, "lstEstado").Items.Cast(Of String))
