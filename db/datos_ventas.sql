@@ -29,3 +29,5 @@ INSERT INTO permiso (id, nombre, descripcion) VALUES
   (27000, 'MODIFICAR LISTA DE PRECIOS', 'Autoriza a cambiar la lista de precios de la venta.'),
   (27001, 'MODIFICAR NRO FACTURA', 'Autoriza a cambiar el número del comprobante de la venta.');
 INSERT INTO usuario_autorizado (id, usuario_id, permiso_id) VALUES (27000, 1, 27000), (27001, 1, 27001);
+-- Los pies del comprobante que la pantalla de venta ofrece; con REPARTO la orden de entrega va a domicilio.
+INSERT INTO caracteristica (descripcion, activo, tipo) VALUES ('ENTREGA POR REPARTO', 1, 'FACTURA.PIE'), ('RETIRA DEL DEPOSITO', 1, 'FACTURA.PIE');

@@ -411,7 +411,9 @@ Partial Public Class ClsFacturaVta
 
                 ' PersistirPagos works on Factura, so Factura briefly holds a clone of the new
                 ' invoice plus cloned payments. It is restored from FacturaPrefact right after.
+                ' CloneAll already copies the payments, which the loop below adds once.
                 Factura = FacturaDeProductos.CloneAll()
+                Factura.lst_Pago = New List(Of pago)
 
                 For Each p In FacturaDeProductos.lst_Pago
                     Dim ClonP As pago = p.Clone

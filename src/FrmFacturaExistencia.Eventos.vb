@@ -129,11 +129,16 @@ Partial Public Class FrmFacturaExistencia
         End With
         chkConsumidorFinal.Checked = cli.id = Cls.GetClienteDefectoId
         lblDatosCliente.Text = cli.ApeyNom
+        ' La deuda en cuenta corriente del cliente: la que vence después de hoy y el resto, ya vencida.
+        Dim aVencer = cli.DeudaAVencer(ClsMain.FechaHoy)
+        lblDeudaAVencer.Text = aVencer.ToString("N2")
+        lblDeudaVencida.Text = Math.Max(0D, cli.Saldo() - aVencer).ToString("N2")
         cbxSucursalCliente.Visible = cli.lst_Cliente_sucursal.Any
         If cbxSucursalCliente.Visible Then
-            cbxSucursalCliente.DisplayMember = "descripcion"
+            cbxSucursalCliente.DisplayMember = "direccion"
             cbxSucursalCliente.ValueMember = "id"
             cbxSucursalCliente.DataSource = cli.lst_Cliente_sucursal
+            If Val(Cls.Factura.vIdClienteSucAdic) > 0 Then cbxSucursalCliente.SelectedValue = CInt(Val(Cls.Factura.vIdClienteSucAdic))
         End If
         ' La cuenta del cliente en la tienda de puntos, a la que se suman los puntos al guardar.
         If cfg_Configuracion.Param_USA_TIENDA_DE_PUNTOS Then apiTiendaDePuntos.BuscarCliente(cli.v_FirstMail, "")

@@ -72,6 +72,8 @@ Partial Public Class FrmFacturaExistencia
         listaPrecioIdAnterior = listaPrecioDefectoId
         refrescarListaPrecio = True
 
+        cbxPie.DisplayMember = "descripcion"
+        cbxPie.DataSource = {New caracteristica}.Concat(ClsEnumerados.Instancia.lstCaracteristica.FindAll(Function(c) c.tipo = "FACTURA.PIE")).ToList
         cbxFormasPagoPres.DisplayMember = "nombre"
         cbxFormasPagoPres.ValueMember = "id"
         cbxFormasPagoPres.DataSource = ClsEnumerados.Instancia.Formas_Pago.FindAll(Function(f) f.aplicable.ToUpper.Contains("CLIENTE"))

@@ -601,7 +601,7 @@ Partial Public Class ClsEnumerados
 
     Public ReadOnly Property lstServicioTipo As List(Of String)
         Get
-            Return New List(Of String) From {"PRODUCTO", "SERVICIO", "CONTRATO", "GARANTIA", "SENIA", "INTERES", "INTERES PUNITORIO", "FACTURA", "COSTO DE ENVIO", "CONCEPTO"}
+            Return New List(Of String) From {"PRODUCTO", "SERVICIO", "TRABAJO", "CONTRATO", "GARANTIA", "SENIA", "INTERES", "INTERES PUNITORIO", "FACTURA", "COSTO DE ENVIO", "CONCEPTO"}
         End Get
     End Property
 

@@ -99,7 +99,19 @@ Public Class FacturaExistenciaLineasTests
     <Fact>
     Public Sub ElTrabajoSeBuscaPorSuCodigo()
         BaseDatos.AbrirSesion()
-        Dim s = NuevoServicio("ALINEADO " & Now.Ticks, "TRABAJO", 70D)
+        ' El trabajo se da de alta en Ventas → Servicios, con su tipo TRABAJO.
+        Dim desc = "ALINEADO " & Now.Ticks
+        Using alta = modPermisos.ClsPermisos.loadForm(New FrmServicios, False)
+            alta.Show()
+            ContratosTests.Control(Of ToolStripButton)(alta, "btnNuevo").PerformClick()
+            ContratosTests.Control(Of TextBox)(alta, "txtDescripcion").Text = desc
+            Dim tipos = ContratosTests.Control(Of CheckedListBox)(alta, "clbTipo")
+            tipos.SetItemChecked(tipos.Items.IndexOf("TRABAJO"), True)
+            ContratosTests.Control(Of ComboBox)(alta, "cbxAplicable").Text = "CLIENTE"
+            ContratosTests.Control(Of TextBox)(alta, "txtImporte").Text = "70"
+            ContratosTests.Aceptando(Sub() ContratosTests.Control(Of ToolStripButton)(alta, "btnGuardar").PerformClick())
+        End Using
+        Dim s = Assert.Single(ClsEnumerados.Instancia.lstServicio, Function(x) x.descripcion = desc)
         Dim frm = Abrir("PRESUPUESTO", Nothing)
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         Dim txt As TextBox = Campo(frm, "txtCodigoTrabajo")

@@ -130,6 +130,42 @@ Public Class FacturaExistenciaTests
     End Sub
 
     <Fact>
+    Public Sub ElClienteElegidoMuestraSuDeudaYSuSucursalYElPieSeElige()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "DEUDOR", .ApeyNom = "CLIENTE DEUDOR", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Call New cliente_sucursal With {.cliente_id = cli.id, .direccion = "SAN MARTIN 123"}.Insert(conn, Nothing)
+        ' En cuenta corriente: 300 vencidos ayer, 200 que vencen el mes que viene y un pago de 100.
+        For Each l In {New libro_diario With {.debe = 300D, .vencimiento = ClsMain.FechaHoy.AddDays(-1)},
+                       New libro_diario With {.debe = 200D, .vencimiento = ClsMain.FechaHoy.AddMonths(1)}, New libro_diario With {.haber = 100D}}
+            l.entidad_id = cli.id : l.cuenta_id = 1002 : l.fecha = ClsMain.FechaHoy : l.moneda_id = 1
+            l.Insert(conn, Nothing)
+        Next
+        Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, Nothing, True, Nothing, "", False))
+        ' Al abrir, en el buscador de clientes se elige el deudor.
+        Respondiendo(Sub()
+                         frm.Show()
+                         Dim tmr As Timer = Campo(frm, "tmrAbrir")
+                         While tmr.Enabled
+                             Application.DoEvents()
+                             Threading.Thread.Sleep(20)
+                         End While
+                     End Sub, Function(f)
+                              f.Tag = cli
+                              Return DialogResult.OK
+                          End Function)
+        Assert.Equal("CLIENTE DEUDOR", CType(Campo(frm, "lblDatosCliente"), Label).Text)
+        Assert.Equal(200D.ToString("N2"), CType(Campo(frm, "lblDeudaVencida"), Label).Text)
+        Assert.Equal(200D.ToString("N2"), CType(Campo(frm, "lblDeudaAVencer"), Label).Text)
+        Assert.Equal("SAN MARTIN 123", CType(Campo(frm, "cbxSucursalCliente"), ComboBox).Text)
+        Dim pie As ComboBox = Campo(frm, "cbxPie")
+        pie.SelectedIndex = pie.FindStringExact("ENTREGA POR REPARTO")
+        Assert.Equal("ENTREGA POR REPARTO", CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.vPieAdic)
+        frm.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub LaPrefacturaCobradaSeGuardaConSusLineas()
         BaseDatos.AbrirSesion()
         Dim cli As New cliente With {.nombre = "PREFACTURA", .ApeyNom = "CLIENTE PREFACTURADO", .iva = "CONSUMIDOR FINAL", .cuil = "20-12345678-6"}

@@ -196,6 +196,8 @@ Public Class FrmAdmPrefacturasTests
             Assert.Equal({facs(1).id, facs(0).id}, {facs(0).vIdFacturaGarantiaAdic, facs(1).vIdFacturaGarantiaAdic})
             Assert.True(facs(1).conciliado)
             Assert.NotEmpty(facs(1).getAdicional("fe_cae"))
+            ' La de productos se paga una sola vez, en cuenta corriente.
+            Assert.Equal(facs(1).v_TotalFactura, Assert.Single(facs(1).lst_Pago).importe)
         Finally
             FacturaExistenciaGuardarTests.CambiarParametro("FACTURAR GARANTIA SEPARADA", "0")
         End Try
