@@ -129,10 +129,7 @@ Partial Public Class FrmFacturaExistencia
         End With
         chkConsumidorFinal.Checked = cli.id = Cls.GetClienteDefectoId
         lblDatosCliente.Text = cli.ApeyNom
-        ' La deuda en cuenta corriente del cliente: la que vence después de hoy y el resto, ya vencida.
-        Dim aVencer = cli.DeudaAVencer(ClsMain.FechaHoy)
-        lblDeudaAVencer.Text = aVencer.ToString("N2")
-        lblDeudaVencida.Text = Math.Max(0D, cli.Saldo() - aVencer).ToString("N2")
+        MostrarDeuda(cli)
         cbxSucursalCliente.Visible = cli.lst_Cliente_sucursal.Any
         If cbxSucursalCliente.Visible Then
             cbxSucursalCliente.DisplayMember = "direccion"
@@ -144,6 +141,13 @@ Partial Public Class FrmFacturaExistencia
         If cfg_Configuracion.Param_USA_TIENDA_DE_PUNTOS Then apiTiendaDePuntos.BuscarCliente(cli.v_FirstMail, "")
         btnModificarCliente_Validating(btnModificarCliente, New CancelEventArgs)
         CargarPtoVta()
+    End Sub
+
+    ''' <summary>La deuda en cuenta corriente del cliente: la que vence después de hoy y el resto, ya vencida.</summary>
+    Private Sub MostrarDeuda(cli As cliente)
+        Dim aVencer = cli.DeudaAVencer(ClsMain.FechaHoy)
+        lblDeudaAVencer.Text = aVencer.ToString("N2")
+        lblDeudaVencida.Text = Math.Max(0D, cli.Saldo() - aVencer).ToString("N2")
     End Sub
 
     Private Sub btnModificarCliente_Click(sender As Object, e As EventArgs) Handles btnModificarCliente.Click

@@ -52,6 +52,7 @@ Partial Public Class FrmFacturaExistencia
         chkConsumidorFinal.Checked = precargarConsumidorFinal OrElse Cls.Factura.entidad_id = Cls.GetClienteDefectoId
         chkOrdenEntrega.Checked = False
         lblDatosCliente.Text = Cls.Factura.Cliente.ApeyNom
+        MostrarDeuda(Cls.Factura.Cliente)
 
         With cbxVendedor
             .DisplayMember = "ApeyNom"
