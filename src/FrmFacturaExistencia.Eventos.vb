@@ -22,8 +22,13 @@ Partial Public Class FrmFacturaExistencia
         topOrgspcArriba = spcArriba.Top
         lstNombrePropiedad = vNombrePropiedad.Split(","c).Select(Function(x) x.Trim).Where(Function(x) x <> "").ToList
         chkObservaciones_CheckedChanged(chkObservaciones, EventArgs.Empty)
+        ' El encabezado muestra el documento que cargó el constructor (presupuesto, prefactura o cliente dado).
+        txtObservacion.Text = Cls.Factura.observacion
+        If Cls.Presupuesto.forma_pago_id > 0 Then cbxFormasPagoPres.SelectedValue = Cls.Presupuesto.forma_pago_id
         If Cls.Factura.entidad_id = 0 OrElse Cls.Factura.entidad_id = Cls.GetClienteDefectoId Then
             If Not precargarConsumidorFinal AndAlso Not soloPagos Then tmrAbrir.Start()
+        Else
+            AsignarCliente(Cls.Factura.Cliente)
         End If
         ActualizarLineas()
         PrincipalPanel.Enabled = True
@@ -124,16 +129,25 @@ Partial Public Class FrmFacturaExistencia
         End With
         chkConsumidorFinal.Checked = cli.id = Cls.GetClienteDefectoId
         lblDatosCliente.Text = cli.ApeyNom
+        MostrarDeuda(cli)
         cbxSucursalCliente.Visible = cli.lst_Cliente_sucursal.Any
         If cbxSucursalCliente.Visible Then
-            cbxSucursalCliente.DisplayMember = "descripcion"
+            cbxSucursalCliente.DisplayMember = "direccion"
             cbxSucursalCliente.ValueMember = "id"
             cbxSucursalCliente.DataSource = cli.lst_Cliente_sucursal
+            If Val(Cls.Factura.vIdClienteSucAdic) > 0 Then cbxSucursalCliente.SelectedValue = CInt(Val(Cls.Factura.vIdClienteSucAdic))
         End If
         ' La cuenta del cliente en la tienda de puntos, a la que se suman los puntos al guardar.
         If cfg_Configuracion.Param_USA_TIENDA_DE_PUNTOS Then apiTiendaDePuntos.BuscarCliente(cli.v_FirstMail, "")
         btnModificarCliente_Validating(btnModificarCliente, New CancelEventArgs)
         CargarPtoVta()
+    End Sub
+
+    ''' <summary>La deuda en cuenta corriente del cliente: la que vence después de hoy y el resto, ya vencida.</summary>
+    Private Sub MostrarDeuda(cli As cliente)
+        Dim aVencer = cli.DeudaAVencer(ClsMain.FechaHoy)
+        lblDeudaAVencer.Text = aVencer.ToString("N2")
+        lblDeudaVencida.Text = Math.Max(0D, cli.Saldo() - aVencer).ToString("N2")
     End Sub
 
     Private Sub btnModificarCliente_Click(sender As Object, e As EventArgs) Handles btnModificarCliente.Click
@@ -583,7 +597,8 @@ Partial Public Class FrmFacturaExistencia
         Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
         Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id,
-                                                                .descripcion = pl.descripcion, .bonificacion = importe})
+                                                                .descripcion = pl.descripcion, .bonificacion = importe,
+                                                                .iva = If(Cls.Factura.conciliado, cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO, 0), .vTipoIvaAdic = "G"})
         Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
         ActualizarLineas()
     End Sub
