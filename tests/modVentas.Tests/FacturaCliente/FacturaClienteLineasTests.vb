@@ -147,9 +147,7 @@ Public Class FacturaClienteLineasTests
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
-        Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
-        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
         Assert.Equal(-40D, guardada.lst_FacturaLinea.Single(Function(x) x.servicio_id = 11000).precio)
@@ -168,9 +166,7 @@ Public Class FacturaClienteLineasTests
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         cls.Factura.Cliente.cuil = "20-12345678-6"
 
-        Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
-        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim nc As New factura
         Assert.True(nc.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
         Assert.Equal("NOTA DE CREDITO", nc.tipo_factura)
@@ -202,9 +198,7 @@ Public Class FacturaClienteLineasTests
             Llamar(frm, "btnAgregarPago_Click")
         End Using
 
-        Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
-        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
         Assert.Equal(nro, Assert.Single(guardada.lst_Pago).PagoRetencion.nro_retencion)

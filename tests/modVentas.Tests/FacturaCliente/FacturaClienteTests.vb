@@ -57,10 +57,8 @@ Public Class FacturaClienteTests
         Assert.StartsWith("Verifique que el cliente tenga cargado el CUIT", CType(Campo(frm, "erpError"), ErrorProvider).GetError(Campo(frm, "chkConsumidorFinal")))
 
         cls.Factura.Cliente.cuil = "20-12345678-6"
-        ' Guardada la factura, la descripción de compra va a la impresora: sin impresora instalada, Mono lo rechaza.
-        Dim avisos As List(Of String) = Nothing
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(guardar))
-        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        ' Guardada la factura, su descripción de compra se muestra en la vista previa de la impresora predeterminada.
+        FacturaExistenciaTests.Respondiendo(guardar)
         Assert.True(cls.Factura.id > 0)
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn))
@@ -139,9 +137,7 @@ Public Class FacturaClienteTests
             Llamar(frm, "btnCheques_Click")
         End Using
 
-        Dim avisos As New List(Of String)
-        Dim sinImpresora = Record.Exception(Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar")))
-        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
         Dim guardada As New factura
         Assert.True(guardada.Fill(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
         Assert.Equal(nro, Assert.Single(guardada.lst_Pago).ChequeMovimiento.Cheque.nro_cheque)
@@ -300,8 +296,7 @@ Public Class FacturaClienteTests
         contestar(Sub() Clic(frm, "btnAgregarPago"))
         importePago = ""
         contestar(Sub() Clic(frm, "btnAgregarPago"))
-        Dim sinImpresora = Record.Exception(Sub() contestar(Sub() Clic(frm, "btnGuardar")))
-        If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora)
+        contestar(Sub() Clic(frm, "btnGuardar"))
 
         Dim guardada As New factura
         Assert.True(guardada.Fill(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.id, conn))

@@ -462,22 +462,19 @@ Public Class VentaAgilTests
             Assert.False(prueba.Pto_vta.conciliado)
             Assert.Equal(3D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
 
-            Dim avisos As New List(Of String)
             Dim elegido = False
-            Dim sinImpresora = Record.Exception(
-                Sub() avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnImprimirUltFac").PerformClick(),
-                    Function(f)
-                        If TypeOf f IsNot FrmConciliarPrueba Then Return DialogResult.Yes
-                        If elegido Then Return Nothing
-                        elegido = True
-                        f.BeginInvoke(New Action(Sub()
-                                                     CType(Campo(f, "cbxPtoVta"), ComboBox).SelectedValue = 1
-                                                     Boton(f, "btnAceptar").PerformClick()
-                                                     If f.DialogResult <> DialogResult.OK Then f.DialogResult = DialogResult.Cancel
-                                                 End Sub))
-                        Return Nothing
-                    End Function))
-            If sinImpresora IsNot Nothing Then Assert.IsType(Of Drawing.Printing.InvalidPrinterException)(sinImpresora.GetBaseException)
+            Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Menu(frm, "btnImprimirUltFac").PerformClick(),
+                Function(f)
+                    If TypeOf f IsNot FrmConciliarPrueba Then Return DialogResult.Yes
+                    If elegido Then Return Nothing
+                    elegido = True
+                    f.BeginInvoke(New Action(Sub()
+                                                 CType(Campo(f, "cbxPtoVta"), ComboBox).SelectedValue = 1
+                                                 Boton(f, "btnAceptar").PerformClick()
+                                                 If f.DialogResult <> DialogResult.OK Then f.DialogResult = DialogResult.Cancel
+                                             End Sub))
+                    Return Nothing
+                End Function)
             Dim oficial As New factura
             oficial.Fill(venta.id, ClsVariablesSesion.Instancia.getConn)
             Assert.True(oficial.conciliado, String.Join(" | ", avisos))
