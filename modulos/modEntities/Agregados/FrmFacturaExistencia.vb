@@ -207,13 +207,10 @@ Partial Public Class cliente
         Return dv = AscW(cuit(10)) - 48
     End Function
 
-    ''' <summary>Lo que el cliente debe en su cuenta corriente (las cuentas de Saldo) con vencimiento posterior a la fecha.</summary>
+    ''' <summary>Lo que el cliente debe en su cuenta corriente (los asientos de MovimientosCtaCte) con vencimiento posterior a la fecha.</summary>
     Public Function DeudaAVencer(fecha As Date) As Decimal
-        Using cmd = Comando("SELECT COALESCE(SUM(debe - haber), 0) FROM libro_diario WHERE entidad_id = @p0 AND vencimiento > @p1" &
-                            " AND cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p2 AND cuenta_id <> 0)",
-                            ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrnActiva, {id, fecha.Date.AddDays(1).AddSeconds(-1), "CTA CTE"})
-            Return Math.Max(0D, Math.Min(Saldo(), CDec(cmd.ExecuteScalar)))
-        End Using
+        Dim aVencer = MovimientosCtaCte().Where(Function(m) m.vencimiento.Date > fecha.Date).Sum(Function(m) m.debe - m.haber)
+        Return Math.Max(0D, Math.Min(Saldo(), aVencer))
     End Function
 End Class
 
