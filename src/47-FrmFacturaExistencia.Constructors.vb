@@ -162,13 +162,14 @@ Partial Public Class FrmFacturaExistencia
                     End If
                     ' Ids go to 0 on the invoice, its lines, the quote and the quote lines.
                     ' Together with EstadoFila "N", this leaves the copy with no link to the
-                    ' source records.
+                    ' source records, nor with the pre-invoice the source was turned into.
                     linea.id = 0
                 Next
 
                 .id = 0
 
                 Cls.Presupuesto.id = 0
+                Cls.Presupuesto.prefactura_id = 0
                 ' The quote lines are a separate list from the invoice lines, so they need their
                 ' own reset.
                 For Each linea In Cls.Presupuesto.lstPresupuestoLinea
