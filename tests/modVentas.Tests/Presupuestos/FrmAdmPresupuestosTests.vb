@@ -217,10 +217,14 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub DuplicarElPresupuestoGuardaOtroConSusLineas()
         Dim pre = PresupuestoGuardado()
+        ' El original ya se cargó como prefactura: la copia no la lleva, y puede cargarse como la suya.
+        pre.Presupuesto.prefactura_id = 99
+        pre.Presupuesto.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim avisos = EnLaLista(pre, "btnDuplicar")
         Dim otro = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id).Where(Function(x) x.id <> pre.Presupuesto.id).ToList
         Assert.True(otro.Count = 1, String.Join(" | ", avisos))
         Assert.NotEqual(pre.Presupuesto.nro_presupuesto, otro(0).nro_presupuesto)
+        Assert.Equal(0, otro(0).prefactura_id)
         Dim l = otro(0).lstPresupuestoLinea.Single
         ComoElPresupuesto(pre, otro(0).entidad_id, l.producto_id, l.cantidad, l.precio)
     End Sub
