@@ -244,9 +244,11 @@ Partial Public Class ClsFacturaVta
             .lst_Pago.Add(Pago)
 
             If Pago.Forma_pago.tipo = "CTA CTE" Then
+                Pago.PagoCtaCte.cuotas = 1
                 Dim _matchPlanesFinac = modEntities.ClsEnumerados.Instancia.lst_PlanesFinanciacion.FindAll(Function(x) x.id = Presupuesto.plan_financiacion_id)
-                ' Instalments, interest and the due date are set only when exactly one financing
-                ' plan matches the quote's plan. Otherwise they stay unset.
+                ' Instalments, interest and the due date are taken from the financing plan only
+                ' when exactly one matches the quote's plan. Otherwise the payment keeps one
+                ' instalment, as a new current-account payment does.
                 If _matchPlanesFinac.Count = 1 Then
                     With _matchPlanesFinac.First
                         Pago.PagoCtaCte.cuotas = .cuota

@@ -9,8 +9,8 @@ Imports modEntities
 Public Class FrmAdmPresupuestosTests
     Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
 
-    ''' <summary>Un presupuesto guardado hoy de dos unidades a 121 de un producto con cuenta contable, IVA y existencias, en efectivo, para un cliente nuevo.</summary>
-    Private Shared Function PresupuestoGuardado() As ClsPresupuesto
+    ''' <summary>Un presupuesto guardado hoy de dos unidades a 121 de un producto con cuenta contable, IVA y existencias, con la forma de pago dada (efectivo), para un cliente nuevo.</summary>
+    Private Shared Function PresupuestoGuardado(Optional forma_pago_id As Integer = 1) As ClsPresupuesto
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS PRESUPUESTO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -35,7 +35,7 @@ Public Class FrmAdmPresupuestosTests
             .fechahora = ClsMain.FechaHora
             .sucursal_id = 1
             .usuario_id = 1
-            .forma_pago_id = 1
+            .forma_pago_id = forma_pago_id
             .observaciones = "ENTREGA EN OBRA"
             .lstPresupuestoLinea.Add(New presupuesto_linea With {.producto_id = prod.id, .descripcion = prod.descripcion, .cantidad = 2D, .precio = 121D})
         End With
@@ -150,7 +150,8 @@ Public Class FrmAdmPresupuestosTests
 
     <Fact>
     Public Sub FacturarElPresupuestoDePruebaGuardaLaFacturaDeSuClienteYSusLineas()
-        Dim pre = PresupuestoGuardado()
+        ' En la cuenta corriente de presupuestos, la forma de pago que ofrece su pantalla.
+        Dim pre = PresupuestoGuardado(3000)
         Dim avisos = EnLaLista(pre, "CargarFacturaPruebaToolStripMenuItem")
         Dim fac = Facturas(pre)
         Assert.True(fac.Count = 1, String.Join(" | ", avisos))
@@ -160,7 +161,7 @@ Public Class FrmAdmPresupuestosTests
         ' Es del cliente del presupuesto, no del consumidor final, con su observación y su forma de pago.
         Assert.False(fac(0).vConsumidorFinal)
         Assert.Equal("ENTREGA EN OBRA", fac(0).observacion)
-        Assert.Equal(1, fac(0).lst_Pago.Single.forma_pago_id)
+        Assert.Equal({3000, 1}, {fac(0).lst_Pago.Single.forma_pago_id, fac(0).lst_Pago.Single.PagoCtaCte.cuotas})
     End Sub
 
     <Fact>
