@@ -244,11 +244,9 @@ Partial Public Class ClsFacturaVta
             .lst_Pago.Add(Pago)
 
             If Pago.Forma_pago.tipo = "CTA CTE" Then
-                Pago.PagoCtaCte.cuotas = 1
                 Dim _matchPlanesFinac = modEntities.ClsEnumerados.Instancia.lst_PlanesFinanciacion.FindAll(Function(x) x.id = Presupuesto.plan_financiacion_id)
-                ' Instalments, interest and the due date are taken from the financing plan only
-                ' when exactly one matches the quote's plan. Otherwise the payment keeps one
-                ' instalment, as a new current-account payment does.
+                ' Instalments, interest and the due date come from the quote's financing plan when
+                ' exactly one matches.
                 If _matchPlanesFinac.Count = 1 Then
                     With _matchPlanesFinac.First
                         Pago.PagoCtaCte.cuotas = .cuota
@@ -257,6 +255,12 @@ Partial Public Class ClsFacturaVta
                         Dim fecha As Date = .CalcularVencimiento(Date.MinValue)
                         Pago.PagoCtaCte.vencimiento = fecha
                     End With
+                Else
+                    ' Otherwise one instalment due in a month, as a current-account payment proposes:
+                    ' a test invoice does not ask for them before its entry is posted.
+                    Pago.PagoCtaCte.cuotas = 1
+                    Pago.PagoCtaCte.Pago = Pago
+                    Pago.PagoCtaCte.vencimiento = ClsVariablesSesion.Instancia.FechaHoy.AddMonths(1)
                 End If
             End If
         End With
