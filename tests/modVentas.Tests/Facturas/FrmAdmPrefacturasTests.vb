@@ -193,18 +193,19 @@ Public Class FrmAdmPrefacturasTests
         FacturasDeLaPrefactura(pre, prod, otro.id, avisos)
     End Sub
 
-    <Fact>
-    Public Sub FacturarConGarantiaSeparadaFiscalGuardaLaFacturaDeProductosAutorizada()
+    <Theory>
+    <InlineData("Fiscal", 1)>
+    <InlineData("Prueba", 2)>
+    Public Sub FacturarConGarantiaSeparadaGuardaLaFacturaDeProductos(comprobante As String, forma_pago_id As Integer)
         Dim prod As producto = Nothing
-        Dim pre = PrefacturaGuardada(prod)
+        Dim pre = PrefacturaGuardada(prod, forma_pago_id)
         FacturaExistenciaGuardarTests.CambiarParametro("FACTURAR GARANTIA SEPARADA", "1")
         Try
-            ' La de la pantalla de venta y la fiscal de sus productos, autorizada en ARCA; se apuntan una a la otra.
-            Dim avisos = EnLaLista(pre, "btnFacturarConGarantiaSeparada/btnFacturarConGarantiaSeparadaFiscal")
+            ' La de la pantalla de venta y la de sus productos (la fiscal, autorizada en ARCA); se apuntan una a la otra.
+            Dim avisos = EnLaLista(pre, "btnFacturarConGarantiaSeparada/btnFacturarConGarantiaSeparada" & comprobante)
             Dim facs = FacturasDeLaPrefactura(pre, prod, pre.Factura.entidad_id, avisos, 2)
             Assert.Equal({facs(1).id, facs(0).id}, {facs(0).vIdFacturaGarantiaAdic, facs(1).vIdFacturaGarantiaAdic})
-            Assert.True(facs(1).conciliado)
-            Assert.NotEmpty(facs(1).getAdicional("fe_cae"))
+            Assert.Equal({comprobante = "Fiscal", comprobante = "Fiscal"}, {facs(1).conciliado, Not String.IsNullOrEmpty(facs(1).getAdicional("fe_cae"))})
             ' La de productos se paga una sola vez, en cuenta corriente.
             Assert.Equal(facs(1).v_TotalFactura, Assert.Single(facs(1).lst_Pago).importe)
         Finally
