@@ -51,16 +51,20 @@ Public Class FacturaExistenciaTests
         Return CType(modPermisos.ClsPermisos.loadForm(frm, False), FrmFacturaExistencia)
     End Function
 
-    ''' <summary>Muestra la pantalla contestando lo que pide al abrir: sin cliente, el buscador de clientes, que se deja sin elegir.</summary>
-    Friend Shared Function Mostrar(frm As FrmFacturaExistencia) As List(Of String)
-        Return Respondiendo(Sub()
-                                frm.Show()
-                                Dim tmr As Timer = Campo(frm, "tmrAbrir")
-                                While tmr.Enabled
-                                    Application.DoEvents()
-                                    Threading.Thread.Sleep(20)
-                                End While
-                            End Sub)
+    ''' <summary>
+    ''' Muestra la pantalla contestando lo que pide al abrir: sin cliente, el buscador de clientes, que se deja sin elegir
+    ''' (o que contesta responder).
+    ''' </summary>
+    Friend Shared Function Mostrar(frm As FrmFacturaExistencia, Optional responder As Func(Of Form, DialogResult?) = Nothing) As List(Of String)
+        Dim abrir As Action = Sub()
+                                  frm.Show()
+                                  Dim tmr As Timer = Campo(frm, "tmrAbrir")
+                                  While tmr.Enabled
+                                      Application.DoEvents()
+                                      Threading.Thread.Sleep(20)
+                                  End While
+                              End Sub
+        Return If(responder Is Nothing, Respondiendo(abrir), Respondiendo(abrir, responder))
     End Function
 
     Friend Shared Function LineaDeProducto(fac As factura, precio As Decimal, Optional cantidad As Decimal = 2) As factura_linea
@@ -135,17 +139,10 @@ Public Class FacturaExistenciaTests
         Next
         Dim frm = BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, False, Nothing, True, Nothing, "", False))
         ' Al abrir, en el buscador de clientes se elige el deudor.
-        Respondiendo(Sub()
-                         frm.Show()
-                         Dim tmr As Timer = Campo(frm, "tmrAbrir")
-                         While tmr.Enabled
-                             Application.DoEvents()
-                             Threading.Thread.Sleep(20)
-                         End While
-                     End Sub, Function(f)
-                              f.Tag = cli
-                              Return DialogResult.OK
-                          End Function)
+        Mostrar(frm, Function(f)
+                         f.Tag = cli
+                         Return DialogResult.OK
+                     End Function)
         Assert.Equal("CLIENTE DEUDOR", CType(Campo(frm, "lblDatosCliente"), Label).Text)
         Assert.Equal(200D.ToString("N2"), CType(Campo(frm, "lblDeudaVencida"), Label).Text)
         Assert.Equal(200D.ToString("N2"), CType(Campo(frm, "lblDeudaAVencer"), Label).Text)
