@@ -444,6 +444,7 @@ Partial Class FrmPromocionNueva
         Me.dgvPromocionLinea.BackgroundColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
         Me.dgvPromocionLinea.BorderStyle = System.Windows.Forms.BorderStyle.None
         Me.dgvPromocionLinea.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colIcono, Me.colLinOrden, Me.descripcion, Me.colPLAplicable, Me.tipo, Me.descuento, Me.colTope, Me.colPLTopeAu, Me.colPara, Me.colQuitarSeniaNC, Me.colPromLinEditarCombinables, Me.colLinCombinaciones})
+        Me.dgvPromocionLinea.ContextMenuStrip = Me.cmsPromocionLinea
         DataGridViewCellStyle8.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle8.BackColor = System.Drawing.Color.FromArgb(CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(64, Byte), Integer))
         DataGridViewCellStyle8.Font = New System.Drawing.Font("Verdana", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))

@@ -10,14 +10,18 @@ Public Class PromocionNuevaTests
         cta.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim desc = "PROMO " & Guid.NewGuid.ToString("N").Substring(0, 8)
 
-        Dim frm As New modVentas.FrmPromocionNueva
-        frm.Show()
-        ConDialogos(Sub() Clic(frm, "btnNuevaPromocionLinea_Click"), Sub(d)
-                                                                        Campo(Of TextBox)(d, "txtDescripcion").Text = "10% EN TODO"
-                                                                        Campo(Of NumericUpDown)(d, "nudValor").Value = 10
-                                                                        Clic(d, "btnAceptar_Click")
-                                                                    End Sub)
-        Assert.Equal(1, Control(Of DataGridView)(frm, "dgvPromocionLinea").Rows.Count)
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Nueva promoción").PerformClick()
+        Dim frm = mdi.MdiChildren.OfType(Of modVentas.FrmPromocionNueva).Last
+        ' La línea nueva se pide desde el menú del botón derecho de la grilla de líneas.
+        Dim lineas = Control(Of DataGridView)(frm, "dgvPromocionLinea")
+        ConDialogos(Sub() Pulsar(lineas.ContextMenuStrip.Items("btnNuevaPromocionLinea")),
+                    Sub(d)
+                        Campo(Of TextBox)(d, "txtDescripcion").Text = "10% EN TODO"
+                        Campo(Of NumericUpDown)(d, "nudValor").Value = 10
+                        Clic(d, "btnAceptar_Click")
+                    End Sub)
+        Assert.Equal(1, lineas.Rows.Count)
         Control(Of CheckBox)(frm, "chkDescuento").Checked = True
         Campo(Of modStock.ClsPromocion)(frm, "Cls").Promocion.cuenta_id = cta.id
 
