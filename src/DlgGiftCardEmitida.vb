@@ -56,7 +56,7 @@ Public Class DlgGiftCardEmitida
         Dim anchoUtil As Single = e.MarginBounds.Width
 
         Using fuenteTitulo As New Font("Arial", 12, FontStyle.Bold), fuenteCodigo As New Font("Consolas", 34, FontStyle.Bold), fuenteImporte As New Font("Arial", 16, FontStyle.Bold), fuenteDetalle As New Font("Arial", 8)
-            Dim centro As New StringFormat() With {.Alignment = StringAlignment.Center}
+            Dim centro As New StringFormat() With {.Alignment = StringAlignment.Center, .FormatFlags = StringFormatFlags.NoClip}
             ' The lambda captures the variable y, not its value, so each rectangle starts at the
             ' current y after the preceding increments.
             Dim rect = Function(alto As Single) New RectangleF(x, y, anchoUtil, alto)

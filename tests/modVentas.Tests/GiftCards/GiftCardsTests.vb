@@ -43,6 +43,29 @@ Public Class GiftCardsTests
         End Using
     End Function
 
+    ''' <summary>Imprime las tarjetas del diálogo aceptando el de impresión; devuelve el texto del PDF que la impresora (cups-pdf) deja en ~/PDF con ese código.</summary>
+    Private Shared Function Imprimir(dlg As Form, codigo As String) As String
+        Dim carpeta = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), desde = Date.Now.AddSeconds(-1)
+        FacturaExistenciaTests.Respondiendo(Sub() Control(Of Button)(dlg, "btnImprimir").PerformClick(),
+                                            Function(f)
+                                                If f IsNot dlg Then DirectCast(f.AcceptButton, Button).PerformClick()
+                                                Return Nothing
+                                            End Function)
+        For i = 1 To 50
+            Threading.Thread.Sleep(200)
+            For Each pdf In IO.Directory.GetFiles(carpeta, "*.pdf").Where(Function(a) IO.File.GetLastWriteTime(a) >= desde)
+                Try
+                    Using doc = UglyToad.PdfPig.PdfDocument.Open(pdf)
+                        Dim texto = String.Join(vbLf, doc.GetPages().Select(Function(p) p.Text))
+                        If texto.Contains(codigo) Then Return texto
+                    End Using
+                Catch ex As Exception ' todavía se está escribiendo
+                End Try
+            Next
+        Next
+        Return ""
+    End Function
+
     <Fact>
     Public Sub ListaLaGiftCardConSusMovimientosYLaReimprime()
         BaseDatos.AbrirSesion()
@@ -51,8 +74,9 @@ Public Class GiftCardsTests
         Assert.True(gc.Consumir(600D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing))
         Assert.False(gc.Consumir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing))
 
-        Using frm As New modVentas.FrmAdmGiftCards
-            frm.Show()
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Gift cards").PerformClick()
+        Using frm = mdi.MdiChildren.OfType(Of modVentas.FrmAdmGiftCards).Last
             Assert.Equal(1, Buscar(frm, gc.codigo).Rows.Count)
             Assert.True(CodigoDibujado(Control(Of DataGridView)(frm, "dgvGiftCards")))
             Assert.Contains("Pendiente de usar: " & 400D.ToString("C2"), Control(Of Label)(frm, "lblTotales").Text)
@@ -61,15 +85,19 @@ Public Class GiftCardsTests
             Assert.Equal(400D, CDec(movs.Rows(1)("saldo")))
 
             Dim codigos As New List(Of Object)
-            Dim dibujado As Boolean
+            Dim dibujado As Boolean, impreso = ""
             ConDialogos(Sub() Control(Of Button)(frm, "btnImprimir").PerformClick(),
                         Sub(d)
                             Dim tarjetas = Control(Of DataGridView)(d, "dgvTarjetas")
                             codigos.AddRange(tarjetas.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
                             dibujado = CodigoDibujado(tarjetas)
+                            impreso = Imprimir(d, gc.codigo)
                         End Sub)
             Assert.Equal({gc.codigo}, codigos)
             Assert.True(dibujado)
+            For Each dato In {ClsVariablesSesion.Instancia.Empresa.razonsocial, "GIFT CARD", 1000D.ToString("C2"), "Emitida:"}
+                Assert.Contains(dato.Replace(" ", ""), impreso.Replace(" ", ""))
+            Next
         End Using
     End Sub
 
