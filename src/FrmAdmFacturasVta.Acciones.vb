@@ -156,7 +156,7 @@ Partial Public Class FrmAdmFacturasVta
         btnNotaDeDebitoPrueba.Enabled = Not anulada AndAlso Not fac.conciliado
         btnConciliarPrueba.Enabled = Not anulada AndAlso Not fac.conciliado
         btnAnularFactura.Enabled = Not anulada
-        btnEnviarFiscal.Enabled = Not anulada AndAlso fac.conciliado
+        btnEnviarFiscal.Enabled = Not anulada AndAlso fac.conciliado AndAlso fac.Pto_vta.vEsImpresoraFiscal
         ' Only a manual invoice (a point of sale neither fiscal nor electronic) is converted to an electronic one.
         btnConvertirAFacturaElect.Enabled = Not anulada AndAlso fac.conciliado AndAlso Not fac.Pto_vta.vEsFiscal AndAlso Not fac.Pto_vta.v_FEWebService
 

@@ -186,12 +186,20 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Assert.Equal(vto, g.lst_Pago.Single.PagoCtaCte.vencimiento)
     End Sub
 
-    <Fact>
-    Public Sub ConvertirAElectronicaSoloSeOfreceEnLaFacturaManual()
+    ''' <summary>Convertir a electrónica sólo en la factura manual; Enviar a Fiscal sólo en la del controlador fiscal.</summary>
+    <Theory>
+    <InlineData("btnConvertirAFacturaElect", "MANUAL")>
+    <InlineData("btnEnviarFiscal", "FISCAL")>
+    Public Sub ElItemSoloSeOfreceEnLaFacturaDeSuPuntoDeVenta(item As String, ofrecidoEn As String)
         Dim prod As producto = Nothing
-        Dim manual As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = "MANUAL", .conciliado = True}
-        manual.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        For Each ptoVta In {manual.id, 1}
+        Dim puntos As New List(Of Integer) From {1, 7000}
+        For Each desc In {"MANUAL", "FISCAL"}
+            Dim pv As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = desc, .conciliado = True, .fiscal = desc = "FISCAL"}
+            pv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+            puntos.Add(pv.id)
+        Next
+        ' Los puntos 1 y 7000 son electrónicos (el 7000 también fiscal): su factura ya está autorizada.
+        For Each ptoVta In puntos
             Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
             venta.pto_vta_id = ptoVta
             Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
@@ -199,8 +207,7 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
                 Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
                 grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
                 Dim modificar = CType(grilla.ContextMenuStrip.Items("ToolStripMenuItem1"), ToolStripMenuItem)
-                ' El punto 1 es electrónico: su factura ya está autorizada.
-                Assert.Equal(ptoVta = manual.id, modificar.DropDownItems("btnConvertirAFacturaElect").Enabled)
+                Assert.Equal(fac.Pto_vta.descripcion = ofrecidoEn, modificar.DropDownItems(item).Enabled)
                 grilla.ContextMenuStrip.Close()
             End Using
         Next
