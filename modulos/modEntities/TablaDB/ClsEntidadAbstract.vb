@@ -135,14 +135,14 @@ Namespace TablaDB
             EstadoFila = EstadoFilaEnum.Modificado
         End Sub
 
-        ''' <summary>Crea el comando con un parámetro @pN por valor; una lista (no String) se expande para IN (@pN).</summary>
+        ''' <summary>Crea el comando con un parámetro @pN por valor; una lista (no String ni Byte()) se expande para IN (@pN).</summary>
         Protected Friend Shared Function Comando(sql As String, conn As MySqlConnection, trn As MySqlTransaction, valores As Object()) As MySqlCommand
             Dim cmd As New MySqlCommand With {.Connection = conn}
             If trn IsNot Nothing AndAlso trn.Connection Is conn Then cmd.Transaction = trn
             If valores IsNot Nothing Then
                 For i = valores.Length - 1 To 0 Step -1
                     Dim v = valores(i)
-                    If TypeOf v Is IEnumerable AndAlso Not TypeOf v Is String Then
+                    If TypeOf v Is IEnumerable AndAlso Not TypeOf v Is String AndAlso Not TypeOf v Is Byte() Then
                         Dim nombres As New List(Of String)
                         Dim j = 0
                         For Each elem In DirectCast(v, IEnumerable)

@@ -214,6 +214,34 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
     End Sub
 
     <Fact>
+    Public Sub FirmarFacturaGuardaSuPDFEnElPuntoQueLoGuarda()
+        Dim prod As producto = Nothing
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = New Random().Next(100, 9999), .descripcion = "GUARDA PDF", .conciliado = True, .vGuardaPDFAdic = True}
+        pv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        venta.pto_vta_id = pv.id
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            ' El cliente firma y acepta.
+            Using t = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f IsNot modImagenes.FrmFirmaDigital Then Return False
+                                                     Pulsar(f, "btnAceptar")
+                                                     Return True
+                                                 End Function)
+                grilla.ContextMenuStrip.Items("btnFirmarFactura").PerformClick()
+            End Using
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Dim g As New factura
+        g.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Dim pdf As New foto
+        Assert.True(pdf.Fill(CInt(Val(g.getAdicional("foto_id"))), ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf.foto, 0, 4))
+    End Sub
+
+    <Fact>
     Public Sub EliminarLaFacturaDevuelveElStock()
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
