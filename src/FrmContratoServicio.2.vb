@@ -192,6 +192,10 @@ Partial Public Class FrmContratoServicio
             cbxMoneda.Visible = False
             txtImporteServ.Size = New Size(90, 20)
         End If
+        ' The services grid keeps the focus until the contract has a service (its Validating), so
+        ' the screen starts on the service to add, and adding one does not wait for that check.
+        cbxTipoServicio.Select()
+        btnAgregarServicio.CausesValidation = False
     End Sub
 
     Public Sub cargarContrato()

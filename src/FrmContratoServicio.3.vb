@@ -25,9 +25,12 @@ Partial Public Class FrmContratoServicio
                 Cls.ContratoServicio.EstadoFila = "D"
             End If
             ' FindAll returns a new list, so the binding must be repointed and reset after each
-            ' change. Rows marked "D" stay hidden but remain in lstContratoServicio.
+            ' change. Rows marked "D" stay hidden but remain in lstContratoServicio. The grid lets go
+            ' meanwhile: Mono tells it of the change before moving the position into the shorter list.
+            dgvServicios.DataSource = Nothing
             bgsServicios.DataSource = Cls.Contrato.lstContratoServicio.FindAll(Function(x) x.EstadoFila <> "D").ToList
             bgsServicios.ResetBindings(False)
+            dgvServicios.DataSource = bgsServicios
             Total()
         End If
     End Sub

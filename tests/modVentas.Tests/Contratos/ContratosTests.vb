@@ -51,7 +51,8 @@ Public Class ContratosTests
         Assert.Equal(ClsMain.FechaHoy, leido.fecha_baja.Date)
     End Sub
 
-    ''' <summary>Nuevo en la lista del menú, para el cliente elegido: el total del contrato suma sus dos servicios.</summary>
+    ''' <summary>Nuevo en la lista del menú, para el cliente elegido, con el ratón: tres servicios agregados y el último quitado;
+    ''' la grilla y el total quedan con los dos primeros.</summary>
     <Fact>
     Public Sub ElTotalDelContratoNuevoSumaSusServicios()
         BaseDatos.AbrirSesion()
@@ -60,6 +61,8 @@ Public Class ContratosTests
         cli.Insert(conn, Nothing)
         Dim mantenimiento As New servicio With {.codigo = "MANT", .descripcion = "MANTENIMIENTO", .tipo = "CONTRATO", .aplicable = "CLIENTE", .importe = 3500D, .iva = 21, .cuenta_id = 4003}
         mantenimiento.Insert(conn, Nothing)
+        Dim soporte As New servicio With {.codigo = "SOP", .descripcion = "SOPORTE", .tipo = "CONTRATO", .aplicable = "CLIENTE", .importe = 900D, .iva = 21, .cuenta_id = 4003}
+        soporte.Insert(conn, Nothing)
         ClsEnumerados.Instancia.lstServicio = Nothing
         Dim frm = modPermisos.ClsPermisos.loadForm(New FrmContrato, False)
         frm.Show()
@@ -73,16 +76,19 @@ Public Class ContratosTests
                             Campo(Of Button)(d, "btnAceptar").PerformClick()
                         ElseIf TypeOf d Is FrmContratoServicio AndAlso total = "" Then
                             Dim servicios = Control(Of ComboBox)(d, "cbxTipoServicio")
-                            For Each id In {ServicioAbono, mantenimiento.id}
+                            For Each id In {ServicioAbono, mantenimiento.id, soporte.id}
                                 servicios.SelectedItem = servicios.Items.Cast(Of servicio).First(Function(x) x.id = id)
-                                Control(Of Button)(d, "btnAgregarServicio").PerformClick()
+                                ClicConRaton(Control(Of Button)(d, "btnAgregarServicio"))
                             Next
-                            total = Control(Of Label)(d, "lblTotal").Text
+                            Dim grilla = Control(Of DataGridView)(d, "dgvServicios")
+                            Pantalla.ClicEnFila(grilla, 2)
+                            Clic(d, "btnQuitarServicio")
+                            total = grilla.Rows.Count & " " & Control(Of Label)(d, "lblTotal").Text
                             d.DialogResult = DialogResult.Cancel
                         End If
                     End Sub)
         frm.Close()
-        Assert.Equal(String.Format("Total: {0:c}", 4500D), total)
+        Assert.Equal(String.Format("2 Total: {0:c}", 4500D), total)
     End Sub
 
     ''' <summary>Los filtros de la lista del menú, con la última fila elegida con el ratón: Cuotas impagas deja el contrato que debe

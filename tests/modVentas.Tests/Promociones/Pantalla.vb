@@ -68,6 +68,13 @@ Public Module Pantalla
         Next
     End Sub
 
+    ''' <summary>Pulsa el control con el botón izquierdo como llega del ratón: el foco pasa a él (validando el que lo tenía) y luego el clic.</summary>
+    Public Sub ClicConRaton(c As Control)
+        For Each m In {&H201, &H202}
+            GetType(Control).GetMethod("WndProc", Privado).Invoke(c, {Message.Create(c.Handle, m, New IntPtr(If(m = &H201, 1, 0)), New IntPtr((c.Height \ 2) << 16 Or (c.Width \ 2)))})
+        Next
+    End Sub
+
     ''' <summary>Hace la acción contestando cada diálogo que se abre: llenar los del programa, y "Sí" o cerrar los avisos.</summary>
     Public Sub ConDialogos(accion As Action, llenar As Action(Of Form))
         Using t As New Timer With {.Interval = 300}
