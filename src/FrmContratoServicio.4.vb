@@ -281,6 +281,7 @@ Partial Public Class FrmContratoServicio
                 Dim imp = frm.Tag
                 contratoServicio.importe = imp
                 bgsServicios.ResetBindings(False)
+                Total()
             End If
 
         End If

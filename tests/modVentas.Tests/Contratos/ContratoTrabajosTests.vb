@@ -74,9 +74,15 @@ Public Class ContratoTrabajosTests
     <Fact>
     Public Sub ModificarSoloImportesGuardaElPrecioYSuLog()
         Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Dim total = ""
         Using frm = Pantalla(cls)
-            EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificarImportes_Click"), Sub(d) Clic(d, "btnModificarImporte_Click"), "950")
+            EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificarImportes_Click"),
+                                    Sub(d)
+                                        Clic(d, "btnModificarImporte_Click")
+                                        total = Control(Of Label)(d, "lblTotal").Text
+                                    End Sub, "950")
         End Using
+        Assert.Equal(String.Format("Total: {0:c}", 950D), total)
         Assert.Equal(950D, Assert.Single(Leido(cls).lstContratoServicio).importe)
         Dim lg = Assert.Single(log.FillListWhere(Of log)(Nothing, "tabla = 'contrato' AND clave = @p0", cls.Contrato.id.ToString))
         Assert.Contains("Precio Ant.: $700", lg.log)
