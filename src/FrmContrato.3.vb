@@ -40,6 +40,8 @@ Partial Public Class FrmContrato
         bgsContratos.DataSource = Cls.lstContratos
         bgsContratos.ResetBindings(False)
         dgvContratos.DataSource = bgsContratos
+        ' Mono raises no SelectionChanged for an empty list: the lower grids are cleared here.
+        If bgsContratos.Count = 0 Then dgvContratos_SelectionChanged(dgvContratos, EventArgs.Empty)
         ' The number column is hidden when every contract has an empty number. It is also hidden
         ' when the list is empty, because Exists returns False.
         If Not Cls.lstContratos.Exists(Function(c) c.numero <> "") Then
@@ -180,6 +182,7 @@ Partial Public Class FrmContrato
             dgvContratos.DataSource = Nothing
             bgsContratos.DataSource = Cls.lstContratos
             dgvContratos.DataSource = bgsContratos
+            If bgsContratos.Count = 0 Then dgvContratos_SelectionChanged(dgvContratos, EventArgs.Empty)
         Else
             btnContrBuscar_Click(Nothing, Nothing)
         End If
@@ -191,6 +194,7 @@ Partial Public Class FrmContrato
             dgvContratos.DataSource = Nothing
             bgsContratos.DataSource = Cls.lstContratos
             dgvContratos.DataSource = bgsContratos
+            If bgsContratos.Count = 0 Then dgvContratos_SelectionChanged(dgvContratos, EventArgs.Empty)
         Else
             btnContrBuscar_Click(Nothing, Nothing)
         End If

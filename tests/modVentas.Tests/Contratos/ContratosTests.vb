@@ -106,6 +106,8 @@ Public Class ContratosTests
             Control(Of CheckBox)(frm, filtro).Checked = True
             Assert.DoesNotContain(alDia.Contrato.id, listados())
             Assert.Equal(filtro = "chkCuotasImpagas", listados().Contains(debe.Contrato.id))
+            ' Los servicios de abajo son los de un contrato listado: ninguno si no queda contrato.
+            Assert.Equal(listados().Any, Control(Of DataGridView)(frm, "dgvContratoServicios").Rows.Count > 0)
             Control(Of CheckBox)(frm, filtro).Checked = False
         Next
         frm.Close()
