@@ -410,15 +410,16 @@ Namespace TablaDB
             Dim d As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each par In If(adicionales, "").Split(","c)
                 Dim i = par.IndexOf("="c)
-                If i > 0 Then d(par.Substring(0, i).Trim) = par.Substring(i + 1)
+                If i > 0 Then d(par.Substring(0, i).Trim) = par.Substring(i + 1).Replace("%2C", ",").Replace("%25", "%")
             Next
             Return d
         End Function
 
         Public Sub setAdicional(clave As String, valor As Object)
             Dim d = LeerAdicionales()
-            d(clave) = If(valor Is Nothing, "", Convert.ToString(valor, Globalization.CultureInfo.InvariantCulture)).Replace(",", ";")
-            adicionales = String.Join(",", d.Select(Function(kv) kv.Key & "=" & kv.Value))
+            d(clave) = If(valor Is Nothing, "", Convert.ToString(valor, Globalization.CultureInfo.InvariantCulture))
+            ' La coma separa los pares: dentro de un valor se guarda como %2C (y el % como %25), y se lee como era.
+            adicionales = String.Join(",", d.Select(Function(kv) kv.Key & "=" & kv.Value.Replace("%", "%25").Replace(",", "%2C")))
         End Sub
 
         ''' <summary>El valor adicional de la clave, o "" si no está.</summary>

@@ -122,6 +122,8 @@ Public Class ContratoTrabajosTests
         Using frm = Pantalla(cls)
             ConDialogos(Sub() Clic(frm, "GenerarSuscripcionPayperticToolStripMenuItem_Click"), Nothing)
             Assert.NotEmpty(adhesion())
+            ' La segunda vez lee la respuesta guardada y copia su enlace.
+            ConDialogos(Sub() Clic(frm, "GenerarSuscripcionPayperticToolStripMenuItem_Click"), Nothing)
             ConDialogos(Sub() Clic(frm, "EliminarSuscripcionToolStripMenuItem_Click"), Nothing)
             Assert.Empty(adhesion())
         End Using
