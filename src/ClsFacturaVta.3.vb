@@ -132,21 +132,16 @@ Partial Public Class ClsFacturaVta
         Return True
     End Function
 
+    ''' <summary>El id del cliente por defecto (Consumidor final), aunque la venta tenga otro cliente.</summary>
     Public Function GetClienteDefectoId() As Integer
-        'Si el cliente no está definido o hay más de 1 (con lo cual no está definido)
-        If Cliente.id > 0 Then
-            Return Cliente.id
-        Else
-            'Obtengo la cuenta corriente del "cliente por defecto" (Consumidor final) y del cliente actual
-            Dim IdCli As String = modEntities.parametro.GetValor("ID CLIENTE CONSUMIDOR FINAL",
-                                                                 "0",
-                                                                 "ID identificador del cliente CONSUMIDOR FINAL. Consúltelo al administrador del sistema.",
-                                                                 ClsEnumerados.Acceso.AVANZADO,
-                                                                 "VENTA")
-            ' A blank or non-numeric parameter value falls through and returns 0.
-            If Not String.IsNullOrWhiteSpace(IdCli) AndAlso IsNumeric(IdCli) Then
-                Return CInt(IdCli)
-            End If
+        Dim IdCli As String = modEntities.parametro.GetValor("ID CLIENTE CONSUMIDOR FINAL",
+                                                             "0",
+                                                             "ID identificador del cliente CONSUMIDOR FINAL. Consúltelo al administrador del sistema.",
+                                                             ClsEnumerados.Acceso.AVANZADO,
+                                                             "VENTA")
+        ' A blank or non-numeric parameter value falls through and returns 0.
+        If Not String.IsNullOrWhiteSpace(IdCli) AndAlso IsNumeric(IdCli) Then
+            Return CInt(IdCli)
         End If
         Return 0
     End Function

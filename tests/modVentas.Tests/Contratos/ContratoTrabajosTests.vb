@@ -212,6 +212,8 @@ Public Class ContratoTrabajosTests
         Assert.True(cls.Contrato.vTieneCuotasImpagas)
         Facturando(cls, "btnFacturarCuota")
         Assert.Equal(700D, Assert.Single(Leido(cls).lstFacturaLinea).precio)
+        ' La factura es del cliente del contrato, no de consumidor final.
+        Assert.False(Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id)).vConsumidorFinal)
         Assert.False(Leido(cls).vTieneCuotasImpagas)
     End Sub
 
