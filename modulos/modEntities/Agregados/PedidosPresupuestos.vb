@@ -211,7 +211,7 @@ Partial Public Class presupuesto
 
     Public ReadOnly Property v_NoFacturado As Boolean
         Get
-            Return Not lstPresupuestoLinea.Exists(Function(l) l.lstFacturaLinea.Any)
+            Return Not lstPresupuestoLinea.Exists(Function(l) l.lstFacturaLinea.Any) AndAlso Not lst_PresupuestoCaracteristica.Exists(Function(c) c.Caracteristica.tipo = "PRESUPUESTO.FACTURADO")
         End Get
     End Property
 

@@ -178,6 +178,15 @@ Public Class FrmAdmPresupuestosTests
         Dim facturado As New presupuesto
         facturado.Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn)
         Assert.False(facturado.vPendiente)
+        ' Ni se puede eliminar: su ítem queda deshabilitado, con el motivo.
+        Using frm = DelMenu("Presupuestos")
+            Dim grilla = Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestos")
+            Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, presupuesto).id = pre.Presupuesto.id))
+            Dim eliminar = grilla.ContextMenuStrip.Items("btnEliminarPresupuesto")
+            Contestando(Sub() Pantalla.Pulsar(eliminar))
+            Assert.Equal("El presupuesto está marcado como facturado.", eliminar.ToolTipText)
+        End Using
+        Assert.True(New presupuesto().Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
     End Sub
 
     <Fact>
