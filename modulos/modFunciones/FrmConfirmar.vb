@@ -37,6 +37,7 @@ Public Class FrmConfirmar
         Dim x As Integer = ClientSize.Width - 12 - resultados.Length * 88
         For Each r In resultados
             Dim btn As New Button With {.Text = TextoBoton(r), .DialogResult = r}
+            AddHandler btn.Click, Sub() If Not Modal Then Close()
             btn.SetBounds(x, 162, 80, 26)
             x += 88
             _botones.Add(btn)

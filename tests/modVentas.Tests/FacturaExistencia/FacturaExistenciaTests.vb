@@ -121,6 +121,10 @@ Public Class FacturaExistenciaTests
         Assert.True(guardado.Fill(cls.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
         Assert.Equal(cli.id, guardado.entidad_id)
         Assert.Equal(1D, Assert.Single(guardado.lstPresupuestoLinea).cantidad)
+        ' El mensaje de éxito se cierra con su Aceptar.
+        Dim mje = Application.OpenForms.OfType(Of modFunciones.FrmConfirmar).Last
+        Pantalla.Pulsar(mje.AcceptButton)
+        Assert.False(mje.Visible)
         frm.Dispose()
     End Sub
 
