@@ -553,10 +553,10 @@ Partial Public Class factura_linea
         End Get
     End Property
 
-    ''' <summary>Si la línea (de una factura) ya fue devuelta con una nota de crédito.</summary>
+    ''' <summary>Si la línea (de una factura) ya fue devuelta con una nota de crédito no anulada.</summary>
     Public ReadOnly Property vFueDevuelta As Boolean
         Get
-            Return id > 0 AndAlso lst_CredDeb.Any
+            Return id > 0 AndAlso lst_CredDeb.Exists(Function(c) c.Cred_Deb_Linea.Factura.tipo_factura = "NOTA DE CREDITO" AndAlso c.Cred_Deb_Linea.Factura.anulado = 0)
         End Get
     End Property
 

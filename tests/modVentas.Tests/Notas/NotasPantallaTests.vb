@@ -60,6 +60,11 @@ Public Class NotasPantallaTests
         Assert.Equal(150D, linea.precio)
         Assert.Equal(150D, nota.lst_Pago.Single.importe)
         Assert.False(String.IsNullOrEmpty(nota.v_CAE))
+        ' La nota de débito no devuelve la línea de la factura: la prenota por devolución la lleva.
+        fac.FillByfactura(fac.id, ClsVariablesSesion.Instancia.getConn)
+        Dim pre = Abrir(New FrmPreNotaCD("CREDITO", fac))
+        Assert.Equal(-242D, CType(Campo(pre, "Cls"), ClsFacturaVta).Factura.v_TotalFactura)
+        pre.Close()
     End Sub
 
     <Fact>
