@@ -48,6 +48,11 @@ Public Class NotaDebitoYPagosTests
         Assert.Equal("EN CARTERA - A DEVOLVER por RECHAZO", mov.Movimiento_estado.nombre)
         Assert.False(String.IsNullOrEmpty(mov.Cheque.rechazado))
         Assert.Equal({300D, -58D}, nota.lst_Pago.Select(Function(p) p.importe))
+        ' Ya rechazado, otra nota de débito no lo ofrece.
+        Dim otra = NotasPantallaTests.Abrir(New FrmNotaCD(fac, CType(True, Boolean?)))
+        avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(otra, "btnRechazarCheque"), Ingresando())
+        Assert.Contains("El cliente no tiene cheques para devolver.", avisos)
+        otra.Close()
     End Sub
 
     <Fact>
