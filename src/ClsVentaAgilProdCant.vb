@@ -316,7 +316,7 @@ Partial Public Class ClsVentaAgilProdCant
             .vTipoComandaAdic = ""
             .ticket_proforma = ""
 
-            .setAdicional("cliente_sucursal_id", FacturaDeNC.vClienteSucursalAdicc.id)
+            .vIdClienteSucAdic = FacturaDeNC.vIdClienteSucAdic
 
             .lst_FacturaLinea.Clear()
 

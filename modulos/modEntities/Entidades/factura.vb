@@ -290,17 +290,6 @@ Partial Public Class factura
         End Set
     End Property
     <TablaDB.NoColumna>
-    Public Property vClienteSucursalAdicc As cliente_sucursal
-        Get
-            Dim cs As New cliente_sucursal
-            cs.Fill(CInt(Val(getAdicional("cliente_sucursal_id"))), ClsVariablesSesion.Instancia.getConn)
-            Return cs
-        End Get
-        Set(value As cliente_sucursal)
-            setAdicional("cliente_sucursal_id", If(value Is Nothing, 0, value.id))
-        End Set
-    End Property
-    <TablaDB.NoColumna>
     Public Property vCondicionVentaAdic As String
         Get
             Return getAdicional("condicion_venta")

@@ -92,7 +92,12 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
     <Fact>
     Public Sub LaNotaDeCreditoPorDevolucionGuardaLasLineasDevueltasYSuTipo()
         Dim prod As producto = Nothing
-        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        ' Vendida a una sucursal del cliente, como la guarda la pantalla de venta.
+        Dim cs As New cliente_sucursal With {.cliente_id = venta.entidad_id, .nombre = "DEPOSITO", .direccion = "BELGRANO 50"}
+        cs.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        venta.vIdClienteSucAdic = cs.id
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
         Dim vueltas = 0
         Using frm = ListaDesdeElMenu(fac)
             Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
@@ -119,6 +124,7 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Dim nc = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", fac.entidad_id).Single(Function(f) f.tipo_factura = "NOTA DE CREDITO")
         Assert.True(nc.vEsDevolucion)
         Assert.Equal("PRUEBA VENTA", nc.lst_FacturaLinea.Single.descripcion)
+        Assert.Equal("DEPOSITO - BELGRANO 50", nc.vClienteSucNombDirecc)
     End Sub
 
     <Fact>
