@@ -222,7 +222,7 @@ CREATE TABLE `cheque_movimiento` (
 CREATE TABLE `cliente` (
   `id` INT NOT NULL,
   `baja_cliente` VARCHAR(255) NULL,
-  `cupo` VARCHAR(255) NULL,
+  `cupo` DECIMAL(18,4) NOT NULL DEFAULT 0,
   `ocupacion_id` INT NOT NULL DEFAULT 0,
   `profesion_id` INT NOT NULL DEFAULT 0,
   `sucursal_id` INT NOT NULL DEFAULT 0,

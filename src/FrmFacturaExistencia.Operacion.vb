@@ -394,7 +394,7 @@ Partial Public Class FrmFacturaExistencia
     Private Function ControlarCupoCtaCte() As Boolean
         Dim ctaCte As Decimal = Cls.Factura.lst_Pago.Where(Function(p) p.EstadoFila <> "D" AndAlso p.Forma_pago.tipo = "CTA CTE").Sum(Function(p) p.importe)
         If ctaCte <= 0 Then Return True
-        Dim cupo As Decimal = CDec(Val(Cls.Factura.Cliente.cupo)) - Cls.Factura.Cliente.Saldo()
+        Dim cupo As Decimal = Cls.Factura.Cliente.cupo - Cls.Factura.Cliente.Saldo()
         If ctaCte > cupo Then
             MessageBox.Show("El cliente no tiene cupo suficiente en cuenta corriente." & vbNewLine & "Disponible: " & FormatCurrency(cupo) & vbNewLine &
                             "En cuenta corriente: " & FormatCurrency(ctaCte), "Cupo de cuenta corriente", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -10,7 +10,8 @@ Partial Public Class cliente
         End Get
     End Property
     Public Property baja_cliente As String
-    Public Property cupo As String
+    ''' <summary>El cupo (límite) de la cuenta corriente del cliente; 0: sin cuenta corriente.</summary>
+    Public Property cupo As Decimal
     Public Property lstMail As List(Of mail)
         Get
             Return RefList(Of mail)("cliente_id")

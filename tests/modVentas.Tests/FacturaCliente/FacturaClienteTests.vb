@@ -66,6 +66,48 @@ Public Class FacturaClienteTests
         Assert.StartsWith(Campo(frm, "cbxPtoVta").Text & "-", guardada.nro_factura)
     End Sub
 
+    ''' <summary>El cliente dado de alta con el diálogo de cliente no tiene cupo: en cuenta corriente se factura sólo con el que le da el README.</summary>
+    <Theory>
+    <InlineData(0, False)>
+    <InlineData(1000, True)>
+    Public Sub EnCuentaCorrienteAlClienteDelDialogoSeLeFacturaDentroDeSuCupo(cupo As Integer, guarda As Boolean)
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As cliente
+        Using alta As New modEntidad.FrmCliente
+            alta.Show()
+            CType(Campo(alta, "txtApellido"), TextBox).Text = "CLIENTE CUPO"
+            CType(Campo(alta, "txtCuil"), TextBox).Text = "20-12345678-6"
+            Clic(alta, "btnAceptar")
+            cli = alta.Tag
+        End Using
+        If cupo > 0 Then
+            Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE cliente SET cupo = @cupo WHERE id = @id", conn)
+                cmd.Parameters.AddWithValue("@cupo", cupo)
+                cmd.Parameters.AddWithValue("@id", cli.id)
+                cmd.ExecuteNonQuery()
+            End Using
+            cli.Refresh()
+        End If
+        Dim frm As New FrmFacturaCliente(cli, True)
+        Mostrar(frm)
+        ' Un producto y su pago en CUENTA CORRIENTE.
+        Dim responder = Sub(d As Form)
+                            If TypeOf d Is modTesoreria.FrmPago Then
+                                Dim fp = CType(Campo(d, "cbxFormaPago"), ComboBox)
+                                fp.SelectedItem = CType(fp.DataSource, List(Of forma_pago)).Find(Function(f) f.id = 2)
+                            End If
+                            CType(d.AcceptButton, Button).PerformClick()
+                        End Sub
+        Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick(), responder)
+        Pantalla.ConDialogos(Sub() Clic(frm, "btnAgregarPago"), responder)
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnGuardar"))
+        Assert.True(guarda = (cls.Factura.id > 0), String.Join(" | ", avisos))
+        If Not guarda Then Assert.Contains("El cupo del cliente para Cuenta Corriente no es suficiente.", avisos)
+    End Sub
+
     <Fact>
     Public Sub FacturarPorCantidadesSoloConLaDiferenciaEnCero()
         BaseDatos.AbrirSesion()

@@ -16,23 +16,23 @@ Public Class PersistenciaTests
 
     <Fact>
     Public Sub UnClienteSeGuardaSeLeeSeModificaYSeBorra()
-        Dim c As New cliente With {.nombre = "ANA", .apellido = "PEREZ", .ApeyNom = "PEREZ, ANA", .cupo = "1000"}
+        Dim c As New cliente With {.nombre = "ANA", .apellido = "PEREZ", .ApeyNom = "PEREZ, ANA", .cupo = 1000D}
         Dim id = c.Insert(Conn, Nothing)
         Assert.True(id > 0)
 
         Dim leido As New cliente
         Assert.True(leido.FillBycliente(id, Conn))
         Assert.Equal("PEREZ, ANA", leido.ApeyNom)
-        Assert.Equal("1000", leido.cupo)
+        Assert.Equal(1000D, leido.cupo)
         Assert.Equal("U", leido.EstadoFila)
 
         leido.ApeyNom = "PEREZ, ANA MARIA"
-        leido.cupo = "2000"
+        leido.cupo = 2000D
         leido.InsertUpdate(Conn, Nothing)
         Dim otra As New cliente
         otra.FillBycliente(id, Conn)
         Assert.Equal("PEREZ, ANA MARIA", otra.ApeyNom)
-        Assert.Equal("2000", otra.cupo)
+        Assert.Equal(2000D, otra.cupo)
 
         otra.EstadoFila = "D"
         otra.InsertUpdate(Conn, Nothing)
