@@ -135,8 +135,11 @@ Partial Public Class cliente
         Return getAdicional("bloqueado") = "1"
     End Function
 
-    ''' <summary>Los asientos de la cuenta corriente del cliente: los de la entidad en las cuentas de las formas de pago CTA CTE.</summary>
-    Private Const AsientosCtaCte = "entidad_id = @p0 AND cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p5 AND cuenta_id <> 0)"
+    ''' <summary>
+    ''' Los asientos de la cuenta corriente del cliente: los del registro real de la entidad en las cuentas de las formas de pago CTA CTE
+    ''' (no los de una factura ficticia, como la de productos de una facturación con garantía separada).
+    ''' </summary>
+    Private Const AsientosCtaCte = "entidad_id = @p0 AND reg_real = 1 AND cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p5 AND cuenta_id <> 0)"
 
     ''' <summary>
     ''' El saldo del cliente en su cuenta corriente (debe menos haber de sus asientos en las cuentas de las formas de pago CTA CTE):

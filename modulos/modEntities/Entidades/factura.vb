@@ -276,7 +276,8 @@ Partial Public Class factura
     Public Property proceso_id As Integer
     Public Property proveedor_id As Integer
     Public Property pto_vta_id As Integer
-    Public Property reg_real As Boolean
+    ''' <summary>Si el comprobante es del registro real; la factura ficticia lo pone en False.</summary>
+    Public Property reg_real As Boolean = True
     Public Property sucursal_id As Integer
     Public Property ticket_proforma As String
     Public Property usuario_id As Integer

@@ -85,7 +85,7 @@ Partial Public Class libro_diario
     End Function
 
     ''' <summary>Si el asiento es del registro real (el de la factura que lo generó).</summary>
-    Public Property reg_real As Boolean
+    Public Property reg_real As Boolean = True
 
     Public Sub New()
     End Sub

@@ -208,6 +208,10 @@ Public Class FrmAdmPrefacturasTests
             Assert.Equal({comprobante = "Fiscal", comprobante = "Fiscal"}, {facs(1).conciliado, Not String.IsNullOrEmpty(facs(1).getAdicional("fe_cae"))})
             ' La de productos se paga una sola vez, en cuenta corriente.
             Assert.Equal(facs(1).v_TotalFactura, Assert.Single(facs(1).lst_Pago).importe)
+            ' Ese pago es ficticio: el cliente debe en cuenta corriente sólo lo que la venta dejó en ella.
+            Dim cli As New cliente
+            cli.Fill(pre.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
+            Assert.Equal(If(forma_pago_id = 2, 242D, 0D), cli.Saldo())
         Finally
             FacturaExistenciaGuardarTests.CambiarParametro("FACTURAR GARANTIA SEPARADA", "0")
         End Try
