@@ -77,7 +77,7 @@ Public Class FrmAsociado
             .ApeyNom = (.apellido & " " & .nombre).Trim
             .nro_documento = doc
             .cuil = txtCuil.Text.Trim
-            .cuitOdni = .cuil
+            .cuitOdni = If(.cuil <> "", .cuil, If(doc > 0, CStr(doc), ""))
             .domicilio = txtDomicilio.Text.Trim
             .iva = cbxIva.Text
             .baja = chkBaja.Checked

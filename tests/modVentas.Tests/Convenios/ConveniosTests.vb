@@ -10,17 +10,17 @@ Public Class ConveniosTests
     Private Shared ReadOnly _azar As New Random
 
     ''' <summary>
-    ''' Un asociado dado de alta con el diálogo de cliente (documento y CUIL), con deuda vencida en cuenta corriente y, si se da,
-    ''' su cuenta del banco (CBU que empieza con 311).
+    ''' Un asociado dado de alta con el diálogo de cliente (documento y, si se pide, CUIL), con deuda vencida en cuenta corriente y,
+    ''' si se da, su cuenta del banco (CBU que empieza con 311).
     ''' </summary>
-    Private Shared Function Asociado(deuda As Decimal, cbu As String) As cliente
+    Private Shared Function Asociado(deuda As Decimal, cbu As String, Optional conCuil As Boolean = True) As cliente
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim dni = _azar.Next(10000000, 99999999)
         Dim cli As cliente
         Using alta As New modEntidad.FrmCliente
             alta.Show()
-            For Each c In {"txtApellido=ASOCIADO CONVENIO", "txtDocumento=" & dni, "txtCuil=20" & dni & "9"}
+            For Each c In {"txtApellido=ASOCIADO CONVENIO", "txtDocumento=" & dni, "txtCuil=" & If(conCuil, "20" & dni & "9", "")}
                 CType(Pantalla.Campo(alta, c.Split("="c)(0)), TextBox).Text = c.Split("="c)(1)
             Next
             CType(Pantalla.Campo(alta, "btnAceptar"), Button).PerformClick()
@@ -34,12 +34,14 @@ Public Class ConveniosTests
 
     <Fact>
     Public Sub ElArchivoDeDebitoLlevaALosAsociadosConCuentaDelBancoYMarcaAlQueNoLaTiene()
-        Dim conCuenta = Asociado(800D, "3110001211000012345678")
+        ' El de la cuenta del banco se dio de alta sólo con su DNI, que es el documento que lleva.
+        Dim conCuenta = Asociado(800D, "3110001211000012345678", conCuil:=False)
         Dim sinCuenta = Asociado(500D, "")
         Dim cls As New ClConvenios
         Dim socios = cls.BuscarSociosConDeuda(ClsMain.FechaHoy, "NBCH")
         Dim ok = Assert.Single(socios, Function(s) s.Entidad.id = conCuenta.id)
-        Assert.False(ok.hasError)
+        Assert.False(ok.hasError, ok.detalle)
+        Assert.Equal(CStr(conCuenta.nro_documento), ok.documento)
         Assert.Equal(800D, ok.importe)
         Dim mal = Assert.Single(socios, Function(s) s.Entidad.id = sinCuenta.id)
         Assert.True(mal.hasError)
