@@ -341,7 +341,7 @@ Partial Public Class ClsFacturaVta
                         fl.bonificacion = clase.bonificacion
                         fl.promocion_linea_id = clase.promocion_linea_id
                         fl.precio = clase.importe
-                        fl.iva = clase.iva
+                        fl.iva = If(conciliado, clase.iva, 0)
                         fl.contrato_id = clase.contrato_id
                         .lst_FacturaLinea.Add(fl)
                     Next
@@ -377,7 +377,7 @@ Partial Public Class ClsFacturaVta
                     ' The guarantee is a single unit priced at the sum of the services' importe,
                     ' ignoring their cantidad and bonificacion: services of 100 and 50 give 150.
                     .precio = Contrato.lstContratoServicio.Sum(Function(x) x.importe)
-                    .iva = servGarantia.iva
+                    .iva = If(conciliado, servGarantia.iva, 0)
                     .contrato_id = Contrato.id
                 End With
                 .lst_FacturaLinea.Add(fl)

@@ -195,6 +195,8 @@ Public Class ContratoTrabajosTests
                                                                            fac.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = fac, .forma_pago_id = 1, .importe = fac.v_TotalFactura,
                                                                                                            .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1)})
                                                                            Clic(d, "btnAceptar_ButtonClick")
+                                                                           ' Si no se guardó, la pantalla se cierra como sin guardar.
+                                                                           If d.Visible Then d.Close()
                                                                        End Sub
                                                cobrar.Start()
                                            End If
@@ -206,9 +208,12 @@ Public Class ContratoTrabajosTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas()
-        Dim cls = ContratosTests.ContratoGuardado(700D)
+    ''' <summary>Con el contrato conciliado (letra B) o no (letra X, sin IVA en el asiento).</summary>
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas(conciliado As Boolean)
+        Dim cls = ContratosTests.ContratoGuardado(700D, conciliado:=conciliado)
         Assert.True(cls.Contrato.vTieneCuotasImpagas)
         Facturando(cls, "btnFacturarCuota")
         Assert.Equal(700D, Assert.Single(Leido(cls).lstFacturaLinea).precio)

@@ -10,7 +10,7 @@ Public Class ContratosTests
     Private Const ServicioAbono As Integer = 4000
 
     ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
-    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1) As ClsContrato
+    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1, Optional conciliado As Boolean = True) As ClsContrato
         BaseDatos.AbrirSesion()
         ' La instalación permite modificar contratos y usa PayPertic: sin esos parámetros el menú de la lista no los ofrece.
         FacturaExistenciaGuardarTests.CambiarParametro("USA MODIFICAR CONTRATO", "1")
@@ -22,7 +22,7 @@ Public Class ContratosTests
             .Cliente = cli
             .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
             .pto_vta_id = 1
-            .conciliado = True
+            .conciliado = conciliado
             .fecha_inicio = ClsMain.FechaHoy.AddDays(desdeDias)
             .fecha_baja = dbCOLUMNS.getDefaultValue(GetType(Date))
             .forma_de_pago_id = 2
