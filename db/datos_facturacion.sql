@@ -40,9 +40,9 @@ INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, impor
 -- Concepto que ofrece la nota de crédito por concepto.
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva, tipo_credeb) VALUES
   (13002, 'BONIF', 'BONIFICACION', 'NOTA CREDITO', 'CLIENTE', 4013, 0, 21, 'CREDITO');
--- Concepto de venta que ofrecen las facturas y la nota de débito por concepto.
+-- Concepto de venta que ofrecen las facturas y la nota de débito por concepto; la venta ágil lista los de tipo FACTURA.
 INSERT INTO servicio (id, codigo, descripcion, tipo, aplicable, cuenta_id, importe, iva, tipo_credeb) VALUES
-  (13003, 'SERV', 'SERVICIO TECNICO', 'VENTA', 'CLIENTE', 1003, 1000, 21, 'DEBITO');
+  (13003, 'SERV', 'SERVICIO TECNICO', 'FACTURA', 'CLIENTE', 1003, 1000, 21, 'DEBITO');
 -- Las retenciones que el cliente practica y entrega como pago, con su cuenta.
 INSERT INTO cuenta (id, descripcion, madre_id, moneda_id, acobrar, ingreso) VALUES (20001, 'RETENCIONES SUFRIDAS', 0, 1, 0, 0);
 INSERT INTO forma_pago (id, nombre, tipo, cuenta_id, aplicable, moneda_id, orden) VALUES (20000, 'RETENCION', 'RETENCION', 20001, 'cliente', 1, 6);

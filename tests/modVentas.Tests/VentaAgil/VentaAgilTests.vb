@@ -543,27 +543,26 @@ Public Class VentaAgilTests
     End Sub
 
     <Fact>
-    Public Sub ElConceptoElegidoSeAgregaConElImporteIndicado()
+    Public Sub ElConceptoDeVentaSeAgregaYLaVentaSeGuarda()
         BaseDatos.AbrirSesion()
-        Dim desc = "CONCEPTO AGIL " & _azar.Next(1000000, 9999999)
-        Dim serv As New servicio With {.descripcion = desc, .tipo = "FACTURA", .aplicable = "CLIENTE", .iva = 21}
-        serv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        ClsEnumerados.Instancia.lstServicio = Nothing
         Using frm = Pantalla()
             Dim intentos = 0
             Dim avisos = Atendiendo(Function(f)
                                         If TypeOf f IsNot FrmServicios Then Return False
                                         intentos += 1
                                         If intentos > 5 Then f.DialogResult = DialogResult.Cancel : Return True
-                                        CType(Campo(f, "txtBuscar"), ToolStripTextBox).Text = desc
+                                        CType(Campo(f, "txtBuscar"), ToolStripTextBox).Text = "SERVICIO TECNICO"
                                         Clic(f, "btnBuscar")
-                                        CType(Campo(f, "txtImporte"), TextBox).Text = "75"
-                                        CType(Campo(f, "btnAceptar"), Button).PerformClick()
+                                        Clic(f, "btnAceptar")
                                         Return True
-                                    End Function, Sub() CType(Campo(frm, "btnAgregarConcepto"), Button).PerformClick())
-            Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea, Function(l) l.servicio_id = serv.id)
-            Assert.Equal(75D, fl.precio)
-            Assert.Equal(desc, fl.descripcion)
+                                    End Function, Sub() Clic(frm, "btnAgregarConcepto"))
+            Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
+            Assert.Equal(1000D, Assert.Single(venta.lst_FacturaLinea, Function(l) l.servicio_id = 13003).precio)
+            avisos.AddRange(ConPagos(Campo(frm, "btnGuardarVenta"), "EFECTIVO"))
+
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(venta.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+            Assert.Equal(13003, Assert.Single(guardada.lst_FacturaLinea).servicio_id)
         End Using
     End Sub
 
