@@ -213,6 +213,9 @@ Partial Public Class FrmFacturaExistencia
             With Cls.Factura
                 'MODIFICAR FACTURA, CONTROLAR PF, PRESUP , RESERVAS 
                 Cls.PersistirLotesTarjetas()
+                ' The screen has no lot list: on a fiscal printer the sale joins the open lot that
+                ' follows the printer's last Z closing, the one the customer invoice proposes.
+                If .Pto_vta.vEsImpresoraFiscal Then Cls.FiscalLote = .Pto_vta.PtoVtaFiscal.LotesAbiertos.Find(Function(l) l.nro_lote = Cls.iFiscal.getUltimoCierreZ + 1)
                 Cls.PersistirLoteFiscal()
 
                 If .tipo_factura <> "NOTA DE CREDITO" Then

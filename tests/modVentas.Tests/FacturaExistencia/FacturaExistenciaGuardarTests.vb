@@ -137,6 +137,26 @@ Public Class FacturaExistenciaGuardarTests
         For Each r In Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).ToList : r.Dispose() : Next
         frm.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub LaVentaEnElPuntoDeVentaFiscalSeImprimeEnLaImpresoraYVaAlLoteAbierto()
+        ' Una impresora nueva (último cierre Z 0): el lote abierto que le sigue es el 1 de la Hasar del punto de venta 0020.
+        Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
+        BaseDatos.AbrirSesion()
+        Dim frm = Abrir(New pto_vta With {.id = 20000})
+        Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+        ' El agua mineral de la existencia (con su IVA), escrita y elegida en el buscador.
+        frm.txtCodigoProducto.Text = "7790000002000"
+        Pantalla.ConDialogos(Sub() FacturaExistenciaTests.Clic(frm, "btnBuscarProductoStk"), Sub(d) CType(d.AcceptButton, Button).PerformClick())
+        PagarEnEfectivo(frm)
+        Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm))
+        Dim guardada As New factura
+        Assert.True(guardada.FillByfactura(cls.Factura.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
+        Assert.Equal(1, New modFiscal.ClsFiscal().getUltimoNroFactura(guardada))
+        Assert.Equal(20000, guardada.FiscalLoteLinea.fiscal_lote_id)
+        frm.Dispose()
+    End Sub
+
     ''' <summary>La pantalla de una venta de prueba (no conciliada) con una línea del precio dado.</summary>
     Private Shared Function VentaDePrueba(precio As Decimal, ByRef cls As ClsFacturaVta) As FrmFacturaExistencia
         Dim cli As New cliente With {.nombre = "PRUEBA", .ApeyNom = "CLIENTE VENTA DE PRUEBA", .iva = "CONSUMIDOR FINAL"}
