@@ -601,7 +601,7 @@ Partial Public Class ClsEnumerados
 
     Public ReadOnly Property lstServicioTipo As List(Of String)
         Get
-            Return New List(Of String) From {"PRODUCTO", "SERVICIO", "TRABAJO", "CONTRATO", "GARANTIA", "SENIA", "INTERES", "INTERES PUNITORIO", "FACTURA", "COSTO DE ENVIO", "CONCEPTO"}
+            Return New List(Of String) From {"PRODUCTO", "SERVICIO", "TRABAJO", "CONTRATO", "GARANTIA", "SENIA", "INTERES", "INTERES PUNITORIO", "INTERES TARJETA", "INTERES MORA", "FACTURA", "COSTO DE ENVIO", "CONCEPTO", "AJUSTE", "NOTA CREDITO", "RECHAZO CHEQUE", "CAMBIO CHEQUE", "GIFT CARD"}
         End Get
     End Property
 

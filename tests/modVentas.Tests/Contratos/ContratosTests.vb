@@ -275,6 +275,21 @@ Public Class ContratosTests
         End Using
     End Sub
 
+    ''' <summary>Ventas → Servicios: el servicio de gift cards, elegido con el ratón, muestra marcado su tipo GIFT CARD.</summary>
+    <Fact>
+    Public Sub ElServicioElegidoMuestraMarcadoSuTipo()
+        BaseDatos.AbrirSesion()
+        Dim desc = "GIFT CARD " & Now.Ticks
+        Call New servicio With {.codigo = desc, .descripcion = desc, .tipo = "GIFT CARD", .aplicable = "CLIENTE", .cuenta_id = 4003, .iva = 21}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Servicios")
+            Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = desc
+            Clic(frm, "btnBuscar")
+            Pantalla.ClicEnFila(Control(Of DataGridView)(frm, "dgvServicios"), 0)
+            Assert.Equal({"GIFT CARD"}, Control(Of CheckedListBox)(frm, "clbTipo").CheckedItems.Cast(Of String))
+        End Using
+    End Sub
+
     ''' <summary>Con contratos de entidades (parámetro CONTRATOS DE ENTIDADES), el contrato nuevo lleva al titular y a la persona
     ''' agregada, y su relación con el titular queda guardada.</summary>
     <Fact>
