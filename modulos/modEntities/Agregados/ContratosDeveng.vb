@@ -101,7 +101,7 @@ Partial Public Class libro_diario
 
     ''' <summary>
     ''' La deuda de cada entidad en las cuentas hijas de las cuentas madre dadas, una fila por entidad: saldo (debe - haber),
-    ''' primer vencimiento y los procesos que la forman (group_concat_id). Cuentan las filas que vencen entre desde y hasta,
+    ''' primer vencimiento y los procesos que la forman (group_concat_id). Cuentan las filas reales (reg_real) que vencen entre desde y hasta,
     ''' y los pagos; quedan las entidades con saldo mayor que importeMin.
     ''' </summary>
     Private Shared Function DeudasPorEntidad(conn As MySqlConnection, cuentasMadre As List(Of Integer), cuentas As List(Of Integer), desde As Date, hasta As Date,
@@ -112,10 +112,10 @@ Partial Public Class libro_diario
             "AND (@p3 = 0 OR entidad_id IN (SELECT cliente_id FROM entidad_caracteristica WHERE caracteristica_id = @p3)) " &
             "AND proceso_id NOT IN (SELECT f.proceso_id FROM factura f JOIN factura_linea fl ON fl.factura_id = f.id WHERE f.proceso_id > 0 AND fl.Servicio_id IN (@p4)) " &
             "AND (@p5 = 0 OR sucursal_id IN (@p6)) AND (@p7 IS NULL OR fecha <= @p7) AND (@p8 = 0 OR conciliado = 1) " &
-            "AND (debe = 0 OR vencimiento IS NULL OR ((@p9 IS NULL OR vencimiento >= @p9) AND vencimiento <= @p10)) ORDER BY entidad_id, vencimiento, id",
+            "AND (debe = 0 OR vencimiento IS NULL OR ((@p9 IS NULL OR vencimiento >= @p9) AND vencimiento <= @p10)) AND reg_real = @p11 ORDER BY entidad_id, vencimiento, id",
             Nulo(Of Integer)(cuentasMadre), Nulo(Of Integer)(cuentas), Excluidos(entidadesExcluidas), caracteristica_id, Nulo(Of Integer)(serviciosExcluidos),
             If(sucursales Is Nothing OrElse sucursales.Count = 0, 0, 1), Nulo(Of Integer)(sucursales), If(fechaImputacion <= #1/1/1900#, Nothing, CObj(fechaImputacion.Date.AddDays(1).AddSeconds(-1))),
-            If(soloConciliados, 1, 0), If(desde <= #1/1/1900#, Nothing, CObj(desde.Date)), hasta.Date)
+            If(soloConciliados, 1, 0), If(desde <= #1/1/1900#, Nothing, CObj(desde.Date)), hasta.Date, True)
         Dim r As New List(Of libro_diario)
         For Each g In filas.GroupBy(Function(x) x.entidad_id)
             Dim deudas = g.Where(Function(x) x.debe > 0 AndAlso x.vencimiento > #1/1/1900#).ToList

@@ -423,9 +423,9 @@ Public Class DlgCuotasCliente
         Text = "Cuotas pendientes - " & cli.AyNCliente
         Size = New Size(600, 400)
         Controls.Add(dgvCuotas)
-        Dim where = "entidad_id = @p0 AND cuota > 0"
+        Dim where = "entidad_id = @p0 AND cuota > 0 AND reg_real = @p2"
         If soloVencidas Then where &= " AND fecha <= @p1"
-        Dim lst = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(Nothing, where & " ORDER BY fecha, id", cli.id, ClsMain.FechaHoy)
+        Dim lst = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(Nothing, where & " ORDER BY fecha, id", cli.id, ClsMain.FechaHoy, True)
         Dim filas = lst.Where(Function(l) (Not desde.HasValue OrElse l.fecha >= desde.Value) AndAlso (Not hasta.HasValue OrElse l.fecha <= hasta.Value)).
             GroupBy(Function(l) New With {Key l.comprobante, Key l.cuota}).
             Select(Function(g) New With {.Comprobante = g.Key.comprobante, .Cuota = g.Key.cuota & "/" & g.First.cuotas, .Vencimiento = g.Max(Function(l) l.fecha),

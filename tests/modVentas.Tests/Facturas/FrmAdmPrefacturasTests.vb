@@ -212,6 +212,9 @@ Public Class FrmAdmPrefacturasTests
             Dim cli As New cliente
             cli.Fill(pre.Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
             Assert.Equal(If(forma_pago_id = 2, 242D, 0D), cli.Saldo())
+            ' Ni el débito del banco ni los punitorios la cobran: no está entre las deudas que buscan.
+            Dim deudas = New ClConvenios().BuscarSociosConDeuda(ClsMain.FechaHoy.AddYears(1), "NBCH").Where(Function(s) s.Entidad.id = cli.id)
+            Assert.DoesNotContain(CStr(facs(1).proceso_id), deudas.SelectMany(Function(s) s.LibroDiario.group_concat_id.Split(","c)))
         Finally
             FacturaExistenciaGuardarTests.CambiarParametro("FACTURAR GARANTIA SEPARADA", "0")
         End Try
