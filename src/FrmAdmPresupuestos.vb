@@ -310,7 +310,7 @@ Public Class FrmAdmPresupuestos
     ''' <summary>
     ''' The menu does not open without a current row. Modify and prefactura need a pending quote
     ''' with no prefactura or an annulled one. Duplicate and prefactura are disabled when neither
-    ''' the form's client nor the quote's client has an id.
+    ''' the form's client nor the quote's client has an id. Invoicing needs a quote not yet invoiced.
     ''' </summary>
     Private Sub cmsPresupuesto_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsPresupuesto.Opening
         If dgvPresupuestos.CurrentRow Is Nothing Then
@@ -319,6 +319,8 @@ Public Class FrmAdmPresupuestos
         End If
 
         btnModificar.Enabled = Cls.Presupuesto.vPendiente And (Cls.Presupuesto.prefactura_id = 0 Or Cls.Presupuesto.Prefactura.v_estaAnulada)
+        btnCargarFactura.Enabled = Cls.Presupuesto.v_NoFacturado
+        CargarFacturaPruebaToolStripMenuItem.Enabled = btnCargarFactura.Enabled
         If Cls.Cliente.id = 0 AndAlso Cls.Presupuesto.Cliente.id = 0 Then
             btnDuplicar.Enabled = False
             btnCargarPrefactura.Enabled = False

@@ -185,8 +185,13 @@ Public Class FrmAdmPresupuestosTests
             Dim eliminar = grilla.ContextMenuStrip.Items("btnEliminarPresupuesto")
             Contestando(Sub() Pantalla.Pulsar(eliminar))
             Assert.Equal("El presupuesto está marcado como facturado.", eliminar.ToolTipText)
+            ' Ni se factura otra vez.
+            For Each item In {"btnCargarFactura", "CargarFacturaPruebaToolStripMenuItem"}
+                Contestando(Sub() Pantalla.Pulsar(grilla.ContextMenuStrip.Items(item)))
+            Next
         End Using
         Assert.True(New presupuesto().Fill(pre.Presupuesto.id, ClsVariablesSesion.Instancia.getConn))
+        Assert.Single(Facturas(pre))
     End Sub
 
     <Fact>
