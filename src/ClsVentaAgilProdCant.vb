@@ -304,7 +304,8 @@ Partial Public Class ClsVentaAgilProdCant
         Factura = Nothing
         'en este punto ya se asoció en forma manual
         Factura.nro_factura = FacturaDeNC.nro_factura
-        Factura.lst_Pago = FacturaDeNC.lst_Pago
+        ' A cheque no longer held (rejected by a debit note, or already given back) is not handed back again.
+        Factura.lst_Pago = FacturaDeNC.lst_Pago.FindAll(Function(p) p.ChequeMovimiento.cheque_id = 0 OrElse (p.ChequeMovimiento.Cheque.rechazado = "" AndAlso p.ChequeMovimiento.Cheque.vUltimoMovimiento.Movimiento_estado.tipo <> "EGRESO"))
         With Factura
             .observacion = String.Format("Devolución de {0}.", FacturaDeNC.v_PrefijoTipoNro)
             .entidad_id = FacturaDeNC.entidad_id

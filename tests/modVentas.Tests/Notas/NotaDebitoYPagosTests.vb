@@ -53,6 +53,29 @@ Public Class NotaDebitoYPagosTests
         avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(otra, "btnRechazarCheque"), Ingresando())
         Assert.Contains("El cliente no tiene cheques para devolver.", avisos)
         otra.Close()
+        ' Ni la devolución de la factura, desde la lista, lo entrega otra vez: lo devuelto se paga en efectivo.
+        Dim efectivo = NotasPantallaTests.Pagando("EFECTIVO"), vueltas = 0
+        Using lista = FrmAdmFacturasVtaMenuPrincipalTests.ListaDesdeElMenu(fac)
+            avisos = FacturaExistenciaTests.Respondiendo(Sub() Clic(lista, "btnFacNotaCredDevol"),
+                Function(f)
+                    ' Los pagos que trae se aceptan; si no cubren lo devuelto, se agrega uno.
+                    Dim pagos = TryCast(f, modTesoreria.FrmPagos)
+                    If pagos IsNot Nothing Then
+                        If Not Application.OpenForms.OfType(Of modTesoreria.FrmPago).Any AndAlso Not pagos.Aceptar() Then pagos.BeginInvoke(New Action(Sub() Campo(Of Button)(pagos, "btnAgregar").PerformClick()))
+                        Return Nothing
+                    End If
+                    If TypeOf f IsNot FrmVentaAgilProdCant Then Return efectivo(f)
+                    vueltas += 1
+                    If vueltas = 1 Then Campo(Of ComboBox)(f, "cbxPtoVta").SelectedValue = 1
+                    If vueltas > 1 AndAlso vueltas < 100 AndAlso Campo(Of TextBox)(f, "txtNro").Text <> "…" Then
+                        vueltas = 100
+                        f.BeginInvoke(New Action(Sub() Campo(Of Button)(f, "btnGuardarVenta").PerformClick()))
+                    End If
+                    Return If(vueltas > 150, DialogResult.Cancel, CType(Nothing, DialogResult?))
+                End Function)
+        End Using
+        Dim nc = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", fac.entidad_id).Single(Function(f) f.tipo_factura = "NOTA DE CREDITO")
+        Assert.Equal({"EFECTIVO"}, nc.lst_Pago.Select(Function(p) p.Forma_pago.nombre))
     End Sub
 
     <Fact>
