@@ -281,10 +281,10 @@ Partial Public Class ClsFacturaVta
         If Factura.conciliado Then
             If Factura.Pto_vta.vEsFiscal = True Then
                 If Factura.Pto_vta.v_FEWebService = False Then
-                    ' The lot line is cleared and, when it has no saved id, deleted and cleared
-                    ' again, so the invoice always gets a fresh link to the current open lot.
+                    ' The lot line is read again and, when the invoice already has a saved one,
+                    ' deleted and cleared, so the invoice always gets a fresh link to the current open lot.
                     Factura.FiscalLoteLinea = Nothing
-                    If Factura.FiscalLoteLinea.id = 0 Then
+                    If Factura.FiscalLoteLinea.id <> 0 Then
                         ' Siempre se trata como eliminar para poder asociar más tarde el lote nuevo.
                         ' Sea cual sea el motivo de entrada a la rutina.
                         Factura.FiscalLoteLinea.Delete(getConn, gettrn)

@@ -137,6 +137,8 @@ Public Class FrmAdmFacturasVtaMenuTests
         End Using
         Assert.Equal(1, New modFiscal.ClsFiscal().getUltimoNroFactura(Guardada(fac)))
         Assert.Equal(lote.id, Guardada(fac).FiscalLoteLinea.fiscal_lote_id)
+        ' La línea de lote que la factura ya tenía al guardarse se cambia por la nueva: no queda una segunda.
+        Assert.Single(TablaDB.ClsEntidadAbstract.FillListBy(Of fiscal_lote_linea)(Nothing, "factura_id", fac.id))
     End Sub
 
     <Fact>
