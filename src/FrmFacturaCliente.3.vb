@@ -540,6 +540,7 @@ Partial Public Class FrmFacturaCliente
         bgsPagos.DataSource = Cls.Factura.lst_Pago
         dgvPago.DataSource = bgsPagos
 
+        cbxFiscal.DisplayMember = "nombre"
         CargarTipoYPtoVta()
         ActualizarLineas()
         'habilito y cargo controles

@@ -235,6 +235,7 @@ Public Class FacturaClienteLineasTests
         Dim cls As ClsFacturaVta = Campo(frm, "Cls")
         cls.Factura.Cliente.cuil = "20-12345678-6"
         FacturaExistenciaTests.Respondiendo(Sub() CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 20000)
+        Assert.Equal("HASAR P-330", CType(Campo(frm, "cbxFiscal"), ComboBox).Text)
         cls.Factura.lst_Pago.Add(New pago With {.EstadoFila = "N", .Factura = cls.Factura, .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = 1),
                                                 .forma_pago_id = 1, .importe = Math.Round(cls.Factura.v_TotalFactura, 2)})
         frm.GetType.GetMethod("ActualizarLineas", Flags).Invoke(frm, Nothing)
