@@ -601,7 +601,7 @@ Partial Public Class ClsVentaAgilProdCant
         Dim lst_fact = Factura.lst_FacturaLinea.FindAll(Function(x) _
                                                              x.producto_id = producto_id And
                                                              x.servicio_id = servicio_id And
-                                                             x.lista_precio_id = lista_precio_id And
+                                                             x.vAdicListaPrecioId = lista_precio_id And
                                                              x.promocion_linea_id = promocion_linea_id And
                                                              x.deposito_id = deposito_id
                                                              )

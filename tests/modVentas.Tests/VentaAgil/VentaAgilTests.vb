@@ -90,6 +90,8 @@ Public Class VentaAgilTests
     Public Sub GuardarConDosPagosDaElCambioYDescuentaElStock()
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(100D, 10D)
+        ' La lista de precios por defecto (LISTA PRECIO DEFECTO = 1) existe: es la primera lista de la base.
+        Call New lista_precio With {.nombre = "LISTA MAYORISTA"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Using frm = Pantalla()
             Tipear(frm, prod.cod_bar)
             Tipear(frm, prod.cod_bar)
