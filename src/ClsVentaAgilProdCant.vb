@@ -305,7 +305,7 @@ Partial Public Class ClsVentaAgilProdCant
         'en este punto ya se asoció en forma manual
         Factura.nro_factura = FacturaDeNC.nro_factura
         ' A cheque no longer held (rejected by a debit note, or already given back) is not handed back again.
-        Factura.lst_Pago = FacturaDeNC.lst_Pago.FindAll(Function(p) p.ChequeMovimiento.cheque_id = 0 OrElse (p.ChequeMovimiento.Cheque.rechazado = "" AndAlso p.ChequeMovimiento.Cheque.vUltimoMovimiento.Movimiento_estado.tipo <> "EGRESO"))
+        Factura.lst_Pago = FacturaDeNC.lst_Pago.FindAll(Function(p) p.ChequeMovimiento.cheque_id = 0 OrElse p.ChequeMovimiento.Cheque.vEnCartera)
         With Factura
             .observacion = String.Format("Devolución de {0}.", FacturaDeNC.v_PrefijoTipoNro)
             .entidad_id = FacturaDeNC.entidad_id

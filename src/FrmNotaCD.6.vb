@@ -417,7 +417,7 @@ Partial Public Class FrmNotaCD
             Exit Sub
         End If
         Dim lstCheques = cheque.FillListByEntidad(Cls.Factura.entidad_id, Cls.getConn).
-            FindAll(Function(c) c.rechazado = "" AndAlso c.vUltimoMovimiento.Movimiento_estado.tipo <> "EGRESO" AndAlso Not Cls.Factura.lst_FacturaLinea.Exists(Function(l) l.Cheque_Movimiento.Cheque.id = c.id))
+            FindAll(Function(c) c.vEnCartera AndAlso Not Cls.Factura.lst_FacturaLinea.Exists(Function(l) l.Cheque_Movimiento.Cheque.id = c.id))
         If lstCheques.Count = 0 Then
             MessageBox.Show("El cliente no tiene cheques para devolver.", "Atención")
             Exit Sub

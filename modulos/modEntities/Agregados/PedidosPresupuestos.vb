@@ -211,7 +211,14 @@ Partial Public Class presupuesto
 
     Public ReadOnly Property v_NoFacturado As Boolean
         Get
-            Return Not lstPresupuestoLinea.Exists(Function(l) l.lstFacturaLinea.Any) AndAlso Not lst_PresupuestoCaracteristica.Exists(Function(c) c.Caracteristica.tipo = "PRESUPUESTO.FACTURADO")
+            Return Not lstPresupuestoLinea.Exists(Function(l) l.lstFacturaLinea.Any) AndAlso Not vMarcadoFacturado
+        End Get
+    End Property
+
+    ''' <summary>Si la factura hecha del presupuesto lo marcó con la característica PRESUPUESTO.FACTURADO.</summary>
+    Public ReadOnly Property vMarcadoFacturado As Boolean
+        Get
+            Return lst_PresupuestoCaracteristica.Exists(Function(c) c.Caracteristica.tipo = "PRESUPUESTO.FACTURADO")
         End Get
     End Property
 
@@ -297,7 +304,7 @@ Partial Public Class presupuesto_linea
     ''' <summary>Pendiente: sin facturar (ni su presupuesto con la característica PRESUPUESTO.FACTURADO que deja la factura) y sin órdenes activas.</summary>
     Public ReadOnly Property vPendiente As Boolean
         Get
-            Return id = 0 OrElse (Not lstFacturaLinea.Any AndAlso Not Presupuesto.lst_PresupuestoCaracteristica.Exists(Function(c) c.Caracteristica.tipo = "PRESUPUESTO.FACTURADO") AndAlso
+            Return id = 0 OrElse (Not lstFacturaLinea.Any AndAlso Not Presupuesto.vMarcadoFacturado AndAlso
                                   vLstOrdenProductoActivos.Count = 0 AndAlso vLstOrdenTrabajoActivos.Count = 0)
         End Get
     End Property

@@ -230,6 +230,13 @@ Partial Public Class cheque
         End Get
     End Property
 
+    ''' <summary>Si el cheque sigue en cartera: no rechazado, y su último movimiento no es un egreso.</summary>
+    Public ReadOnly Property vEnCartera As Boolean
+        Get
+            Return rechazado = "" AndAlso vUltimoMovimiento.Movimiento_estado.tipo <> "EGRESO"
+        End Get
+    End Property
+
     ''' <summary>Si el cheque entró en un asiento conciliado (su primer movimiento).</summary>
     Public ReadOnly Property vConciliado As Boolean
         Get
