@@ -123,6 +123,7 @@ Public Class ClsDevengamientosPunitorios
                         FNC.Factura = Nothing
                         With FNC.Factura
                             'Datos Generales Factura / NC / ND
+                            .tipo_factura = "NOTA DE DEBITO"
                             nrofac = CerosAIzq(FNC.Factura.ReturnLastNro(ClsVariablesSesion.Instancia.Sucursal.id, "B", False, PtoVta.id), 8, "0", True)
                             .fecha = fechaImputacion
                             .vencimiento = fechaImputacion
@@ -137,7 +138,6 @@ Public Class ClsDevengamientosPunitorios
                             ' outside the Try.
                             .nro_factura = PtoVta.vNro & "-" & CerosAIzq(CInt(nrofac), 8, 0, True)
                             .pto_vta_id = PtoVta.id
-                            .tipo_factura = "NOTA DE DEBITO"
                             .lst_FacturaLinea = Nothing
 
                             Dim FL As New factura_linea

@@ -60,10 +60,11 @@ Public Class DevengamientosTests
     End Sub
 
     ''' <summary>Desde el menú: la grilla muestra al deudor con su teléfono y su cuenta, y Confirmar le emite la nota de débito
-    ''' por el interés del concepto (3 % de 2.000).</summary>
+    ''' por el interés del concepto (3 % de 2.000); la del deudor siguiente lleva el número siguiente de notas de débito del punto de venta.</summary>
     <Fact>
     Public Sub ConfirmarDesdeLaPantallaEmiteLaNotaDeDebitoDelDeudor()
         Dim deudor = DeudorVencido(2000D, True)
+        Dim otro = DeudorVencido(1000D, True)
         Call New telefono With {.cliente_id = deudor.id, .entidad_id = deudor.id, .numero = "362-4111111"}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim frm = modPermisos.ClsPermisos.loadForm(New FrmDevengamientoIntPunitorios, False)
         frm.Show()
@@ -74,6 +75,7 @@ Public Class DevengamientosTests
         frm.Close()
         Dim nd = NotaDeDebito(deudor)
         Assert.Equal(60D, Assert.Single(nd.lst_FacturaLinea).precio)
+        Assert.Equal(CInt(nd.nro_factura.Split("-"c)(1)) + 1, CInt(NotaDeDebito(otro).nro_factura.Split("-"c)(1)))
     End Sub
 
     <Fact>
