@@ -27,8 +27,11 @@ Partial Public Class FrmContrato
                 vigente = False
             Else
                 Cls.lstContratos = Nothing
+                dgvContratos.DataSource = Nothing
                 bgsContratos.DataSource = Nothing
                 bgsContratos.ResetBindings(False)
+                dgvContratos.DataSource = bgsContratos
+                dgvContratos_SelectionChanged(dgvContratos, EventArgs.Empty)
                 Exit Sub
             End If
             ' With the date panel hidden, the default Date value is passed instead of each picker

@@ -92,7 +92,8 @@ Public Class ContratosTests
     End Sub
 
     ''' <summary>Los filtros de la lista del menú, con la última fila elegida con el ratón: Cuotas impagas deja el contrato que debe
-    ''' y quita el que empieza mañana, que tampoco está próximo a vencer; destildar vuelve a buscar.</summary>
+    ''' y quita el que empieza mañana, que tampoco está próximo a vencer; destildar vuelve a buscar. Sin Vigentes ni No vigentes
+    ''' no queda contrato ni servicio.</summary>
     <Fact>
     Public Sub LosFiltrosDeLaListaDejanSoloLosContratosQueLosCumplen()
         Dim debe = ContratoGuardado(1000D, 0)
@@ -110,6 +111,9 @@ Public Class ContratosTests
             Assert.Equal(listados().Any, Control(Of DataGridView)(frm, "dgvContratoServicios").Rows.Count > 0)
             Control(Of CheckBox)(frm, filtro).Checked = False
         Next
+        Pantalla.ClicEnFila(grilla, listados().IndexOf(alDia.Contrato.id))
+        ClicConRaton(Control(Of LinkLabel)(frm, "lklVigentes"))
+        Assert.Equal({0, 0}, {grilla.Rows.Count, Control(Of DataGridView)(frm, "dgvContratoServicios").Rows.Count})
         frm.Close()
     End Sub
 
