@@ -192,10 +192,11 @@ Partial Public Class FrmContratoServicio
             cbxMoneda.Visible = False
             txtImporteServ.Size = New Size(90, 20)
         End If
-        ' The services grid keeps the focus until the contract has a service (its Validating), so
-        ' the screen starts on the service to add, and adding one does not wait for that check.
+        ' The screen starts on the service to add. The form lets the focus move while a check fails
+        ' (AutoValidate), which Mono does not honour: a cancelled Validating keeps the focus and drops
+        ' the click. So the services grid is checked on Agregar and Guardar, not when it loses the focus.
         cbxTipoServicio.Select()
-        btnAgregarServicio.CausesValidation = False
+        dgvServicios.CausesValidation = False
     End Sub
 
     Public Sub cargarContrato()

@@ -52,7 +52,7 @@ Public Class ContratosTests
     End Sub
 
     ''' <summary>Nuevo en la lista del menú, para el cliente elegido, con el ratón: tres servicios agregados y el último quitado;
-    ''' la grilla y el total quedan con los dos primeros.</summary>
+    ''' la grilla y el total quedan con los dos primeros. Quitados todos, Guardar se niega y se puede volver a agregar o cancelar.</summary>
     <Fact>
     Public Sub ElTotalDelContratoNuevoSumaSusServicios()
         BaseDatos.AbrirSesion()
@@ -84,11 +84,23 @@ Public Class ContratosTests
                             Pantalla.ClicEnFila(grilla, 2)
                             Clic(d, "btnQuitarServicio")
                             total = grilla.Rows.Count & " " & Control(Of Label)(d, "lblTotal").Text
+                            ' Con el foco en la grilla se quitan los otros dos: Guardar se niega, el servicio se vuelve a agregar y Cancelar cierra.
+                            ClicConRaton(grilla)
+                            For Each fila In {1, 0}
+                                Pantalla.ClicEnFila(grilla, fila)
+                                Clic(d, "btnQuitarServicio")
+                            Next
+                            Dim agregar = Control(Of Button)(d, "btnAgregarServicio")
+                            ClicConRaton(Control(Of Button)(d, "btnGuardar"))
+                            total &= " " & Control(Of ErrorProvider)(d, "ErrorProvider1").GetError(agregar)
+                            ClicConRaton(agregar)
+                            ClicConRaton(Control(Of Button)(d, "btnCancelar"))
+                            total &= " " & grilla.Rows.Count & " " & d.Visible
                             d.DialogResult = DialogResult.Cancel
                         End If
                     End Sub)
         frm.Close()
-        Assert.Equal(String.Format("2 Total: {0:c}", 4500D), total)
+        Assert.Equal(String.Format("2 Total: {0:c} Agregue al menos un servicio 1 False", 4500D), total)
     End Sub
 
     ''' <summary>Los filtros de la lista del menú, con la última fila elegida con el ratón: Cuotas impagas deja el contrato que debe
