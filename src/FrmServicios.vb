@@ -189,7 +189,7 @@ Public Class FrmServicios
             End If
 
             If .aplicable <> "" Then cbxAplicable.Text = .aplicable
-            cbxIva.Text = .iva
+            cbxIva.Text = .iva.ToString("0.##")
 
             nudDiasCarencia.Value = .vDiasCarenciaAdic
         End With

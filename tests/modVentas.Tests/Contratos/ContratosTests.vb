@@ -306,6 +306,25 @@ Public Class ContratosTests
         End Using
     End Sub
 
+    ''' <summary>Ventas → Servicios: un servicio de IVA 10.5, elegido con el ratón, Modificar y Guardar; queda con su IVA.</summary>
+    <Fact>
+    Public Sub ModificarYGuardarElServicioConservaSuIva()
+        BaseDatos.AbrirSesion()
+        Dim s As New servicio With {.codigo = "IVA", .descripcion = "IVA REDUCIDO " & Now.Ticks, .tipo = "SERVICIO", .aplicable = "CLIENTE", .cuenta_id = 4003, .iva = 10.5D}
+        s.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Servicios")
+            Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = s.descripcion
+            Clic(frm, "btnBuscar")
+            Pantalla.ClicEnFila(Control(Of DataGridView)(frm, "dgvServicios"), 0)
+            Clic(frm, "btnModificar")
+            Aceptando(Sub() Clic(frm, "btnGuardar"))
+        End Using
+        Dim guardado As New servicio
+        guardado.Fill(s.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(10.5D, guardado.iva)
+    End Sub
+
     ''' <summary>Con contratos de entidades (parámetro CONTRATOS DE ENTIDADES), el contrato nuevo lleva al titular y a la persona
     ''' agregada, y su relación con el titular queda guardada.</summary>
     <Fact>
