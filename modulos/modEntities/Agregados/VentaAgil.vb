@@ -213,12 +213,12 @@ Partial Public Class libro_iva_linea
 End Class
 
 Partial Public Class libro_diario
-    ''' <summary>Las cuotas de cuenta corriente del cliente por ese comprobante ("": todos), sin los asientos dados; conciliado Nothing: ambos.</summary>
+    ''' <summary>Las cuotas de cuenta corriente del cliente (asientos en las cuentas de las formas de pago CTA CTE y en las de interés de los planes) por ese comprobante ("": todos), sin los asientos dados; conciliado Nothing: ambos.</summary>
     Public Shared Function FillListByCuotasCliente(conn As MySqlConnection, entidad_id As Integer, excluirIds As List(Of Integer), soloCuotas As Boolean, comprobante As String,
                                                    p5 As Object, conciliado As Boolean?, p7 As Object, p8 As Object, p9 As Integer, p10 As Boolean, reg_real As Boolean) As List(Of libro_diario)
         Dim ids = If(excluirIds, New List(Of Integer))
-        Return FillListWhere(Of libro_diario)(conn, "entidad_id = @p0 AND (@p1 = '' OR comprobante = @p1) AND (@p2 IS NULL OR conciliado = @p2) AND reg_real = @p3 AND (@p4 = 0 OR cuota > 0) AND (@p5 = 0 OR id NOT IN (@p6)) ORDER BY id",
-                                              entidad_id, If(comprobante, ""), conciliado, reg_real, soloCuotas, ids.Count, ids)
+        Return FillListWhere(Of libro_diario)(conn, "entidad_id = @p0 AND (cuenta_id IN (SELECT cuenta_id FROM forma_pago WHERE tipo = @p7 AND cuenta_id <> 0) OR cuenta_id IN (SELECT cuenta_interes_id FROM planes_financiacion WHERE cuenta_interes_id <> 0)) AND (@p1 = '' OR comprobante = @p1) AND (@p2 IS NULL OR conciliado = @p2) AND reg_real = @p3 AND (@p4 = 0 OR cuota > 0) AND (@p5 = 0 OR id NOT IN (@p6)) ORDER BY id",
+                                              entidad_id, If(comprobante, ""), conciliado, reg_real, soloCuotas, ids.Count, ids, "CTA CTE")
     End Function
 End Class
 

@@ -75,6 +75,8 @@ Public Class ConveniosTests
     <Fact>
     Public Sub LaRespuestaDelBancoCancelaLaDeudaYElExcedenteQuedaAFavor()
         Dim socio = Asociado(800D, "3110001211000012345678")
+        ' También compró de contado: el cobro en caja de esa venta no es deuda de su cuenta corriente.
+        Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 1).cuenta_id, .entidad_id = socio.id, .debe = 150D, .moneda_id = 1, .sucursal_id = 1, .fecha = ClsMain.FechaHoy, .conciliado = True, .reg_real = True}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim cls As New ClConvenios
         ' Una línea de la respuesta del débito automático: CUIL en 80, resultado 001 en 95, importe en centavos en 98, fecha en 113, P (pagado) en 121.
         Dim linea = New String("0"c, 80) & ("20" & socio.nro_documento & "9").PadLeft(15, "0"c) & "001" & "100000".PadLeft(15, "0"c) &
