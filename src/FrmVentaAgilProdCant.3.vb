@@ -39,7 +39,7 @@ Partial Public Class FrmVentaAgilProdCant
         End Property
         Public ReadOnly Property vImporteIva As Decimal
             Get
-                Return Math.Round(Linea.v_Subtotal * Linea.iva / 100, 2)
+                Return Linea.vImporteIva
             End Get
         End Property
         Public ReadOnly Property vBonificacionUnitaria As Decimal

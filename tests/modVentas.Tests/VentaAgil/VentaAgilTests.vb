@@ -97,6 +97,8 @@ Public Class VentaAgilTests
             Tipear(frm, prod.cod_bar)
             Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
             Assert.Equal(2D, Assert.Single(venta.lst_FacturaLinea).cantidad)
+            ' El IVA de la grilla es el que contiene el precio (200 con 21 %), el de la factura.
+            Assert.Equal(34.71D, CDec(CType(Campo(frm, "dgvLineas"), DataGridView).Rows(0).Cells("colIva").Value))
             Dim avisos = ConPagos(Campo(frm, "btnGuardarVenta"), "CHEQUE=150", "EFECTIVO=100")
 
             Dim guardada As New factura
