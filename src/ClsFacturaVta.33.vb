@@ -87,9 +87,10 @@ Partial Public Class ClsFacturaVta
 
         End If
         If ControlarEnPrefact Then
-            Dim pfLinea As prefactura = LstPreFacturas.Find(Function(x) x.id > 0 AndAlso x.lst_PrefacturaLinea.Exists(Function(y) y.producto_stk_id = fl.producto_stk_id AndAlso y.servicio_id = fl.servicio_id))
+            ' Another pending pre-invoice holding this very invoice line; the pre-invoice being billed is left out.
+            Dim pfLinea As prefactura = LstPreFacturas.Find(Function(x) x.id > 0 AndAlso x.id <> Factura.prefactura_id AndAlso x.lst_PrefacturaLinea.Exists(Function(y) y.vFacturaLineaOrigen.id = fl.id))
             If pfLinea IsNot Nothing AndAlso pfLinea.id > 0 Then
-                Dim lstPrefacEnNC = pfLinea.lst_PrefacturaLinea.FindAll(Function(x) x.producto_stk_id = fl.producto_stk_id AndAlso x.servicio_id = fl.servicio_id)
+                Dim lstPrefacEnNC = pfLinea.lst_PrefacturaLinea.FindAll(Function(x) x.vFacturaLineaOrigen.id = fl.id)
                 ' Available while the quantity already on the matching pre-invoice does not exceed
                 ' the invoiced quantity. Example: 3 invoiced and 2 pending gives True; 4 pending
                 ' gives False. Either result returns here, so the credit-note check below is
@@ -100,9 +101,9 @@ Partial Public Class ClsFacturaVta
                     Return False
                 End If
             End If
-            ' Any other pending credit-note pre-invoice that shares a product or service with this
-            ' invoice blocks the line.
-            Dim pfLineaNC As prefactura = LstPreFacturas.Find(Function(x) x.id <> Factura.prefactura_id AndAlso x.tipo_factura = "NOTA DE CREDITO" AndAlso x.lst_PrefacturaLinea.Exists(Function(y) Factura.lst_FacturaLinea.Exists(Function(z) z.producto_stk_id = y.producto_stk_id AndAlso z.servicio_id = y.servicio_id)))
+            ' Any other pending credit-note pre-invoice that credits an invoice line this note
+            ' also credits blocks the line.
+            Dim pfLineaNC As prefactura = LstPreFacturas.Find(Function(x) x.id <> Factura.prefactura_id AndAlso x.tipo_factura = "NOTA DE CREDITO" AndAlso x.lst_PrefacturaLinea.Exists(Function(y) y.vFacturaLineaOrigen.id > 0 AndAlso Factura.lst_FacturaLinea.Exists(Function(z) z.CredDeb.factura_linea_id = y.vFacturaLineaOrigen.id)))
             If pfLineaNC IsNot Nothing AndAlso pfLineaNC.id > 0 Then
                 Return False
             End If

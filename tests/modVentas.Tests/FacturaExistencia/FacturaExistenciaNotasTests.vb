@@ -7,8 +7,8 @@ Imports Xunit
 Public Class FacturaExistenciaNotasTests
     Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
-    ''' <summary>Una factura guardada de dos unidades de un producto con cuenta contable.</summary>
-    Private Shared Function FacturaGuardada(ByRef prod As producto) As factura
+    ''' <summary>Una factura guardada de dos unidades de un producto con cuenta contable y una de otro del mismo rubro.</summary>
+    Private Shared Function FacturaGuardada(ByRef prod As producto, ByRef otro As producto) As factura
         Dim fac = ClsFacturaVtaTests.NuevaVenta(prod)
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS NOTA", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
@@ -17,14 +17,19 @@ Public Class FacturaExistenciaNotasTests
         r.Insert(conn, Nothing)
         prod.rubro_id = r.id
         prod.Update(conn, Nothing)
+        otro = New producto With {.descripcion = "PRUEBA OTRO", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12), .rubro_id = r.id}
+        otro.Insert(conn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(conn, Nothing, otro.id, 10D, 1)
+        fac.lst_FacturaLinea.Add(New factura_linea With {.producto_id = otro.id, .descripcion = otro.descripcion, .cantidad = 1D, .precio = 121D, .iva = 21D, .deposito_id = 1})
+        fac.lst_Pago(0).importe = 363D
         Return ClsFacturaVtaTests.Facturar(fac).Factura
     End Function
 
     <Fact>
     Public Sub LaPreNotaDeCreditoSeFacturaDesdeLaPantallaDeVenta()
-        Dim prod As producto = Nothing
-        Dim fac = FacturaGuardada(prod)
-        ' La prenota de toda la factura, guardada por FrmPreNotaCD.
+        Dim prod As producto = Nothing, otro As producto = Nothing
+        Dim fac = FacturaGuardada(prod, otro)
+        ' La prenota de toda la factura (las dos líneas), guardada por FrmPreNotaCD.
         Using frm As New FrmPreNotaCD("CREDITO", fac)
             frm.Show()
             Dim nota = CType(GetType(FrmNotaCD).GetField("Cls", Flags).GetValue(frm), ClsFacturaVta)
@@ -40,10 +45,10 @@ Public Class FacturaExistenciaNotasTests
         End Using
         Dim nc = TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "entidad_id", cli.id).Where(Function(f) f.tipo_factura = "NOTA DE CREDITO").ToList
         Assert.True(nc.Count = 1, String.Join(" | ", avisos))
-        Assert.Equal(-242D, nc(0).v_TotalFactura)
-        Assert.Equal(fac.lst_FacturaLinea.First.id, nc(0).lst_FacturaLinea.Single.CredDeb.factura_linea_id)
-        ' Las dos unidades vuelven a la existencia.
-        Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
+        Assert.Equal(-363D, nc(0).v_TotalFactura)
+        Assert.Equal(fac.lst_FacturaLinea.Select(Function(l) l.id), nc(0).lst_FacturaLinea.Select(Function(l) l.CredDeb.factura_linea_id).OrderBy(Function(i) i))
+        ' Las unidades de los dos productos vuelven a la existencia.
+        Assert.Equal({10D, 10D}, {ClsFacturaVtaTests.Existencia(prod.id), ClsFacturaVtaTests.Existencia(otro.id)})
         Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", nc(0).proceso_id)
         Assert.NotEmpty(asiento)
         Assert.Equal(asiento.Sum(Function(l) l.debe), asiento.Sum(Function(l) l.haber))
