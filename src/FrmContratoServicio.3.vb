@@ -413,7 +413,7 @@ Partial Public Class FrmContratoServicio
                     cbxTipoServicio.SelectedValue = .servicio_id
                     txtImporteServ.Text = .importe
                     nudCant.Value = .cantidad
-                    cbxIva.Text = .iva
+                    cbxIva.Text = .iva.ToString("0.##")
                     cbxMoneda.SelectedValue = .moneda_id
                     nudDiasCarenciaServ.Value = .dias_carencia
 

@@ -61,6 +61,8 @@ Public Class ContratoTrabajosTests
         Using frm = Pantalla(cls)
             EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
                                     Sub(d)
+                                        ' La caja de IVA en otra tasa: Modificar la lleva a la de la línea (21).
+                                        Control(Of ComboBox)(d, "cbxIva").Text = "27"
                                         Clic(d, "ModificarToolStripMenuItem_Click")
                                         Control(Of NumericUpDown)(d, "nudCant").Value = 3
                                         Control(Of Button)(d, "btnAgregarServicio").PerformClick()
@@ -69,6 +71,7 @@ Public Class ContratoTrabajosTests
         Dim cs = Assert.Single(Leido(cls).lstContratoServicio)
         Assert.Equal(3D, cs.cantidad)
         Assert.Equal(700D, cs.importe)
+        Assert.Equal(21D, cs.iva)
     End Sub
 
     <Fact>
