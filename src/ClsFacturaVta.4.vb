@@ -34,7 +34,7 @@ Partial Public Class ClsFacturaVta : Inherits ClsMain
                         'Formula que no esta aplicada.
                         If "1" <> parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", ClsEnumerados.Acceso.CONTABLE_VENTA, "CONTABLE,VENTA") Then
                             Dim lstpi As List(Of Integer) = (From x As planes_financiacion In ClsEnumerados.Instancia.lst_PlanesFinanciacion.FindAll(Function(x) x.cuenta_interes_id > 0) Select x.cuenta_interes_id).ToList
-                            lstLD = lstLD.FindAll(Function(x) lstpi.Contains(x.cuenta_id))
+                            lstLD = lstLD.FindAll(Function(x) Not lstpi.Contains(x.cuenta_id))
                         End If
                         Dim SumLD As Decimal = lstLD.Sum(Function(x) x.v_ImporteAcreedor)
                         ' Financed amount per unit times the quantity still outstanding, negated.

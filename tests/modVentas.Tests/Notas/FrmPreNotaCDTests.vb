@@ -23,4 +23,45 @@ Public Class FrmPreNotaCDTests
         Assert.Equal({"PRUEBA VENTA", "21"}, {linea.descripcion, linea.iva.ToString("0")})
         Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
     End Sub
+
+    ''' <summary>La prenota de una venta de prueba en cuenta corriente con el recargo de un plan con cuenta de intereses, abierta desde la lista, sin devolver intereses: vuelve a la cuenta lo vendido a cuenta, sin el recargo.</summary>
+    <Fact>
+    Public Sub LaPreNotaDeUnaVentaEnCuentaCorrienteLaDevuelveALaCuentaSinElRecargo()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cta As New cuenta With {.descripcion = "INTERESES PLANES", .moneda_id = 1}
+        cta.Insert(conn, Nothing)
+        Dim plan As New planes_financiacion With {.empresa_id = 1, .cuota = 1, .forma_pago_id = 2, .interes = 10, .cuenta_interes_id = cta.id}
+        plan.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        ' Como la guarda la venta ágil de prueba: sin IVA, financiada en la línea, y el recargo del 10 % dado de vuelto.
+        venta.conciliado = False
+        venta.lst_FacturaLinea.Single.iva = 0D
+        venta.lst_FacturaLinea.Single.setAdicional(factura_linea.vNombreAdicImporteFinanciado, 242D)
+        venta.lst_Pago = New List(Of pago) From {
+            New pago With {.forma_pago_id = 2, .importe = 242D, .recargo = 10D, .PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = ClsMain.FechaHoy}},
+            New pago With {.forma_pago_id = 2000, .importe = -24.2D, .vuelto = True}}
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Dim pagos As List(Of pago) = Nothing
+        FacturaExistenciaGuardarTests.CambiarParametro("NC DEVUELVE INTERESES CTA CTE", "0")
+        Try
+            Using frm = FrmAdmFacturasVtaMenuPrincipalTests.ListaDesdeElMenu(fac),
+                  t = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f IsNot FrmPreNotaCD Then Return False
+                                                     pagos = CType(Campo(f, "Cls"), ClsFacturaVta).Factura.lst_Pago.ToList
+                                                     f.DialogResult = DialogResult.Cancel
+                                                     Return True
+                                                 End Function)
+                Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+                grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+                grilla.ContextMenuStrip.Items("btnPreNotaDeCreditoPorDevolucion").PerformClick()
+            End Using
+        Finally
+            FacturaExistenciaGuardarTests.CambiarParametro("NC DEVUELVE INTERESES CTA CTE", "1")
+            plan.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
+            ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        End Try
+        Assert.Equal(-242D, pagos.Single(Function(p) p.forma_pago_id = 2).importe)
+    End Sub
 End Class
