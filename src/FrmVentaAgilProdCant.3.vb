@@ -450,11 +450,12 @@ Partial Public Class FrmVentaAgilProdCant
             If Cls.PagosValidos Then Exit Do
             If MessageBox.Show("No ha cargado todos los pagos. ¿Desea seguir cargando?", "Atención", MessageBoxButtons.YesNo) <> DialogResult.Yes Then Exit Sub
         Loop
-        Cls.CargarVuelto()
+        ' The change is counted once the current-account interest is on the lines, whose total then holds it.
         If Cls.Factura.lst_Pago.Exists(Function(p) p.Forma_pago.tipo = "CTA CTE") Then
             Cls.ActualizarAdicionalesInteresesCtaCte()
             Cls.Factura.vencimiento = Cls.Factura.vVencimientoCtaCte
         End If
+        Cls.CargarVuelto()
 
         Dim msgRespuesta As String = ""
         Cls.IniciarTrn()

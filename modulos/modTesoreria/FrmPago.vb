@@ -262,6 +262,8 @@ Public Class FrmPago
                     Dim cuotas = .cuotas
                     Dim plan = ClsEnumerados.Instancia.lst_PlanesFinanciacion.Find(Function(x) x.forma_pago_id = p.forma_pago_id AndAlso x.cuota = cuotas)
                     If plan IsNot Nothing Then p.recargo = plan.interes
+                    ' El interés del pago, en su moneda: el recargo que las facturas reparten en sus líneas.
+                    .interes = Math.Round(p.importe * p.recargo / 100, 2)
                     If .vencimiento = Date.MinValue Then
                         .vencimiento = If(plan IsNot Nothing, plan.CalcularVencimiento(Fecha), Fecha.AddMonths(cuotas))
                     End If

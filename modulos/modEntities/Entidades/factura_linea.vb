@@ -386,26 +386,26 @@ Partial Public Class factura_linea
         Return Fill(id, conn)
     End Function
 
-    ''' <summary>Cantidad por precio, menos la bonificación.</summary>
+    ''' <summary>Cantidad por precio más el interés, menos la bonificación.</summary>
     Public ReadOnly Property v_Subtotal As Decimal
         Get
-            Return cantidad * precio - bonificacion
+            Return v_SubtotalSinBonificacion - bonificacion
         End Get
     End Property
 
     ''' <summary>El IVA que contiene cantidad por precio (el precio lo incluye), antes de la bonificación.</summary>
     Public ReadOnly Property v_montoIvaPeso As Decimal
         Get
-            Return Math.Round(v_SubtotalSinBonificacion * iva / (100 + iva + suntuario), 2)
+            Return Math.Round(cantidad * precio * iva / (100 + iva + suntuario), 2)
         End Get
     End Property
 
     <TablaDB.NoColumna> Public Property v_deposito_id As Integer
     <TablaDB.NoColumna> Public Property v_PendienteStock As Boolean
-    ''' <summary>El impuesto suntuario que contiene el subtotal (el precio lo incluye junto al IVA).</summary>
+    ''' <summary>El impuesto suntuario que contiene cantidad por precio (el precio lo incluye junto al IVA).</summary>
     Public ReadOnly Property v_montoSuntuarioPeso As Decimal
         Get
-            Return If(suntuario = 0, 0D, Math.Round(v_SubtotalSinBonificacion * suntuario / (100 + iva + suntuario), 2))
+            Return If(suntuario = 0, 0D, Math.Round(cantidad * precio * suntuario / (100 + iva + suntuario), 2))
         End Get
     End Property
 
@@ -444,10 +444,10 @@ Partial Public Class factura_linea
         End Get
     End Property
 
-    ''' <summary>Cantidad por precio, sin restar la bonificación.</summary>
+    ''' <summary>Cantidad por precio más el interés de la línea (el recargo de financiación que lleva), sin restar la bonificación.</summary>
     Public ReadOnly Property v_SubtotalSinBonificacion As Decimal
         Get
-            Return cantidad * precio
+            Return cantidad * precio + interes
         End Get
     End Property
 

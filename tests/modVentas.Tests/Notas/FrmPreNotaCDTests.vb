@@ -35,13 +35,13 @@ Public Class FrmPreNotaCDTests
         Dim plan As New planes_financiacion With {.empresa_id = 1, .cuota = 1, .forma_pago_id = 2, .interes = 10, .cuenta_interes_id = cta.id}
         plan.Insert(conn, Nothing)
         ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
-        ' Como la guarda la venta ágil de prueba: sin IVA, financiada en la línea, y el recargo del 10 % dado de vuelto.
+        ' Como la guarda la venta ágil de prueba: sin IVA, financiada en la línea, que lleva como interés el recargo del 10 %.
         venta.conciliado = False
         venta.lst_FacturaLinea.Single.iva = 0D
+        venta.lst_FacturaLinea.Single.interes = 24.2D
         venta.lst_FacturaLinea.Single.setAdicional(factura_linea.vNombreAdicImporteFinanciado, 242D)
         venta.lst_Pago = New List(Of pago) From {
-            New pago With {.forma_pago_id = 2, .importe = 242D, .recargo = 10D, .PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = ClsMain.FechaHoy}},
-            New pago With {.forma_pago_id = 2000, .importe = -24.2D, .vuelto = True}}
+            New pago With {.forma_pago_id = 2, .importe = 242D, .recargo = 10D, .PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = ClsMain.FechaHoy, .interes = 24.2D}}}
         Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
         Dim pagos As List(Of pago) = Nothing
         FacturaExistenciaGuardarTests.CambiarParametro("NC DEVUELVE INTERESES CTA CTE", "0")

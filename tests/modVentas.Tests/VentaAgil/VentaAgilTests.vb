@@ -624,6 +624,38 @@ Public Class VentaAgilTests
         End Using
     End Sub
 
+    ''' <summary>En cuenta corriente con un plan del 10 %: el cliente debe el precio más el recargo, que la línea lleva como interés, y no hay cambio.</summary>
+    <Fact>
+    Public Sub LaVentaEnCuentaCorrienteConPlanNoDaElRecargoDeCambio()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prod = ProductoConStock(150D, 5D)
+        Dim cta As New cuenta With {.descripcion = "INTERESES PLANES", .moneda_id = 1}
+        cta.Insert(conn, Nothing)
+        Dim plan As New planes_financiacion With {.empresa_id = 1, .cuota = 1, .forma_pago_id = 2, .interes = 10, .cuenta_interes_id = cta.id}
+        plan.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        Dim nombre = "CLIENTE CUENTA " & _azar.Next(1000000, 9999999)
+        Dim cli As New cliente With {.nombre = nombre, .ApeyNom = nombre, .iva = "CONSUMIDOR FINAL", .cupo = 1000D}
+        cli.Insert(conn, Nothing)
+        Try
+            Using frm = Pantalla()
+                CType(Campo(frm, "txtCliente"), TextBox).Text = nombre
+                Boton(frm, "btnBuscarCliente").PerformClick()
+                Tipear(frm, prod.cod_bar)
+                Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
+                Dim avisos = ConPagos(Boton(frm, "btnGuardarVenta"), "CUENTA CORRIENTE")
+                Dim guardada As New factura
+                Assert.True(guardada.Fill(venta.id, conn), String.Join(" | ", avisos))
+                Assert.Equal(15D, guardada.lst_FacturaLinea.Single.interes)
+                Assert.Equal({165D, 165D}, {Assert.Single(guardada.lst_Pago).v_total, guardada.v_TotalFactura})
+            End Using
+        Finally
+            plan.Delete(conn, Nothing)
+            ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        End Try
+    End Sub
+
     <Fact>
     Public Sub LaVentaFiscalEsperaUnLoteAbiertoYSeImprimeEnLaFiscal()
         Environment.SetEnvironmentVariable("FISCALPRINTERLIB_DIR", IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N")))
