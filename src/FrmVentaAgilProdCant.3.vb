@@ -477,7 +477,7 @@ Partial Public Class FrmVentaAgilProdCant
         End Try
 
         If ClsVentaAgilProdCant.UsaTipoComanda AndAlso Not String.IsNullOrWhiteSpace(Cls.Factura.ticket_proforma) Then Cls.ImprimirComanda(Cls.Factura)
-        MostrarMensaje($"{Cls.Factura.v_PrefijoTipoNro} guardada. Cambio: {Math.Max(Cls.Factura.vTotalPagos - Cls.Factura.v_TotalFactura, 0):c} {msgRespuesta}")
+        MostrarMensaje($"{Cls.Factura.v_PrefijoTipoNro} guardada. Cambio: {-Cls.Factura.lst_Pago.Where(Function(p) p.vuelto).Sum(Function(p) p.importe):c} {msgRespuesta}")
         If Cls.tipoFactura = "NOTA DE CREDITO" Then
             DialogResult = DialogResult.OK
             Close()

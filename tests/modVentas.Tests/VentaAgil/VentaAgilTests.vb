@@ -105,6 +105,7 @@ Public Class VentaAgilTests
             Assert.True(guardada.Fill(venta.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
             Assert.Equal({"CHEQUE", "EFECTIVO"}, guardada.lst_Pago.Where(Function(p) Not p.vuelto).Select(Function(p) p.Forma_pago.nombre).OrderBy(Function(n) n).ToArray)
             Assert.Equal(-(250D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
+            Assert.Contains($"Cambio: {250D - guardada.v_TotalFactura:c}", Campo(Of Label)(frm, "lblFacturaLineaDesc").Text)
             Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
         End Using
     End Sub
