@@ -272,6 +272,9 @@ Public Class FrmFacturarContratos
                 ' user can adjust and retry.
                 If (tdb0) Then
                     cls.lstFactura = Nothing
+                    ' El número propuesto pasa al siguiente de las facturas guardadas.
+                    cls.Factura = Nothing
+                    BuscarNumeroFc()
                     MessageBox.Show("¡Alta exitosa!" & vbCrLf & "Los datos fueron dados de alta con exito", "Atencion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ActualizarGrilla()
                 End If

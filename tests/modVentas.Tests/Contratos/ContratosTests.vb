@@ -173,6 +173,8 @@ Public Class ContratosTests
         Dim fila = Control(Of DataGridView)(frm, "dgvFacturas").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.DataBoundItem Is f)
         Assert.Equal({"1.00", "ABONO MENSUAL", "CUENTA CORRIENTE"}, {"colCantidad", "colDetalle", "colFormaPago"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
         ConDialogos(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick(), Nothing)
+        ' El número que propone después es uno que ninguna factura guardada tiene.
+        Assert.Empty(factura.FillListWhere(Of factura)(Nothing, "nro_factura = @p0 AND tipo = 'B' AND pto_vta_id = 1", "0001-" & Control(Of TextBox)(frm, "txtNroFact").Text))
         Assert.Empty(buscar())
         frm.Close()
 
