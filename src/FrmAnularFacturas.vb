@@ -19,14 +19,14 @@ Public Class FrmAnularFacturas
         Dim txt As TextBox = CType(sender, TextBox)
         txt.Text = FuncUtiles.CerosAIzq(txt.Text, 8, "0", True)
         ' Called directly so the error icon refreshes on leaving a box; the Cancel flag is
-        ' discarded here, so focus is not held.
+        ' discarded here, so focus is not held (the range is checked again on Anular).
         txtNro_Validating(sender, New System.ComponentModel.CancelEventArgs)
     End Sub
     Private Sub cbxPtoVta_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cbxPtoVta.SelectedIndexChanged
         lblPtoVta.Text = cbxPtoVta.Text & " -"
     End Sub
 
-    Private Sub txtNro_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtNroDesde.Validating, txtNroHasta.Validating
+    Private Sub txtNro_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
         ' Both errors are cleared because the rule spans both boxes and its error is always shown
         ' on the "to" box.
         ErrorProvider1.SetError(txtNroHasta, Nothing)
@@ -42,8 +42,10 @@ Public Class FrmAnularFacturas
     End Sub
 
     Private Sub btnAnular_Click(sender As Object, e As System.EventArgs) Handles btnAnular.Click
-        ' ValidateChildren reruns the range check before asking; the confirmation defaults to No.
-        If ValidateChildren AndAlso MessageBox.Show("¿Está seguro de que desea anular las facturas indicadas?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
+        ' The range check runs again before asking; the confirmation defaults to No.
+        Dim rango As New System.ComponentModel.CancelEventArgs
+        txtNro_Validating(sender, rango)
+        If Not rango.Cancel AndAlso MessageBox.Show("¿Está seguro de que desea anular las facturas indicadas?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.None, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             Cls.GenerarYAnularFacturas(cbxTipo.Text, CType(cbxPtoVta.SelectedItem, pto_vta), CInt(txtNroDesde.Text), CInt(txtNroHasta.Text), dtpFecha.Value, txtMotivoAnulacion.Text)
             txtNroDesde.Select()
         End If
