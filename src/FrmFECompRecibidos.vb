@@ -255,21 +255,16 @@ Public Class FrmFECompRecibidos
             If ckbSeleccionarTodos.Checked = True Then
                 'SELECCIONO TODOS LOS GIROS PARA PODER MODIFICAR LOS QUE NO ESTEN CARGADOS
                 For Each fila As DataGridViewRow In Me.dgvFacturas.Rows
-                    ' Only rows from index 1 on are changed, and only red rows get checked.
-                    If fila.Index >= 1 Then
-                        If fila.DefaultCellStyle.BackColor = System.Drawing.Color.Red Then
-                            fila.Cells("colSeleccionar").Value = True
-                        End If
+                    ' Only red rows get checked.
+                    If fila.DefaultCellStyle.BackColor = System.Drawing.Color.Red Then
+                        fila.Cells("colSeleccionar").Value = True
                     End If
                 Next
             Else
                 'DESELECCIONO TODOS LOS GIROS
                 For Each fila As DataGridViewRow In Me.dgvFacturas.Rows
-                    ' Unchecking clears every row from index 1 on, including rows the user checked
-                    ' by hand.
-                    If fila.Index >= 1 Then
-                        fila.Cells("colSeleccionar").Value = False
-                    End If
+                    ' Unchecking clears every row, including rows the user checked by hand.
+                    fila.Cells("colSeleccionar").Value = False
                 Next
             End If
         End If
@@ -291,8 +286,7 @@ Public Class FrmFECompRecibidos
                     ' flipped here.
                     dgvFacturas.CurrentRow.Cells("colSeleccionar").Value = Not dgvFacturas.CurrentRow.Cells("colSeleccionar").Value
                     If Not dgvFacturas.CurrentRow.Cells("colSeleccionar").Value Then
-                        ' Setting Checked to False raises CheckedChanged, which unchecks every row
-                        ' from index 1 on.
+                        ' Setting Checked to False raises CheckedChanged, which unchecks every row.
                         ckbSeleccionarTodos.Checked = False
                     End If
                 End If

@@ -24,17 +24,21 @@ Public Class FrmFECompRecibidosTests
         For Each c In {"Fecha", "Tipo", "Punto de Venta", "Número Desde", "Nro# Doc# Emisor", "Factura Cargada", "motivo"}
             tabla.Columns.Add(c)
         Next
-        tabla.Rows.Add(Today.ToShortDateString, "1 - Factura A", "2", "15", cuit)
         tabla.Rows.Add(Today.ToShortDateString, "1 - Factura A", "2", "16", cuit)
+        tabla.Rows.Add(Today.ToShortDateString, "1 - Factura A", "2", "15", cuit)
         tabla.Rows.Add(Today.ToShortDateString, "1 - Factura A", "2", "15", "20999999990")
         Using frm As New FrmFECompRecibidos
             frm.Show()
             Dim dgv = DirectCast(frm.Controls.Find("dgvFacturas", True).First, DataGridView)
             dgv.DataSource = tabla
-            Assert.Equal({"SI", "NO", "NO"}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("colCargada").Value)).ToArray)
-            Assert.NotEqual(Color.Red, dgv.Rows(0).DefaultCellStyle.BackColor)
-            Assert.Equal(Color.Red, dgv.Rows(1).DefaultCellStyle.BackColor)
+            Assert.Equal({"NO", "SI", "NO"}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("colCargada").Value)).ToArray)
+            Assert.Equal(Color.Red, dgv.Rows(0).DefaultCellStyle.BackColor)
+            Assert.NotEqual(Color.Red, dgv.Rows(1).DefaultCellStyle.BackColor)
             Assert.Contains("No se encontró el Prov.", CStr(dgv.Rows(2).Cells("colMotivo").Value))
+            ' Seleccionar Todos marcado y desmarcado deja sin elegir todas las filas, la primera también.
+            Clic(frm, "ckbSeleccionarTodos")
+            Clic(frm, "ckbSeleccionarTodos")
+            Assert.All(dgv.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.False(CBool(r.Cells("colSeleccionar").Value)))
         End Using
     End Sub
 End Class
