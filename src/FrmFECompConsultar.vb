@@ -280,4 +280,12 @@ Public Class FrmFECompConsultar
             Me.Close()
         End If
     End Sub
+
+    ''' <summary>
+    ''' Cerrar no espera a las validaciones: en Mono el cierre valida todos los controles, y el de Nro. Hasta vacío lo
+    ''' cancelaría.
+    ''' </summary>
+    Private Sub FrmFECompConsultar_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        e.Cancel = False
+    End Sub
 End Class

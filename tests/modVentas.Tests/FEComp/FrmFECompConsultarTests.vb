@@ -48,6 +48,12 @@ Public Class FrmFECompConsultarTests
 
     <Fact>
     Public Sub MuestraLosComprobantesAutorizadosQueNoEstanEnLaBase()
+        ' Abierta desde el menú y cerrada sin consultar (los números vacíos), se cierra.
+        Dim principal = CType(ClsVariablesSesion.Instancia.GetMDI, FrmPrincipal)
+        principal.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Consultar comprobantes electrónicos").PerformClick()
+        Dim abierta = principal.MdiChildren.OfType(Of FrmFECompConsultar).Last
+        abierta.Close()
+        Assert.True(abierta.IsDisposed)
         Dim fe As New ClsFiscalElectronica
         For nro = 1 To 2
             fe.Solicitar(New FECAERequest With {.FeCabReq = New FECAECabRequest With {.PtoVta = 1, .CbteTipo = 11},
