@@ -804,7 +804,9 @@ Public Class FrmPromocionCupon
     End Sub
 
     Private Sub gbxLimites_Enter(sender As Object, e As EventArgs) Handles gbxLimites.Enter
-        BeginInvoke(New MethodInvoker(AddressOf txtTope.Select))
+        ' Mono enters the group again at each move between its boxes, with the focus still in the box left:
+        ' only an entry from outside the group goes to txtTope.
+        If Not gbxLimites.ContainsFocus Then BeginInvoke(New MethodInvoker(AddressOf txtTope.Select))
     End Sub
 
     Private Sub spcBotonesLineas_Enter(sender As Object, e As EventArgs) Handles spcBotonesLineas.Enter

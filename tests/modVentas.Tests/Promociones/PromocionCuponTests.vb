@@ -120,6 +120,14 @@ Public Class PromocionCuponTests
         cms.Close()
         cms.Items("btnLinModificar").PerformClick()
         Control(Of TextBox)(frm, "txtDescuento").Text = "600"
+        ' Del tope, el clic en el límite de usos deja allí el foco para escribirlo.
+        ClicConRaton(Control(Of TextBox)(frm, "txtTope"))
+        Application.DoEvents()
+        Dim usos = Control(Of TextBox)(frm, "txtCantUsoTotal")
+        ClicConRaton(usos)
+        Application.DoEvents()
+        Assert.True(usos.Focused)
+        usos.Text = "100"
         ' El clic del usuario lleva el foco al botón antes de pulsarlo.
         Dim confirmar = Control(Of Button)(frm, "btnLineaConfirmar")
         confirmar.Select()
@@ -131,6 +139,7 @@ Public Class PromocionCuponTests
         Dim leida = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion_linea)(conn, "codigo", codigo).Single
         Assert.Equal(600D, leida.descuento)
         Assert.Equal("IMPORTE", leida.tipo)
+        Assert.Equal(100D, leida.vLimiteUsoTotalAdic)
     End Sub
 
     ''' <summary>Cambiar una promoción con cupón: se modifica su descripción, se da de baja y se reactiva.</summary>
