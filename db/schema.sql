@@ -749,7 +749,7 @@ CREATE TABLE `entidad` (
   `cuitOdni` VARCHAR(255) NULL,
   `domicilio` VARCHAR(255) NULL,
   `fecha_nacimiento` DATETIME NULL,
-  `id_web` VARCHAR(255) NULL,
+  `id_web` INT NOT NULL DEFAULT 0,
   `nombre` VARCHAR(255) NULL,
   `localidad_id` INT NOT NULL DEFAULT 0,
   `apellido` VARCHAR(255) NULL,

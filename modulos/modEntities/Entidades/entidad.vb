@@ -8,7 +8,7 @@ Partial Public Class entidad
     Public Property cuitOdni As String
     Public Property domicilio As String
     Public Property fecha_nacimiento As Date
-    Public Property id_web As String
+    Public Property id_web As Integer
     Public Property lstEntidadCuenta As List(Of entidad_cuenta)
         Get
             Return RefList(Of entidad_cuenta)("entidad_id")

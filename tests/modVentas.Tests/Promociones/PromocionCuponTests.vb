@@ -8,11 +8,19 @@ Public Class PromocionCuponTests
         Return DirectCast(frm.Controls.Find(nombre, True).Single, T)
     End Function
 
-    Private Shared Sub CargarCupon(frm As Form, codigo As String)
+    Private Shared Sub CargarCupon(frm As Form, codigo As String, Optional cliente As String = Nothing)
         Clic(frm, "btnLineaNueva_Click")
         Control(Of TextBox)(frm, "txtCodigo").Text = codigo
         Control(Of TextBox)(frm, "txtDescuento").Text = "15"
         Control(Of ComboBox)(frm, "cbxTipoDescuento").SelectedItem = "PORCENTAJE"
+        If cliente IsNot Nothing Then
+            ConDialogos(Sub() Clic(frm, "btnAgregarCliente_Click"), Sub(d)
+                                                                         Campo(Of TextBox)(d, "txtBuscar").Text = cliente
+                                                                         Campo(Of Button)(d, "btnBuscar").PerformClick()
+                                                                         Elegir(Campo(Of DataGridView)(d, "dgvClientes"), Campo(Of DataGridView)(d, "dgvClientes").Rows(0))
+                                                                         Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                                                     End Sub)
+        End If
         Clic(frm, "btnLineaConfirmar_Click")
     End Sub
 
@@ -33,12 +41,13 @@ Public Class PromocionCuponTests
         Using frm As New modVentas.FrmPromocionCupon
             frm.Show()
             Clic(frm, "btnPromNueva_Click")
-            CargarCupon(frm, codigo)
+            CargarCupon(frm, codigo, "CONSUMIDOR FINAL")
             ' Without a description nothing is saved.
             Clic(frm, "btnPromGuardar_Click")
             Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of promocion_linea)(conn, "codigo", codigo))
             Control(Of TextBox)(frm, "txtPromDescripción").Text = "PRUEBA " & codigo
-            Clic(frm, "btnPromGuardar_Click")
+            ' The customer is not synchronized with the web shop: the save warns and goes on.
+            ConDialogos(Sub() Clic(frm, "btnPromGuardar_Click"), Nothing)
         End Using
 
         Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(conn, "descripcion", "PRUEBA " & codigo).Single
@@ -47,6 +56,7 @@ Public Class PromocionCuponTests
         Assert.Equal(codigo, lin.codigo)
         Assert.Equal(15D, lin.descuento)
         Assert.Equal("15 %", lin.vDescuentoTipo)
+        Assert.Equal("CONSUMIDOR FINAL", lin.Entidad.ApeyNom)
 
         ' The same code in a second promotion is refused while the first one is in force.
         Using frm As New modVentas.FrmPromocionCupon
