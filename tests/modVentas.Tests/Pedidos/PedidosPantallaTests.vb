@@ -257,6 +257,9 @@ Public Class PedidosPantallaTests
             Dim pedido = frm.Controls.OfType(Of FrmPedido).Single
             Dim zona = Pantalla.Control(Of ComboBox)(pedido, "cbxZona")
             zona.SelectedItem = zona.Items.Cast(Of zona).Single(Function(z) z.id = 14000)
+            ' El botón se ve entero dentro del grupo de datos del pedido.
+            Dim boton = Pantalla.Control(Of Button)(frm, "btnAltaDeCliente")
+            Assert.True(boton.Parent.ClientRectangle.Contains(boton.Bounds))
             Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnAltaDeCliente_Click"),
                                  Sub(d)
                                      Pantalla.Campo(Of TextBox)(d, "txtApellido").Text = apellido
