@@ -199,6 +199,37 @@ Public Class PedidosPantallaTests
         Assert.Contains(guardadas, Function(l) l.cantidad = 5D)
     End Sub
 
+    ''' <summary>Con una promoción automática del producto, la línea que se agrega al pedido nuevo la lleva con la cantidad pedida.</summary>
+    <Fact>
+    Public Sub LaLineaConPromocionAutomaticaGuardaLaCantidadPedida()
+        Dim cs As cliente_sucursal = Nothing
+        Dim anterior = PedidosTests.PedidoGuardado(cs).Pedido
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim prom As New promocion With {.descripcion = "AUTOMATICA " & anterior.id, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "DIEZ", .tipo = "PORCENTAJE", .descuento = 10D, .aplicable = "FACTURA LINEA CLIENTE", .producto_id = anterior.lst_Pedido_linea.First.producto_id, .vAutomaticaAdic = True}
+        lin.Insert(conn, Nothing)
+        Dim tecla = Sub(c As Control) GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(Keys.Enter)})
+        Dim hecho = False
+        Using adm = Lista(cs)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnAgregarPedido"),
+                                 Sub(d)
+                                     If Not TypeOf d Is FrmPedido OrElse hecho Then Exit Sub
+                                     hecho = True
+                                     Pantalla.Control(Of TextBox)(d, "txtCodigoProducto").Text = anterior.lst_Pedido_linea.First.Producto.cod_bar
+                                     tecla(Pantalla.Control(Of TextBox)(d, "txtCodigoProducto"))
+                                     Pantalla.Control(Of TextBox)(d, "txtCantidadPedido").Text = "2"
+                                     tecla(Pantalla.Control(Of TextBox)(d, "txtCantidadPedido"))
+                                     tecla(Pantalla.Control(Of TextBox)(d, "txtBonif"))
+                                     Pantalla.ConDialogos(Sub() Guardar(d), Sub(i) If Not TypeOf i Is FrmPedido Then i.Close())
+                                 End Sub)
+        End Using
+        Dim nuevo = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido)(Nothing, "cliente_sucursal_id", cs.id).Single(Function(p) p.id <> anterior.id)
+        Dim linea = Assert.Single(nuevo.lst_Pedido_linea)
+        Assert.Equal(2D, linea.cantidad)
+        Assert.Equal(lin.id, linea.promocion_linea_id)
+    End Sub
+
     <Fact>
     Public Sub ElPedidoPendienteSeEligeEnDlgPedidosDesdeElPedidoNuevo()
         Dim cs As cliente_sucursal = Nothing
