@@ -137,7 +137,7 @@ Partial Public Class promocion_linea
                                                 cant As Decimal, Optional tope As Object = Nothing, Optional codigo As String = "", Optional entidad_id As Integer = 0) As List(Of promocion_linea)
         Dim tipos = If(aplicable, "").Split(","c).Select(Function(a) a.Trim).ToList
         Dim prodId = If(producto Is Nothing, 0, producto.id)
-        Return FillListAll(Of promocion_linea)(Nothing).FindAll(Function(pl) pl.vAutomaticaAdic AndAlso tipos.Any(Function(t) pl.vAplicableA(t)) AndAlso
+        Return FillListAll(Of promocion_linea)(Nothing).FindAll(Function(pl) pl.vAutomaticaAdic AndAlso tipos.Any(Function(t) pl.vAplicableA(t)) AndAlso pl.Promocion.vPromocionActiva AndAlso
                                                                      (pl.producto_id = 0 OrElse pl.producto_id = prodId) AndAlso
                                                                      (pl.entidad_id = 0 OrElse pl.entidad_id = entidad_id) AndAlso
                                                                      (codigo = "" OrElse pl.codigo = codigo) AndAlso

@@ -205,6 +205,10 @@ Public Class PedidosPantallaTests
         Dim cs As cliente_sucursal = Nothing
         Dim anterior = PedidosTests.PedidoGuardado(cs).Pedido
         Dim conn = ClsVariablesSesion.Instancia.getConn
+        ' Una promoción automática ya vencida no se aplica.
+        Dim vencida As New promocion With {.descripcion = "VENCIDA " & anterior.id, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-30), .fecha_fin = ClsMain.FechaHoy.AddDays(-1)}
+        vencida.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = vencida.id, .descripcion = "VEINTE", .tipo = "PORCENTAJE", .descuento = 20D, .aplicable = "FACTURA LINEA CLIENTE", .producto_id = anterior.lst_Pedido_linea.First.producto_id, .vAutomaticaAdic = True}.Insert(conn, Nothing)
         Dim prom As New promocion With {.descripcion = "AUTOMATICA " & anterior.id, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
         prom.Insert(conn, Nothing)
         Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "DIEZ", .tipo = "PORCENTAJE", .descuento = 10D, .aplicable = "FACTURA LINEA CLIENTE", .producto_id = anterior.lst_Pedido_linea.First.producto_id, .vAutomaticaAdic = True}
