@@ -160,6 +160,9 @@ Public Class FrmGestionCliente
 
     Private Sub FrmGestionCliente_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         MostrarOcultarPrueba()
+        ' The pages inserted before Recibos leave Mono's selected index on the first of them while
+        ' the Recibos page stays shown; selecting Recibos first makes the change below swap the pages.
+        tabGestion.SelectedTab = tabRecibos
         If tabGestion.TabPages.Contains(frmFac.tbpFacturas) Then
             tabGestion.SelectedTab = frmFac.tbpFacturas
         End If

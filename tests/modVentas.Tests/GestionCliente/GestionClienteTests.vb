@@ -25,6 +25,9 @@ Public Class GestionClienteTests
                 Assert.Contains(nombre, gestion.Text)
                 Dim pestanias = CType(Ctl(gestion, "tabGestion"), TabControl).TabPages.Cast(Of TabPage).Select(Function(p) p.Text).ToList
                 Assert.True(pestanias.Count > 3, String.Join(",", pestanias))
+                ' Se abre en la pestaña Facturas mostrando su panel, no el de recibos.
+                Assert.Equal("Facturas", CType(Ctl(gestion, "tabGestion"), TabControl).SelectedTab.Text)
+                Assert.False(CType(Ctl(gestion, "tabRecibos"), TabPage).Visible)
             End Using
         End Using
     End Sub
@@ -39,6 +42,8 @@ Public Class GestionClienteTests
         cli.Fill(ClsFacturaVtaTests.Facturar(venta).Factura.entidad_id, ClsVariablesSesion.Instancia.getConn)
         Dim gestion = modPermisos.ClsPermisos.loadForm(New FrmGestionCliente(cli, "", True, Nothing), False)
         gestion.Show()
+        Application.DoEvents()
+        CType(Ctl(gestion, "tabGestion"), TabControl).SelectedTab = CType(Ctl(gestion, "tabRecibos"), TabPage)
         Dim saldo As Label = Ctl(gestion, "lblCtaCteValor")
         Assert.StartsWith(242D.ToString("C2"), saldo.Text)
         Dim saldoRecibo = ""
