@@ -87,7 +87,8 @@ Public Class FrmIngresar
         Select Case _tipoDato
             Case "F"c
                 dtpDato.SetBounds(128, 62, 140, 22)
-                dtpDato.Value = If(IsDate(datoDefecto), CDate(datoDefecto), Date.Today)
+                ' Sin fecha (Date.MinValue, antes de la primera que admite el control) propone hoy.
+                dtpDato.Value = If(IsDate(datoDefecto) AndAlso CDate(datoDefecto) >= dtpDato.MinDate, CDate(datoDefecto), Date.Today)
                 Controls.Add(dtpDato)
                 ActiveControl = dtpDato
             Case Else

@@ -159,9 +159,9 @@ Public Class FrmAdmFacturasVtaMenuTests
     Public Sub ModificarObservacionVencimientoVendedorYLegajoLosGuarda()
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
-        ' La factura es del último vendedor; el cambio elige el primero de la lista.
+        ' La factura es del último vendedor; el cambio elige el primero de la lista. Sin vencimiento, como la guarda la venta ágil.
         Dim vendedores = ClsEnumerados.Instancia.lstVendedor
-        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE factura SET usuario_id = @v WHERE id = @id", ClsVariablesSesion.Instancia.getConn)
+        Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE factura SET usuario_id = @v, vencimiento = NULL WHERE id = @id", ClsVariablesSesion.Instancia.getConn)
             cmd.Parameters.AddWithValue("@v", vendedores.Last.id)
             cmd.Parameters.AddWithValue("@id", fac.id)
             cmd.ExecuteNonQuery()
