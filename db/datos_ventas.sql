@@ -1,6 +1,6 @@
--- Filas de la venta rápida y de las pantallas de factura: la forma de pago con la que se da el cambio.
-INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, signo, idioma_pais_id, operacion_conciliada) VALUES
-  (2000, 'EFECTIVO ($) VUELTO', 'FACTURA', 'vuelto', 1, 20, -1, 1, 'NO');
+-- Filas de la venta rápida y de las pantallas de factura: la forma de pago con la que se da el cambio (sale de la caja, 1001).
+INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden, signo, idioma_pais_id, operacion_conciliada, cuenta_id) VALUES
+  (2000, 'EFECTIVO ($) VUELTO', 'FACTURA', 'vuelto', 1, 20, -1, 1, 'NO', 1001);
 -- El cliente CONSUMIDOR FINAL con el que empiezan las ventas sin cliente.
 INSERT INTO entidad (id, nombre, apellido, ApeyNom, iva) VALUES (2000, 'CONSUMIDOR FINAL', '', 'CONSUMIDOR FINAL', 'CONSUMIDOR FINAL');
 INSERT INTO cliente (id) VALUES (2000);

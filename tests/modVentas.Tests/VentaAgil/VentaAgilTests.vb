@@ -106,6 +106,8 @@ Public Class VentaAgilTests
             Assert.Equal({"CHEQUE", "EFECTIVO"}, guardada.lst_Pago.Where(Function(p) Not p.vuelto).Select(Function(p) p.Forma_pago.nombre).OrderBy(Function(n) n).ToArray)
             Assert.Equal(-(250D - guardada.v_TotalFactura), guardada.lst_Pago.Single(Function(p) p.vuelto).importe)
             Assert.Contains($"Cambio: {250D - guardada.v_TotalFactura:c}", Campo(Of Label)(frm, "lblFacturaLineaDesc").Text)
+            ' El cambio sale de la caja.
+            Assert.Equal(1001, TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", guardada.proceso_id).Single(Function(l) l.debe < 0).cuenta_id)
             Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
         End Using
     End Sub
