@@ -127,6 +127,34 @@ Partial Public Class recibo
             SetRef(NameOf(usuario_id), value)
         End Set
     End Property
+
+    ''' <summary>El cobrador del recibo por su nombre (AyN), como lo elige la gestión del cliente.</summary>
+    Public ReadOnly Property vCobrador As String
+        Get
+            Return Usuario.AyN
+        End Get
+    End Property
+
+    ''' <summary>El usuario del recibo (el de la sesión que lo registró, usuario_id) por su nombre de usuario.</summary>
+    Public ReadOnly Property vUsuarioNombre As String
+        Get
+            Return Usuario.usuario
+        End Get
+    End Property
+
+    ''' <summary>Cuándo se registró el recibo: la fecha y hora de su proceso (sin proceso, la del recibo).</summary>
+    Public ReadOnly Property vFechaHoraRegistracion As Date
+        Get
+            Return If(proceso_id > 0, Ref(Of proceso)(NameOf(proceso_id)).fechahora, fechahora)
+        End Get
+    End Property
+
+    ''' <summary>El nombre de la sucursal del recibo.</summary>
+    Public ReadOnly Property vSucursalNombre As String
+        Get
+            Return Ref(Of sucursal)(NameOf(sucursal_id)).nombre
+        End Get
+    End Property
 End Class
 
 Partial Public Class producto

@@ -55,6 +55,8 @@ Public Class GestionClienteTests
                     End Sub)
         Assert.Equal(242D.ToString("C2"), saldoRecibo)
         Assert.StartsWith(142D.ToString("C2"), saldo.Text)
+        Dim fila = CType(Ctl(gestion, "dgvRecibos"), DataGridView).Rows.Cast(Of DataGridViewRow).OrderBy(Function(r) CType(r.DataBoundItem, recibo).id).Last
+        Assert.Equal({"ADMINISTRADOR", "CASA CENTRAL"}, {fila.Cells("colCobrador").FormattedValue, fila.Cells("DataGridViewTextBoxColumn19").FormattedValue})
         gestion.Close()
     End Sub
 
