@@ -2,7 +2,7 @@ Imports modEntities
 
 ''' <summary>
 ''' Un pago de un comprobante: forma de pago, importe y los datos de su tipo (tarjeta y plan, cheque,
-''' cuenta corriente, retención, transferencia, billetes de moneda extranjera). Con un pago dado lo
+''' cuenta corriente, retención, transferencia, gift card, billetes de moneda extranjera). Con un pago dado lo
 ''' completa en el lugar; si no, crea uno nuevo. Al aceptar, el pago queda en Tag.
 ''' </summary>
 Public Class FrmPago
@@ -29,7 +29,7 @@ Public Class FrmPago
 
     Protected cbxFormaPago As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
     Protected txtImporte As New TextBox With {.Width = 120}
-    Protected pnlTarjeta, pnlCheque, pnlCtaCte, pnlRetencion, pnlCuenta, pnlBilletes As FlowLayoutPanel
+    Protected pnlTarjeta, pnlCheque, pnlCtaCte, pnlRetencion, pnlCuenta, pnlBilletes, pnlGiftCard As FlowLayoutPanel
     Protected cbxPlanTarjeta As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 260}
     Protected txtCupon As New TextBox With {.Width = 100}
     Protected txtLote As New TextBox With {.Width = 100}
@@ -46,6 +46,7 @@ Public Class FrmPago
     Protected txtImporteNeto As New TextBox With {.Width = 100}
     Protected cbxCuentaBanco As New ComboBox With {.FormattingEnabled = True, .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
     Protected txtReferencia As New TextBox With {.Width = 120}
+    Protected txtCodigoGiftCard As New TextBox With {.Width = 160}
     Protected dgvBilletes As New DataGridView With {.Width = 300, .Height = 110, .AutoGenerateColumns = False}
     Protected lblMensaje As New Label With {.AutoSize = True, .ForeColor = Color.DarkRed}
     Protected WithEvents btnAceptar As New Button With {.Text = "Aceptar"}
@@ -130,6 +131,7 @@ Public Class FrmPago
         pnlRetencion = Grupo(Campo("Retención", cbxRetencion), Campo("Nº de retención", txtNroRetencion), Campo("Fecha", dtpRetencion),
                              Campo("Importe neto", txtImporteNeto))
         pnlCuenta = Grupo(Campo("Cuenta", cbxCuentaBanco), Campo("Referencia", txtReferencia))
+        pnlGiftCard = Grupo(Campo("Código gift card", txtCodigoGiftCard))
         dgvBilletes.Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = "denominacion", .HeaderText = "Billete", .Width = 120})
         dgvBilletes.DataSource = bsBilletes
         pnlBilletes = Grupo(Campo("Billetes", dgvBilletes))
@@ -137,7 +139,7 @@ Public Class FrmPago
         botones.Controls.AddRange({btnAceptar, btnCancelar})
         Dim todo As New FlowLayoutPanel With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .Padding = New Padding(8)}
         todo.Controls.AddRange({Campo("Forma de pago", cbxFormaPago), Campo("Importe", txtImporte),
-                                pnlTarjeta, pnlCheque, pnlCtaCte, pnlRetencion, pnlCuenta, pnlBilletes, lblMensaje, botones})
+                                pnlTarjeta, pnlCheque, pnlCtaCte, pnlRetencion, pnlCuenta, pnlGiftCard, pnlBilletes, lblMensaje, botones})
         Controls.Add(todo)
         AcceptButton = btnAceptar
         CancelButton = btnCancelar
@@ -167,6 +169,7 @@ Public Class FrmPago
         pnlCtaCte.Visible = (tipo = "CTA CTE") OrElse tipo = "TARJETA"
         pnlRetencion.Visible = (tipo = "RETENCION")
         pnlCuenta.Visible = (tipo = "TRANSFERENCIA")
+        pnlGiftCard.Visible = (tipo = "GIFT CARD")
         pnlBilletes.Visible = EsMonedaExtranjera(TryCast(cbxFormaPago.SelectedItem, forma_pago))
         If pnlTarjeta.Visible AndAlso cbxPlanTarjeta.DataSource Is Nothing Then
             cbxPlanTarjeta.DataSource = TablaDB.ClsEntidadAbstract.FillListWhere(Of tarjeta_cobro)(Nothing, "activo = 1 ORDER BY plan")
@@ -232,6 +235,7 @@ Public Class FrmPago
             cbxCuentaBanco.SelectedItem = CType(cbxCuentaBanco.DataSource, List(Of banco_sucursal_cuenta)).Find(Function(x) x.id = Pago.PagoCuenta.banco_sucursal_cuenta_id)
         End If
         txtReferencia.Text = Pago.PagoCuenta.nro_referencia
+        txtCodigoGiftCard.Text = Pago.PagoGiftCard.GiftCard.codigo
         bsBilletes.DataSource = New ComponentModel.BindingList(Of billete)(Pago.v_lst_Billete.ToList) With {.AllowNew = True}
     End Sub
 
@@ -303,6 +307,8 @@ Public Class FrmPago
             Return "Ingrese la retención, su número y el importe neto."
         End If
         If tipo = "TRANSFERENCIA" AndAlso cbxCuentaBanco.SelectedItem Is Nothing Then Return "Elija la cuenta de la transferencia."
+        Dim giftCard = If(tipo = "GIFT CARD", TablaDB.ClsEntidadAbstract.FillListBy(Of gift_card)(Nothing, "codigo", txtCodigoGiftCard.Text.Trim).FirstOrDefault, Nothing)
+        If tipo = "GIFT CARD" AndAlso giftCard Is Nothing Then Return "No se encontró la gift card de ese código."
         Dim billetes = CType(bsBilletes.DataSource, ComponentModel.BindingList(Of billete)).Where(Function(b) b.denominacion <> 0).ToList
         If EsMonedaExtranjera(fp) AndAlso billetes.Sum(Function(b) b.denominacion) <> importe Then Return "Los billetes no suman el importe."
 
@@ -346,6 +352,8 @@ Public Class FrmPago
                     .PagoCuenta.Banco_sucursal_cuenta = CType(cbxCuentaBanco.SelectedItem, banco_sucursal_cuenta)
                     .PagoCuenta.banco_sucursal_cuenta_id = .PagoCuenta.Banco_sucursal_cuenta.id
                     .PagoCuenta.nro_referencia = txtReferencia.Text.Trim
+                Case tipo = "GIFT CARD"
+                    .PagoGiftCard.GiftCard = giftCard
             End Select
             If EsMonedaExtranjera(fp) Then .v_lst_Billete = billetes
         End With

@@ -45,7 +45,7 @@ Public Class VentaAgilTests
 
     ''' <summary>
     ''' Contesta los diálogos de los pagos: en FrmPagos agrega uno por cada "forma=importe" dado (sin importe, lo que
-    ''' falta; un cheque con banco y número) y acepta; los avisos con Sí.
+    ''' falta; un cheque con banco y número; "forma=importe=código", con el código de la gift card) y acepta; los avisos con Sí.
     ''' </summary>
     Friend Shared Function Pagando(ParamArray pagos() As String) As Func(Of Form, DialogResult?)
         Dim agregados = 0, previos = -1
@@ -57,6 +57,7 @@ Public Class VentaAgilTests
                        If pago.Length > 1 Then CType(Campo(f, "txtImporte"), TextBox).Text = pago(1)
                        CType(Campo(f, "txtBanco"), TextBox).Text = "BANCO PRUEBA"
                        CType(Campo(f, "txtNroCheque"), TextBox).Text = "1234"
+                       If pago.Length > 2 Then CType(Campo(f, "txtCodigoGiftCard"), TextBox).Text = pago(2)
                        CType(Campo(f, "btnAceptar"), Button).PerformClick()
                        Return Nothing
                    End If
@@ -109,6 +110,30 @@ Public Class VentaAgilTests
             ' El cambio sale de la caja.
             Assert.Equal(1001, TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", guardada.proceso_id).Single(Function(l) l.debe < 0).cuenta_id)
             Assert.Equal(8D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
+        End Using
+    End Sub
+
+    ''' <summary>La venta se paga con una gift card por su código: el pago la lleva y le descuenta el saldo.</summary>
+    <Fact>
+    Public Sub LaVentaSePagaConUnaGiftCard()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        If Not ClsEnumerados.Instancia.Formas_Pago.Exists(Function(f) f.tipo = "GIFT CARD") Then
+            Call New forma_pago With {.nombre = "GIFT CARD", .tipo = "GIFT CARD"}.Insert(conn, Nothing)
+            ClsEnumerados.Instancia.Formas_Pago = Nothing
+        End If
+        Dim gc = gift_card.Emitir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing)
+        Dim prod = ProductoConStock(100D, 10D)
+        Using frm = Pantalla()
+            Tipear(frm, prod.cod_bar)
+            Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
+            Dim avisos = ConPagos(Campo(frm, "btnGuardarVenta"), "GIFT CARD=100=" & gc.codigo)
+
+            Dim guardada As New factura
+            Assert.True(guardada.Fill(venta.id, conn), String.Join(" | ", avisos))
+            Assert.Equal(gc.id, guardada.lst_Pago.Single(Function(p) p.Forma_pago.tipo = "GIFT CARD").PagoGiftCard.gift_card_id)
+            gc.FillBygift_card(gc.id, conn)
+            Assert.Equal(400D, gc.saldo)
         End Using
     End Sub
 
