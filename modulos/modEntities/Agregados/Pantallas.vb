@@ -361,7 +361,7 @@ Partial Public Class ClsGiftCard
             hecho.Add("Se asignó la cuenta " & cuenta_id & " al servicio de emisión.")
         End If
         If FormaPago() Is Nothing Then
-            Dim fp As New forma_pago With {.nombre = TIPO_FORMA_PAGO, .tipo = TIPO_FORMA_PAGO}
+            Dim fp As New forma_pago With {.nombre = TIPO_FORMA_PAGO, .tipo = TIPO_FORMA_PAGO, .orden = ClsEnumerados.Instancia.Formas_Pago.Select(Function(f) f.orden).DefaultIfEmpty(0).Max + 1}
             fp.Insert(conn, trn)
             hecho.Add("Se creó la forma de pago GIFT CARD.")
         End If

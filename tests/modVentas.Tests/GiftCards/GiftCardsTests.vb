@@ -154,6 +154,8 @@ Public Class GiftCardsTests
             Assert.Equal("CLIENTE", ClsGiftCard.ServicioEmision.aplicable)
             Assert.Equal(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO, ClsGiftCard.ServicioEmision.iva)
             Assert.True(ClsGiftCard.Operativo)
+            ' La forma de pago GIFT CARD va después de las otras: no es la que el diálogo de pagos propone primero.
+            Assert.NotEqual("GIFT CARD", ClsEnumerados.Instancia.Formas_Pago.OrderBy(Function(f) f.orden).First.tipo)
             Assert.Equal(cta.v_IdDescripcion, Control(Of TextBox)(frm, "txtCuenta").Text)
             Assert.Contains("Estado: OPERATIVO", Control(Of ListBox)(frm, "lstEstado").Items.Cast(Of String))
         End Using

@@ -119,7 +119,7 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         If Not ClsEnumerados.Instancia.Formas_Pago.Exists(Function(f) f.tipo = "GIFT CARD") Then
-            Call New forma_pago With {.nombre = "GIFT CARD", .tipo = "GIFT CARD"}.Insert(conn, Nothing)
+            Call New forma_pago With {.nombre = "GIFT CARD", .tipo = "GIFT CARD", .orden = 99}.Insert(conn, Nothing)
             ClsEnumerados.Instancia.Formas_Pago = Nothing
         End If
         Dim gc = gift_card.Emitir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing)
