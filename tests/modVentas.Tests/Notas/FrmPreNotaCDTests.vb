@@ -30,11 +30,7 @@ Public Class FrmPreNotaCDTests
         Dim prod As producto = Nothing
         Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim cta As New cuenta With {.descripcion = "INTERESES PLANES", .moneda_id = 1}
-        cta.Insert(conn, Nothing)
-        Dim plan As New planes_financiacion With {.empresa_id = 1, .cuota = 1, .forma_pago_id = 2, .interes = 10, .cuenta_interes_id = cta.id}
-        plan.Insert(conn, Nothing)
-        ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        Dim plan = VentaAgilTests.PlanCtaCteConIntereses(conn)
         ' Como la guarda la venta ágil de prueba: sin IVA, financiada en la línea, que lleva como interés el recargo del 10 %.
         venta.conciliado = False
         venta.lst_FacturaLinea.Single.iva = 0D

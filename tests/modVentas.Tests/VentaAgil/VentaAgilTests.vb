@@ -652,17 +652,23 @@ Public Class VentaAgilTests
         End Using
     End Sub
 
+    ''' <summary>Un plan de una cuota de la cuenta corriente (forma de pago 2) con 10 % de interés y su cuenta de intereses.</summary>
+    Friend Shared Function PlanCtaCteConIntereses(conn As MySql.Data.MySqlClient.MySqlConnection) As planes_financiacion
+        Dim cta As New cuenta With {.descripcion = "INTERESES PLANES", .moneda_id = 1}
+        cta.Insert(conn, Nothing)
+        Dim plan As New planes_financiacion With {.empresa_id = 1, .cuota = 1, .forma_pago_id = 2, .interes = 10, .cuenta_interes_id = cta.id}
+        plan.Insert(conn, Nothing)
+        ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        Return plan
+    End Function
+
     ''' <summary>En cuenta corriente con un plan del 10 %: el cliente debe el precio más el recargo, que la línea lleva como interés, y no hay cambio.</summary>
     <Fact>
     Public Sub LaVentaEnCuentaCorrienteConPlanNoDaElRecargoDeCambio()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim prod = ProductoConStock(150D, 5D)
-        Dim cta As New cuenta With {.descripcion = "INTERESES PLANES", .moneda_id = 1}
-        cta.Insert(conn, Nothing)
-        Dim plan As New planes_financiacion With {.empresa_id = 1, .cuota = 1, .forma_pago_id = 2, .interes = 10, .cuenta_interes_id = cta.id}
-        plan.Insert(conn, Nothing)
-        ClsEnumerados.Instancia.lst_PlanesFinanciacion = Nothing
+        Dim plan = PlanCtaCteConIntereses(conn)
         Dim nombre = "CLIENTE CUENTA " & _azar.Next(1000000, 9999999)
         Dim cli As New cliente With {.nombre = nombre, .ApeyNom = nombre, .iva = "CONSUMIDOR FINAL", .cupo = 1000D}
         cli.Insert(conn, Nothing)
