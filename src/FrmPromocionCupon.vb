@@ -240,6 +240,7 @@ Public Class FrmPromocionCupon
                     End If
                 Next
             Else
+                Cls.Entidad = Nothing 'Sin clientes es para todos, no para el cliente del cupón anterior
                 Cls.AgregarPromocionLineaSimple(txtDescuento.Text, _plNueva.tipo, "FACTURA CLIENTE", _plNueva, editando)
             End If
             'Busco si quedó alguna línea de "ENTIDAD-CUPON" que no esté en la lista de entidades, la tengo que eliminar...

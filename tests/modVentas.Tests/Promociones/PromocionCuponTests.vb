@@ -38,10 +38,13 @@ Public Class PromocionCuponTests
         ClsEnumerados.Instancia.Cuentas = Nothing
         Dim codigo = "CUP" & Guid.NewGuid.ToString("N").Substring(0, 8).ToUpper
 
-        Using frm As New modVentas.FrmPromocionCupon
-            frm.Show()
+        Dim mdi As modVentas.FrmPrincipal = ClsVariablesSesion.Instancia.GetMDI
+        mdi.mnuVentas.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Promociones con cupón").PerformClick()
+        Using frm = mdi.MdiChildren.OfType(Of modVentas.FrmPromocionCupon).Last
             Clic(frm, "btnPromNueva_Click")
             CargarCupon(frm, codigo, "CONSUMIDOR FINAL")
+            ' A coupon without customers after one with them is for everyone.
+            CargarCupon(frm, codigo & "B")
             ' Without a description nothing is saved.
             Clic(frm, "btnPromGuardar_Click")
             Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of promocion_linea)(conn, "codigo", codigo))
@@ -52,7 +55,8 @@ Public Class PromocionCuponTests
 
         Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(conn, "descripcion", "PRUEBA " & codigo).Single
         Assert.Equal(cta.id, prom.cuenta_id)
-        Dim lin = prom.lstPromocionLinea.Single
+        Assert.Equal(0, prom.lstPromocionLinea.Single(Function(l) l.codigo = codigo & "B").entidad_id)
+        Dim lin = prom.lstPromocionLinea.Single(Function(l) l.codigo = codigo)
         Assert.Equal(codigo, lin.codigo)
         Assert.Equal(15D, lin.descuento)
         Assert.Equal("15 %", lin.vDescuentoTipo)
