@@ -1,5 +1,6 @@
 -- Facturación: las cuentas contables de caja, deudores, ventas e IVA débito, las formas de pago con su cuenta,
--- el impuesto IVA 21% y el depósito de reservados de la sucursal 1.
+-- el impuesto IVA débito de cada alícuota que ofrecen las pantallas (21%, 10.5% y 27%; el 0% no lleva asiento de IVA)
+-- y el depósito de reservados de la sucursal 1.
 INSERT INTO cuenta (id, descripcion, ingreso, acobrar, moneda_id) VALUES
   (1001, 'CAJA', 0, 0, 1), (1002, 'DEUDORES POR VENTAS', 0, 0, 1),
   (1003, 'VENTAS', 1003, 0, 1), (1004, 'IVA DEBITO FISCAL', 0, 0, 1);
@@ -9,7 +10,8 @@ INSERT INTO cuenta (id, descripcion, ingreso, acobrar, moneda_id) VALUES (1000, 
 UPDATE cuenta SET madre_id = 1000 WHERE id = 1002;
 UPDATE forma_pago SET cuenta_id = IF(tipo = 'CTA CTE', 1002, 1001) WHERE id BETWEEN 1 AND 5;
 INSERT INTO impuesto (id, nombre, descripcion, tipo, porcentaje, valor, cuenta_id) VALUES
-  (1001, 'IVA', 'IVA 21%', 'DEBITO', 21, 21, 1004);
+  (1001, 'IVA', 'IVA 21%', 'DEBITO', 21, 21, 1004), (1002, 'IVA', 'IVA 10.5%', 'DEBITO', 10.5, 10.5, 1004),
+  (1003, 'IVA', 'IVA 27%', 'DEBITO', 27, 27, 1004);
 INSERT INTO deposito (id, sucursal_id, nombre) VALUES (1001, 1, 'RESERVADOS');
 INSERT INTO parametro (nombre, valor, descripcion, sucursal_id, acceso, modulo) VALUES
   ('DEPOSITO RESERVADOS', '1001', 'Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.', 1, 1, 'VENTA');

@@ -211,17 +211,20 @@ Public Class ContratoTrabajosTests
         End Using
     End Sub
 
-    ''' <summary>Con el contrato conciliado (letra B) o no (letra X, sin IVA en el asiento).</summary>
+    ''' <summary>Con el contrato conciliado (letra B) o no (letra X, sin IVA en el asiento), con el servicio al 10,5 %.</summary>
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
     Public Sub FacturarLaCuotaDejaElContratoSinCuotasImpagas(conciliado As Boolean)
-        Dim cls = ContratosTests.ContratoGuardado(700D, conciliado:=conciliado)
+        Dim cls = ContratosTests.ContratoGuardado(1105D, conciliado:=conciliado, iva:=10.5D)
         Assert.True(cls.Contrato.vTieneCuotasImpagas)
         Facturando(cls, "btnFacturarCuota")
-        Assert.Equal(700D, Assert.Single(Leido(cls).lstFacturaLinea).precio)
+        Assert.Equal(1105D, Assert.Single(Leido(cls).lstFacturaLinea).precio)
         ' La factura es del cliente del contrato, no de consumidor final.
-        Assert.False(Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id)).vConsumidorFinal)
+        Dim fac = Assert.Single(factura.FillListWhere(Of factura)(Nothing, "entidad_id = @p0", cls.Cliente.id))
+        Assert.False(fac.vConsumidorFinal)
+        ' El IVA del 10,5 % va a la cuenta de IVA débito.
+        Assert.Equal(If(conciliado, 105D, 0D), libro_diario.FillListWhere(Of libro_diario)(Nothing, "proceso_id = @p0 AND cuenta_id = 1004", fac.proceso_id).Sum(Function(x) x.haber))
         Assert.False(Leido(cls).vTieneCuotasImpagas)
     End Sub
 

@@ -10,7 +10,7 @@ Public Class ContratosTests
     Private Const ServicioAbono As Integer = 4000
 
     ''' <summary>Un contrato vigente del cliente nuevo con el abono, guardado como lo guarda FrmContratoServicio.</summary>
-    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1, Optional conciliado As Boolean = True) As ClsContrato
+    Friend Shared Function ContratoGuardado(Optional importe As Decimal = 1000D, Optional desdeDias As Integer = 0, Optional cantidad As Decimal = 1, Optional conciliado As Boolean = True, Optional iva As Decimal = 21) As ClsContrato
         BaseDatos.AbrirSesion()
         ' La instalación permite modificar contratos y usa PayPertic: sin esos parámetros el menú de la lista no los ofrece.
         FacturaExistenciaGuardarTests.CambiarParametro("USA MODIFICAR CONTRATO", "1")
@@ -27,7 +27,7 @@ Public Class ContratosTests
             .fecha_baja = dbCOLUMNS.getDefaultValue(GetType(Date))
             .forma_de_pago_id = 2
             .numero = "0001-" & Now.ToString("HHmmssff")
-            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = cantidad, .importe = importe, .iva = 21})
+            .lstContratoServicio.Add(New contrato_servicio With {.servicio_id = ServicioAbono, .descripcion = "ABONO MENSUAL", .cantidad = cantidad, .importe = importe, .iva = iva})
         End With
         Assert.True(cls.PersistirContrato())
         Return cls
