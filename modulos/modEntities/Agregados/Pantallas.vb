@@ -345,7 +345,7 @@ Partial Public Class ClsGiftCard
 
     ''' <summary>
     ''' Deja lista la configuración en la transacción dada: el servicio de emisión (lo crea si falta) con la cuenta, la
-    ''' forma de pago GIFT CARD (la crea si falta) y, si se pide, las activa. Devuelve en mj lo hecho.
+    ''' forma de pago GIFT CARD (la crea si falta) con esa misma cuenta y, si se pide, las activa. Devuelve en mj lo hecho.
     ''' </summary>
     Public Shared Function Configurar(cuenta_id As Integer, activar As Boolean, ByRef mj As String, conn As MySqlConnection, trn As MySqlTransaction) As Boolean
         Dim hecho As New List(Of String)
@@ -360,10 +360,15 @@ Partial Public Class ClsGiftCard
             srv.Update(conn, trn)
             hecho.Add("Se asignó la cuenta " & cuenta_id & " al servicio de emisión.")
         End If
-        If FormaPago() Is Nothing Then
-            Dim fp As New forma_pago With {.nombre = TIPO_FORMA_PAGO, .tipo = TIPO_FORMA_PAGO, .orden = ClsEnumerados.Instancia.Formas_Pago.Select(Function(f) f.orden).DefaultIfEmpty(0).Max + 1}
+        Dim fp = FormaPago()
+        If fp Is Nothing Then
+            fp = New forma_pago With {.nombre = TIPO_FORMA_PAGO, .tipo = TIPO_FORMA_PAGO, .cuenta_id = srv.cuenta_id, .orden = ClsEnumerados.Instancia.Formas_Pago.Select(Function(f) f.orden).DefaultIfEmpty(0).Max + 1}
             fp.Insert(conn, trn)
             hecho.Add("Se creó la forma de pago GIFT CARD.")
+        ElseIf srv.cuenta_id > 0 AndAlso fp.cuenta_id <> srv.cuenta_id Then
+            fp.cuenta_id = srv.cuenta_id
+            fp.Update(conn, trn)
+            hecho.Add("Se asignó la cuenta " & srv.cuenta_id & " a la forma de pago GIFT CARD.")
         End If
         If activar AndAlso Not Activo Then
             GuardarParametro("GIFT CARD ACTIVO", "1", conn, trn)

@@ -156,6 +156,12 @@ Public Class GiftCardsTests
             Assert.True(ClsGiftCard.Operativo)
             ' La forma de pago GIFT CARD va después de las otras: no es la que el diálogo de pagos propone primero.
             Assert.NotEqual("GIFT CARD", ClsEnumerados.Instancia.Formas_Pago.OrderBy(Function(f) f.orden).First.tipo)
+            ' La forma de pago GIFT CARD debita la cuenta del servicio; configurar de nuevo se la da a una que no la tiene.
+            Dim fp = ClsEnumerados.Instancia.Formas_Pago.Single(Function(f) f.tipo = "GIFT CARD")
+            Assert.Equal(cta.id, fp.cuenta_id)
+            fp.cuenta_id = 0 : fp.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+            ConDialogos(Sub() Control(Of Button)(frm, "btnConfigurar").PerformClick(), Sub(d) titulos.Add(d.Text))
+            Assert.Equal(cta.id, ClsEnumerados.Instancia.Formas_Pago.Single(Function(f) f.tipo = "GIFT CARD").cuenta_id)
             Assert.Equal(cta.v_IdDescripcion, Control(Of TextBox)(frm, "txtCuenta").Text)
             Assert.Contains("Estado: OPERATIVO", Control(Of ListBox)(frm, "lstEstado").Items.Cast(Of String))
         End Using

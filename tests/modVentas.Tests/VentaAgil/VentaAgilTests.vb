@@ -118,10 +118,7 @@ Public Class VentaAgilTests
     Public Sub LaVentaSePagaConUnaGiftCard()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        If Not ClsEnumerados.Instancia.Formas_Pago.Exists(Function(f) f.tipo = "GIFT CARD") Then
-            Call New forma_pago With {.nombre = "GIFT CARD", .tipo = "GIFT CARD", .orden = 99}.Insert(conn, Nothing)
-            ClsEnumerados.Instancia.Formas_Pago = Nothing
-        End If
+        Assert.True(ClsGiftCard.Configurar(11000, False, "", conn, Nothing))
         Dim gc = gift_card.Emitir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing)
         Dim prod = ProductoConStock(100D, 10D)
         Using frm = Pantalla()
@@ -134,6 +131,8 @@ Public Class VentaAgilTests
             Assert.Equal(gc.id, guardada.lst_Pago.Single(Function(p) p.Forma_pago.tipo = "GIFT CARD").PagoGiftCard.gift_card_id)
             gc.FillBygift_card(gc.id, conn)
             Assert.Equal(400D, gc.saldo)
+            ' El pago debita la cuenta que acredita la emisión de la tarjeta.
+            Assert.Equal(11000, TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(Nothing, "proceso_id", guardada.proceso_id).Single(Function(l) l.debe = 100D).cuenta_id)
         End Using
     End Sub
 
