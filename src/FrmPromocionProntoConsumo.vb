@@ -212,6 +212,8 @@ Public Class FrmPromocionProntoConsumo
                         ' The insert uses the session's connection and transaction objects, not
                         ' Cls.gettrn.
                         mkt.Insert(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+                        ' The cached list is read again, so the next promotion finds this campaign.
+                        ClsEnumerados.Instancia.lst_marketing = Nothing
                     End If
 
                     promo.marketing_id = mkt.id
@@ -228,6 +230,8 @@ Public Class FrmPromocionProntoConsumo
                 End Try
 
                 If exito Then
+                    ' The cached promotions are read again, so the next one goes after this one.
+                    ClsEnumerados.Instancia.lstPromocion = Nothing
                     MessageBox.Show("La promoción se guardó correctamente en el sistema.", "Éxito", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
                 promo = Nothing
@@ -274,6 +278,8 @@ Public Class FrmPromocionProntoConsumo
                         mkt.descripcion = "PROMOCIONES PARA PRONTO CONSUMO"
                         mkt.fecha = ClsVariablesSesion.Instancia.FechaHoy
                         mkt.Insert(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+                        ' The cached list is read again, so the next promotion finds this campaign.
+                        ClsEnumerados.Instancia.lst_marketing = Nothing
                     End If
 
                     Cls.Promocion.marketing_id = mkt.id

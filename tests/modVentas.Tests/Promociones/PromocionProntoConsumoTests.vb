@@ -19,6 +19,13 @@ Public Class PromocionProntoConsumoTests
         Dim grilla = Control(Of DataGridView)(frm, "dgvPromociones")
         Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Cells("colPromoDescrip").FormattedValue = desc)
         Assert.Equal("PRONTO CONSUMO", fila.Cells("colPromoTipo").FormattedValue)
+        ' A second promotion of the same sitting takes the same campaign and goes after the first.
+        ConDialogos(Sub() Pulsar(frm, "btnAgregar"), Sub(d)
+                                                         Campo(Of TextBox)(d, "txtDescripcion").Text = desc & " 2"
+                                                         Campo(d, "btnAceptar").PerformClick()
+                                                     End Sub)
+        Dim otra = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(conn, "descripcion", desc & " 2").Single
+        Assert.Equal({prom.marketing_id, prom.orden + 1}, {otra.marketing_id, otra.orden})
 
         ' The line of a product near its expiry, as the stock screens leave it.
         Dim prod As New producto With {.descripcion = "LECHE", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
