@@ -51,6 +51,7 @@ Public Class FrmReporteRanking
     End Sub
 
     Private Function Validaciones() As Boolean
+        ErrorProvider1.Clear()
         ' Equal dates pass this check.
         If dtpDesde.Value > dtpHasta.Value Then
             MessageBox.Show("La fecha Desde debe ser menor a la fecha Hasta.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -63,6 +63,7 @@ Public Class ReportesVentasTests
 
             CType(Ctl(frm, "txtImporte"), TextBox).Text = "100"
             Respuestas.Responder(Sub() Ctl(frm, "btnConsultar").PerformClick())
+            Assert.Equal("", CType(Ctl(frm, "ErrorProvider1"), ErrorProvider).GetError(Ctl(frm, "txtImporte")))
             Dim importes = Function() grilla.Rows.Cast(Of DataGridViewRow).Select(Function(r) CDec(r.Cells(Ctl(frm, "colImporte").Index).Value)).ToList
             Dim clicEn = Sub(col As String) frm.GetType.GetMethod("dgv_ColumnHeaderMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                            Invoke(frm, {grilla, New DataGridViewCellMouseEventArgs(Ctl(frm, col).Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))})
