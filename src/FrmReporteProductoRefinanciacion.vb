@@ -181,6 +181,7 @@ Public Class FrmReporteProductoRefinanciacion
             If consulta IsNot Nothing AndAlso consulta.Count > 0 Then
                 dgvFacturas.DataSource = Cls.FacturasProductoRefinanciacionSource(dgvFacturas, consulta)
             Else
+                dgvFacturas.DataSource = Nothing
                 MessageBox.Show("No se encontró resultados con los criterios de búsqueda seleccionados.", "Atencion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         End If

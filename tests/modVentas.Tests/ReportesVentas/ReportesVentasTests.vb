@@ -97,11 +97,12 @@ Public Class ReporteComisionesTests
         otra.Insert(conn, Nothing)
         ClsEnumerados.Instancia.Limpiar()
 
-        For Each c In {cat, otra}
-            Using frm As New FrmReporteProductoRefinanciacion
-                frm.Show()
-                Marcar(frm, "cbxRadVendedores", usu.id)
-                Marcar(frm, "cbxRadCategoria", c.id)
+        Using frm As New FrmReporteProductoRefinanciacion
+            frm.Show()
+            Marcar(frm, "cbxRadVendedores", usu.id)
+            ' Se consulta con una categoría y luego, en la misma pantalla, sólo con la otra.
+            For Each c In {cat, otra}
+                CType(frm.Controls.Find("cbxRadCategoria", True).First, RadCheckedDropDownList).Items.OfType(Of RadCheckedListDataItem).ToList.ForEach(Sub(i) i.Checked = (CInt(i.Value) = c.id))
                 Dim msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
                 Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
                 If c Is cat Then
@@ -110,9 +111,10 @@ Public Class ReporteComisionesTests
                     Assert.Contains("242", CType(Ctl(frm, "lblTotalFacturado"), Label).Text)
                 Else
                     Assert.Single(msjs)
+                    Assert.Equal(0, grilla.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
                 End If
-            End Using
-        Next
+            Next
+        End Using
     End Sub
 End Class
 
