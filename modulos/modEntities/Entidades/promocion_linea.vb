@@ -131,15 +131,19 @@ Partial Public Class promocion_linea
 
     ''' <summary>
     ''' Las líneas de promociones automáticas aplicables al comprobante, vigentes para el producto (o sin producto), que alcanzan la
-    ''' cantidad desde; categorías, lista y entidad no filtran cuando la promoción no las nombra.
+    ''' cantidad desde; categorías, lista y entidad no filtran cuando la promoción no las nombra. La categoría del cliente llega
+    ''' como un id o una lista de ids; sin ella (Nothing, sin cliente) no filtran ni la categoría ni la lista de precios.
     ''' </summary>
     Public Shared Function getLstPromocionLinea(aplicable As String, producto As producto, lstClienteCategoriaId As Object, lista_precio_id As Integer,
                                                 cant As Decimal, Optional tope As Object = Nothing, Optional codigo As String = "", Optional entidad_id As Integer = 0) As List(Of promocion_linea)
         Dim tipos = If(aplicable, "").Split(","c).Select(Function(a) a.Trim).ToList
         Dim prodId = If(producto Is Nothing, 0, producto.id)
+        Dim cats = If(TypeOf lstClienteCategoriaId Is IEnumerable(Of Integer), CType(lstClienteCategoriaId, IEnumerable(Of Integer)), {CInt(lstClienteCategoriaId)})
         Return FillListAll(Of promocion_linea)(Nothing).FindAll(Function(pl) pl.vAutomaticaAdic AndAlso tipos.Any(Function(t) pl.vAplicableA(t)) AndAlso pl.Promocion.vPromocionActiva AndAlso
                                                                      (pl.producto_id = 0 OrElse pl.producto_id = prodId) AndAlso
                                                                      (pl.entidad_id = 0 OrElse pl.entidad_id = entidad_id) AndAlso
+                                                                     (lstClienteCategoriaId Is Nothing OrElse (pl.Promocion.cliente_categoria_id = 0 OrElse cats.Contains(pl.Promocion.cliente_categoria_id)) AndAlso
+                                                                                                           (pl.lista_precio_id = 0 OrElse pl.lista_precio_id = lista_precio_id)) AndAlso
                                                                      (codigo = "" OrElse pl.codigo = codigo) AndAlso
                                                                      (Val(pl.vPLCantCadaAdic) = 0 OrElse cant >= CDec(Val(pl.vPLCantCadaAdic))))
     End Function

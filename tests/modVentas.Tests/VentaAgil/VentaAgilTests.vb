@@ -141,6 +141,8 @@ Public Class VentaAgilTests
         BaseDatos.AbrirSesion()
         Dim prod = ProductoConStock(200D, 5D)
         Dim desc = "PROMO AGIL " & _azar.Next(1000000, 9999999)
+        Dim cat As New cliente_categoria With {.categoria = desc}
+        cat.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim nueva As Form = modPermisos.ClsPermisos.loadForm(New FrmPromocionNueva, False)
         nueva.Show()
         ConDialogos(Sub() Clic(nueva, "btnNuevaPromocionLinea"),
@@ -153,10 +155,19 @@ Public Class VentaAgilTests
                     End Sub)
         Control(Of TextBox)(nueva, "txtDescripcion").Text = desc
         Control(Of CheckBox)(nueva, "chkDescuento").Checked = True
+        Control(Of CheckBox)(nueva, "chkCatCliente").Checked = True
+        Control(Of ComboBox)(nueva, "cbxCatCliente").SelectedValue = cat.id
         ConDialogos(Sub() Control(Of Button)(nueva, "btnBuscarCuenta").PerformClick(), Sub(d) Campo(Of Button)(d, "btnAceptar").PerformClick())
         Control(Of Button)(nueva, "btnGuardar").PerformClick()
         Dim prom = TablaDB.ClsEntidadAbstract.FillListBy(Of promocion)(ClsVariablesSesion.Instancia.getConn, "descripcion", desc).Single
+        Dim cc As New cliente_cliente_cat With {.cliente_id = 2000, .entidad_id = 2000, .cliente_categoria_id = cat.id}
         Try
+            ' Restringida a una categoría que el consumidor final no tiene, no se aplica; con la categoría, sí.
+            Using frm = Pantalla()
+                Tipear(frm, prod.cod_bar)
+                Assert.Equal(0, Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea).promocion_linea_id)
+            End Using
+            cc.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
             Using frm = Pantalla()
                 Tipear(frm, prod.cod_bar)
                 Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura.lst_FacturaLinea)
@@ -165,6 +176,7 @@ Public Class VentaAgilTests
             End Using
         Finally
             ' La promoción automática alcanza a todo producto: no queda para las demás pruebas.
+            cc.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
             prom.lstPromocionLinea.Single.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
             prom.Delete(ClsVariablesSesion.Instancia.getConn, Nothing)
         End Try
