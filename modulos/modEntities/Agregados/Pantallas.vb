@@ -278,7 +278,7 @@ Partial Public Class ClsGiftCard
     ''' </summary>
     Public Shared Function Buscar(desde As Date, hasta As Date, codigo As String, estado As String, soloConSaldo As Boolean) As DataTable
         Dim sql = "SELECT g.id, g.codigo, g.fechahora, g.importe_inicial, g.importe_inicial - g.saldo AS usado, g.saldo, g.estado, " &
-                  "COALESCE(e.ApeyNom, '') AS comprador, TRIM(CONCAT(COALESCE(f.tipo_comprobante, ''), ' ', COALESCE(f.nro_factura, ''))) AS comprobante, " &
+                  "COALESCE(e.ApeyNom, '') AS comprador, COALESCE(CONCAT('Fc ', f.Tipo, ' ', f.nro_factura), '') AS comprobante, " &
                   "COALESCE(s.nombre, '') AS sucursal " &
                   "FROM gift_card g LEFT JOIN factura_linea fl ON fl.id = g.factura_linea_id LEFT JOIN factura f ON f.id = fl.factura_id " &
                   "LEFT JOIN entidad e ON e.id = f.entidad_id LEFT JOIN sucursal s ON s.id = f.sucursal_id " &

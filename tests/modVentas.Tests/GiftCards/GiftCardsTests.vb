@@ -70,7 +70,11 @@ Public Class GiftCardsTests
     Public Sub ListaLaGiftCardConSusMovimientosYLaReimprime()
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim gc = gift_card.Emitir(1000D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing)
+        Dim fac As New factura With {.tipo_factura = "VENTA", .tipo = "B", .nro_factura = "0001-00000099", .pto_vta_id = 1, .sucursal_id = 1, .entidad_id = 2000, .fecha = ClsMain.FechaHoy}
+        fac.Insert(conn, Nothing)
+        Dim fl As New factura_linea With {.factura_id = fac.id, .descripcion = "GIFT CARD", .cantidad = 1D, .precio = 1000D}
+        fl.Insert(conn, Nothing)
+        Dim gc = gift_card.Emitir(1000D, fl.id, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing)
         Assert.True(gc.Consumir(600D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing))
         Assert.False(gc.Consumir(500D, 0, 0, ClsVariablesSesion.Instancia.FechaHora, conn, Nothing))
 
@@ -79,6 +83,8 @@ Public Class GiftCardsTests
         Using frm = mdi.MdiChildren.OfType(Of modVentas.FrmAdmGiftCards).Last
             Assert.Equal(1, Buscar(frm, gc.codigo).Rows.Count)
             Assert.True(CodigoDibujado(Control(Of DataGridView)(frm, "dgvGiftCards")))
+            ' El comprobante que la vendió, con su letra, como en el resto del programa.
+            Assert.Equal("Fc B 0001-00000099", Control(Of DataGridView)(frm, "dgvGiftCards").Rows(0).Cells("colComprobante").Value)
             Assert.Contains("Pendiente de usar: " & 400D.ToString("C2"), Control(Of Label)(frm, "lblTotales").Text)
             Dim movs = DirectCast(Control(Of DataGridView)(frm, "dgvMovimientos").DataSource, DataTable)
             Assert.Equal({"EMISION", "CONSUMO"}, movs.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("tipo"))))
