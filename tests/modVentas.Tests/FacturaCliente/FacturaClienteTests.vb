@@ -444,5 +444,7 @@ Public Class FacturaClienteTests
         Assert.True(guardada.Fill(cls.Factura.id, conn), String.Join(" | ", avisos))
         Assert.Equal(135D, guardada.v_TotalFactura)
         Assert.Equal(15D, guardada.lst_FacturaLinea.Single(Function(l) l.producto_id = 0).bonificacion)
+        ' La promoción descuenta también el IVA: el de 135, no el de 150.
+        Assert.Equal(23.43D, guardada.v_TotalIva)
     End Sub
 End Class
