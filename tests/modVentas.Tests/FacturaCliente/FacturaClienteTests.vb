@@ -446,5 +446,8 @@ Public Class FacturaClienteTests
         Assert.Equal(15D, guardada.lst_FacturaLinea.Single(Function(l) l.producto_id = 0).bonificacion)
         ' La promoción descuenta también el IVA: el de 135, no el de 150.
         Assert.Equal(23.43D, guardada.v_TotalIva)
+        ' Y el asiento cuadra: el IVA de la bonificación va en centavos, como el de la línea.
+        Dim asiento = TablaDB.ClsEntidadAbstract.FillListBy(Of libro_diario)(conn, "proceso_id", guardada.proceso_id)
+        Assert.Equal(asiento.Sum(Function(l) l.haber), asiento.Sum(Function(l) l.debe))
     End Sub
 End Class
