@@ -29,10 +29,12 @@ Public Class FrmCai
         Else
             dgvCai.DataSource = New SortList(Of cai)(ClsEnumerados.Instancia.lstCai)
         End If
-        ' SelectionChanged only refreshes the detail grid while rows exist, so an empty filter
-        ' result would otherwise leave the previous code's lines on screen.
+        ' SelectionChanged only refreshes the detail grid and the selected code while rows exist, so
+        ' an empty result (a filter, or the last code deleted) would otherwise leave the previous
+        ' code's lines on screen and Modificar open on it.
         If dgvCai.RowCount = 0 Then
             dgvCaiLinea.DataSource = New List(Of cai_linea)
+            Cls.cai = Nothing
         End If
     End Sub
 

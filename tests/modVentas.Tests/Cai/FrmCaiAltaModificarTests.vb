@@ -43,6 +43,16 @@ Public Class FrmCaiAltaModificarTests
                         d.Close()
                     End Sub)
         Assert.Equal("0001 - PUNTO DE VENTA 1", enModificar)
+        ' Una búsqueda sin resultados (como borrar el último CAI) no deja Modificar abierto sobre el CAI que ya no se ve.
+        Dim buscar = Control(Of TextBox)(frm, "tbxBuscar")
+        buscar.Text = "ninguno"
+        GetType(TextBox).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(buscar, {New KeyEventArgs(Keys.O)})
+        Dim abierto = False
+        ConDialogos(Sub() Pulsar(frm, "btnModificar"), Sub(d)
+                                                           abierto = True
+                                                           d.Close()
+                                                       End Sub)
+        Assert.False(abierto)
         frm.Close()
     End Sub
 End Class
