@@ -243,10 +243,10 @@ Partial Public Class ClsFacturaVta
 
     Friend Sub CargarRetenciones(desde As Date, hasta As Date, Sucursal As modEntities.sucursal)
         lstPagoRetencion = modEntities.pago_retencion.FillListByParameters(desde, hasta, True, Nothing)
-        ' An id of 0 keeps withholdings from all branches. Relations are loaded first because the
-        ' filter reads each withholding's invoice.
+        ' Each withholding gets its invoice (its own or its payment's), which the branch filter, the
+        ' double-click message and F12 read. An id of 0 keeps withholdings from all branches.
+        modEntities.pago_retencion.CargarRelacion(lstPagoRetencion)
         If Sucursal.id > 0 Then
-            modEntities.pago_retencion.CargarRelacion(lstPagoRetencion)
             lstPagoRetencion = (From pr In lstPagoRetencion).Where(Function(pp) pp.factura.sucursal_id = Sucursal.id).ToList
         End If
     End Sub

@@ -208,12 +208,12 @@ Public Class FrmRetencionesMostrar
 
     Private Sub dgvGrillas_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles dgvRetenciones.KeyDown
         Select Case e.KeyCode
-            ' F12 opens the entry report only for authorized users and only when the grid has a
-            ' current row.
+            ' F12 opens the entry report of the current row's invoice, only for authorized users and
+            ' only when the grid has a current row.
             Case Keys.F12
                 If usuario_autorizado.EstaAutorizado("REPORTE ASIENTO CONTABLE", "Habilita a ver el asiento contable de una operación.", 0) Then
                     If sender Is dgvRetenciones AndAlso dgvRetenciones.CurrentRow IsNot Nothing Then
-                        ClsReportes.reporteOperacionInterna(Cls.Factura, ClsVariablesSesion.Instancia)
+                        ClsReportes.reporteOperacionInterna(DirectCast(dgvRetenciones.CurrentRow.DataBoundItem, pago_retencion).Factura, ClsVariablesSesion.Instancia)
                     End If
                 End If
 

@@ -215,6 +215,13 @@ Public Class RetencionesTests
         Assert.Equal("CONSUMIDOR FINAL", fila.Cells("colCliente").Value)
         Assert.Equal("RETENCION INGRESOS BRUTOS", fila.Cells("colNombreRetencion").Value)
         Assert.Equal(100D, CDec(fila.Cells("colRetenido").Value))
+        ' F12 muestra el asiento de la factura de la fila elegida, también buscando en todas las sucursales.
+        CType(Ctl(frm, "cbxSucursales"), ComboBox).SelectedValue = 0
+        CType(Ctl(frm, "btnBuscarRetenciones"), Button).PerformClick()
+        Dim grilla = CType(Ctl(frm, "dgvRetenciones"), DataGridView)
+        grilla.CurrentCell = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) CType(r.DataBoundItem, pago_retencion).id = pr.id).Cells(0)
+        GetType(DataGridView).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grilla, {New KeyEventArgs(Keys.F12)})
+        Assert.Contains(fac.nro_factura, mdi.MdiChildren.OfType(Of modReportes.FrmConsultaReports).Last.ReportViewer1.Report.DocumentName)
         frm.Close()
     End Sub
 
