@@ -282,6 +282,7 @@ Public Class FacturaClienteTests
         Pantalla.Control(Of TextBox)(frm, "txtCodigoProducto").Text = "7790000002000"
         Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(frm, "btnBuscarProductoStk").PerformClick(), Sub(d) CType(d.AcceptButton, Button).PerformClick())
         Dim total = cls.Factura.v_TotalFactura
+        Dim iva = cls.Factura.v_TotalIva
         Using t As New Timer With {.Interval = 200}
             AddHandler t.Tick, Sub()
                                    For Each dlg In Application.OpenForms.OfType(Of modStock.DlgPromocion).Where(Function(x) x.Modal).ToList
@@ -293,6 +294,7 @@ Public Class FacturaClienteTests
             Pantalla.Control(Of Button)(frm, "btnPromocion").PerformClick()
         End Using
         Assert.Equal(Math.Round(total * 0.9D, 2), Math.Round(cls.Factura.v_TotalFactura, 2))
+        Assert.Equal(Math.Round(iva * 0.9D, 2), Math.Round(cls.Factura.v_TotalIva, 2))
     End Sub
 
     <Fact>
