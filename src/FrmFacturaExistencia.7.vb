@@ -115,9 +115,10 @@ Partial Public Class FrmFacturaExistencia
                 clsPres.PresupuestoLinea = Nothing
                 With clsPres.PresupuestoLinea
                     ' When editing an existing quote, each new line takes its id from the first
-                    ' grouped sale line, so it maps back to that line's stored record.
+                    ' grouped sale line, so it maps back to that line's stored record. A line added
+                    ' while editing has no stored record (empty text) and is saved as a new one.
                     If Not esNuevo Then
-                        .id = r.Group.First().np_id_auxiliar
+                        .id = Val(r.Group.First().np_id_auxiliar)
                     End If
                     .cantidad = r.Group.Sum(Function(x) x.cantidad)
                     .producto_id = r.producto_id

@@ -214,18 +214,24 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub ModificarElPresupuestoGuardaElCambioConSuNumero()
         Dim pre = PresupuestoGuardado()
+        ' Al modificarlo se le agrega otro producto, elegido de la existencia.
+        Dim otro = FacturaExistenciaTests.LineaDeProducto(New factura, 50D).Producto
+        producto_cantidad.ActualizarStkCantidad(ClsVariablesSesion.Instancia.getConn, Nothing, otro.id, 10D, 1)
         Dim cliente = ""
         Dim avisos = EnLaLista(pre, "btnModificar", Sub(f)
                                                         If Not TypeOf f Is FrmFacturaExistencia Then Exit Sub
                                                         cliente = f.Controls.Find("lblDatosCliente", True).First.Text
                                                         f.Controls.Find("txtObservacion", True).First.Text = "MODIFICADO"
+                                                        CType(f, FrmFacturaExistencia).txtCodigoProducto.Text = otro.cod_bar
+                                                        CType(f, FrmFacturaExistencia).btnBuscarProductoStk.PerformClick()
                                                     End Sub)
         Assert.Equal("CLIENTE DEL PRESUPUESTO", cliente)
         Dim lista = TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", pre.Presupuesto.entidad_id)
         Assert.True(lista.Count = 1 AndAlso lista(0).observaciones = "MODIFICADO", String.Join(" | ", avisos))
         Assert.Equal(pre.Presupuesto.nro_presupuesto, lista(0).nro_presupuesto)
         Assert.Equal(1, lista(0).forma_pago_id)
-        Dim l = lista(0).lstPresupuestoLinea.Single
+        Assert.Equal(50D, lista(0).lstPresupuestoLinea.Single(Function(x) x.producto_id = otro.id).vTotalLinea)
+        Dim l = lista(0).lstPresupuestoLinea.Single(Function(x) x.producto_id <> otro.id)
         ComoElPresupuesto(pre, lista(0).entidad_id, l.producto_id, l.cantidad, l.precio)
     End Sub
 
