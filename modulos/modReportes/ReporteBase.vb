@@ -85,7 +85,7 @@ Public MustInherit Class ReporteBase
         Parametro("Cliente", p.Cliente.ApeyNom)
         If Not String.IsNullOrWhiteSpace(p.observaciones) Then Parametro("Observaciones", p.observaciones)
         Parametro("Total", p.vPrecioTotal)
-        Filas(ColumnasLinea, p.lstPresupuestoLinea.Select(Function(l) New Object() {l.descripcion, l.cantidad, l.precio, l.cantidad * l.precio}))
+        Filas(ColumnasLinea, p.lstPresupuestoLinea.Select(Function(l) New Object() {l.descripcion, l.cantidad, l.precio, l.vTotalLinea}))
     End Sub
 
 End Class

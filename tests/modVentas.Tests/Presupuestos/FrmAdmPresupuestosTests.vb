@@ -282,10 +282,15 @@ Public Class FrmAdmPresupuestosTests
     <Fact>
     Public Sub ReimprimirElPresupuestoMuestraSuComprobante()
         Dim pre = PresupuestoGuardado()
+        ' Con un descuento en la línea, su importe es el que suma al total.
+        With pre.Presupuesto.lstPresupuestoLinea.Single
+            .descuento = 24.2D : .Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        End With
         EnLaLista(pre, "btnReimprimirPresupuesto")
         Using visor = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Last
             Dim rpt = Assert.IsType(Of modReportes.rptPresupuesto)(visor.ReportViewer1.Report)
             Assert.Equal("PRESUPUESTO " & pre.Presupuesto.nro_presupuesto, rpt.DocumentName)
+            Assert.Equal(217.8D, CDec(CType(rpt.DataSource, DataTable).Rows(0)("Importe")))
         End Using
     End Sub
 
