@@ -114,6 +114,8 @@ Public Class FrmIngresar
         cbxDato.SetBounds(128, 62, 280, 22)
         If Not String.IsNullOrEmpty(displayMember) Then cbxDato.DisplayMember = displayMember
         If Not String.IsNullOrEmpty(valueMember) Then cbxDato.ValueMember = valueMember
+        ' With the form's binding context the items exist at once, so the default below can be chosen.
+        cbxDato.BindingContext = BindingContext
         cbxDato.DataSource = lista
         Controls.Add(cbxDato)
         ActiveControl = cbxDato

@@ -138,8 +138,9 @@ Public Class PresupuestosTests
             l.promocion_id = p.id
             l.Insert(conn, Nothing)
         Next
-        ' Cantidades y precio que se contestan, en orden; la promoción que se busca en DlgPromocion.
-        Dim respuestas As New Queue(Of Decimal)({3D, 100D, 1D, 2D})
+        ' Cantidades y precio que se contestan, en orden (sin valor, se acepta lo que propone: todas las unidades de la
+        ' línea); la promoción que se busca en DlgPromocion.
+        Dim respuestas As New Queue(Of Decimal?)(New Decimal?() {3D, 100D, 1D, Nothing})
         Dim buscar = ""
         Using frm = modPermisos.ClsPermisos.loadForm(New FrmPresupuesto(cli), False)
             frm.Show()
@@ -148,7 +149,8 @@ Public Class PresupuestosTests
             Dim hacer = Sub(accion As Action)
                             Pantalla.ConDialogos(accion, Sub(d)
                                                              If TypeOf d Is modFunciones.FrmIngresar Then
-                                                                 d.Tag = respuestas.Dequeue : d.DialogResult = DialogResult.OK
+                                                                 Dim resp = respuestas.Dequeue
+                                                                 If resp.HasValue Then d.Tag = resp.Value : d.DialogResult = DialogResult.OK Else Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
                                                              ElseIf TypeOf d Is modStock.DlgPromocion Then
                                                                  Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = buscar
                                                                  Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
