@@ -986,15 +986,15 @@ Public Class ClsVentaContable
         If fl.bonificacion <> 0 Then
             Dim Importe As Decimal
             ' When the invoice is conciliado, the IVA and suntuario on the discounted part are
-            ' debited back. For example, a discount of 121 at 21 % debits 21. The IVA is rounded to
-            ' cents, as the line's IVA and the net part of the discount below are.
+            ' debited back. For example, a discount of 121 at 21 % debits 21. They are rounded to cents
+            ' as the revenue debit below takes them off, so the entry balances.
             If Factura.conciliado And (fl.iva <> 0 Or fl.suntuario <> 0) Then
                 If Factura.conciliado Then
                     Importe = Math.Round(((fl.Moneda.Cotizar(fl.bonificacion) - bonifSobreOT) * fl.iva) / (100 + fl.iva + fl.suntuario), 2)
                     Diario = New libro_diario(impuesto.getCuentaId("IVA", "DEBITO", fl.iva), M.CotizarDePeso(Importe * proporcion), 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                     If Diario.v_Importe <> 0 Then lstDiario.Add(Diario)
                     If fl.suntuario <> 0 Then
-                        Importe = ((fl.Moneda.Cotizar(fl.bonificacion) - bonifSobreOT) * fl.suntuario) / (100 + fl.iva + fl.suntuario)
+                        Importe = Math.Round(((fl.Moneda.Cotizar(fl.bonificacion) - bonifSobreOT) * fl.suntuario) / (100 + fl.iva + fl.suntuario), 2)
                         Diario = New libro_diario(impuesto.getCuentaId("SUNTUARIO", "DEBITO", 0), Importe * proporcion, 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                         If Diario.v_Importe <> 0 Then lstDiario.Add(Diario)
                     End If

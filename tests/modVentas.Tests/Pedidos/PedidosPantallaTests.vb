@@ -90,7 +90,7 @@ Public Class PedidosPantallaTests
         Dim fac = factura.FillListWhere(Of factura)(conn, "entidad_id = @p0", cs.cliente_id).Single
         Assert.Equal(353D, fac.v_TotalFactura)
         Dim asiento = TablaDB.ClsEntidadAbstract.FillListWhere(Of libro_diario)(conn, "proceso_id = @p0", fac.proceso_id)
-        Assert.Equal(Math.Round(asiento.Sum(Function(x) x.haber), 2), Math.Round(asiento.Sum(Function(x) x.debe), 2))
+        Assert.Equal(asiento.Sum(Function(x) x.haber), asiento.Sum(Function(x) x.debe))
     End Sub
 
     ''' <summary>Tras un Cargar Factura fallido (sin stock), el segundo intento en la misma lista factura todas las líneas del pedido.</summary>
