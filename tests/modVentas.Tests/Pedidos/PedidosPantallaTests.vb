@@ -344,8 +344,11 @@ Public Class PedidosPantallaTests
                                  End Sub)
             Pantalla.ConDialogos(Sub() frm.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.F10)}), Sub(d) d.Close())
         End Using
-        Dim promo = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id).Single(Function(l) l.promocion_linea_id = lin.id)
+        Dim lineas = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id)
+        Dim promo = lineas.Single(Function(l) l.promocion_linea_id = lin.id)
         Assert.Equal(36.3D, promo.bonificacion)
+        ' La línea de la promoción va después de las del pedido.
+        Assert.True(promo.vOrdenAdic > lineas.Where(Function(l) l IsNot promo).Max(Function(l) l.vOrdenAdic))
     End Sub
 
     <Fact>
