@@ -219,11 +219,16 @@ Partial Public Class FrmAdmFacturasVta
 
     ''' <summary>
     ''' A credit note returning what is left of the invoice's lines, on the screen that makes returns
-    ''' (as the quick sale's return of the last sale does); FrmNotaCD makes notes by concept.
+    ''' (as the quick sale's return of the last sale does); FrmNotaCD makes notes by concept. The screen
+    ''' turns the invoice's payments into the note's, so it gets the invoice read anew, as the quick sale
+    ''' reads its last sale: a discarded return leaves the list's invoice with its own payments.
     ''' </summary>
     Private Sub btnFacNotaCredDevol_Click(sender As Object, e As EventArgs) Handles btnFacNotaCredDevol.Click
         Dim fac = FacturaSeleccionada()
-        If fac IsNot Nothing Then AbrirComprobante(New FrmVentaAgilProdCant(fac))
+        If fac Is Nothing Then Exit Sub
+        Dim leida As New factura
+        leida.Fill(fac.id, Instancia.getConn)
+        AbrirComprobante(New FrmVentaAgilProdCant(leida))
     End Sub
 
     Private Sub btnPreNotaDeCreditoPorDevolucion_Click(sender As Object, e As EventArgs) Handles btnPreNotaDeCreditoPorDevolucion.Click

@@ -102,6 +102,17 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Using frm = ListaDesdeElMenu(fac)
             Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
             grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            ' Descartada una devolución, la factura de la lista conserva su pago.
+            Dim descartada = False
+            Using t = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f IsNot FrmVentaAgilProdCant Then Return False
+                                                     If Not descartada Then f.BeginInvoke(New Action(Sub() Control(Of Button)(f, "btnCancelar").PerformClick()))
+                                                     descartada = True
+                                                     Return True
+                                                 End Function)
+                grilla.ContextMenuStrip.Items("btnFacNotaCredDevol").PerformClick()
+            End Using
+            Assert.Equal(242D, Control(Of DataGridView)(frm, "dgvPagos").Rows.Cast(Of DataGridViewRow).Sum(Function(r) CType(r.DataBoundItem, pago).importe))
             ' La devolución se guarda en el punto de venta 1, con los pagos que trae de la factura.
             Using t = DialogosFacturas.Contestar(Function(f)
                                                      If TypeOf f Is modTesoreria.FrmPagos Then
