@@ -356,7 +356,10 @@ Partial Public Class FrmAdmFacturasVta
         If FacturaSeleccionada() IsNot Nothing AndAlso ClsFV.ModificarVencimientoFactura() Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
     End Sub
 
-    ''' <summary>Changes the due date of the current-account payment chosen in the payments grid.</summary>
+    ''' <summary>
+    ''' Changes the due date of the current-account payment chosen in the payments grid, and of its instalments'
+    ''' entries in the journal, where the accrual of penalty interest and the bank debit files read the debt's due dates.
+    ''' </summary>
     Private Sub CambiarVencimientoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CambiarVencimientoToolStripMenuItem.Click
         Dim p = If(dgvPagos.CurrentRow Is Nothing, Nothing, TryCast(dgvPagos.CurrentRow.DataBoundItem, pago))
         If p Is Nothing OrElse p.Forma_pago.tipo <> "CTA CTE" Then Exit Sub
@@ -364,6 +367,10 @@ Partial Public Class FrmAdmFacturasVta
         If frm.ShowDialog() <> DialogResult.OK Then Exit Sub
         p.PagoCtaCte.vencimiento = CDate(frm.Tag)
         p.PagoCtaCte.Update(Instancia.getConn, Nothing)
+        For Each ld In libro_diario.FillListByProceso(FacturaSeleccionada.proceso_id, Instancia.getConn).Where(Function(l) l.cuota > 0 AndAlso l.getAdicional("pago_id") = CStr(p.id))
+            ld.vencimiento = p.PagoCtaCte.vencimiento.AddMonths(ld.cuota - 1)
+            ld.Update(Instancia.getConn, Nothing)
+        Next
         Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
     End Sub
 

@@ -38,6 +38,8 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Dim guardado As New factura
         guardado.Fill(fac.id, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal(vto, guardado.lst_Pago.Single.PagoCtaCte.vencimiento)
+        ' La deuda en el libro diario vence con el pago.
+        Assert.Equal(vto, libro_diario.FillListByProceso(fac.proceso_id, ClsVariablesSesion.Instancia.getConn).Single(Function(l) l.cuota = 1).vencimiento)
     End Sub
 
     <Fact>
