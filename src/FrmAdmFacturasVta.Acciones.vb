@@ -225,11 +225,15 @@ Partial Public Class FrmAdmFacturasVta
     ''' </summary>
     Private Sub btnFacNotaCredDevol_Click(sender As Object, e As EventArgs) Handles btnFacNotaCredDevol.Click
         Dim fac = FacturaSeleccionada()
-        If fac Is Nothing Then Exit Sub
+        If fac IsNot Nothing Then AbrirComprobante(New FrmVentaAgilProdCant(FacturaLeida(fac)))
+    End Sub
+
+    ''' <summary>The invoice read anew, for the screens that change the invoice they are given before it is saved.</summary>
+    Private Function FacturaLeida(fac As factura) As factura
         Dim leida As New factura
         leida.Fill(fac.id, Instancia.getConn)
-        AbrirComprobante(New FrmVentaAgilProdCant(leida))
-    End Sub
+        Return leida
+    End Function
 
     Private Sub btnPreNotaDeCreditoPorDevolucion_Click(sender As Object, e As EventArgs) Handles btnPreNotaDeCreditoPorDevolucion.Click
         Dim fac = FacturaSeleccionada()
@@ -542,7 +546,9 @@ Partial Public Class FrmAdmFacturasVta
             MessageBox.Show($"El comprobante {fac.v_PrefijoTipoNro} ya ha sido conciliado.", "Atención")
             Exit Sub
         End If
-        Dim frm = ClsPermisos.loadForm(New FrmConciliarPrueba(fac, True), True)
+        ' The screen marks the invoice it is given official on the chosen point of sale as it proposes the number, so it
+        ' gets the invoice read anew: a cancelled conciliation leaves the list's invoice a test one.
+        Dim frm = ClsPermisos.loadForm(New FrmConciliarPrueba(FacturaLeida(fac), True), True)
         frm.MdiParent = Nothing
         If frm.ShowDialog() = DialogResult.OK Then Refrescar(ClsEnumerados.MotivoRefresh.Modificado)
     End Sub

@@ -56,6 +56,18 @@ Public Class FrmConciliarPruebaTests
                                                  End Sub)
                                End Sub
             frm.Show()
+            ' Cancelada una conciliación, la factura de la lista sigue de prueba: el menú vuelve a ofrecer Conciliar.
+            Using c = DialogosFacturas.Contestar(Function(f)
+                                                     If TypeOf f IsNot FrmConciliarPrueba Then Return False
+                                                     f.DialogResult = DialogResult.Cancel
+                                                     Return True
+                                                 End Function)
+                Clic(frm, "btnConciliarPrueba_Click")
+            End Using
+            Dim menu = CType(frm.Controls.Find("dgvFacturas", True).First, DataGridView).ContextMenuStrip
+            menu.Show(frm, New Point(5, 5))
+            Assert.True(menu.Items("btnConciliarPrueba").Enabled)
+            menu.Close()
             t.Start()
             Clic(frm, "btnConciliarPrueba_Click")
         End Using
