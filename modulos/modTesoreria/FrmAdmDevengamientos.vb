@@ -62,7 +62,7 @@ Public Class FrmAdmDevengamientos
         Dim dev = TryCast(dgvDevengamientos.CurrentRow?.DataBoundItem, devengamiento)
         If dev Is Nothing Then Exit Sub
         clsDev.CargarComprobantes(dev)
-        Dim filas = clsDev.lstFacturas.Select(Function(f) New FilaImpresion With {.Fecha = f.fecha, .Comprobante = f.tipo_factura & " " & f.nro_factura,
+        Dim filas = clsDev.lstFacturas.Select(Function(f) New FilaImpresion With {.Fecha = f.fecha, .Comprobante = f.v_TipoComprobante & " " & f.nro_factura,
                                                                                     .Cliente = f.Entidad.ApeyNom, .Total = f.v_TotalFactura, .factura = f}).ToList
         filas.AddRange(clsDev.lstRecibos.Select(Function(r) New FilaImpresion With {.Fecha = r.fecha, .Comprobante = "RECIBO " & r.nro_recibo,
                                                                                       .Total = r.v_total, .recibo = r}))

@@ -135,6 +135,8 @@ Public Class DevengamientosTests
         Dim fac = DevengamientoDePedido()
         Dim abiertos = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
         Using frm = PantallaDevengamientos()
+            ' El comprobante con su letra: una A y una B del mismo número no se confunden.
+            Assert.Equal("FACTURA " & fac.tipo & " " & fac.nro_factura, Pantalla.Campo(Of DataGridView)(frm, "dgvImpresion").Rows(0).Cells("Comprobante").Value)
             Pantalla.ConDialogos(Sub() Pantalla.Campo(Of Button)(frm, "btnImprimirRecOP").PerformClick(), Nothing)
         End Using
         Assert.Equal(abiertos + 1, Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count)
