@@ -28,10 +28,10 @@ Partial Public Class hoja_ruta_comprobante
     <TablaDB.NoColumna>
     Public Property vOrdenAdic As Integer
         Get
-            Return CInt(Val(getAdicional("orden")))
+            Return CInt(Val(getAdicional("nro_orden")))
         End Get
         Set(value As Integer)
-            setAdicional("orden", value)
+            setAdicional("nro_orden", value)
         End Set
     End Property
 End Class
