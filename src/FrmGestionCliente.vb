@@ -539,6 +539,11 @@ Public Class FrmGestionCliente
                     If Not cargandoPantalla AndAlso Not recibosCargados Then
                         btnBuscarRecibo_Click(Nothing, Nothing)
                     End If
+                ' The quotes page loads its list when its page is selected. It gets the change
+                ' only then: its handler, run for another page, would drop the hot keys that the
+                ' Facturas page has just set.
+                Case frmPres.Pestaña.Name
+                    frmPres.tbcPestanias_SelectedIndexChanged(sender, e)
             End Select
 
         End If

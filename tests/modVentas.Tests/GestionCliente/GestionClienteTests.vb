@@ -13,6 +13,8 @@ Public Class GestionClienteTests
         cli.Insert(conn, Nothing)
         Dim t As New tarea With {.entidad_id = cli.entidad_id, .estado = "PENDIENTE", .descripcion = "LLAMAR"}
         t.Insert(conn, Nothing)
+        Dim pres As New presupuesto With {.entidad_id = cli.id, .nro_presupuesto = "0002-" & nombre, .sucursal_id = 1, .usuario_id = 1, .fechahora = ClsMain.FechaHora}
+        pres.Insert(conn, Nothing)
 
         Using tareas As New FrmAdmTareas
             tareas.Show()
@@ -28,6 +30,11 @@ Public Class GestionClienteTests
                 ' Se abre en la pestaña Facturas mostrando su panel, no el de recibos.
                 Assert.Equal("Facturas", CType(Ctl(gestion, "tabGestion"), TabControl).SelectedTab.Text)
                 Assert.False(CType(Ctl(gestion, "tabRecibos"), TabPage).Visible)
+                ' Al elegir la pestaña Presupuestos se listan los del cliente, sin pulsar Buscar.
+                Dim tab = CType(Ctl(gestion, "tabGestion"), TabControl)
+                tab.SelectedTab = tab.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "Presupuestos")
+                Dim presupuestos = CType(tab.SelectedTab.Controls.Find("dgvPresupuestos", True).Single, DataGridView)
+                Assert.Contains(presupuestos.Rows.Cast(Of DataGridViewRow), Function(r) CType(r.DataBoundItem, presupuesto).id = pres.id)
             End Using
         End Using
     End Sub
