@@ -391,6 +391,14 @@ Public Class FrmGestionCliente
 
 #End Region
 
+#Region "Pestaña Presupuestos"
+
+    Private Sub frmPres_RefreshNeeded() Handles frmPres.RefreshNeeded
+        RefrescarSaldo()
+    End Sub
+
+#End Region
+
 #Region "Pestaña Ordenes de Beneficio"
 
     Private Sub frmOrdenesBeneficio_RefreshNeeded() Handles frmOrdenesBeneficio.RefreshNeeded

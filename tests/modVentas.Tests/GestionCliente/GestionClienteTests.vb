@@ -67,6 +67,21 @@ Public Class GestionClienteTests
         gestion.Close()
     End Sub
 
+    ''' <summary>Facturar en cuenta corriente un presupuesto desde la pestaña Presupuestos de la gestión suma la factura al saldo que muestra.</summary>
+    <Fact>
+    Public Sub FacturarUnPresupuestoDesdeLaGestionActualizaElSaldo()
+        Dim pre = FrmAdmPresupuestosTests.PresupuestoGuardado(2) ' CUENTA CORRIENTE
+        Dim cli As New cliente
+        cli.Fill(pre.Presupuesto.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Using gestion = modPermisos.ClsPermisos.loadForm(New FrmGestionCliente(cli, "", True, Nothing), False)
+            gestion.Show()
+            Dim tab = CType(Ctl(gestion, "tabGestion"), TabControl)
+            tab.SelectedTab = tab.TabPages.Cast(Of TabPage).Single(Function(p) p.Text = "Presupuestos")
+            Dim avisos = FrmAdmPresupuestosTests.DelMenuContextual(tab.SelectedTab.Controls.Find("dgvPresupuestos", True).Single, pre.Presupuesto.id, "btnCargarFactura")
+            Assert.True(CType(Ctl(gestion, "lblCtaCteValor"), Label).Text.StartsWith(242D.ToString("C2")), String.Join(" | ", avisos))
+        End Using
+    End Sub
+
     ''' <summary>Modificar los datos del cliente desde su gestión: sin apellido no se guarda; con los datos, se guardan y la gestión sigue con el cliente guardado.</summary>
     <Fact>
     Public Sub ModificaLosDatosDelClienteDesdeSuGestion()

@@ -10,7 +10,7 @@ Public Class FrmAdmPresupuestosTests
     Private Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
 
     ''' <summary>Un presupuesto guardado hoy de dos unidades a 121 de un producto con cuenta contable, IVA y existencias, con la forma de pago dada (efectivo), para un cliente nuevo.</summary>
-    Private Shared Function PresupuestoGuardado(Optional forma_pago_id As Integer = 1) As ClsPresupuesto
+    Friend Shared Function PresupuestoGuardado(Optional forma_pago_id As Integer = 1) As ClsPresupuesto
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim c As New cuenta With {.descripcion = "VENTAS PRESUPUESTO", .acobrar = 1002, .ingreso = 1003, .moneda_id = 1}
