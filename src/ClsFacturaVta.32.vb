@@ -60,8 +60,8 @@ Partial Public Class ClsFacturaVta
             Next
 
             ' Undoes the earlier stock effect of quantity-based (non-stk) lines before they are
-            ' inserted again.
-            If cfg_Configuracion.Param_USA_PRODUCTO_CANTIDAD OrElse cfg_Configuracion.Param_COMBINA_PRODUCTO_STOCK_Y_CANTIDAD Then
+            ' inserted again. A pre credit note moved no stock, so it has none to undo.
+            If (cfg_Configuracion.Param_USA_PRODUCTO_CANTIDAD OrElse cfg_Configuracion.Param_COMBINA_PRODUCTO_STOCK_Y_CANTIDAD) AndAlso Not esPreNC Then
                 'Primero desactualizo el stock de los productos no stk
                 Dim clsProdCant As New ClsProductoCantidad
                 'se copia la FV para que el clon de los valores posteriores no impacte en esta (Determinar calidad)

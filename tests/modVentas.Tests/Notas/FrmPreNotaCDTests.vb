@@ -22,6 +22,14 @@ Public Class FrmPreNotaCDTests
         Dim linea = Assert.Single(pre.lst_PrefacturaLinea)
         Assert.Equal({"PRUEBA VENTA", "21"}, {linea.descripcion, linea.iva.ToString("0")})
         Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
+        ' Modificada desde la lista de prefacturas, tampoco mueve la existencia: no tiene reserva que deshacer.
+        Using lista = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
+            avisos = FrmAdmPresupuestosTests.DelMenuContextual(Pantalla.Control(Of DataGridView)(lista, "dgvPreFacturas"), pre.id, "btnModificar",
+                                                               Sub(f) If TypeOf f Is FrmPreNotaCD Then Clic(f, "btnGuardar"))
+        End Using
+        Assert.True(avisos.Exists(Function(a) a.Contains("Alta exitosa")), String.Join(" | ", avisos))
+        Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of producto_cantidad)(Nothing, "producto_id", prod.id, "deposito_id", 1001).Where(Function(pc) pc.cantidad <> 0))
     End Sub
 
     ''' <summary>La prenota de una venta de prueba en cuenta corriente con el recargo de un plan con cuenta de intereses, abierta desde la lista, sin devolver intereses: vuelve a la cuenta lo vendido a cuenta, sin el recargo.</summary>
