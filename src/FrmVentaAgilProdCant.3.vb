@@ -499,7 +499,7 @@ Partial Public Class FrmVentaAgilProdCant
         End If
     End Sub
 
-    Private Sub NuevaVenta()
+    Private Async Sub NuevaVenta()
         Cls.NuevaFactura()
         txtObservaciones.Text = ""
         For Each b In {btnLocal, btnEnvio, btnReserva}
@@ -508,8 +508,9 @@ Partial Public Class FrmVentaAgilProdCant
         MostrarCliente()
         RefrescarLineas()
         Dim pto = TryCast(cbxPtoVta.SelectedItem, pto_vta)
-        If pto IsNot Nothing AndAlso Not lstPVErrorAfip.Exists(Function(x) x.id = pto.id) AndAlso Not (pto.vEsFiscal AndAlso pto.PtoVtaFiscal.pto_vta_id > 0) Then ObtenerProximoNroFacturaDB(pto)
         txtCodigo.Focus()
+        ' The next number, from ARCA for the points it numbers (as when the point is chosen) or from the database.
+        If pto IsNot Nothing AndAlso Not lstPVErrorAfip.Exists(Function(x) x.id = pto.id) Then Await VerificarPtoVtaArcaAsync(pto)
     End Sub
 
     Private Sub MostrarMensaje(texto As String)

@@ -27,14 +27,19 @@ Public Class VentaAgilTests
             Application.DoEvents()
         Next
         CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 1
+        EsperarNumero(frm)
+        Return frm
+    End Function
+
+    ''' <summary>Espera a que el número del comprobante deje de consultarse.</summary>
+    Private Shared Sub EsperarNumero(frm As FrmVentaAgilProdCant)
         Dim nro As TextBox = Campo(frm, "txtNro")
         For i = 1 To 100
             Application.DoEvents()
             If nro.Text <> "…" Then Exit For
             Threading.Thread.Sleep(20)
         Next
-        Return frm
-    End Function
+    End Sub
 
     ''' <summary>Escribe el código en la pantalla y da Enter.</summary>
     Private Shared Sub Tipear(frm As FrmVentaAgilProdCant, codigo As String)
@@ -292,6 +297,9 @@ Public Class VentaAgilTests
     Public Sub ElAccesoRapidoVendeElProductoDelRubroConSuCae()
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
+            ' En el punto de venta 0003, que numera ARCA.
+            CType(Campo(frm, "cbxPtoVta"), ComboBox).SelectedValue = 7000
+            EsperarNumero(frm)
             Dim flp As FlowLayoutPanel = Campo(frm, "flpProductos")
             Pulsar(flp.Controls.Cast(Of Control).First(Function(c) TypeOf c.Tag Is rubro AndAlso CType(c.Tag, rubro).id = 2000))
             Pulsar(flp.Controls.Cast(Of Control).Single(Function(c) TypeOf c.Tag Is producto))
@@ -304,6 +312,11 @@ Public Class VentaAgilTests
             Dim guardada As New factura
             Assert.True(guardada.Fill(venta.id, ClsVariablesSesion.Instancia.getConn), String.Join(" | ", avisos))
             Assert.NotEmpty(guardada.getAdicional("fe_cae"))
+            ' La venta siguiente muestra el número que sigue y se puede guardar.
+            EsperarNumero(frm)
+            Assert.StartsWith("0003-", guardada.nro_factura)
+            Assert.Equal($"{CInt(guardada.nro_factura.Substring(5)) + 1:00000000}", Campo(Of TextBox)(frm, "txtNro").Text)
+            Assert.True(Boton(frm, "btnGuardarVenta").Enabled)
         End Using
     End Sub
 
