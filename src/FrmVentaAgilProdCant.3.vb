@@ -124,7 +124,11 @@ Partial Public Class FrmVentaAgilProdCant
 
         MostrarCliente()
         AccesoRubros()
+        ' The designer's sample texts go: the code box starts empty, or the first scanned code is read after its zeros.
         lblCant.Text = ""
+        txtCodigo.Text = ""
+        lblFacturaLineaDesc.Text = ""
+        lblPrecio.Text = ""
         RefrescarLineas()
         Await InicializarPtoVtaArcaAsync()
     End Sub

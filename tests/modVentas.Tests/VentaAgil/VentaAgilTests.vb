@@ -324,6 +324,8 @@ Public Class VentaAgilTests
     Public Sub LaPantallaMuestraElTotalLosAccesosYElBotonDePrueba()
         BaseDatos.AbrirSesion()
         Using frm = Pantalla()
+            ' Sin los textos de muestra del diseño: el primer código se escribe en la caja vacía.
+            Assert.Equal({"", ""}, {Campo(Of TextBox)(frm, "txtCodigo").Text, Campo(Of Label)(frm, "lblFacturaLineaDesc").Text})
             Tipear(frm, ProductoConStock(20D, 5D).cod_bar)
             ' Lo que se ve: el botón de prueba es lo que hay bajo su centro, el total cabe en su columna con su letra
             ' y los accesos rápidos se pintan de su color sobre el panel.
