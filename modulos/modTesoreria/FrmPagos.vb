@@ -81,6 +81,7 @@ Public Class FrmPagos
     Private Sub MostrarTotales()
         bs.ResetBindings(False)
         lblTotales.Text = String.Format("Total: {0:N2}    Pagado: {1:N2}    Falta: {2:N2}", TotalComprobante, TotalPagos, Faltante)
+        lblMensaje.Text = ""
     End Sub
 
     Private Function AbrirPago(frm As FrmPago) As Boolean

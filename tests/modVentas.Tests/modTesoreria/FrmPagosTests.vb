@@ -19,7 +19,16 @@ Public Class FrmPagosTests
             Assert.Equal(10D, frm.Faltante)
             Assert.False(frm.Aceptar())
             Assert.Null(frm.Tag)
-            frm.Pagos.Add(New pago With {.importe = 10D})
+            Dim aviso = Campo(Of Label)(frm, "lblMensaje")
+            Assert.StartsWith("Los pagos no cubren el total", aviso.Text)
+            ' Agregar propone lo que falta; aceptado ese pago, el aviso se va.
+            frm.Show()
+            FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnAgregar"), Function(p)
+                                                                                  Clic(p, "btnAceptar")
+                                                                                  Return Nothing
+                                                                              End Function)
+            Assert.Equal(0D, frm.Faltante)
+            Assert.Equal("", aviso.Text)
             Assert.True(frm.Aceptar())
             Assert.Equal(total, CType(frm.Tag, List(Of pago)).Sum(Function(p) p.importe))
         End Using
