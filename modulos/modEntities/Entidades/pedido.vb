@@ -87,9 +87,9 @@ Partial Public Class pedido
         End Get
     End Property
 
-    ''' <summary>Los pedidos con líneas sin facturar, de la sucursal (0: todas) y el cliente (0: todos).</summary>
+    ''' <summary>Los pedidos pendientes (ninguna línea facturada, como los lista FillListByFiltrer), de la sucursal (0: todas) y el cliente (0: todos).</summary>
     Public Shared Function FillListNoFacturados(conn As MySqlConnection, sucursal_id As Integer, cliente_sucursal_id As Integer) As List(Of pedido)
-        Return FillListWhere(Of pedido)(conn, "(@p0 = 0 OR sucursal_id = @p0) AND (@p1 = 0 OR cliente_sucursal_id = @p1) AND id IN (SELECT pedido_id FROM pedido_linea WHERE factura_linea_id = 0) ORDER BY nro_comprobante, id",
+        Return FillListWhere(Of pedido)(conn, "(@p0 = 0 OR sucursal_id = @p0) AND (@p1 = 0 OR cliente_sucursal_id = @p1) AND id IN (SELECT pedido_id FROM pedido_linea GROUP BY pedido_id HAVING MAX(factura_linea_id) = 0) ORDER BY nro_comprobante, id",
                                         sucursal_id, cliente_sucursal_id)
     End Function
 

@@ -93,7 +93,7 @@ Public Class PedidosPantallaTests
         Assert.Equal(asiento.Sum(Function(x) x.haber), asiento.Sum(Function(x) x.debe))
     End Sub
 
-    ''' <summary>Tras un Cargar Factura fallido (sin stock), el segundo intento en la misma lista factura todas las líneas del pedido.</summary>
+    ''' <summary>Tras un Cargar Factura fallido (sin stock), el segundo intento en la misma lista factura todas las líneas con stock; el pedido queda facturado y el pedido nuevo no lo ofrece como pendiente.</summary>
     <Fact>
     Public Sub FacturarDeNuevoTrasUnIntentoFallidoFacturaElPedido()
         Dim cs As cliente_sucursal = Nothing
@@ -107,6 +107,9 @@ Public Class PedidosPantallaTests
         cls.Pedido.lst_Pedido_linea.Last.Update(conn, Nothing)
         cls.Pedido.lst_Pedido_linea.First.cantidad = 1D
         cls.Pedido.lst_Pedido_linea.First.Update(conn, Nothing)
+        Dim sinStock As New producto With {.descripcion = "SIN STOCK", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        sinStock.Insert(conn, Nothing)
+        Call New pedido_linea With {.pedido_id = cls.Pedido.id, .producto_id = sinStock.id, .descripcion = "SIN STOCK", .cantidad = 1D, .precio = 121D, .iva = 21D, .moneda_id = 1}.Insert(conn, Nothing)
         parametro.GetValor("FACTURAR CON STOCK NEGATIVO", "SI", "")
         Dim stockNegativo = Sub(v As String)
                                 Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE parametro SET valor = @v WHERE nombre = 'FACTURAR CON STOCK NEGATIVO'", conn)
@@ -114,21 +117,40 @@ Public Class PedidosPantallaTests
                                     cmd.ExecuteNonQuery()
                                 End Using
                             End Sub
+        Dim pendientes = -1
         Using adm = DesdeElMenu(cls.Pedido)
             Try
                 stockNegativo("NO")
                 Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura"),
                                      Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
+                ' Llega stock para las dos líneas del producto; el otro sigue sin stock.
+                Using cmd As New MySql.Data.MySqlClient.MySqlCommand("UPDATE producto_cantidad SET cantidad = 2 WHERE producto_id = @p", conn)
+                    cmd.Parameters.AddWithValue("@p", cls.Pedido.lst_Pedido_linea.First.producto_id)
+                    cmd.ExecuteNonQuery()
+                End Using
+                Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
+                Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = cls.Pedido.id))
+                Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura"),
+                                     Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
             Finally
                 stockNegativo("SI")
             End Try
-            Dim grilla = Pantalla.Control(Of DataGridView)(adm, "dgvPedidos")
-            Pantalla.Elegir(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, pedido).id = cls.Pedido.id))
-            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnCargarFactura"),
-                                 Sub(d) Pantalla.Control(Of Button)(d, "btnFacturar").PerformClick())
+            ' El pedido nuevo no ofrece el pedido facturado entre los pendientes de Buscar pedido pendiente.
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnAgregarPedido"),
+                                 Sub(d)
+                                     If Not TypeOf d Is FrmPedido OrElse pendientes >= 0 Then Exit Sub
+                                     Pantalla.ConDialogos(Sub() Pantalla.Control(Of Button)(d, "btnBuscarPedido").PerformClick(),
+                                                          Sub(dlg)
+                                                              If Not TypeOf dlg Is DlgPedidos Then Exit Sub
+                                                              pendientes = Pantalla.Control(Of DataGridView)(dlg, "dgvPedidos").Rows.Cast(Of DataGridViewRow).Count(Function(r) DirectCast(r.DataBoundItem, pedido).id = cls.Pedido.id)
+                                                              dlg.Close()
+                                                          End Sub)
+                                     d.Close()
+                                 End Sub)
         End Using
         Dim fac = factura.FillListWhere(Of factura)(conn, "entidad_id = @p0", cs.cliente_id).Single
         Assert.Equal(2, fac.lst_FacturaLinea.Count)
+        Assert.Equal(0, pendientes)
     End Sub
 
     <Fact>
