@@ -78,7 +78,7 @@ Partial Public Class FrmNotaCD
 
                         End If
                     End If
-                    Dim frmImporte As New FrmIngresar("Indique el importe para el concepto: " & .vServicio & ".", "Importe",
+                    Dim frmImporte As New FrmIngresar("Indique el importe para el concepto: " & servicioSelec.descripcion & ".", "Importe",
                                                       .precio, "D"c,
                                                       maximoPosibleCredito, True, True)
                     ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)

@@ -39,17 +39,20 @@ Public Class NotasPantallaTests
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
         Dim frm = Abrir(New FrmNotaCD(fac, CType(True, Boolean?)))
+        Dim pedido As String = Nothing
         FacturaExistenciaTests.Respondiendo(Sub() Campo(Of Button)(frm, "btnServicioFactura").PerformClick(),
             Function(f)
                 Dim cbx As ComboBox = Campo(f, "cbxDato")
                 If cbx.Items.Count > 0 Then
                     cbx.SelectedItem = cbx.Items.Cast(Of servicio).Single(Function(s) s.descripcion = "SERVICIO TECNICO")
                 Else
+                    pedido = Campo(Of Label)(f, "lblMensaje").Text
                     Campo(Of TextBox)(f, "txtDato").Text = "150"
                 End If
                 Campo(Of Button)(f, "btnAceptar").PerformClick()
                 Return Nothing
             End Function)
+        Assert.Equal("Indique el importe para el concepto: SERVICIO TECNICO.", pedido)
         FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnAgregarPago"), Pagando("EFECTIVO"))
         Dim avisos As List(Of String) = Nothing
         Dim nota = Guardar(frm, avisos)
