@@ -14,7 +14,7 @@ INSERT INTO usuario_sucursal (usuario_id, sucursal_id) VALUES (1, 1), (2, 1);
 INSERT INTO moneda (id, nombre, simbolo, cotizacion) VALUES (1, 'PESOS', '$', 1);
 INSERT INTO forma_pago (id, nombre, tipo, aplicable, moneda_id, orden) VALUES
   (1, 'EFECTIVO', 'EFECTIVO', 'cliente', 1, 1),
-  (2, 'CUENTA CORRIENTE', 'CTA CTE', 'cliente', 1, 2),
+  (2, 'CUENTA CORRIENTE (CTA CTE)', 'CTA CTE', 'cliente', 1, 2),
   (3, 'TARJETA', 'TARJETA', 'cliente', 1, 3),
   (4, 'CHEQUE', 'CHEQUE TERCERO', 'cliente', 1, 4),
   (5, 'TRANSFERENCIA', 'TRANSFERENCIA', 'cliente', 1, 5);

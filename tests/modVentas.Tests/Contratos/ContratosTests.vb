@@ -139,7 +139,7 @@ Public Class ContratosTests
         frm.Show()
         Dim grilla = Control(Of DataGridView)(frm, "dgvContratos")
         Dim fila = grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, contrato).id = cls.Contrato.id)
-        Assert.Equal({"CLIENTE CONTRATO", "362-4000000", "CUENTA CORRIENTE", "1"},
+        Assert.Equal({"CLIENTE CONTRATO", "362-4000000", "CUENTA CORRIENTE (CTA CTE)", "1"},
                      {"colClienteApeyNom", "colTelefono", "colFormaPago", "colCuotasImpagas"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
         Pantalla.Elegir(grilla, fila)
         Assert.Equal(2000D, CDec(Control(Of DataGridView)(frm, "dgvContratoServicios").Rows(0).Cells("dgvColSubtotal").Value))
@@ -171,7 +171,7 @@ Public Class ContratosTests
                      End Function
         Dim f = Assert.Single(buscar())
         Dim fila = Control(Of DataGridView)(frm, "dgvFacturas").Rows.Cast(Of DataGridViewRow).Single(Function(r) r.DataBoundItem Is f)
-        Assert.Equal({"1.00", "ABONO MENSUAL", "CUENTA CORRIENTE"}, {"colCantidad", "colDetalle", "colFormaPago"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
+        Assert.Equal({"1.00", "ABONO MENSUAL", "CUENTA CORRIENTE (CTA CTE)"}, {"colCantidad", "colDetalle", "colFormaPago"}.Select(Function(c) CStr(fila.Cells(c).FormattedValue)))
         ConDialogos(Sub() Control(Of Button)(frm, "btnConfirmar").PerformClick(), Nothing)
         ' El número que propone después es uno que ninguna factura guardada tiene.
         Assert.Empty(factura.FillListWhere(Of factura)(Nothing, "nro_factura = @p0 AND tipo = 'B' AND pto_vta_id = 1", "0001-" & Control(Of TextBox)(frm, "txtNroFact").Text))

@@ -53,7 +53,7 @@ Public Class NotasPantallaTests
                 Return Nothing
             End Function)
         Assert.Equal("Indique el importe para el concepto: SERVICIO TECNICO.", pedido)
-        FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnAgregarPago"), Pagando("EFECTIVO"))
+        FacturaExistenciaTests.Respondiendo(Sub() Clic(frm, "btnAgregarPago"), Pagando("CUENTA CORRIENTE (CTA CTE)"))
         Dim avisos As List(Of String) = Nothing
         Dim nota = Guardar(frm, avisos)
 
@@ -62,6 +62,7 @@ Public Class NotasPantallaTests
         Assert.Equal("DEBITO", linea.Servicio.tipo_credeb)
         Assert.Equal(150D, linea.precio)
         Assert.Equal(150D, nota.lst_Pago.Single.importe)
+        Assert.Equal(1, nota.lst_Pago.Single.PagoCtaCte.cuotas) ' el pago a cuenta guarda sus cuotas
         Assert.False(String.IsNullOrEmpty(nota.v_CAE))
         ' La nota de débito no devuelve la línea de la factura: la prenota por devolución la lleva.
         fac.FillByfactura(fac.id, ClsVariablesSesion.Instancia.getConn)

@@ -704,7 +704,7 @@ Public Class VentaAgilTests
                 Boton(frm, "btnBuscarCliente").PerformClick()
                 Tipear(frm, prod.cod_bar)
                 Dim venta = CType(Campo(frm, "Cls"), ClsVentaAgilProdCant).Factura
-                Dim avisos = ConPagos(Boton(frm, "btnGuardarVenta"), "CUENTA CORRIENTE")
+                Dim avisos = ConPagos(Boton(frm, "btnGuardarVenta"), "CUENTA CORRIENTE (CTA CTE)")
                 Dim guardada As New factura
                 Assert.True(guardada.Fill(venta.id, conn), String.Join(" | ", avisos))
                 Assert.Equal(15D, guardada.lst_FacturaLinea.Single.interes)
