@@ -77,6 +77,11 @@ Public Class ConveniosTests
         Dim socio = Asociado(800D, "3110001211000012345678")
         ' También compró de contado: el cobro en caja de esa venta no es deuda de su cuenta corriente.
         Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 1).cuenta_id, .entidad_id = socio.id, .debe = 150D, .moneda_id = 1, .sucursal_id = 1, .fecha = ClsMain.FechaHoy, .conciliado = True, .reg_real = True}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ' Y una cuota anterior ya pagada con su recibo: el débito no vuelve a cancelarla.
+        For Each m In {New libro_diario With {.debe = 300D, .vencimiento = ClsMain.FechaHoy.AddDays(-30)}, New libro_diario With {.haber = 300D}}
+            m.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id : m.entidad_id = socio.id : m.moneda_id = 1 : m.sucursal_id = 1
+            m.fecha = ClsMain.FechaHoy.AddDays(-30) : m.comprobante = "FC B 0001-00000001" : m.cuota = 1 : m.cuotas = 1 : m.conciliado = True : m.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Next
         Dim cls As New ClConvenios
         ' Una línea de la respuesta del débito automático: CUIL en 80, resultado 001 en 95, importe en centavos en 98, fecha en 113, P (pagado) en 121.
         Dim linea = New String("0"c, 80) & ("20" & socio.nro_documento & "9").PadLeft(15, "0"c) & "001" & "100000".PadLeft(15, "0"c) &
@@ -90,8 +95,9 @@ Public Class ConveniosTests
         cls.IniciarTrn()
         cls.ProcesarRptaBco(ClsMain.FechaHoy)
         cls.gettrn.Commit()
-        Dim movimientos = libro_diario.FillListWhere(Of libro_diario)(Nothing, "entidad_id = @p0 AND haber > 0", socio.id)
+        Dim movimientos = libro_diario.FillListWhere(Of libro_diario)(Nothing, "entidad_id = @p0 AND haber > 0 AND proceso_id > 0", socio.id)
         Assert.Equal({800D, 200D}, movimientos.Select(Function(x) x.haber).OrderByDescending(Function(x) x).ToArray)
+        Assert.Equal(0, movimientos.Single(Function(x) x.haber = 200D).cuota)
         Assert.Equal(1000D, libro_diario.FillListWhere(Of libro_diario)(Nothing, "proceso_id = @p0 AND cuenta_id = 4004", movimientos.First.proceso_id).Single.debe)
     End Sub
     ''' <summary>Desde la pantalla del convenio: la respuesta del banco se imputa, queda en la pestaña "Procesados" y el mismo archivo no se imputa de nuevo.</summary>
