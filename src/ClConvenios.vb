@@ -458,12 +458,15 @@ Public Class ClConvenios
             pepe = socio.Importe
             Dim ldias As List(Of libro_diario) = libro_diario.FillListByCuotasCliente(ClsVariablesSesion.Instancia.getConn, socio.Entidad.id, Nothing, False, "", ClsEnumerados.Instancia.lst_Sucursal, Nothing, Nothing, Nothing, 0, False, True)
             ' Only instalments with a positive open amount count as debt: the rows of each instalment
-            ' (account, voucher and instalment number) are netted on its debit row, so an instalment
-            ' already paid is skipped. The payment is applied in the order the rows are returned.
+            ' (account, voucher and instalment number), with what earlier lines of this file (a debt
+            ' split in several lines) already applied to it, are netted on a copy of its debit row, so
+            ' an instalment already paid is skipped. The payment is applied in the order the rows are
+            ' returned.
             Dim lstDeudaLD As New List(Of libro_diario)
-            For Each g In ldias.GroupBy(Function(x) New With {Key x.cuenta_id, Key .comprobante = If(x.comprobante, ""), Key x.cuota})
-                Dim cuota As libro_diario = g.OrderByDescending(Function(x) x.debe).First
-                cuota.haber += g.Where(Function(x) x IsNot cuota).Sum(Function(x) x.v_ImporteAcreedor)
+            For Each g In ldias.Concat(lstDiario.Where(Function(x) x.entidad_id = socio.Entidad.id)).GroupBy(Function(x) New With {Key x.cuenta_id, Key .comprobante = If(x.comprobante, ""), Key x.cuota})
+                Dim cuota = DirectCast(g.OrderByDescending(Function(x) x.debe).First.Clone, libro_diario)
+                cuota.debe = g.Sum(Function(x) x.debe)
+                cuota.haber = g.Sum(Function(x) x.haber)
                 If cuota.v_Importe > 0 Then lstDeudaLD.Add(cuota)
             Next
             If lstDeudaLD.Count > 0 Then  'Me fijo si el socio tiene deuda con su convenio antes de averiguar si tiene saldos negativos 

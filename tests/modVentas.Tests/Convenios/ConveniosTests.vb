@@ -91,14 +91,16 @@ Public Class ConveniosTests
         Dim leida = Assert.Single(cls.lstArchivoRespBco)
         Assert.Equal(1000D, leida.Importe)
         Assert.Equal("SI", leida.Confirmado)
+        ' La deuda se manda en varias líneas: una segunda línea no vuelve sobre la cuota que ya canceló la primera.
+        importar.Invoke(cls, {linea.Substring(0, 98) & "10000".PadLeft(15, "0"c) & linea.Substring(113), True, "RESPUESTA.TXT"})
 
         cls.IniciarTrn()
         cls.ProcesarRptaBco(ClsMain.FechaHoy)
         cls.gettrn.Commit()
         Dim movimientos = libro_diario.FillListWhere(Of libro_diario)(Nothing, "entidad_id = @p0 AND haber > 0 AND proceso_id > 0", socio.id)
-        Assert.Equal({800D, 200D}, movimientos.Select(Function(x) x.haber).OrderByDescending(Function(x) x).ToArray)
-        Assert.Equal(0, movimientos.Single(Function(x) x.haber = 200D).cuota)
-        Assert.Equal(1000D, libro_diario.FillListWhere(Of libro_diario)(Nothing, "proceso_id = @p0 AND cuenta_id = 4004", movimientos.First.proceso_id).Single.debe)
+        Assert.Equal({800D, 200D, 100D}, movimientos.Select(Function(x) x.haber).OrderByDescending(Function(x) x).ToArray)
+        Assert.Equal(800D, movimientos.Where(Function(x) x.cuota = 1).Sum(Function(x) x.haber))
+        Assert.Equal(1100D, libro_diario.FillListWhere(Of libro_diario)(Nothing, "proceso_id = @p0 AND cuenta_id = 4004", movimientos.First.proceso_id).Single.debe)
     End Sub
     ''' <summary>Desde la pantalla del convenio: la respuesta del banco se imputa, queda en la pestaña "Procesados" y el mismo archivo no se imputa de nuevo.</summary>
     <Fact>
