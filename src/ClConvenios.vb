@@ -460,8 +460,8 @@ Public Class ClConvenios
             ' Only instalments with a positive open amount count as debt: the rows of each instalment
             ' (account, voucher and instalment number), with what earlier lines of this file (a debt
             ' split in several lines) already applied to it, are netted on a copy of its debit row, so
-            ' an instalment already paid is skipped. The payment is applied in the order the rows are
-            ' returned.
+            ' an instalment already paid is skipped. The payment is applied to the instalments by due
+            ' date, the oldest first, so one not yet due is not settled while an older one stays owed.
             Dim lstDeudaLD As New List(Of libro_diario)
             For Each g In ldias.Concat(lstDiario.Where(Function(x) x.entidad_id = socio.Entidad.id)).GroupBy(Function(x) New With {Key x.cuenta_id, Key .comprobante = If(x.comprobante, ""), Key x.cuota})
                 Dim cuota = DirectCast(g.OrderByDescending(Function(x) x.debe).First.Clone, libro_diario)
@@ -470,7 +470,7 @@ Public Class ClConvenios
                 If cuota.v_Importe > 0 Then lstDeudaLD.Add(cuota)
             Next
             If lstDeudaLD.Count > 0 Then  'Me fijo si el socio tiene deuda con su convenio antes de averiguar si tiene saldos negativos 
-                For Each ld As libro_diario In lstDeudaLD
+                For Each ld As libro_diario In lstDeudaLD.OrderBy(Function(x) x.vencimiento)
                     ' Once the payment is used up, the remaining debts receive no line.
                     If pepe > 0 Then
                         nDiario = New libro_diario

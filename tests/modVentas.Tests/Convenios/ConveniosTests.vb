@@ -106,6 +106,8 @@ Public Class ConveniosTests
     <Fact>
     Public Sub ElArchivoImputadoSeVeEnProcesadosYNoSeImputaDosVeces()
         Dim socio = Asociado(300D, "3110001211000012345678")
+        ' Una cuota de una venta anterior, vencida antes: el débito la cancela primero.
+        Call New libro_diario With {.cuenta_id = ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id, .entidad_id = socio.id, .debe = 100D, .moneda_id = 1, .sucursal_id = 1, .fecha = ClsMain.FechaHoy.AddDays(-40), .vencimiento = ClsMain.FechaHoy.AddDays(-20), .comprobante = "FC B 0001-00000002", .cuota = 1, .cuotas = 1, .conciliado = True}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim archivo = IO.Path.Combine(IO.Path.GetTempPath, "RTA" & Now.Ticks & ".TXT")
         IO.File.WriteAllText(archivo, New String("0"c, 80) & ("20" & socio.nro_documento & "9").PadLeft(15, "0"c) & "001" & "30000".PadLeft(15, "0"c) &
                                       ClsMain.FechaHoy.ToString("yyyyMMdd") & "P" & "DEBITO REALIZADO".PadRight(30) & vbCrLf)
@@ -150,6 +152,7 @@ Public Class ConveniosTests
             Application.DoEvents()
             Dim fila = tabs.SelectedTab.Controls(0).Controls.OfType(Of DataGridView).Single.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("Archivo").Value) = IO.Path.GetFileName(archivo))
             Assert.Equal(300D, CDec(fila.Cells("Cobrado").Value))
+            Assert.Equal(100D, libro_diario.FillListWhere(Of libro_diario)(Nothing, "entidad_id = @p0 AND comprobante = @p1 AND haber > 0", socio.id, "FC B 0001-00000002").Sum(Function(x) x.haber))
         End Using
         IO.File.Delete(archivo)
     End Sub
