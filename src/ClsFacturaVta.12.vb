@@ -82,6 +82,13 @@ Partial Public Class ClsFacturaVta
         End If
     End Sub
 
+    ''' <summary>The IVA of a general promotion line: on a conciliado invoice that of the live line with the largest
+    ''' subtotal, so the discount takes off its IVA too; 0 otherwise.</summary>
+    Public Function IvaPromocionGeneral() As Decimal
+        If Not Factura.conciliado Then Return 0
+        Return Factura.lst_FacturaLinea.Where(Function(x) x.EstadoFila <> "D" AndAlso x.v_Subtotal > 0).OrderByDescending(Function(x) x.v_Subtotal).Select(Function(x) x.iva).FirstOrDefault
+    End Function
+
     ''' <summary>
     ''' Spreads every live promotion line's subtotal over the live non-promotion lines in proportion
     ''' to subtotal. Advance payments already used are left out.

@@ -225,10 +225,9 @@ Partial Public Class FrmFacturaCliente
         If frm.ShowDialog = DialogResult.OK Then
             Dim pl As promocion_linea = frm.Tag
             Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
-            ' En la factura conciliada lleva el IVA de la línea de mayor importe, para que descuente también su IVA.
             Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                     .Promocion_linea = pl, .promocion_linea_id = pl.id,
-                                                                    .iva = If(Cls.Factura.conciliado, Cls.Factura.lst_FacturaLinea.Where(Function(x) x.EstadoFila <> "D" AndAlso x.v_Subtotal > 0).OrderByDescending(Function(x) x.v_Subtotal).Select(Function(x) x.iva).FirstOrDefault, 0),
+                                                                    .iva = Cls.IvaPromocionGeneral(),
                                                                     .descripcion = pl.descripcion, .bonificacion = importe})
             Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
             ActualizarLineas()

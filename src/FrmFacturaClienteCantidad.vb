@@ -587,11 +587,10 @@ Partial Public Class FrmFacturaClienteCantidad
         End If
         Dim pl As promocion_linea = ElegirPromocion(Nothing)
         If pl Is Nothing Then Exit Sub
-        ' Una línea de promoción por el total, repartida entre las líneas en proporción a su importe. En la factura conciliada
-        ' lleva el IVA de la línea de mayor importe, para que descuente también su IVA.
+        ' Una línea de promoción por el total, repartida entre las líneas en proporción a su importe.
         Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id, .descripcion = pl.descripcion,
-                                                                .iva = If(Cls.Factura.conciliado, Cls.Factura.lst_FacturaLinea.Where(Function(x) x.EstadoFila <> "D" AndAlso x.v_Subtotal > 0).OrderByDescending(Function(x) x.v_Subtotal).Select(Function(x) x.iva).FirstOrDefault, 0),
+                                                                .iva = Cls.IvaPromocionGeneral(),
                                                                 .bonificacion = ImportePromocion(pl, Cls.Factura.v_TotalFactura, 1)})
         Cls.DistribuirPromocionEnLineas(Cls.Factura.lst_FacturaLinea)
         Refrescar()
