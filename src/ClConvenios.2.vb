@@ -58,7 +58,7 @@ Public Class ClConvenios
                     ImportarArchivoNBCH_DD(dsRend.Tables(0), Archivo)
                 Else
                     ' Encoding.Default is the system ANSI code page, not UTF-8.
-                    Dim fs As New StreamReader(Archivo, System.Text.Encoding.Default)
+                    Using fs As New StreamReader(Archivo, System.Text.Encoding.Default)
                     Dim Linea As String = fs.ReadLine
 
                     Do Until Linea Is Nothing
@@ -72,6 +72,7 @@ Public Class ClConvenios
                     Loop
 
                     fs.Dispose()
+                    End Using
                 End If
             End If
         End With
@@ -304,7 +305,7 @@ Public Class ClConvenios
             ' column name.
             .ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;" &
                                 "Data Source=" & archivo & ";" &
-                                "Extended Properties=""Excel 8.0;HDR=YES"";"
+                                "Extended Properties=""" & If(Path.GetExtension(archivo) = ".xlsx", "Excel 12.0 Xml", "Excel 8.0") & ";HDR=YES"";"
             Try
                 .Open()
             Catch ex As Exception
@@ -333,6 +334,8 @@ Public Class ClConvenios
             dsRend = ds
         Catch ex As Exception
             dsRend = Nothing
+        Finally
+            Conn.Dispose()
         End Try
 
         'Retorno el dataset
@@ -485,7 +488,7 @@ Public Class ClConvenios
 
             Dim ArgImporteNBCH As Decimal = item.Importe
             ' The open instalments are re-read for each paid row. Lines already built in this run
-            ' are not yet in the database, so they do not reduce them.
+            ' are not yet in the database, so their credits are subtracted below.
             Dim lstLibDiaClienteOrden As List(Of libro_diario) = libro_diario.FillListByCuotasCliente(ClsVariablesSesion.Instancia.getConn, item.Entidad.id, Nothing, False, "", ClsEnumerados.Instancia.lst_Sucursal, Nothing, Nothing, Nothing, 0, False, True)
             ' Only instalments with a positive pending amount take part in the allocation.
             Dim lstLibDiaClienteSaldo As List(Of libro_diario) = lstLibDiaClienteOrden.FindAll(Function(x) x.v_Importe > 0)
@@ -493,7 +496,8 @@ Public Class ClConvenios
             If lstLibDiaClienteSaldo.Count > 0 Then
                 'Asignar primero el importe a las cuotas pues son entregas de efectivo contra recibo y deben cobrarse antes
                 For Each LibDiaClieSaldoDeu As libro_diario In lstLibDiaClienteSaldo
-                    If ArgImporteNBCH > 0 Then 'Si ImporteNBCH=0 es pq no hay más importes disponibles -> No hay que generar saldo a favor
+                    Dim saldoCuota As Decimal = LibDiaClieSaldoDeu.v_Importe - lstLib_Dia.Where(Function(x) x.entidad_id = LibDiaClieSaldoDeu.entidad_id AndAlso x.cuenta_id = LibDiaClieSaldoDeu.cuenta_id AndAlso x.comprobante = LibDiaClieSaldoDeu.comprobante AndAlso x.cuota = LibDiaClieSaldoDeu.cuota).Sum(Function(x) x.haber)
+                    If ArgImporteNBCH > 0 AndAlso saldoCuota > 0 Then 'Si ImporteNBCH=0 es pq no hay más importes disponibles -> No hay que generar saldo a favor
                         LibDia = New libro_diario
                         With LibDia
                             .proceso_id = Proc.id
@@ -502,9 +506,9 @@ Public Class ClConvenios
                             ' Open instalments are paid greedily in the order the query returns
                             ' them. For example, 150 against instalments of 100 and 80 gives
                             ' credits of 100 and 50, and nothing is left over.
-                            If ArgImporteNBCH >= LibDiaClieSaldoDeu.v_Importe Then
-                                .haber = LibDiaClieSaldoDeu.v_Importe 'La cuota se cancela YA
-                                ArgImporteNBCH = ArgImporteNBCH - LibDiaClieSaldoDeu.v_Importe
+                            If ArgImporteNBCH >= saldoCuota Then
+                                .haber = saldoCuota 'La cuota se cancela YA
+                                ArgImporteNBCH = ArgImporteNBCH - saldoCuota
                             Else
                                 .haber = ArgImporteNBCH 'Genero una cancelación parcial de la cuota a la que le resto todo lo que me quede y pongo ArgImporteNBCH=0 para que no siga
                                 ArgImporteNBCH = 0
