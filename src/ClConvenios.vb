@@ -66,7 +66,7 @@ Public Class ClConvenios
             Else
                 ' ----------------------------------------------------------------- DEBITO AUTOMATICO  ------------------------------------
                 ' Abrir Stream de lectura para leer el archivo del disco del banco  en formato ASCII
-                Dim ArchivoRTB As New StreamReader(pathArchivo, System.Text.Encoding.Default)
+                Using ArchivoRTB As New StreamReader(pathArchivo, System.Text.Encoding.Default)
                 Dim Linea As String
                 Linea = ArchivoRTB.ReadLine()
                 Do While Linea IsNot Nothing
@@ -77,7 +77,7 @@ Public Class ClConvenios
                     Linea = ArchivoRTB.ReadLine()
                 Loop
                 ' Cerra el archivo
-                ArchivoRTB.Dispose()
+                End Using
             End If
 
         End If
@@ -299,7 +299,7 @@ Public Class ClConvenios
     Private Shared Function CargarExcel(ByVal archivo As String, Optional ByVal Sheet As String = "Sheet1") As DataSet
         Dim Conn As New System.Data.OleDb.OleDbConnection
         With Conn
-            .ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + archivo + ";Extended Properties=""Excel 8.0;HDR=YES"";"
+            .ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + archivo + ";Extended Properties=""" & If(Path.GetExtension(archivo) = ".xlsx", "Excel 12.0 Xml", "Excel 8.0") & ";HDR=YES"";"
             Try
                 .Open()
             Catch expp As Exception
@@ -319,6 +319,8 @@ Public Class ClConvenios
             Return DS
         Catch expp As Exception
             Return Nothing
+        Finally
+            Conn.Dispose()
         End Try
     End Function
 
