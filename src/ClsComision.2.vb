@@ -439,7 +439,7 @@ Public Class ClsComision
                         End If
                     ElseIf row.Cells("chkCondicion").Value = False And objeto.EstadoFila = "U" Then
                         Dim CC As comision_comision_condicion
-                        CC = objeto.lstComision_ComisionCondicion.Find(Function(x) x.comision_condicion_id = objeto.id)
+                        CC = objeto.lstComision_ComisionCondicion.Find(Function(x) x.comision_condicion_id = objeto.id AndAlso x.comision_id = Comision.id)
                         CC.Delete(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
                     End If
                 Next
@@ -643,7 +643,7 @@ Public Class ClsComision
                 With ComDevengada
                     .proceso_id = p.id
                     .fecha = FechaHoy
-                    .Insert(getConn)
+                    .Insert(getConn, gettrn)
                 End With
             Next
             DeventamientoComisionContable()
@@ -790,8 +790,17 @@ Public Class ClsComision
         If com Is Nothing Then
             Return Nothing
         End If
-        ' getComision always returns a new object, so this branch always runs and each call adds a
-        ' new commission row.
+        Dim ListP = (From x In lstLP Select x.id).ToList
+        Dim existente As comision = (From uc In usu.lst_UsuarioComision
+                                     Where uc.vBaja = False AndAlso uc.Comision.id > 0 AndAlso uc.Comision.nombre = com.nombre AndAlso uc.Comision.porcentaje = porc AndAlso
+                                         Not uc.Comision.lstComisionListaPrecio.Exists(Function(x) Not ListP.Contains(x.lista_precio_id)) AndAlso
+                                         Not ListP.Exists(Function(x) Not uc.Comision.lstComisionListaPrecio.Exists(Function(y) y.lista_precio_id = x))
+                                     Select uc.Comision).FirstOrDefault
+        If existente IsNot Nothing Then
+            com = existente
+        End If
+        ' getComision always returns a new object, so this branch runs only when the seller has no
+        ' own commission with the same name, percentage and price lists, and then adds a new commission row.
         If com.id = 0 Then
             com.Insert(getConn, gettrn)
             Dim uc As New usuario_comision
@@ -932,6 +941,9 @@ Public Class ClsComision
                     If Not UsuCom Is Nothing Then
                         UsuCom.Delete(getConn, gettrn)
                     End If
+                    For Each UCLP In CS.Comision.lstComisionListaPrecio
+                        UCLP.Delete(getConn, gettrn)
+                    Next
                     CS.Comision.Delete(getConn, gettrn)
                     LimpiarEnumerados()
                 End If
