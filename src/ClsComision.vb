@@ -435,7 +435,7 @@ Public Class ClsComision
 
                         If (r.Cells("chkCondicion").Value = False And Condicion.EstadoFila = "U") Then
 
-                            Dim _comision_comision_condicion As comision_comision_condicion = Condicion.lstComision_ComisionCondicion.Find(Function(x) x.comision_condicion_id = Condicion.id)
+                            Dim _comision_comision_condicion As comision_comision_condicion = Condicion.lstComision_ComisionCondicion.Find(Function(x) x.comision_condicion_id = Condicion.id AndAlso x.comision_id = Comision.id)
                             _comision_comision_condicion.Delete(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
 
                         End If
@@ -824,7 +824,8 @@ Optional IDcomision As Integer = 0)        'sirve para el btn_Comisiones
         LimpiarEnumerados()
     End Sub
     ''' <summary>
-    ''' Builds the commission through getComision and inserts it when it has no id. The comision row
+    ''' Returns the seller's own commission with the same name and price lists when there is one;
+    ''' else builds the commission through getComision and inserts it. The comision row
     ''' goes first so its id can fill usuario_comision and the price-list links. Returns Nothing
     ''' when porc is zero or less.
     ''' </summary>
@@ -833,6 +834,9 @@ Optional IDcomision As Integer = 0)        'sirve para el btn_Comisiones
         com = getComision(usu, porc, lstLP)
 
         If com Is Nothing Then Return Nothing
+        Dim ids As List(Of Integer) = (From x In lstLP Select x.id).ToList
+        Dim usuComExistente As usuario_comision = usu.lst_UsuarioComision.Find(Function(uc) Not uc.vBaja AndAlso uc.Comision.nombre = com.nombre AndAlso uc.Comision.porcentaje = porc AndAlso Not uc.Comision.lstComisionListaPrecio.Exists(Function(x) Not ids.Contains(x.lista_precio_id)) AndAlso Not ids.Exists(Function(y) Not uc.Comision.lstComisionListaPrecio.Exists(Function(x) x.lista_precio_id = y)))
+        If usuComExistente IsNot Nothing Then Return usuComExistente.Comision
         'GUARDAR LA COMISION
         If com.id = 0 Then
             com.Insert(getConn, gettrn)
@@ -964,6 +968,9 @@ Optional IDcomision As Integer = 0)        'sirve para el btn_Comisiones
                     If Not usuCom Is Nothing Then
                         usuCom.Delete(getConn, gettrn)
                     End If
+                    For Each clp In css.Comision.lstComisionListaPrecio
+                        clp.Delete(getConn, gettrn)
+                    Next
                     css.Comision.Delete(getConn, gettrn)
                     LimpiarEnumerados()
                 End If

@@ -200,6 +200,8 @@ Public Class ComisionesTests
         Dim conn = ClsVariablesSesion.Instancia.getConn
         Dim rub As New rubro With {.descripcion = "FIAMBRES"}
         rub.Insert(conn, Nothing)
+        Dim rub2 As New rubro With {.descripcion = "QUESOS"}
+        rub2.Insert(conn, Nothing)
         Dim vendedor As New usuario With {.usuario = "p" & Guid.NewGuid.ToString("N").Substring(0, 8), .ApeyNom = "VENDEDOR PORCENTAJE"}
         vendedor.Insert(conn, Nothing)
         Dim cls As New ClsComision
@@ -209,9 +211,10 @@ Public Class ComisionesTests
                           End Function
 
         cls.IniciarTrn()
-        cls.DefinirComisionesRubros(vendedor, New List(Of rubro) From {rub}, 3D, New List(Of lista_precio))
+        cls.DefinirComisionesRubros(vendedor, New List(Of rubro) From {rub, rub2}, 3D, New List(Of lista_precio))
         cls.gettrn.Commit()
         Assert.Equal(3D, comisionCon(Function(c) c.lstComisionRubro.Exists(Function(r) r.rubro_id = rub.id)).porcentaje)
+        Assert.Equal(2, comisionCon(Function(c) c.lstComisionRubro.Exists(Function(r) r.rubro_id = rub.id)).lstComisionRubro.Count)
 
         Dim serv As New servicio
         serv.Fill(4000, conn)
