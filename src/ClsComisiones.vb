@@ -53,7 +53,7 @@ Public Class ClsComisiones
         Get
             Dim ComisionTexto As String = ""
             If Comision.porcentaje > 0 Then
-                ComisionTexto = Me.porcentaje & "%"
+                ComisionTexto = Comision.porcentaje & "%"
             ElseIf Comision.fijo > 0 Then
                 ComisionTexto = String.Format("{0:C2}", Comision.fijo)
             End If
