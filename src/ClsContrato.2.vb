@@ -239,8 +239,9 @@ Public Class ClsContrato : Inherits ClsMain
             Dim lst As List(Of entidad) = entidad.FillListByCumpleanos(fechaDesde, ClsVariablesSesion.Instancia.FechaHoy, param, ClsVariablesSesion.Instancia.getConn)
             For Each ent In lst
 
-                'Fecha del cumpleaños este año.
+                'Fecha del cumpleaños dentro del período de aviso.
                 Dim FechaCumple = DateSerial(fechaDesde.Year, ent.fecha_nacimiento.Month, ent.fecha_nacimiento.Day)
+                If FechaCumple < fechaDesde Then FechaCumple = DateSerial(fechaDesde.Year + 1, ent.fecha_nacimiento.Month, ent.fecha_nacimiento.Day)
 
                 Dim lstContratos As List(Of contrato) = contrato.FillListByFiltersClienteFechaCumpl(ClsVariablesSesion.Instancia.getConn, ent.id, FechaCumple)
 
