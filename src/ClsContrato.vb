@@ -274,9 +274,13 @@ Public Class ClsContrato
 
 
             For Each Entidadtmp As modEntities.entidad In lstPOtencialesClientes
-                ' The birthday is rebuilt in the window's starting year. DateSerial rolls invalid
+                ' The birthday is rebuilt in the window's starting year, or in the following year
+                ' when it would fall before the window. DateSerial rolls invalid
                 ' days forward, so a 29 February birth in a non-leap year becomes 1 March.
                 Dim FechaNacimiento As Date = DateSerial(DesdeMes.Year, Entidadtmp.fecha_nacimiento.Month, Entidadtmp.fecha_nacimiento.Day)
+                If FechaNacimiento < DesdeMes.Date Then
+                    FechaNacimiento = DateSerial(DesdeMes.Year + 1, Entidadtmp.fecha_nacimiento.Month, Entidadtmp.fecha_nacimiento.Day)
+                End If
                 Dim clientes = contrato.FillListByFiltersClienteFechaCumpl(ClsVariablesSesion.Instancia.getConn, Entidadtmp.id, FechaNacimiento)
 
                 ' A person is listed only if they have a contract that matches for that birthday.
@@ -660,6 +664,7 @@ Public Class ClsContrato
                 MessageBox.Show(msgExcepcion, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Dim vFormOrden As New modProduccion.FrmOrdenProduccion(OrdenProd, Me.ContratoExcepcion)
                 vFormOrden.ShowDialog()
+                vFormOrden.Dispose()
             End If
         End If
         vContratoExcepcion = Nothing
