@@ -236,6 +236,7 @@ Public Class ClsDevengamientos
             'AGREGAR DEVENGAMIENTO ELEGIDO
             Devengamientos.Add(f.Tag)
         End If
+        f.Dispose()
 
         ' This list holds at most one id, since only the chosen run is added.
         Dim lstDevId As List(Of Integer) = Devengamientos.Select(Function(d) d.id).Distinct.Distinct.ToList
@@ -274,6 +275,7 @@ Public Class ClsDevengamientos
             'AGREGAR DEVENGAMIENTO ELEGIDO
             Devengamientos.Add(f.Tag)
         End If
+        f.Dispose()
 
         Dim lstDevId As List(Of Integer) = Devengamientos.Select(Function(d) d.id).Distinct.Distinct.ToList
 

@@ -431,6 +431,7 @@ Public Class ClsDevengamientos : Inherits ClsMain
             Dim dev As devengamiento = CType(frm.Tag, devengamiento)
             lstDev.Add(dev)
         End If
+        frm.Dispose()
         ' Obtener las facturas
         Dim lstDevFacturas As List(Of devengamiento_proceso) = devengamiento_proceso.FillListByDevengamientoIds(lstDev.Select(Function(x) x.id).Distinct.Distinct.ToList, modEntities.ClsVariablesSesion.Instancia.getConn)
         lstFacturas = factura.FillListByProcesoIds(lstDevFacturas.Select(Function(x) x.proceso_id).Distinct.Distinct.ToList, modEntities.ClsVariablesSesion.Instancia.getConn)
@@ -446,6 +447,7 @@ Public Class ClsDevengamientos : Inherits ClsMain
             Dim dev As devengamiento = CType(frm.Tag, devengamiento)
             lstDev.Add(dev)
         End If
+        frm.Dispose()
         ' Obtener los recibos
         Dim lstDevRecibos As List(Of devengamiento_proceso) = devengamiento_proceso.FillListByDevengamientoIds(lstDev.Select(Function(x) x.id).Distinct.Distinct.ToList, modEntities.ClsVariablesSesion.Instancia.getConn)
         lstRecibos = recibo.FillListByProcesoIds(lstDevRecibos.Select(Function(x) x.proceso_id).Distinct.Distinct.ToList, modEntities.ClsVariablesSesion.Instancia.getConn)
