@@ -187,6 +187,7 @@ Public Class ClsDevengamientosPunitorios
                         ' One transaction per note, so a failure rolls back only this customer and
                         ' the loop goes on to the next.
                         IniciarTrn()
+                        Dim confirmado As Boolean = False
                         Try
                             ' When verificarNDCliente returns False no note is saved. The customer
                             ' then goes into neither list, so it is absent from the final totals.
@@ -200,6 +201,7 @@ Public Class ClsDevengamientosPunitorios
                                     ' Committed before the mail is sent, so a mail failure cannot
                                     ' undo the note; mail errors are only logged.
                                     gettrn.Commit()
+                                    confirmado = True
                                     lstLD_Aceptados.Add(ld)
                                     If mostrarPorConsola Then GuardarLog(String.Format("- Se ha generado correctamente la ND {0} correspondiente a {1}.", Fac.Factura.nro_factura, ld.vEntidadAyN), True)
 
@@ -228,15 +230,18 @@ Public Class ClsDevengamientosPunitorios
                         Catch ex As Exception
                             ' In form mode the error is written to the desktop error file. In
                             ' console mode only the customer name is logged, not ex.Message.
-                            gettrn.Rollback()
+                            If Not confirmado Then gettrn.Rollback()
 
-                            If Not mostrarPorConsola Then
+                            If confirmado Then
+                                GuardarLog(String.Format("- Error posterior a la ND del cliente {0}: {1}", ld.vEntidadAyN, ex.Message), True)
+                            ElseIf Not mostrarPorConsola Then
                                 lstLD_NoAceptados.Add(ld)
                                 ' The running count numbers each line of the error file; a count
                                 ' of 1 makes GuardarMsjError write the header first.
                                 Dim nroError As Integer = lstLD_NoAceptados.Count
                                 GuardarMsjError(ld, nroError, ex.Message, fechaImputacion, Concepto)
                             Else
+                                lstLD_NoAceptados.Add(ld)
                                 GuardarLog(String.Format("Error: no se pudo generar la ND para el cliente {0}", ld.vEntidadAyN), True)
                             End If
                         End Try
@@ -503,9 +508,10 @@ Public Class ClsDevengamientosPunitorios
         ' day set to 10 and 5 days' notice, this happens on runs made on the 5th.
         If diaVto = fechaVto.Day Then
             Dim minAmount As Decimal = cfg_Configuracion.Param_DEUDA_MINIMA_PUNITORIOS
-            ' Customers already found with debt due on fechaVto are passed as the blacklist, so
-            ' none is added twice.
+            ' Customers already found with debt due on fechaVto, plus the received blacklist, are
+            ' passed as the blacklist, so none is added twice.
             Dim ldBlkLst As List(Of Integer) = lstResult.Select(Function(l) l.entidad_id).ToList
+            If blackLstClienteIds IsNot Nothing Then ldBlkLst.AddRange(blackLstClienteIds)
 
             Dim lstLd_Punitorios As List(Of libro_diario) = BuscarDevengamientosPunitorios(fechaVto, minAmount, fechaVto, True, ldBlkLst)
 
@@ -528,9 +534,11 @@ Public Class ClsDevengamientosPunitorios
         Dim Limite As Integer = cfg_Configuracion.Param_LIMITE_ENVIO_MAILS_POR_HORA
         'Limite por hora
 
-        Dim tiempoPorAccionSeg As Double = 3600 / Limite
-        Dim tiempoPorAccionMilisec As Double = tiempoPorAccionSeg * 1000
-        Threading.Thread.Sleep(tiempoPorAccionMilisec)
+        If Limite > 0 Then
+            Dim tiempoPorAccionSeg As Double = 3600 / Limite
+            Dim tiempoPorAccionMilisec As Double = tiempoPorAccionSeg * 1000
+            Threading.Thread.Sleep(tiempoPorAccionMilisec)
+        End If
 
         Dim logStr As String = String.Format(" {0} - email: {1}", Cliente.AyN, Cliente.v_FirstMail)
 

@@ -201,6 +201,7 @@ Public Class ClsDevengamientosPunitorios
                         ' One transaction per customer, committed right after its note, so a later
                         ' failure rolls back only that customer.
                         IniciarTrn()
+                        Dim confirmado As Boolean = False
                         Try
                             ' When the check fails, nothing is persisted and the customer is
                             ' counted neither as generated nor as an error, so the totals can add
@@ -209,6 +210,7 @@ Public Class ClsDevengamientosPunitorios
                                 If verificarNDCliente(LD.Entidad, lstFormaPagoCta, lstServiciosPunitorios) Then
                                     FNC.PersistirNotaCredDeb(Nothing, "")
                                     gettrn.Commit()
+                                    confirmado = True
                                     lstLDGenerados.Add(LD)
                                     If mostrarPorConsola Then GuardarLog($"- Se ha generado correctamente la ND {FNC.Factura.nro_factura} correspondiente a {LD.vEntidadAyN}.")
                                     ' Mail errors are only logged; the note stays committed and
@@ -235,16 +237,20 @@ Public Class ClsDevengamientosPunitorios
                             End If
 
                         Catch ex As Exception
-                            gettrn.Rollback()
-                            ' In screen mode, errors go to the desktop file with the exception
-                            ' text. In console mode only the customer is logged, without
-                            ' ex.Message, and the row is not added to lstLDConError.
-                            If Not mostrarPorConsola Then
+                            If Not confirmado Then gettrn.Rollback()
+                            ' An error after the commit is only logged; the note stays counted as
+                            ' generated. In screen mode, errors go to the desktop file with the
+                            ' exception text. In console mode only the customer is logged, without
+                            ' ex.Message, and the row is added to lstLDConError.
+                            If confirmado Then
+                                GuardarLog($"- Error posterior a la ND del cliente {LD.vEntidadAyN}: {ex.Message}")
+                            ElseIf Not mostrarPorConsola Then
                                 lstLDConError.Add(LD)
                                 ' The running error count doubles as the line number; a count of 1
                                 ' writes the file header.
                                 GuardarMsjError(LD, lstLDConError.Count, ex.Message, fechaImputacion, Concepto)
                             Else
+                                lstLDConError.Add(LD)
                                 GuardarLog($"Error: no se pudo generar la ND para el cliente {LD.vEntidadAyN}")
                             End If
                         End Try
@@ -518,13 +524,13 @@ Public Class ClsDevengamientosPunitorios
                                                         HX, HX, 0, Nothing, ServCaractPunitoriosId, blackLstClienteIds)
 
         ' On the configured accrual day of the month, customers whose overdue debt would be
-        ' charged on HX are added too, excluding those already found, so nobody gets two
-        ' reminders. With the parameter at 10 and diasPrevios at 5, this happens on runs where
+        ' charged on HX are added too, excluding those already found or in blackLstClienteIds, so
+        ' nobody gets two reminders. With the parameter at 10 and diasPrevios at 5, this happens on runs where
         ' today plus 5 days lands on the 10th.
         If cfg_Configuracion.Param_DIA_VENCIMIENTO_DEVENGAMIENTO_PUNITORIOS = HX.Day Then
 
             Dim importe As Decimal = cfg_Configuracion.Param_DEUDA_MINIMA_PUNITORIOS
-            Dim lstNuevasDeudas As List(Of libro_diario) = BuscarDevengamientosPunitorios(HX, importe, HX, True, LDProximosVencer.Select(Function(l) l.entidad_id).ToList)
+            Dim lstNuevasDeudas As List(Of libro_diario) = BuscarDevengamientosPunitorios(HX, importe, HX, True, LDProximosVencer.Select(Function(l) l.entidad_id).Concat(If(blackLstClienteIds, New List(Of Integer))).ToList)
             If lstNuevasDeudas.Any Then
                 LDProximosVencer.AddRange(lstNuevasDeudas)
             End If
@@ -550,9 +556,8 @@ Public Class ClsDevengamientosPunitorios
         Dim cant_envios_por_hora As Integer = cfg_Configuracion.Param_LIMITE_ENVIO_MAILS_POR_HORA
         ' The pause is 3600 divided by the hourly limit, in milliseconds, and it is taken after
         ' every attempt, sent or not. A limit of 120 waits 30 s per customer, so 40 customers take
-        ' 20 minutes. A limit of zero makes the Double division infinite, and CInt throws
-        ' OverflowException.
-        Threading.Thread.Sleep(CInt((3600 / cant_envios_por_hora) * 1000))
+        ' 20 minutes. A limit of zero or less takes no pause.
+        If cant_envios_por_hora > 0 Then Threading.Thread.Sleep(CInt((3600 / cant_envios_por_hora) * 1000))
 
         Dim strMail As String = $" {Cliente.AyN} - email: {Cliente.v_FirstMail}"
 
