@@ -286,18 +286,20 @@ Partial Public Class ClsFacturaVta
                 If .Pto_vta.PtoVtaFiscal.marca = "EPSON_TICKET" Then
                     Dim FiscalEpson As New ClsFiscalEPSONTICKET(.Pto_vta)
                     If Not FiscalEpson.ControlarSiTieneFiscal() Then
+                        gettrn.Rollback()
                         Throw New Exception(iFiscal.oFiscalElectronica.Errmensaje & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
                     End If
                 Else
                     hFiscal = doFacturaVtaFiscal(Fiscal, .Pto_vta.PtoVtaFiscal)
                     If Not hFiscal Then
+                        gettrn.Rollback()
                         Throw New Exception(iFiscal.oFiscalElectronica.Errmensaje & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
                     End If
                 End If
                 ' The batch line is written on the same transaction as the send, so a failed send
                 ' also rolls it back.
-                AsociarLoteFiscal()
                 Try
+                    AsociarLoteFiscal()
                     Dim siEnvioAFiscal As Boolean = True
                     Dim mensajeFiscal As String = ""
                     EnviarFacturaFiscalOElectronica(siEnvioAFiscal, mensajeFiscal)
@@ -331,7 +333,7 @@ Partial Public Class ClsFacturaVta
                     Else
                         '   Impresoras Fiscales no electronicas
                         .FiscalLoteLinea = Nothing
-                        If .FiscalLoteLinea.id = 0 Then
+                        If .FiscalLoteLinea.id <> 0 Then
                             .FiscalLoteLinea.Delete(getConn, gettrn)
                             .FiscalLoteLinea = Nothing
                         End If
