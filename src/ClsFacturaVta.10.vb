@@ -60,8 +60,8 @@ Partial Public Class ClsFacturaVta
                 movcomp.Insert(getConn, gettrn)
 
                 ' Any exception from the coupon cost calculation or the expense inserts is caught,
-                ' and saving the payments goes on. Returned calculation messages only build up in
-                ' errores.
+                ' its message is added to errores, and saving the payments goes on. Returned
+                ' calculation messages also build up in errores.
                 Try
                     Dim resp = ClsTar.CalcularGastosCupon(PagoNew.PagoTarjeta)
                     For Each ClsTGC As tarjeta_cupon_gastos In PagoNew.PagoTarjeta.lst_TarjetaCuponGastos
@@ -76,7 +76,7 @@ Partial Public Class ClsFacturaVta
 
                     If resp.Trim <> "" Then errores &= resp & vbCrLf
                 Catch ex As Exception
-
+                    errores &= ex.Message & vbCrLf
                 End Try
 
             ElseIf PagoNew.Forma_pago.tipo.ToUpper.Contains("CHEQUE") Then
@@ -194,6 +194,9 @@ Partial Public Class ClsFacturaVta
         'Guardo Error de Calculo de Cupón Tarjeta
         If errores.Trim <> "" Then
             errores = "** Errores de Cálculos de Cupones - Factura Nro " & Fac.nro_factura & " **" & vbCrLf & vbCrLf & errores
+            Dim lErr As New modEntities.log("ERROR CALCULO CUPON TARJETA", "factura", errores)
+            lErr.setAdicional("id", Fac.id)
+            lErr.Insert(getConn, gettrn)
         End If
 
         Fac = Nothing
@@ -398,9 +401,9 @@ Partial Public Class ClsFacturaVta
         Next
     End Sub
     Public Sub ModificarComprobanteOrdenEntrega(ComprobanteAnterior As String, oe As orden_entrega)
-        ' When the stored number differs from ComprobanteAnterior, it is replaced with the current
+        ' When the stored number equals ComprobanteAnterior, it is replaced with the current
         ' invoice number.
-        If oe.nro_factura <> ComprobanteAnterior Then
+        If oe.nro_factura = ComprobanteAnterior Then
             oe.nro_factura = Factura.nro_factura
             oe.Update(getConn, gettrn)
         End If
