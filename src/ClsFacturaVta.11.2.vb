@@ -103,7 +103,7 @@ Partial Public Class ClsFacturaVta
                                                                       x.promocion_linea_id = lpromo.promocion_linea_id)
                                                               End Function).ToList
 
-                Dim coeficiente As Decimal
+                Dim coeficiente As Decimal = 0
                 If lpromo.vAdicProductoIDPromocion > 0 Then
                     'Pregunto si la promo depende de un PRODUCTO ID. (Mercado Libre)
                     Dim subtotalPromoProd As Decimal = lstFLNoPromo.FindAll(Function(x) Not x.vEsLineaPromocion AndAlso x.promocion_linea_id = lpromo.id).Sum(Function(x) x.v_Subtotal)
@@ -204,7 +204,7 @@ Partial Public Class ClsFacturaVta
                                         ' Each line's net amount is divided by 100 before the sum,
                                         ' and the rounding to cents is done once on the total.
                                         ' Example: rate 3 over 1000 net gives 30.00.
-                                        calculoFinal = Math.Round(p.Impuesto.valor * factura.lst_FacturaLinea.Sum(Function(x) ((x.v_PrecioSinIva * x.cantidad) - x.v_BonificacionSinIva) / 100), 2)
+                                        calculoFinal = Math.Round(p.Impuesto.valor * factura.lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D").Sum(Function(x) ((x.v_PrecioSinIva * x.cantidad) - x.v_BonificacionSinIva) / 100), 2)
                                     End If
 
                                     FacturaImpuesto = New factura_impuesto
@@ -300,9 +300,10 @@ Partial Public Class ClsFacturaVta
                                 End If
                             Next
                         End If
-                        ' Works on whatever the list holds at this point, including rows just
-                        ' rebuilt by the perception block above. The rate comes from the current
-                        ' Impuesto.valor, not from the stored percentage.
+                        ' Works on whatever the list holds at this point. Rows of active
+                        ' perceptions rebuilt by the perception block above are kept as they are.
+                        ' The rate comes from the current Impuesto.valor, not from the stored
+                        ' percentage.
                         If cfg_Configuracion.Param_ES_AGENTE_DE_RETENCION Then
                             Dim lstVieja As New List(Of factura_impuesto)
                             For Each fimp In factura.lst_FacturaImpuesto
@@ -311,6 +312,10 @@ Partial Public Class ClsFacturaVta
                             factura.lst_FacturaImpuesto.Clear()
                             Dim calculoFinal As Decimal = 0
                             For Each viejo In lstVieja
+                                If cfg_Configuracion.Param_ES_AGENTE_DE_PERCEPCION AndAlso modEntities.ClsEnumerados.Instancia.lstPercepciones.FindAll(AddressOf factura.soloPercepcionesActivas).Exists(Function(p) p.impuesto_id = viejo.impuesto_id) Then
+                                    factura.lst_FacturaImpuesto.Add(viejo)
+                                    Continue For
+                                End If
                                 'la provincia sólo existe en el caso de las retenciones.
                                 calculoFinal = viejo.Impuesto.valor * factura.lst_FacturaLinea.Sum(Function(x) ((x.v_PrecioSinIva * x.cantidad) - x.v_BonificacionSinIva) / 100)
                                 calculoFinal = Math.Round(calculoFinal, 2)
