@@ -60,6 +60,8 @@ Partial Public Class ClsFacturaVta
                         Factura.FiscalLoteLinea.EstadoFila = "U"
                     ElseIf Not pto_vta_nuevo.vEsImpresoraFiscal And Not pto_vta_anterior.vEsImpresoraFiscal Then
                     End If
+                    Dim pto_vta_id_ant = Factura.pto_vta_id
+                    Dim fecha_ant = Factura.fecha
                     Factura.nro_factura = nro_factura
                     Factura.pto_vta_id = pto_vta_nuevo.id
                     If MessageBox.Show("Quizás sea necesario cambiar la fecha de la Factura. ¿Desea modificarla?", "Modificar Fecha", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes Then
@@ -84,6 +86,9 @@ Partial Public Class ClsFacturaVta
                     Catch ex As Exception
                         gettrn.Rollback()
                         MessageBox.Show("Ha ocurrido un error. " & vbNewLine & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Factura.nro_factura = n_factura_original
+                        Factura.pto_vta_id = pto_vta_id_ant
+                        Factura.fecha = fecha_ant
                         Return False
                     End Try
                     If Guard_Ok Then
