@@ -54,7 +54,7 @@ Partial Public Class ClsFacturaVta
         ' Several distinct positive branch ids make the user pick one. Cancelling exits with the
         ' header fields above already assigned.
         If olcs.Distinct().Distinct().Count() > 1 Then
-            Dim liclis As List(Of cliente_sucursal) = lstOrden.Select(Function(x) x.ClienteSucursal).Distinct.ToList
+            Dim liclis As List(Of cliente_sucursal) = lstOrden.Where(Function(x) x.ClienteSucursal IsNot Nothing).Select(Function(x) x.ClienteSucursal).Distinct.ToList
             Dim fr As New FrmGrillaConBuscador(liclis.Select(Function(cs) New DescripcionValor(Of String, cliente_sucursal)(cs.v_NombreDireccion, cs)).ToList, "Clientes Sucursales Encontrados", False, False)
             ClsEstilo.AplicarEstilo(fr, ClsVariablesSesion.Instancia)
 
