@@ -126,6 +126,7 @@ Partial Public Class ClsFacturaVta
                         ' With product id 0 it spreads over every line.
                         Return (fl_p.vAdicProductoIDPromocion > 0 AndAlso x.producto_id = fl_p.vAdicProductoIDPromocion) OrElse fl_p.vAdicProductoIDPromocion = 0
                     End Function).ToList
+                porcentajeSobreTotal = 0
                 If fl_p.vAdicProductoIDPromocion > 0 Then
                     Dim SumTotalLineaProductoID = lstLinea.FindAll(
                         Function(x)
