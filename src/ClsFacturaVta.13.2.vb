@@ -153,7 +153,7 @@ Partial Public Class ClsFacturaVta
             servicio = modEntities.ClsEnumerados.Instancia.lstServicio.Find(Function(s) s.id = servicioId)
             ' A service id of 0 means the configured service was not found among the enumerated
             ' services.
-            If servicio.id = 0 Then
+            If servicio Is Nothing OrElse servicio.id = 0 Then
                 Throw New Exception("Falta configurar el servicio a utilizar para facturar el presupuesto de un cliente de un tramite.")
 
             End If
@@ -186,7 +186,7 @@ Partial Public Class ClsFacturaVta
                 If fp.id = 0 Then
                     fp = modEntities.ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.moneda_id = 1)
                 End If
-                If fp.id > 0 Then
+                If fp IsNot Nothing AndAlso fp.id > 0 Then
                     Dim pago As modEntities.pago = Factura.lst_Pago.Find(Function(p) p.forma_pago_id = fp.id)
                     If pago Is Nothing Then
                         pago = New modEntities.pago()
