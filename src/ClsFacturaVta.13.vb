@@ -37,7 +37,7 @@ Partial Public Class ClsFacturaVta
             ' Orders that point at more than one distinct branch make the user choose one.
             If lstOrden.FindAll(Function(o) (o.cliente_sucursal_id > 0)).Select(Function(x) x.cliente_sucursal_id).Distinct.Distinct.Count > 1 Then
                 'pido q elija el cliente sucursal 
-                Dim lst = lstOrden.Select(Function(x) x.ClienteSucursal).Distinct.ToList
+                Dim lst = lstOrden.Select(Function(x) x.ClienteSucursal).Where(Function(cs) cs IsNot Nothing).Distinct.ToList
                 Dim fcb As New FrmGrillaConBuscador(lst.Select(Function(cs) New With {.Nombre = cs.v_NombreDireccion, .Objeto = cs}).ToList, "Clientes Sucursales Encontrados", False, False)
                 ClsEstilo.AplicarEstilo(fcb, ClsVariablesSesion.Instancia)
                 If fcb.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
