@@ -177,7 +177,7 @@ Partial Public Class ClsFacturaVta
             Dim serv As New modEntities.servicio
 
             serv = ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = CONFIG_SERVICIO_TIPO_ID)
-            If serv.id = 0 Then Throw New Exception("Falta configurar el servicio a utilizar para facturar el presupuesto de un cliente de un tramite.")
+            If serv Is Nothing OrElse serv.id = 0 Then Throw New Exception("Falta configurar el servicio a utilizar para facturar el presupuesto de un cliente de un tramite.")
 
             'SERVICIOS: PRINCIPALES YA FACTURADOS
 
@@ -208,7 +208,7 @@ Partial Public Class ClsFacturaVta
                 ' A quote without a payment method falls back to the cash method in currency 1.
                 If fp.id = 0 Then fp = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.moneda_id = 1)
 
-                If fp.id > 0 Then
+                If fp IsNot Nothing AndAlso fp.id > 0 Then
                     ' Quotes that share a payment method merge into one payment, which sums their
                     ' vPrecioTotal.
                     Dim pp As modEntities.pago = .lst_Pago.Find(Function(x) x.forma_pago_id = fp.id)
