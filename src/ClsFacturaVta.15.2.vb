@@ -58,10 +58,9 @@ Partial Public Class ClsFacturaVta
                 Dim _regMovimientos As Boolean = False
                 Dim _cantFacturadas As Decimal = 0
 
-                ' Serialized items are also matched to invoice lines by producto_id, not
-                ' producto_stk_id.
-                If (Factura.lst_FacturaLinea.Exists(Function(l) l.producto_id = prelinea.producto_id AndAlso l.cantidad <> 0)) Then
-                    If Factura.lst_FacturaLinea.FindAll(Function(l) l.producto_id = prelinea.producto_id).Sum(Function(l) l.cantidad) < prelinea.cantidad Then
+                ' Serialized items are matched to invoice lines by producto_stk_id.
+                If (Factura.lst_FacturaLinea.Exists(Function(l) l.producto_stk_id = prelinea.producto_stk_id AndAlso l.cantidad <> 0)) Then
+                    If Factura.lst_FacturaLinea.FindAll(Function(l) l.producto_stk_id = prelinea.producto_stk_id).Sum(Function(l) l.cantidad) < prelinea.cantidad Then
                         _regMovimientos = True
                     End If
                 Else
