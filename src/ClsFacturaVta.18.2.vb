@@ -13,7 +13,7 @@ Partial Public Class ClsFacturaVta
         facturas = factura.FillListByParameters(ClsVariablesSesion.Instancia.getConn, "", Fdesde, Fhasta, 0, True, "CLIENTE", 0, "AMBOS", False, 0, 0, Nothing, 0, 0, False, 0, 0, Nothing, 0, False, False, lstUsuario.Select(Function(v) v.entidad_id).ToList(), Nothing, Nothing, Nothing, Nothing, Nothing)
         lineas = factura_linea.FillListByFacturaIDS(facturas.Select(Function(f) f.id).Distinct().ToList(), ClsVariablesSesion.Instancia.getConn)
         ' Exchange lines are dropped, so they count toward no quantity or subtotal.
-        lineas = lineas.Where(Function(l) Not l.vEsCambio AndAlso lstMarca.Exists(Function(m) (m.marca_id = l.producto_id AndAlso l.producto_id > 0) OrElse (m.marca_id = l.vProductoPromocionAdic.marca_id AndAlso l.vEsLineaPromocionProducto))).ToList()
+        lineas = lineas.Where(Function(l) Not l.vEsCambio AndAlso lstMarca.Exists(Function(m) (l.producto_id > 0 AndAlso m.marca_id = l.Producto.marca_id) OrElse (m.marca_id = l.vProductoPromocionAdic.marca_id AndAlso l.vEsLineaPromocionProducto))).ToList()
         ' Promotion product lines take the brand of their additional promo product; other lines
         ' with no product fall under brand 0. Promotion product lines add no quantity. cantTickets
         ' counts distinct invoices: three lines from two invoices give 2.
@@ -23,11 +23,11 @@ Partial Public Class ClsFacturaVta
                             {
                               .Zona = Group.First.f.ClienteSucursal.Zona.codigo,
                               .ApeyNomV = CType(Group.First.f.Usuario, entidad).ApeyNom,
-                              .Marca = Group.First.fl.Producto.MarKa.descripcion,
+                              .Marca = If(Group.First.fl.producto_id > 0, Group.First.fl.Producto.MarKa.descripcion, Group.First.fl.vProductoPromocionAdic.MarKa.descripcion),
                               .cantidad = Group.Distinct.Where(Function(x) Not x.fl.vEsLineaPromocionProducto).Sum(Function(x) x.fl.cantidad),
                               .cantTickets = Group.GroupBy(Function(x) x.f.id).Count,
                               .SubtotalSinIvaSinPriceList = Group.Distinct.Sum(Function(x) x.fl.vSubtotalSinIva),
-                              .SubtotalSinIva = Group.Distinct.Sum(Function(x) x.fl.v_Subtotal - x.f.lst_FacturaLinea.Where(Function(fl) fl.vEsLineaPromocion).Sum(Function(fl) fl.v_Subtotal))
+                              .SubtotalSinIva = Group.Distinct.Sum(Function(x) x.fl.v_Subtotal) - Group.Select(Function(x) x.f).Distinct.Sum(Function(fac) fac.lst_FacturaLinea.Where(Function(pl) pl.vEsLineaPromocion).Sum(Function(pl) pl.v_Subtotal))
                             }
         ' ToList runs the join and grouping once, here, before the result is returned.
         res = res.OrderBy(Function(a) a.ApeyNomV).ToList()
