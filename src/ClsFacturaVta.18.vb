@@ -36,9 +36,10 @@ Partial Public Class ClsFacturaVta
             Dim elvafenOrden As ent_zalritix.elvafen = api_zalritix.getElvafenOrderId(facturaOriginal.id_web)
             elvafenEmitidosOrd = elvafenOrden.elvafenUser.elvaFenumados
             elvafenUsadosOrd = elvafenOrden.elvafenUser.delicoinUsados
-            ' A zero total becomes 1 to avoid dividing by zero. The amount sent is percompra *
-            ' imF, which is the order's coin count again. For example, 50 coins on a total of 1000
-            ' gives 0.05, and 0.05 * 1000 = 50.
+            ' A zero total becomes 1 to avoid dividing by zero. Without a credit note the amount
+            ' sent is percompra * imF, which is the order's coin count again. For example, 50 coins
+            ' on a total of 1000 gives 0.05, and 0.05 * 1000 = 50. With a saved credit note,
+            ' percompra is multiplied by the credit note total instead.
             Dim imF = If(facturaOriginal.v_TotalFactura <> 0, facturaOriginal.v_TotalFactura, 1)
 
             If elvafenEmitidosOrd.HasValue AndAlso elvafenEmitidosOrd <> 0 Then
@@ -47,7 +48,7 @@ Partial Public Class ClsFacturaVta
 
                 Dim delicoinDouble As Decimal = 0
                 If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
-                    delicoinDouble = Math.Abs(percompra * imF)
+                    delicoinDouble = Math.Abs(percompra * facturaNC.v_TotalFactura)
                 Else
                     delicoinDouble = Math.Abs(percompra * imF)
                 End If
@@ -81,7 +82,7 @@ Partial Public Class ClsFacturaVta
                 percompra = elvafenUsadosOrd / imF
                 Dim delicoinDouble As Decimal = 0
                 If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
-                    delicoinDouble = Math.Abs(percompra * imF)
+                    delicoinDouble = Math.Abs(percompra * facturaNC.v_TotalFactura)
                 Else
                     delicoinDouble = Math.Abs(percompra * imF)
                 End If
@@ -157,15 +158,15 @@ Partial Public Class ClsFacturaVta
                 Dim delicoinsUxImporteEnFacturaOriginal As Decimal
 
                 ' Points per currency unit of the original invoice. For example, 150 points on a
-                ' 3000 invoice gives 0.05, and 0.05 × 3000 gives back 150. So the whole original
-                ' amount is moved, not a share of the credit note.
+                ' 3000 invoice gives 0.05, and 0.05 × 3000 gives back 150. With a saved credit note
+                ' the ratio is applied to the credit note total, so only its share is moved.
                 delicoinsUxImporteEnFacturaOriginal = delicoinSumados / totalFacturaOriginal
 
                 Dim importeDeclicoinsOriginales As Decimal
 
                 importeDeclicoinsOriginales = 0
                 If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
-                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
+                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * facturaNC.v_TotalFactura)
                 Else
                     importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
 
@@ -209,7 +210,7 @@ Partial Public Class ClsFacturaVta
 
                 importeDeclicoinsOriginales = 0
                 If facturaNC IsNot Nothing AndAlso facturaNC.id > 0 Then
-                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
+                    importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * facturaNC.v_TotalFactura)
                 Else
                     importeDeclicoinsOriginales = Math.Abs(delicoinsUxImporteEnFacturaOriginal * totalFacturaOriginal)
 

@@ -35,11 +35,12 @@ Public Class ClsFacturaVtaTests
         Return cls
     End Function
 
-    ''' <summary>La nota de crédito de toda la factura, guardada como la pantalla de venta (la mercadería vuelve al depósito 1).</summary>
-    Friend Shared Function NotaDeCredito(fac As factura) As ClsFacturaVta
+    ''' <summary>La nota de crédito de toda la factura (o de cantidad unidades de cada línea), guardada como la pantalla de venta (la mercadería vuelve al depósito 1).</summary>
+    Friend Shared Function NotaDeCredito(fac As factura, Optional cantidad As Decimal = 0) As ClsFacturaVta
         Dim cls As New ClsFacturaVta
         cls.NotaFromFactura("CREDITO", fac, True)
         cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.deposito_id = 1)
+        If cantidad > 0 Then cls.Factura.lst_FacturaLinea.ForEach(Sub(l) l.cantidad = cantidad)
         cls.IniciarTrn()
         cls.PersistirNotaCredito()
         cls.gettrn.Commit()

@@ -13,14 +13,17 @@ Public Class FrmAdmFacturasVtaPuntosTests
         End Using
     End Function
 
-    <Fact>
-    Public Sub ActualizarLosPuntosDeLaNotaDeCreditoLosQuitaAlUsuarioDeLaTienda()
+    ''' <summary>La nota de crédito de una de las dos unidades quita la mitad de los puntos de la orden.</summary>
+    <Theory>
+    <InlineData(2, 30)>
+    <InlineData(1, 55)>
+    Public Sub ActualizarLosPuntosDeLaNotaDeCreditoLosQuitaAlUsuarioDeLaTienda(cantidadDevuelta As Integer, puntosQueQuedan As Integer)
         Dim prod As producto = Nothing
         Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
         Dim usuarioWeb = CInt(Cargar("/users", New With {.firstName = "Ana", .delicoins = 80})("Id"))
         venta.id_web = CStr(Cargar("/orders", New With {.CustomerId = usuarioWeb, .delicoinsSumados = 50, .orderStatus = "40"})("Id"))
         Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
-        Dim cls = ClsFacturaVtaTests.NotaDeCredito(fac)
+        Dim cls = ClsFacturaVtaTests.NotaDeCredito(fac, cantidadDevuelta)
 
         Dim cli As New cliente
         cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
@@ -31,6 +34,6 @@ Public Class FrmAdmFacturasVtaPuntosTests
             Dim msjs = Respuestas.Responder(Sub() Clic(frm, "btnActualizarElvafen"))
             Assert.Single(msjs)
         End Using
-        Assert.Equal(30D, CDec(Cargar($"/users/{usuarioWeb}/delicoins", New With {.delicoins = 0})("delicoins")))
+        Assert.Equal(CDec(puntosQueQuedan), CDec(Cargar($"/users/{usuarioWeb}/delicoins", New With {.delicoins = 0})("delicoins")))
     End Sub
 End Class
