@@ -61,7 +61,7 @@ Partial Public Class ClsFacturaVta
             vCobertura.Factura = ListFact.Find(Function(f) f.usuario_id = ug.usuario_id And f.id = ug.Group.First.factura_id)
             vCobertura.vCodZona = vCobertura.Factura.ClienteSucursal.Zona.codigo
             vCobertura.vApeyNomV = vCobertura.Factura.Usuario.ApeyNom
-            vCobertura.vMarcaDesc = ug.Group.First.Producto.MarKa.descripcion
+            vCobertura.vMarcaDesc = If(ug.Group.First.Producto.marca_id > 0, ug.Group.First.Producto.MarKa.descripcion, ug.Group.First.Producto_stk.MarKa.descripcion)
 
             ' VB turns the Integer id into a Boolean, so only lines with a non-zero client id are
             ' kept, then counted once per entidad_id.
