@@ -31,11 +31,11 @@ Partial Public Class ClsFacturaVta
                        Select New With {
                         .vCodZona = Group.First.f.ClienteSucursal.Zona.codigo,
                         .ApeyNomV = Group.First.f.Usuario.ApeyNom,
-                        .vMarcaDesc = Group.First.fl.Producto.MarKa.descripcion,
+                        .vMarcaDesc = lstMarca.Find(Function(m) m.id = marca_id).descripcion,
                         .vCantProdMarca = Group.Distinct.Where(Function(g) Not g.fl.vEsLineaPromocionProducto).Sum(Function(x) x.fl.cantidad),
                         .vCantFacturas = Group.GroupBy(Function(g) g.f.id).Count,
                         .vImpNeto = Group.Distinct.Sum(Function(x) x.fl.vSubtotalSinIva),
-                        .vImpFinales = Group.Distinct.Sum(Function(x) x.fl.v_Subtotal - x.f.lst_FacturaLinea.Where(Function(fl) fl.vEsLineaPromocion).Sum(Function(fl) fl.v_Subtotal))
+                        .vImpFinales = Group.Distinct.Sum(Function(x) x.fl.v_Subtotal) - Group.GroupBy(Function(g) g.f.id).Sum(Function(gf) gf.First.f.lst_FacturaLinea.Where(Function(fl) fl.vEsLineaPromocion).Sum(Function(fl) fl.v_Subtotal))
                       }
 
         ' OrderBy is stable, so a salesperson's brand rows keep their grouping order.
