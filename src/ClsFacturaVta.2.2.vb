@@ -176,7 +176,7 @@ Partial Public Class ClsFacturaVta
         Dim lstV As New List(Of usuario)
         ' This placeholder without an id always comes first, ahead of the enumerated sellers.
         Dim vNone As New usuario
-        vNone.apellido = "(TODOS) Then"
+        vNone.apellido = "(TODOS)"
         lstV.Add(vNone)
         lstV.AddRange(ClsEnumerados.Instancia.lstVendedor)
         Return lstV
