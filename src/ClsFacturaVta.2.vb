@@ -151,7 +151,7 @@ Partial Public Class ClsFacturaVta
     Function getVendedor() As List(Of usuario)
         Dim lstReturn As New List(Of usuario)
         Dim vendedor As New usuario
-        vendedor.apellido = "(TODOS) Then"
+        vendedor.apellido = "(TODOS)"
         ' A placeholder user with no other data goes first, ahead of the session's seller list.
         lstReturn.Add(vendedor)
         lstReturn.AddRange(ClsEnumerados.Instancia.lstVendedor)
