@@ -38,7 +38,7 @@ Partial Public Class ClsFacturaVta
             oC.Factura = listaFacturas.Find(Function(f) f.id = factGroup.Group.First.Factura.id)
             oC.vCodZona = oC.Factura.ClienteSucursal.Zona.codigo
             oC.vApeyNomV = oC.Factura.Usuario.ApeyNom
-            oC.vMarcaDesc = factGroup.Group.First.Producto.MarKa.descripcion
+            oC.vMarcaDesc = If(factGroup.Group.First.Producto.marca_id > 0, factGroup.Group.First.Producto.MarKa.descripcion, factGroup.Group.First.Producto_stk.MarKa.descripcion)
 
 
 
@@ -71,9 +71,8 @@ Partial Public Class ClsFacturaVta
             End With
             Dim lstCantClieCCAnt = lFacturasAnt.GroupBy(Function(x) x.entidad_id).ToList
             oC.vCantClieCCAnt = lstCantClieCCAnt.Count
-            ' This counts group lines rather than distinct customers, so a customer with several
-            ' lines adds more than one.
-            oC.vCantClieSCAnt = factGroup.Group.Where(Function(w) Not lstCantClieCCAnt.Exists(Function(f) f.Key = w.entidad_id)).ToList.Count
+            ' Distinct entidad_id values, so a customer with several lines counts once.
+            oC.vCantClieSCAnt = factGroup.Group.Where(Function(w) Not lstCantClieCCAnt.Exists(Function(f) f.Key = w.entidad_id)).GroupBy(Function(x) x.entidad_id).ToList.Count
 
             Dim entidadesOtraZona = factGroup.Group.First.Factura.Usuario.vListaClientesSucursal.Select(Function(s) s.cliente_id).Distinct.Distinct.ToList
             Dim listaClientesOtraZOna As List(Of entidad)

@@ -46,6 +46,14 @@ Partial Public Class producto_stk
         End Set
     End Property
     Public Property marca_id As Integer
+    Public Property MarKa As marca
+        Get
+            Return Ref(Of marca)(NameOf(marca_id))
+        End Get
+        Set(value As marca)
+            SetRef(NameOf(marca_id), value)
+        End Set
+    End Property
     Public Property precio As Decimal
     Public Property serie As String
     Public ReadOnly Property vUltimoDeposito As deposito
