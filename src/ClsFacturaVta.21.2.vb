@@ -49,6 +49,7 @@ Partial Public Class ClsFacturaVta
         barra.Maximum = 5
         lblMsg.Text = "Buscando información . . ."
 
+        Try
         frmProgreso.Show()
 
         'Cargo datos
@@ -89,7 +90,7 @@ Partial Public Class ClsFacturaVta
             ' Only categories also found in the global category list count, so if none of the
             ' requested ids exist there, every invoice is dropped.
             lstEntidad = (From e In lstEntidad
-                          Where IdsclientesCat.Exists(Function(m) m.id = e.Cliente.cliente_categoria_id)).ToList()
+                          Where e.Cliente IsNot Nothing AndAlso IdsclientesCat.Exists(Function(m) m.id = e.Cliente.cliente_categoria_id)).ToList()
 
             ' Invoices are kept only while their entity survived the category filter.
             lstFac = (From f In lstFac
@@ -104,7 +105,7 @@ Partial Public Class ClsFacturaVta
             Dim IdCatCliMayorista As String = parametro.GetValor("ID CATEGORIA MAYORISTA", "8", "", ClsEnumerados.Acceso.Sistema)
             Dim IdsclientesCat As List(Of cliente_categoria) = ClsEnumerados.Instancia.lstClienteCategoria.FindAll(Function(c) c.id = IdCatCliMayorista)
 
-            lstEntidad = lstEntidad.Where(Function(e) IdsclientesCat.Exists(Function(c) c.id = e.Cliente.cliente_categoria_id)).ToList
+            lstEntidad = lstEntidad.Where(Function(e) e.Cliente IsNot Nothing AndAlso IdsclientesCat.Exists(Function(c) c.id = e.Cliente.cliente_categoria_id)).ToList
             lstFac = lstFac.Where(Function(f) lstEntidad.Exists(Function(e) e.id = f.entidad_id)).ToList
         End If
 
@@ -215,6 +216,9 @@ Partial Public Class ClsFacturaVta
             frmProgreso.Close()
             retVal = lstFac
         End If
+        Finally
+            frmProgreso.Dispose()
+        End Try
 
         Return retVal
     End Function
