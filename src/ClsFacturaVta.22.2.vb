@@ -14,7 +14,7 @@ Partial Public Class ClsFacturaVta
     ''' Devuelve la tabla de facturas producto refinanciación 
     ''' </summary>
     Public Function FacturasProductoRefinanciacionSource(ByRef grilla As DataGridView, lstFact As Object) As DataTable
-        Dim objFact As New Object
+        Dim objFact As Object = New List(Of Object)
         If lstFact IsNot Nothing Then
             objFact = lstFact
         End If
@@ -47,6 +47,7 @@ Partial Public Class ClsFacturaVta
         ' Maximum equals the invoice count, so Value reaches it exactly at the last row.
         pb.Maximum = objFact.Count
         objForm.Show()
+        Try
 
         For Each itemFact In objFact
             fila = table.NewRow
@@ -77,7 +78,9 @@ Partial Public Class ClsFacturaVta
             ' pending UI input run meanwhile.
             Application.DoEvents()
         Next
-        objForm.Close()
+        Finally
+            objForm.Close()
+        End Try
         Return table
     End Function
 
