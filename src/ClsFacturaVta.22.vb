@@ -64,6 +64,7 @@ Partial Public Class ClsFacturaVta
 
         labelEsperar.Text = "Buscando información . . ."
         formEspera.Show()
+        Try
 
         ' Null seller lists become empty so the id projections passed to the query below do not
         ' fail.
@@ -216,12 +217,13 @@ Partial Public Class ClsFacturaVta
                                 vDetalleFormaPago = String.Join(", ", pagosGrp.Select(Function(p) p.Forma_pago.nombre)),
                                 vVendedor = a.a.f.Usuario.ApeyNom).OrderBy(Function(x) x.vFecha).ToList()
             ' The progress window is closed on both return paths.
-            formEspera.Close()
             Return query
         End If
 
-        formEspera.Close()
         Return lstFacturas
+        Finally
+            formEspera.Close()
+        End Try
 
     End Function
 End Class
