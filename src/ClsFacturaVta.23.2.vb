@@ -192,7 +192,7 @@ Partial Public Class ClsFacturaVta
                     ' customers, sorted by orden.
                     lstFPEFe = ClsEnumerados.Instancia.Formas_Pago.Where(Function(f) f.lst_forma_pago_sucursal.Exists(Function(x) x.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id) And f.aplicable.ToLower.Contains("cliente")).OrderBy(Function(f) f.orden).ToList
 
-                    Dim fpe As New forma_pago
+                    Dim fpe As forma_pago = Nothing
                     If lstFPEFe.Any Then
                         fpe = lstFPEFe.Find(Function(x) x.tipo = "EFECTIVO")
                     End If
