@@ -19,7 +19,7 @@ Partial Public Class ClsFacturaVta
     ''' items are late-bound, so each one must expose the members read below.
     ''' </summary>
     Public Function FacturasProductoRefinanciacionSource(ByRef grilla As DataGridView, lstFact As Object) As DataTable
-        Dim lst = New Object
+        Dim lst As Object = New List(Of Object)
         If lstFact IsNot Nothing Then
             lst = lstFact
         End If
@@ -47,6 +47,7 @@ Partial Public Class ClsFacturaVta
         ' Value rises by one per invoice, so it reaches Maximum exactly at the end of the loop.
         pbBarra.Maximum = lst.Count
         frmprogreso.Show()
+        Try
         '''' columnas para calculo de comision
         For Each l In lst
             row = table.NewRow()
@@ -80,7 +81,9 @@ Partial Public Class ClsFacturaVta
             ' its label between rows.
             Application.DoEvents()
         Next
-        frmprogreso.Close()
+        Finally
+            frmprogreso.Close()
+        End Try
 
         Return table
     End Function
@@ -301,6 +304,9 @@ Partial Public Class ClsFacturaVta
                                         ' look at installments.
                                         If com_cond.Comision_condicion.cuotas > 0 Then
                                             '''' para los de refinanciacion
+                                            oCom = New comision
+                                            manejaComision = False
+                                            flag = False
                                             For Each p In factura.lst_Pago
                                                 ' Payments without installments are ignored. Any
                                                 ' current-account or card payment whose installment
@@ -397,7 +403,7 @@ Partial Public Class ClsFacturaVta
         If com IsNot Nothing AndAlso com.id <> 0 Then
             ' The invoice's own type, not the rule's type, chooses the base amount.
             If f.tipo_factura = "ORDEN BENEFICIO" Then
-                Dim t_sub_real As Integer = 0
+                Dim t_sub_real As Decimal = 0
                 ' Lines marked "D" are left out of the base.
                 For Each linea In CType(f.lstFactLinea, List(Of factura_linea)).FindAll(Function(x) x.EstadoFila <> "D")
                     t_sub_real += linea.v_SubtotalReal
