@@ -18,7 +18,7 @@ Partial Public Class ClsFacturaVta
         '*****************************************************************
         'Descripción: Obtiene las facturas de un determinado usuario.
         '*****************************************************************
-        Dim dsFacturas As Object = New Object
+        Dim dsFacturas As Object = New List(Of Object)
 
         If lstFact IsNot Nothing Then
             dsFacturas = lstFact
@@ -103,9 +103,9 @@ Partial Public Class ClsFacturaVta
         Next
 
 
-        ' Columns are built only on the first call. Later calls reuse them, so the number of
-        ' commissions must stay the same or the last-column indexes shift.
-        If grillaObj.Columns.Count = 0 Then
+        ' Columns are rebuilt whenever the number of commissions differs from the current
+        ' columns. Otherwise they are reused.
+        If grillaObj.Columns.Count <> lstRubrosFact.Count + 2 Then
             With grillaObj
                 'CREACION DE LAS COLUMNAS
                 .Columns.Clear()
