@@ -54,6 +54,7 @@ Partial Public Class ClsFacturaVta
                         ' The insert runs on the session connection and transaction, so it is
                         ' committed or rolled back together with the rest.
                         entCte_Expedicion.id = oCte_Expedicion.InsertUpdate(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+                        entCte_Expedicion.iva = .iva
 
                         Dim oCliCliCatEXP As cliente_categoria = ClsEnumerados.Instancia.lstClienteCategoria.FirstOrDefault(Function(x) x.categoria = "EXPEDICION")
                         If Not oCliCliCatEXP Is Nothing AndAlso oCliCliCatEXP.id <> 0 Then
@@ -119,7 +120,7 @@ Partial Public Class ClsFacturaVta
                         End If
                     End If
                 End With
-                .nro_factura = oClsVentaAgilProdCant.GetPrefijoNroFactura(strTipo, oPto_vta)
+                .nro_factura = oClsVentaAgilProdCant.GetPrefijoNroFactura(.tipo, oPto_vta)
 
                 'Ingreso las lineas de FV
                 Factura.lst_FacturaLinea.Clear()
@@ -196,7 +197,7 @@ Partial Public Class ClsFacturaVta
                     ' configured order, with uncollectable ones removed.
                     lstFormasOrdenadas = ClsEnumerados.Instancia.Formas_Pago.Where(Function(f) f.lst_forma_pago_sucursal.Exists(Function(x) x.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id) And f.aplicable.ToLower.Contains("cliente")).OrderBy(Function(f) f.orden).ToList
                     lstFormasOrdenadas = forma_pago.ExcluirIncobrable(lstFormasOrdenadas)
-                    Dim oFPago_Efectivo As New forma_pago
+                    Dim oFPago_Efectivo As forma_pago = Nothing
                     If lstFormasOrdenadas.Any Then oFPago_Efectivo = lstFormasOrdenadas.Find(Function(x) x.tipo = "EFECTIVO")
                     If Not oFPago_Efectivo Is Nothing Then
                         .forma_pago_id = oFPago_Efectivo.id
