@@ -120,10 +120,9 @@ Partial Public Class ClsFacturaVta
                 flin.CredDeb.factura_linea_id = CInt(Val(y))
                 flin.CredDeb.observaciones = plin.getAdicional("motivo_devolucion")
                 If LineaDisponibleParaDevolucion(flin.CredDeb.Factura_linea, False, False, True) = False Then
-                    ' When the returned line is not available for return, the loop stops here:
-                    ' this and the remaining lines are not copied, and the payments below are
-                    ' still copied and True is returned.
-                    Exit For
+                    ' When the returned line is not available for return, False is returned
+                    ' and the invoice is left partly filled.
+                    Return False
                 End If
 
             End If
@@ -404,7 +403,7 @@ Partial Public Class ClsFacturaVta
                         .cobrado = plin2.cobrado
                         .cuota = plin2.cuota
                         .importe = plin2.importe
-                        .nro_comprobante = CStr(plin2.importe)
+                        .nro_comprobante = plin2.nro_comprobante
                         .vencimiento = plin2.vencimiento
                         .pago_vale_id = plin1.PrepagoVale.id
                         pagoNew.PagoVale.lstPagoValeLinea.Add(pagoValeLin)
