@@ -10,7 +10,7 @@ Partial Public Class ClsFacturaVta
     Inherits modEntities.ClsMain
 
     Public Sub FacturasObjetivosVentasSource(ByRef grillaObj As DataGridView, ByRef grillaComision As DataGridView, lstFact As Object, idSuc As Integer)
-        Dim lstFacturas As Object = New Object
+        Dim lstFacturas As Object = New List(Of Object)
         If lstFact IsNot Nothing Then lstFacturas = lstFact
         Dim lstComisiones As New List(Of comision)
         Dim lstComisionesSucursales As New List(Of comision_sucursal)
@@ -73,9 +73,9 @@ Partial Public Class ClsFacturaVta
         Next
 
 
-        ' Columns are built only on the first call. Later calls reuse them and assume the same
-        ' number of commissions, since cells are indexed up to lstRubrosInfo.Count + 1.
-        If grillaObj.Columns.Count = 0 Then
+        ' Columns are rebuilt whenever their number does not match the commissions, since cells
+        ' are indexed up to lstRubrosInfo.Count + 1.
+        If grillaObj.Columns.Count <> lstRubrosInfo.Count + 2 Then
             With grillaObj
                 .Columns.Clear()
                 .Columns.Add("colFila", "COMISION")
@@ -235,7 +235,7 @@ Partial Public Class ClsFacturaVta
 
         ' Only users with a commission setup in this branch are listed.
         For Each uc In ClsEnumerados.Instancia.lstUsuarioComision.FindAll(Function(x) (x.sucursal_id = idSuc))
-            lstUsuarios.Add(uc.Usuario)
+            If Not lstUsuarios.Exists(Function(u) u IsNot Nothing AndAlso u.id = uc.usuario_id) Then lstUsuarios.Add(uc.Usuario)
         Next
 
         If grilla.Columns.Count = 0 Then
@@ -277,8 +277,8 @@ Partial Public Class ClsFacturaVta
         Next
 
         For Each us In lstUsuarios
-            If ClsEnumerados.Instancia.lstUsuarioComision.Exists(Function(uc) uc.usuario_id = us.id) Then
-                Dim porc As Decimal = ClsEnumerados.Instancia.lstUsuarioComision.Find(Function(uc) uc.usuario_id = us.id).porcentaje
+            If ClsEnumerados.Instancia.lstUsuarioComision.Exists(Function(uc) uc.usuario_id = us.id AndAlso uc.sucursal_id = idSuc) Then
+                Dim porc As Decimal = ClsEnumerados.Instancia.lstUsuarioComision.Find(Function(uc) uc.usuario_id = us.id AndAlso uc.sucursal_id = idSuc).porcentaje
                 ' Example: a commission of 400 and a user percentage of 25 gives 100.
                 Dim comi As Decimal = (valComision * porc) / 100
                 grilla.Rows.Add({us.ApeyNom, porc.ToString, comi.ToString("C2")})
