@@ -92,13 +92,13 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
             'AGREGADO 21-02-2017 POR DEVOLUCION
             Dim vAdicFLIdFactLineaDev As String = vPreLineaSer.getAdicional("factura_linea_id")
             ' A line that refers to a prior invoice line is a return. If that line is no
-            ' longer available for return, Exit For stops copying the rest of the warranty
-            ' lines, but the method still goes on to the payments and to the product invoice.
+            ' longer available for return, it is skipped and the rest of the warranty lines
+            ' are still copied.
             If IsNumeric(vAdicFLIdFactLineaDev) AndAlso vAdicFLIdFactLineaDev > 0 Then
                 vFacLineaSer.CredDeb.factura_linea_id = Val(vAdicFLIdFactLineaDev)
                 vFacLineaSer.CredDeb.observaciones = vPreLineaSer.getAdicional("motivo_devolucion")
                 If Not LineaDisponibleParaDevolucion(vFacLineaSer.CredDeb.Factura_linea, False, False, True) Then
-                    Exit For
+                    Continue For
                 End If
             End If
 
@@ -224,17 +224,22 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
             lst_PrefacturaPagoParaFacturarG.AddRange(Prefactura.lst_PrefacturaPago)
         End If
 
+        Dim vRestanteG As Decimal = FacturaDeGarantias.vTotalFacturaAFecha
+        Dim dicImporteUsadoG As New Dictionary(Of prefactura_pago, Decimal)
+
         For Each preFpago As prefactura_pago In lst_PrefacturaPagoParaFacturarG
             Dim vPago As New pago
             vPago.recargo = preFpago.recargo
-            ' Every copied payment gets the whole warranty total, not its own pre-invoice
-            ' amount.
-            Dim vImporte As Decimal = FacturaDeGarantias.vTotalFacturaAFecha
+            ' Each copied payment takes its own pre-invoice amount, up to what is still
+            ' left of the warranty total.
+            Dim vImporte As Decimal = Math.Min(preFpago.importe, vRestanteG)
+            vRestanteG -= vImporte
+            dicImporteUsadoG(preFpago) = vImporte
 
             If vPago.recargo <> 0 Then
                 ' The surcharge is taken back out of the amount. For example, a total of 1100
                 ' with recargo 10 gives 1100 / 1.10 = 1000.
-                vImporte = FacturaDeGarantias.vTotalFacturaAFecha / (1 + (vPago.recargo / 100))
+                vImporte = vImporte / (1 + (vPago.recargo / 100))
             End If
 
             vPago.importe = vImporte
@@ -325,7 +330,7 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
                         .cobrado = x.cobrado
                         .cuota = x.cuota
                         .importe = x.importe
-                        .nro_comprobante = x.importe
+                        .nro_comprobante = x.nro_comprobante
                         .vencimiento = x.vencimiento
                         .pago_vale_id = preFpago.PrepagoVale.id
                         vPago.PagoVale.lstPagoValeLinea.Add(pagValeLin)
@@ -385,13 +390,13 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
 
             'AGREGADO 21-02-2017 POR DEVOLUCION
             Dim vAdicFLIdFactLineaDev As String = vPreLinea.getAdicional("factura_linea_id")
-            ' Same return check as for warranty lines. Exit For here leaves the remaining
-            ' product lines uncopied, and the payment copy below still runs.
+            ' Same return check as for warranty lines. An unavailable line is skipped and
+            ' the remaining product lines are still copied.
             If IsNumeric(vAdicFLIdFactLineaDev) AndAlso vAdicFLIdFactLineaDev > 0 Then
                 vFacLinea.CredDeb.factura_linea_id = Val(vAdicFLIdFactLineaDev)
                 vFacLinea.CredDeb.observaciones = vPreLinea.getAdicional("motivo_devolucion")
                 If Not LineaDisponibleParaDevolucion(vFacLinea.CredDeb.Factura_linea, False, False, True) Then
-                    Exit For
+                    Continue For
                 End If
             End If
 
@@ -535,8 +540,11 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
                 ' The current-account payment on the product invoice is whatever the warranty
                 ' invoice did not take. For example, a pre-invoice total of 5000 with a
                 ' warranty total of 1200 gives 3800, before any surcharge is removed. Other
-                ' payment types keep their own importe.
+                ' payment types keep their own importe, less the part the warranty invoice took.
                 vImporte = Prefactura.v_Total - FacturaDeGarantias.vTotalFacturaAFecha
+            ElseIf dicImporteUsadoG.ContainsKey(preFpago) AndAlso dicImporteUsadoG(preFpago) <> 0 Then
+                vImporte -= dicImporteUsadoG(preFpago)
+                If vImporte = 0 Then Continue For
             End If
 
             Dim vPago As New pago
@@ -630,7 +638,7 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
                         .cobrado = x.cobrado
                         .cuota = x.cuota
                         .importe = x.importe
-                        .nro_comprobante = x.importe
+                        .nro_comprobante = x.nro_comprobante
                         .vencimiento = x.vencimiento
                         .pago_vale_id = preFpago.PrepagoVale.id
                         vPago.PagoVale.lstPagoValeLinea.Add(pagValeLin)

@@ -78,9 +78,9 @@ Partial Public Class ClsFacturaVta
             If IsNumeric(aux) AndAlso aux > 0 Then
                 pGLinea.CredDeb.factura_linea_id = Val(aux)
                 pGLinea.CredDeb.observaciones = pflg.getAdicional("motivo_devolucion")
-                ' When that line can't be returned, the loop ends here. The warranty lines left
-                ' after it are not copied, but the payments below are still built.
-                If Not LineaDisponibleParaDevolucion(pGLinea.CredDeb.Factura_linea, False, False, True) Then Exit For
+                ' When that line can't be returned, it is skipped and the warranty lines left
+                ' after it are still copied.
+                If Not LineaDisponibleParaDevolucion(pGLinea.CredDeb.Factura_linea, False, False, True) Then Continue For
 
             End If
             pGLinea.cod_bar = pflg.cod_bar
@@ -190,14 +190,18 @@ Partial Public Class ClsFacturaVta
             lstPflg.AddRange(Prefactura.lst_PrefacturaPago)
         End If
 
+        Dim restanteG As Decimal = FacturaDeGarantias.vTotalFacturaAFecha
+        Dim importeUsadoG As New Dictionary(Of prefactura_pago, Decimal)
         For Each pflp As prefactura_pago In lstPflg
             Dim pgp As New pago
             pgp.recargo = pflp.recargo
-            ' Each copied payment gets the whole warranty total, not its own importe. The
-            ' surcharge is taken out: 1100 with recargo 10 gives 1100 / 1.1 = 1000.
-            Dim pgpImporte As Decimal = FacturaDeGarantias.vTotalFacturaAFecha
+            ' Each copied payment takes its own importe, up to what is still left of the warranty
+            ' total. The surcharge is taken out: 1100 with recargo 10 gives 1100 / 1.1 = 1000.
+            Dim pgpImporte As Decimal = Math.Min(pflp.importe, restanteG)
+            restanteG -= pgpImporte
+            importeUsadoG(pflp) = pgpImporte
             If pgp.recargo <> 0 Then
-                pgpImporte = FacturaDeGarantias.vTotalFacturaAFecha / (1 + (pgp.recargo / 100))
+                pgpImporte = pgpImporte / (1 + (pgp.recargo / 100))
             End If
             pgp.importe = pgpImporte
             pgp.forma_pago_id = pflp.forma_pago_id
@@ -282,7 +286,7 @@ Partial Public Class ClsFacturaVta
                             .cobrado = pvtpv.cobrado
                             .cuota = pvtpv.cuota
                             .importe = pvtpv.importe
-                            .nro_comprobante = pvtpv.importe
+                            .nro_comprobante = pvtpv.nro_comprobante
                             .vencimiento = pvtpv.vencimiento
                             ' The line keeps the id of the prefactura voucher, not of the new one.
                             .pago_vale_id = pflp.PrepagoVale.id
@@ -333,7 +337,7 @@ Partial Public Class ClsFacturaVta
             If IsNumeric(aux) AndAlso aux > 0 Then
                 fl.CredDeb.factura_linea_id = Val(aux)
                 fl.CredDeb.observaciones = pfl.getAdicional("motivo_devolucion")
-                If Not LineaDisponibleParaDevolucion(fl.CredDeb.Factura_linea, False, False, True) Then Exit For
+                If Not LineaDisponibleParaDevolucion(fl.CredDeb.Factura_linea, False, False, True) Then Continue For
             End If
             ' Lines with a deposit or stock item are billed from the reserved deposit in
             ' v_deposito_id and keep their own deposito_id. The parameter is read again for each
@@ -462,13 +466,17 @@ Continuar:
             If cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES <> "SI" Then fl.cantidad = Convert.ToInt32(fl.cantidad)
         Next
 
-        ' Every payment is copied here. Non-account payments keep their full importe. A
-        ' current-account payment takes what the warranty invoice didn't: a total of 5000 with
-        ' 1200 on warranty gives 3800, and with recargo 10 that gives 3800 / 1.1 ≈ 3454.55.
+        ' Every payment is copied here. Non-account payments keep their importe, less the part
+        ' the warranty invoice took. A current-account payment takes what the warranty invoice
+        ' didn't: a total of 5000 with 1200 on warranty gives 3800, and with recargo 10 that
+        ' gives 3800 / 1.1 ≈ 3454.55.
         For Each pflp As prefactura_pago In Prefactura.lst_PrefacturaPago
             Dim importe As Decimal = pflp.importe
             If pflp.FormaPago.tipo = "CTA CTE" Then
                 importe = Prefactura.v_Total - FacturaDeGarantias.vTotalFacturaAFecha
+            ElseIf importeUsadoG.ContainsKey(pflp) AndAlso importeUsadoG(pflp) <> 0 Then
+                importe -= importeUsadoG(pflp)
+                If importe = 0 Then Continue For
             End If
             Dim pgp As New pago
             pgp.recargo = pflp.recargo
@@ -555,7 +563,7 @@ Continuar:
                             .cobrado = pvtpv.cobrado
                             .cuota = pvtpv.cuota
                             .importe = pvtpv.importe
-                            .nro_comprobante = pvtpv.importe
+                            .nro_comprobante = pvtpv.nro_comprobante
                             .vencimiento = pvtpv.vencimiento
                             .pago_vale_id = pflp.PrepagoVale.id
                             pgp.PagoVale.lstPagoValeLinea.Add(pvlNC)
