@@ -90,12 +90,12 @@ Partial Public Class ClsFacturaVta
 					.prefactura_linea_id = _FacturaLineaNP.id
 					Dim nFacturaLineaId As String = _FacturaLineaNP.getAdicional("factura_linea_id")
 					' A numeric factura_linea_id above 0 marks a line returned against an earlier
-					' invoice line. If that line is not available for return, the loop stops here,
-					' but the payments below are still copied.
+					' invoice line. If that line is not available for return, False is returned and
+					' the payments below are not copied.
 					If IsNumeric(nFacturaLineaId) AndAlso CDbl(nFacturaLineaId) > 0 Then
 						.CredDeb.factura_linea_id = Val(nFacturaLineaId)
 						.CredDeb.observaciones = _FacturaLineaNP.getAdicional("motivo_devolucion")
-						If Not LineaDisponibleParaDevolucion(.CredDeb.Factura_linea, False, False, True) Then Exit For
+						If Not LineaDisponibleParaDevolucion(.CredDeb.Factura_linea, False, False, True) Then Return False
 					End If
 
 					' On a plain conversion, v_deposito_id holds the reserved warehouse and
@@ -337,7 +337,7 @@ Partial Public Class ClsFacturaVta
 							nPagoValeLinea.cobrado = _PrepagoValeLinea.cobrado
 							nPagoValeLinea.cuota = _PrepagoValeLinea.cuota
 							nPagoValeLinea.importe = _PrepagoValeLinea.importe
-							nPagoValeLinea.nro_comprobante = _PrepagoValeLinea.importe
+							nPagoValeLinea.nro_comprobante = _PrepagoValeLinea.nro_comprobante
 							nPagoValeLinea.vencimiento = _PrepagoValeLinea.vencimiento
 							nPagoValeLinea.pago_vale_id = _PrefacturaPago.PrepagoVale.id
 							With nPagoValeLinea

@@ -94,6 +94,9 @@ Public Class ClsFacturaVtaTests
     Public Sub LaPrefacturaSeConvierteEnFactura()
         Dim prod As producto = Nothing
         Dim venta = NuevaVenta(prod)
+        ' Pagada con un vale del cliente: su comprobante pasa a la factura.
+        venta.lst_Pago.Single.PagoVale.entidad_id = venta.entidad_id
+        venta.lst_Pago.Single.PagoVale.lstPagoValeLinea.Add(New pago_vale_linea With {.cuota = 1, .importe = 242D, .nro_comprobante = 77})
         Dim pre As New ClsFacturaVta With {.Factura = venta}
         With pre.Prefactura
             .entidad_id = venta.entidad_id
@@ -109,6 +112,7 @@ Public Class ClsFacturaVtaTests
         Dim cls As New ClsFacturaVta
         cls.Prefactura.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
         Assert.True(cls.CargarFacturaFromPrefactura(True))
+        Assert.Equal(77, cls.Factura.lst_Pago.Single.PagoVale.lstPagoValeLinea.Single.nro_comprobante)
         cls.Factura.pto_vta_id = 1
         cls.IniciarTrn()
         cls.PersistirFacturaVenta(False)
