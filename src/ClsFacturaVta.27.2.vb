@@ -96,12 +96,12 @@ Partial Public Class ClsFacturaVta
                                 ' For a non-cheque line with no other rate, the product's company
                                 ' rules apply. With no product, the configured default sale IVA is
                                 ' used.
-                                Dim vDefaultIVA_VENTA = CDec(modEntities.cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO)
+                                Dim vDefaultIVA_VENTA = modEntities.cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO
                                 If flin.Producto.id > 0 Then
                                     flin.iva = flin.Producto.ObtenerIVA(flin.Producto.lstProductoCalculo.FindAll(Function(x) x.empresa_id = modEntities.ClsVariablesSesion.Instancia.Empresa.id))
                                 Else
                                     If IsNumeric(vDefaultIVA_VENTA) Then
-                                        flin.iva = vDefaultIVA_VENTA
+                                        flin.iva = CDec(vDefaultIVA_VENTA)
                                     End If
                                 End If
                             End If
@@ -242,7 +242,7 @@ Partial Public Class ClsFacturaVta
                             .cobrado = vpvl.cobrado
                             .cuota = vpvl.cuota
                             .importe = vpvl.importe
-                            .nro_comprobante = vpvl.importe
+                            .nro_comprobante = vpvl.nro_comprobante
                             .vencimiento = vpvl.vencimiento
                             .pago_vale_id = pp.PrepagoVale.id
                             fp.PagoVale.lstPagoValeLinea.Add(pvl)
