@@ -69,18 +69,18 @@ Partial Public Class ClsFacturaVta
                             If cfg_Configuracion.Param_FACTURAR_CON_STOCK_NEGATIVO AndAlso Not grupo.Group.First.Producto.es_producto_stk Then
                                 Dim lstCantidad As List(Of producto_cantidad) = getStockPCAgrupado(grupo.producto_id, depositos.First.id)
                                 For Each pc As producto_cantidad In lstCantidad
-                                    pc.cantidad = grupo.Group.First.cantidad
+                                    pc.cantidad = grupo.Group.Sum(Function(x) x.cantidad)
                                     lstExistencias.Add(New npProductoExistencia(pc))
                                 Next
                             Else
                                 If Not grupo.Group.First.Producto.es_producto_stk Then
                                     Dim lstCantidadPC As List(Of producto_cantidad) = getStockPCAgrupado(grupo.producto_id, depositos.First.id)
                                     Dim stockTotal As Decimal = lstCantidadPC.Sum(Function(x) x.cantidad)
-                                    Dim cantidadPedida As Decimal = grupo.Group.First.cantidad
+                                    Dim cantidadPedida As Decimal = grupo.Group.Sum(Function(x) x.cantidad)
                                     Dim faltaStock As Boolean = stockTotal < cantidadPedida
                                     If Not faltaStock Then
                                         For Each pc As producto_cantidad In lstCantidadPC
-                                            pc.cantidad = grupo.Group.First.cantidad
+                                            pc.cantidad = grupo.Group.Sum(Function(x) x.cantidad)
                                             lstExistencias.Add(New npProductoExistencia(pc))
                                         Next
                                     Else
@@ -89,7 +89,7 @@ Partial Public Class ClsFacturaVta
                                 ElseIf grupo.Group.First.Producto.es_producto_stk Then
                                     Dim lstStk As List(Of producto_stk) = producto_stk.BuscarStockEnDepositos(grupo.producto_id, depositos.Select(Function(d) d.id).ToList(), 0)
                                     Dim stockTotalStk As Integer = lstStk.Sum(Function(x) x.cantidad)
-                                    Dim cantidadStk As Decimal = grupo.Group.First.cantidad
+                                    Dim cantidadStk As Decimal = grupo.Group.Sum(Function(x) x.cantidad)
                                     Dim faltaStk As Boolean = stockTotalStk < cantidadStk
                                     If Not faltaStk Then
                                         ' Each unit of a serial product takes its own stock item.
@@ -100,7 +100,7 @@ Partial Public Class ClsFacturaVta
                                             ' Find yields Nothing, which is reported below as
                                             ' missing stock.
                                             stk = lstStk.Find(Function(x) Not Factura.lst_FacturaLinea.Exists(Function(fl) fl.producto_stk_id = x.id))
-                                            lstExistencias.Add(New npProductoExistencia(stk, 1D))
+                                            lstExistencias.Add(If(stk Is Nothing, Nothing, New npProductoExistencia(stk, 1D)))
                                             ' Removing the item keeps the next pass from picking
                                             ' it again.
                                             lstStk.Remove(stk)
@@ -183,7 +183,10 @@ Partial Public Class ClsFacturaVta
                             .descripcion = grupo.Group.First.descripcion
                             ' The same linea object is reused on every pass, so a clone is added
                             ' instead of linea itself.
-                            Factura.lst_FacturaLinea.Add(linea.Clone())
+                            Dim lineaFactura As factura_linea = CType(linea.Clone(), factura_linea)
+                            If cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES <> "SI" Then lineaFactura.cantidad = Convert.ToInt32(lineaFactura.cantidad)
+                            lineaFactura.Factura = Factura
+                            Factura.lst_FacturaLinea.Add(lineaFactura)
                         Next
                     Else
                         ' Lines without a product skip the stock check and use the summed
