@@ -300,7 +300,7 @@ Partial Public Class ClsFacturaVta
                                     .cobrado = pPreFacturaPagoLinea.cobrado
                                     .cuota = pPreFacturaPagoLinea.cuota
                                     .importe = pPreFacturaPagoLinea.importe
-                                    .nro_comprobante = pPreFacturaPagoLinea.importe
+                                    .nro_comprobante = pPreFacturaPagoLinea.nro_comprobante
                                     .vencimiento = pPreFacturaPagoLinea.vencimiento
                                     ' Voucher lines point to the pre-invoice voucher's id. They
                                     ' reach the new voucher through Pago_vale.
