@@ -51,10 +51,11 @@ Partial Public Class ClsFacturaVta
                             Dim st = getStockPCAgrupado(rl.producto_id, rl.deposito_id)
                             For Each _st As modEntities.producto_cantidad In st
 
-                                ' Each grouped stock row is given the full reservation quantity,
-                                ' not its own stock quantity.
+                                ' Only the first grouped stock row is used, and it is given the full
+                                ' reservation quantity, not its own stock quantity.
                                 _st.cantidad = rl.cantidad
                                 DialogBlackList.Add(New modEntities.npProductoExistencia(_st))
+                                Exit For
 
                             Next
                         Else
@@ -65,8 +66,12 @@ Partial Public Class ClsFacturaVta
                                 ' 3 and 4 cover a reservation of 6.
                                 If suma >= rl.cantidad Then
 
+                                    Dim restante As Decimal = rl.cantidad
                                     For Each _st As modEntities.producto_cantidad In st
-                                        _st.cantidad = rl.cantidad
+                                        If restante <= 0 Then Exit For
+                                        If _st.cantidad <= 0 Then Continue For
+                                        _st.cantidad = Math.Min(_st.cantidad, restante)
+                                        restante -= _st.cantidad
                                         DialogBlackList.Add(New modEntities.npProductoExistencia(_st))
                                     Next
                                 Else
@@ -86,9 +91,11 @@ Partial Public Class ClsFacturaVta
                                 ' The user's selection replaces the whole list, including anything
                                 ' queued before this reservation line.
                                 DialogBlackList = CType(PsDepAux.Tag, List(Of modEntities.npProductoExistencia))
+                                PsDepAux.Dispose()
                             Else
                                 ' Cancelling the dialog skips this reservation line, so no invoice
                                 ' line is created for it.
+                                PsDepAux.Dispose()
                                 Continue For
                             End If
                         End If
@@ -164,6 +171,9 @@ Partial Public Class ClsFacturaVta
                             ' A clone is added because fac_l is reused for every existence of this
                             ' reservation line; adding fac_l itself would leave every entry
                             ' pointing at the last values written.
+                            If modEntities.cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES <> "SI" Then
+                                fac_l.cantidad = CInt(fac_l.cantidad)
+                            End If
                             Factura.lst_FacturaLinea.Add(fac_l.Clone)
                         Next
                     Else
