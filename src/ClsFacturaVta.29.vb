@@ -86,7 +86,7 @@ Partial Public Class ClsFacturaVta
                             If cfg_Configuracion.Param_FACTURAR_CON_STOCK_NEGATIVO AndAlso Not _plin.Group.First.Producto.es_producto_stk Then 'if es configuracion
                                 Dim _pcantS As List(Of modEntities.producto_cantidad) = getStockPCAgrupado(_plin.producto_id, _dks.First().id)
                                 For Each ss In _pcantS
-                                    ss.cantidad = _plin.Group.First.cantidad
+                                    ss.cantidad = _plin.Group.Sum(Function(x) x.cantidad)
                                     r_ExistProd.Add(New npProductoExistencia(ss))
                                 Next
                             Else
@@ -96,10 +96,10 @@ Partial Public Class ClsFacturaVta
 
                                     ' If the rows on hand do not cover the quantity, the user has
                                     ' to pick the stock in the dialog.
-                                    If _pcant.Sum(Function(x) x.cantidad) >= _plin.Group.First.cantidad Then
+                                    If _pcant.Sum(Function(x) x.cantidad) >= _plin.Group.Sum(Function(x) x.cantidad) Then
                                         'traer stock de faturas anteriores
                                         For Each ss In _pcant
-                                            ss.cantidad = _plin.Group.First.cantidad
+                                            ss.cantidad = _plin.Group.Sum(Function(x) x.cantidad)
                                             r_ExistProd.Add(New npProductoExistencia(ss))
                                         Next
                                     Else
@@ -108,8 +108,8 @@ Partial Public Class ClsFacturaVta
                                 ElseIf _plin.Group.First.Producto.es_producto_stk Then
                                     Dim _pstks As List(Of modEntities.producto_stk) = producto_stk.BuscarStockEnDepositos(_plin.producto_id, _dks.Select(Function(d) d.id).ToList(), 0)
 
-                                    Dim _cantTotal As Integer = _pstks.Sum(Function(x) x.cantidad)
-                                    Dim _cantNedded As Decimal = _plin.Group.First.cantidad
+                                    Dim _cantTotal As Integer = _pstks.FindAll(Function(x) Not Factura.lst_FacturaLinea.Exists(Function(y) y.Producto_stk.serie = x.serie)).Sum(Function(x) x.cantidad)
+                                    Dim _cantNedded As Decimal = _plin.Group.Sum(Function(x) x.cantidad)
 
                                     If _cantTotal >= _cantNedded Then
                                         Dim _tImp As Decimal = _cantNedded
@@ -207,6 +207,10 @@ Partial Public Class ClsFacturaVta
                             End With
 
                             _flin.descripcion = _plin.Group.First.descripcion
+                            If cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES <> "SI" Then
+                                _flin.cantidad = System.Convert.ToInt32(_flin.cantidad)
+                            End If
+                            _flin.Factura = Factura
                             Factura.lst_FacturaLinea.Add(_flin.Clone) 'se clona, porque si no la lista guarda la misma referencia de _flin y falla al actualizar
                         Next
                     Else
