@@ -57,6 +57,7 @@ Partial Public Class ClsFacturaVta
                 If modEntities.cfg_Configuracion.Param_INDICAR_MOTIVO_DEVOLUCION_NOTA_DE_CREDITO AndAlso frmMot.ShowDialog = DialogResult.OK Then
                     Motivo = frmMot.Tag
                 End If
+                frmMot.Dispose()
 
                 For Each lfc As factura_linea In Factura.lst_FacturaLinea.FindAll(Function(u) u.Servicio.tipo_credeb = lf.Servicio.tipo_credeb)
                     lfc.CredDeb.factura_linea_id = lfc.id
