@@ -61,8 +61,8 @@ Partial Public Class ClsFacturaVta
                     End If
                     .orden_entrega_linea_id = linea.v_orden_entrega_linea_id
                     ' The line is inserted before the loop so that each delivery line can read
-                    ' pre_linea.id. The delivery lines are only added to lst_PreOrdenEntregaLinea
-                    ' here and are not inserted by this method.
+                    ' pre_linea.id. Each delivery line is inserted and then added to
+                    ' lst_PreOrdenEntregaLinea.
                     .Insert(Me.getConn, Me.gettrn)
                     For Each peol As orden_entrega_linea In linea.lst_OrdenEntregaLinea
                         Dim preol As New preorden_entrega_linea
@@ -75,6 +75,7 @@ Partial Public Class ClsFacturaVta
                             .producto_id = peol.producto_id
                             .Producto = peol.Producto
                             .tipo_entrega = peol.tipo_entrega
+                            .Insert(Me.getConn, Me.gettrn)
                             pre_linea.lst_PreOrdenEntregaLinea.Add(preol)
                         End With
                     Next

@@ -50,8 +50,8 @@ Partial Public Class ClsFacturaVta
 
                 PrefacturaLinea.Insert(getConn, gettrn)
 
-                ' Delivery items take PrefacturaLinea.id, so the line must be inserted first. They
-                ' are only added to the line's list here; this method calls no Insert for them.
+                ' Delivery items take PrefacturaLinea.id, so the line must be inserted first. Each
+                ' is inserted and then added to the line's list.
                 For Each ordenEntregalinea As orden_entrega_linea In facturaLinea.lst_OrdenEntregaLinea
                     Dim PreOrdenEntrega As New preorden_entrega_linea()
                     PreOrdenEntrega.cantidad = ordenEntregalinea.cantidad
@@ -62,6 +62,7 @@ Partial Public Class ClsFacturaVta
                     PreOrdenEntrega.producto_id = ordenEntregalinea.producto_id
                     PreOrdenEntrega.Producto = ordenEntregalinea.Producto
                     PreOrdenEntrega.tipo_entrega = ordenEntregalinea.tipo_entrega
+                    PreOrdenEntrega.Insert(getConn, gettrn)
                     PrefacturaLinea.lst_PreOrdenEntregaLinea.Add(PreOrdenEntrega)
                 Next
                 Prefactura.lst_PrefacturaLinea.Add(PrefacturaLinea)
