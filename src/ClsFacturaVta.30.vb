@@ -60,15 +60,20 @@ Partial Public Class ClsFacturaVta
                         Dim permitirSinStock As Boolean = cfg_Configuracion.Param_PERMITE_VENTA_SIN_STOCK
                         Dim blacklist As List(Of npProductoExistencia) = npProductoExistencia.GetBlackList(Factura)
 
-                        ' With negative stock allowed, every grouped stock row is queued without
-                        ' checking the total, so the dialog is never shown. Products marked
+                        ' With negative stock allowed, the reserved quantity is spread over the
+                        ' grouped stock rows, the last one taking what is left, without checking
+                        ' the total, so the dialog is never shown. Products marked
                         ' es_producto_stk queue nothing in either branch, so the loop below adds
                         ' no invoice line for them.
                         If cfg_Configuracion.Param_FACTURAR_CON_STOCK_NEGATIVO AndAlso Not rl.Producto.es_producto_stk Then
                             Dim lstPC As List(Of producto_cantidad) = getStockPCAgrupado(rl.producto_id, rl.deposito_id)
 
+                            Dim restante As Decimal = rl.cantidad
                             For Each pc As producto_cantidad In lstPC
-                                pc.cantidad = rl.cantidad
+                                If restante <= 0 Then Exit For
+                                pc.cantidad = If(pc Is lstPC.Last, restante, Math.Min(Math.Max(pc.cantidad, 0D), restante))
+                                If pc.cantidad = 0 Then Continue For
+                                restante -= pc.cantidad
                                 lstPExistencia.Add(New npProductoExistencia(pc))
                             Next
                         Else
@@ -79,8 +84,12 @@ Partial Public Class ClsFacturaVta
                                 If lstPC.Sum(Function(x) x.cantidad) < rl.cantidad Then
                                     verExistencia = True
                                 Else
+                                    Dim restante As Decimal = rl.cantidad
                                     For Each pc As producto_cantidad In lstPC
-                                        pc.cantidad = rl.cantidad
+                                        If restante <= 0 Then Exit For
+                                        pc.cantidad = If(pc Is lstPC.Last, restante, Math.Min(Math.Max(pc.cantidad, 0D), restante))
+                                        If pc.cantidad = 0 Then Continue For
+                                        restante -= pc.cantidad
                                         lstPExistencia.Add(New npProductoExistencia(pc))
                                     Next
                                 End If
@@ -94,10 +103,12 @@ Partial Public Class ClsFacturaVta
                                 ' The list is replaced, not appended to; earlier lines have
                                 ' already removed the entries they used.
                                 lstPExistencia = dlg.Tag
+                                dlg.Dispose()
                             Else
                                 ' Cancelling the dialog skips this reservation line entirely, so
                                 ' the invoice gets no line for it and the method still returns
                                 ' True.
+                                dlg.Dispose()
                                 Continue For
                             End If
                         End If
@@ -194,6 +205,10 @@ Partial Public Class ClsFacturaVta
                                 End If
                                 .descripcion = rl.descripcion
                                 Factura.lst_FacturaLinea.Add(fl.Clone)
+                                If cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES <> "SI" Then
+                                    Factura.lst_FacturaLinea.Last.cantidad = Convert.ToInt32(Factura.lst_FacturaLinea.Last.cantidad)
+                                End If
+                                Factura.lst_FacturaLinea.Last.Factura = Factura
 
                             End With
                         Next
