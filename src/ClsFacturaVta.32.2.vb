@@ -213,7 +213,7 @@ Partial Public Class ClsFacturaVta
                 ' Passing False for ControlarEnPrefact limits the check to the promotion,
                 ' card-interest and deposit rules. Returned flags and other pre-invoices are
                 ' not consulted.
-                If prefact.lst_PrefacturaLinea.Exists(Function(l) Not LineaDisponibleParaDevolucion(l.vFacturaLineaOrigen, False, False, False)) Then
+                If prefact.lst_PrefacturaLinea.Exists(Function(l) l.vFacturaLineaOrigen IsNot Nothing AndAlso Not LineaDisponibleParaDevolucion(l.vFacturaLineaOrigen, False, False, False)) Then
                     motivo = "Existen líneas que ya fueron devueltas"
                     Return False
                 Else
