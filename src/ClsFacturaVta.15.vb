@@ -224,7 +224,7 @@ Partial Public Class ClsFacturaVta
                     End If
 
                     If dsg.orden_id > 0 Then
-                        pc.v_orden_linea_id = dsg.Orden.lst_OrdenProducto_stk.Find(Function(os As orden_producto_stk) os.producto_stk_id = dsg.producto_stk_id).id
+                        pc.v_orden_linea_id = dsg.Orden.lst_OrdenProducto_stk.Find(Function(os As orden_producto_stk) os.producto_stk_id = 0 AndAlso os.producto_id = dsg.producto_id).id
                         pc.v_orden_linea_nueva = False
                     End If
 

@@ -197,7 +197,7 @@ Partial Public Class ClsFacturaVta
                         pc.cantidad = fl.cantidad
                         'Aca va la orden relacionada
                         If fl.orden_id > 0 Then
-                            pc.v_orden_linea_id = fl.Orden.lst_OrdenProducto_stk.Find(Function(x) x.producto_stk_id = fl.producto_stk_id).id
+                            pc.v_orden_linea_id = fl.Orden.lst_OrdenProducto_stk.Find(Function(x) x.producto_stk_id = 0 AndAlso x.producto_id = fl.producto_id).id
                             pc.v_orden_linea_nueva = False
                         End If
                         pc.v_prefactura_linea_id = prefac_linea.id
