@@ -135,7 +135,7 @@ Partial Public Class ClsFacturaVta
                         Dim orden_entreg_lin_Pend As New List(Of orden_entrega)
                         Dim lst_remito_Pend As New List(Of remito)
 
-                        For Each rowOrdenEntregaLinea In (From oel As orden_entrega_linea In flRow.lst_OrdenEntregaLinea Where Not oel.Orden_entrega.vEstaAnulada Order By oel.Orden_entrega.v_lstRemitos).ToList
+                        For Each rowOrdenEntregaLinea In (From oel As orden_entrega_linea In flRow.lst_OrdenEntregaLinea Where Not oel.Orden_entrega.vEstaAnulada Order By oel.Orden_entrega.v_lstRemitos.Count).ToList
 
                             ' When part of the quantity was already delivered, every active
                             ' delivery note of that order is cancelled.
