@@ -35,7 +35,7 @@ Partial Public Class ClsFacturaVta
             If deposito_entidad.FiltrarPermisoDepositos(modEntities.ClsEnumerados.PermisoDeposito.AnularPrefacturaVenta) Then
                 ' Users with the warehouse permission filter get only their own VENTA warehouses;
                 ' everyone else gets all VENTA warehouses of the branch.
-                lstDeposito = Prefactura.Usuario.lst_DepositoEntidad.Where(Function(de) de.Deposito.Sector.tipo = "VENTA").Select(Function(de) de.Deposito).Distinct.OrderBy(Function(Deposito) Deposito.nro_deposito).ToList
+                lstDeposito = ClsVariablesSesion.Instancia.Usuario.lst_DepositoEntidad.Where(Function(de) de.Deposito.Sector.tipo = "VENTA").Select(Function(de) de.Deposito).Distinct.OrderBy(Function(Deposito) Deposito.nro_deposito).ToList
             Else
                 lstDeposito = ClsEnumerados.Instancia.lst_DepositoSucursal.Where(Function(d) d.Sector.tipo = "VENTA").Select(Function(d) d).OrderBy(Function(d) d.nro_deposito).ToList
             End If
