@@ -158,7 +158,7 @@ Partial Public Class ClsFacturaVta
                         Dim lstOrdenEntregaAnular As New List(Of modEntities.orden_entrega)
                         Dim lstRemitoAnular As New List(Of modEntities.remito)
 
-                        For Each iOel As modEntities.orden_entrega_linea In iFl.lst_OrdenEntregaLinea.Where(Function(oel) Not oel.Orden_entrega.vEstaAnulada).OrderBy(Function(oel) oel.Orden_entrega.v_lstRemitos).ToList
+                        For Each iOel As modEntities.orden_entrega_linea In iFl.lst_OrdenEntregaLinea.Where(Function(oel) Not oel.Orden_entrega.vEstaAnulada).OrderBy(Function(oel) oel.Orden_entrega.v_lstRemitos.Count).ToList
 
                             With iOel
 

@@ -90,6 +90,34 @@ Public Class ClsFacturaVtaTests
         Assert.Equal(10D, Existencia(prod.id))
     End Sub
 
+    ''' <summary>La línea de la factura se entrega en dos órdenes de entrega, de una unidad cada una.</summary>
+    Friend Shared Function DosOrdenesDeEntrega(fac As factura) As factura_linea
+        Dim fl = fac.lst_FacturaLinea.First
+        For i = 1 To 2
+            Dim oe As New orden_entrega With {.entidad_id = fac.entidad_id, .sucursal_id = 1, .usuario_id = 1, .fechahora = ClsMain.FechaHora, .estado = "PENDIENTE"}
+            oe.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+            Dim oel As New orden_entrega_linea With {.Orden_entrega_id = oe.id, .factura_linea_id = fl.id, .producto_id = fl.producto_id, .cantidad = 1D, .deposito_id = 1}
+            oel.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Next
+        fl.lst_OrdenEntregaLinea = Nothing
+        Return fl
+    End Function
+
+    <Fact>
+    Public Sub LaAnulacionAnulaLasDosOrdenesDeEntregaDeUnaLinea()
+        Dim prod As producto = Nothing
+        Dim cls = Facturar(NuevaVenta(prod))
+        Dim fl = DosOrdenesDeEntrega(cls.Factura)
+
+        cls.IniciarTrn()
+        cls.AnularFactura(DepositoProdSinOTId:=1, tieneOrdenesEntrega:=True, strMotivo:="PRUEBA")
+        cls.gettrn.Commit()
+
+        Dim lineas = TablaDB.ClsEntidadAbstract.FillListBy(Of orden_entrega_linea)(Nothing, "factura_linea_id", fl.id)
+        Assert.Equal(2, lineas.Count)
+        Assert.All(lineas, Sub(l) Assert.True(l.vEstaAnulada))
+    End Sub
+
     <Fact>
     Public Sub LaPrefacturaSeConvierteEnFactura()
         Dim prod As producto = Nothing
