@@ -165,7 +165,7 @@ Partial Public Class ClsFacturaVta
                 ' invoice is cleared.
                 If .v_TieneOrdenDeEntrega OrElse fl.vRemitoLineaIdAdic <> 0 Then
                     ' Desvinculo la fac_linea de la orden_entrega_linea:
-                    For Each oel As modEntities.orden_entrega_linea In fl.lst_OrdenEntregaLinea.OrderBy(Function(x) x.Orden_entrega.v_lstRemitos).ToList
+                    For Each oel As modEntities.orden_entrega_linea In fl.lst_OrdenEntregaLinea.OrderBy(Function(x) x.Orden_entrega.id).ToList
                         ' Pickups, or a pending quantity below the line quantity, mean stock was
                         ' already taken out. Annulling the remitos puts it back.
                         If oel.lstOrdenEntregaRetiroLinea.Any OrElse oel.v_CantidadPendienteEntrega <> oel.cantidad Then  ' Si entró acá es xq se descontó Stock, y hay que sumar nuevamente
