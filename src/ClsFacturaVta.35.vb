@@ -34,7 +34,7 @@ Partial Public Class ClsFacturaVta
 
             Dim lst_Depositos As New List(Of deposito)
             If deposito_entidad.FiltrarPermisoDepositos(ClsEnumerados.PermisoDeposito.VENTA) Then
-                lst_Depositos = Prefactura.Usuario.lst_DepositoEntidad.
+                lst_Depositos = ClsVariablesSesion.Instancia.Usuario.lst_DepositoEntidad.
                     Where(Function(de) de.Deposito.Sector.tipo = "VENTA").
                     Select(Function(de) de.Deposito).Distinct().OrderBy(Function(Deposito) Deposito.nro_deposito).ToList
             Else
@@ -52,13 +52,14 @@ Partial Public Class ClsFacturaVta
                     Dim lst_PrefacSinOt = Prefactura.lst_PrefacturaLinea.FindAll(Function(l) (l.producto_id > 0 Or l.producto_stk_id > 0)).Exists(Function(x) Not x.vProductoTieneOrdenAsociada)
                     If lst_PrefacSinOt Then
 
-                        Dim frm = New FrmIngresar("Ingrese el depósito de devolución de la mercadería sin orden trabajo asociada.", "Depósito", lst_Depositos, "id", "v_NombreDesc", "")
+                        Using frm = New FrmIngresar("Ingrese el depósito de devolución de la mercadería sin orden trabajo asociada.", "Depósito", lst_Depositos, "id", "v_NombreDesc", "")
 
                         If frm.ShowDialog() = DialogResult.OK Then
                             deposito_ = frm.Tag
                         Else
                             Exit Sub
                         End If
+                        End Using
                         DepositoAux = Me.DepositoOrden()
                     Else
                         DepositoAux = Me.DepositoOrden()
