@@ -45,13 +45,14 @@ Partial Public Class ClsFacturaVta
                 End If
             End If
         Else
-            Dim DepositoDevoluciones As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
+            Using DepositoDevoluciones As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
 
             If DepositoDevoluciones.ShowDialog = DialogResult.OK Then
                 depAdicional = CType(DepositoDevoluciones.Tag, deposito)
             Else
                 Return False
             End If
+            End Using
         End If
         Return True
     End Function
@@ -62,7 +63,7 @@ Partial Public Class ClsFacturaVta
     ''' depAdicional unchanged.
     ''' </summary>
     Private Function anularPrefacSinOTAsociada(ByRef depAdicional As deposito, lstDeposito As List(Of deposito)) As Boolean
-        Dim DepositoDevoluciones As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
+        Using DepositoDevoluciones As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
 
         ClsEstilo.AplicarEstilo(DepositoDevoluciones, ClsVariablesSesion.Instancia)
 
@@ -71,6 +72,7 @@ Partial Public Class ClsFacturaVta
         Else
             Return False
         End If
+        End Using
         Return True
     End Function
 
