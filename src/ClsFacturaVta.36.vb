@@ -152,7 +152,7 @@ Partial Public Class ClsFacturaVta
                         ' deleted and their delivery orders are queued in lstOECheck.
                         If .v_TieneOrdenDeEntrega OrElse fl.vRemitoLineaIdAdic <> 0 Then
                             'ELIMINAMOS LA ORDEN DE ENTREGA COMPLETA
-                            For Each oels In fl.lst_OrdenEntregaLinea.OrderBy(Function(oel) oel.Orden_entrega.v_lstRemitos).ToList
+                            For Each oels In fl.lst_OrdenEntregaLinea.OrderBy(Function(oel) oel.Orden_entrega.v_lstRemitos.Count).ToList
                                 ' Pick-ups recorded, or a pending quantity different from the line
                                 ' quantity, mean goods already left physically. The delivery note
                                 ' is then voided so the goods come back out of stock into system

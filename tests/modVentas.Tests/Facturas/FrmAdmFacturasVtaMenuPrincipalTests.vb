@@ -277,6 +277,23 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
     End Sub
 
+    <Fact>
+    Public Sub EliminarLaFacturaBorraSusDosOrdenesDeEntrega()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim fl = ClsFacturaVtaTests.DosOrdenesDeEntrega(fac)
+        Using frm = ListaDesdeElMenu(fac)
+            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
+            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
+            Using t = DialogosFacturas.Contestar()
+                grilla.ContextMenuStrip.Items("btnEliminarFactura").PerformClick()
+            End Using
+            grilla.ContextMenuStrip.Close()
+        End Using
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "id", fac.id))
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of orden_entrega_linea)(Nothing, "factura_linea_id", fl.id))
+    End Sub
+
     ''' <summary>La barra y el menú de la lista abren sus pantallas como diálogo dentro de la ventana principal.</summary>
     <Theory>
     <InlineData("btnNuevaFac", "FrmFacturaExistencia conciliada True real True")>
