@@ -6,6 +6,8 @@ Imports modFunciones
 Partial Public Class ClsFacturaVta
     Inherits modEntities.ClsMain
 
+    Private lstAnticiposCreditoFavor As New List(Of KeyValuePair(Of modEntities.pago, Decimal))
+
     Public Sub ReciboPorCreditoFavor(Optional SaldoCreditoTodasLasSucursales As Boolean = False)
         ' A receipt that already holds payments is kept as is. Calling this again adds nothing
         ' twice.
@@ -13,6 +15,7 @@ Partial Public Class ClsFacturaVta
             Exit Sub
         End If
         Me.ReciboCreditoFavor = Nothing
+        lstAnticiposCreditoFavor.Clear()
         With Me.Factura
             ' This runs only for reconciled sale invoices that carry a customer advance payment.
             If .conciliado AndAlso .tipo_factura = "VENTA" AndAlso .lst_Pago.Exists(Function(x) x.Forma_pago.tipo = "ANTICIPO" And x.Forma_pago.aplicable.ToUpper.Contains("CLIENTE")) Then
@@ -98,6 +101,7 @@ Partial Public Class ClsFacturaVta
                             ' dropped at zero. lstPagosRC is a separate list from FindAll, so
                             ' removing from lst_Pago does not disturb this loop.
                             p.importe -= vImporte
+                            lstAnticiposCreditoFavor.Add(New KeyValuePair(Of modEntities.pago, Decimal)(p, vImporte))
                             If p.importe = 0 Then
                                 Me.Factura.lst_Pago.Remove(p)
                             End If
@@ -119,14 +123,21 @@ Partial Public Class ClsFacturaVta
 
     Private Sub QuitarReciboPorCreditoFavor()
         Me.ReciboCreditoFavor = Nothing
-        ' This removes only the combined cash line. The advance lines reduced at 80 keep their new
-        ' amounts.
+        ' This removes the combined cash line and gives the advance lines back the amounts taken
+        ' from them.
         Me.Factura.lst_Pago.Remove(Me.PagoEfectivoCreditoFavor)
+        For Each par In lstAnticiposCreditoFavor
+            par.Key.importe += par.Value
+            If Not Me.Factura.lst_Pago.Contains(par.Key) Then
+                Me.Factura.lst_Pago.Add(par.Key)
+            End If
+        Next
+        lstAnticiposCreditoFavor.Clear()
     End Sub
     Public Sub ControlarFacturaLineasParaEntrega()
         Dim lstFactLinea As New List(Of modEntities.factura_linea)
-        ' Only product lines are collected, so replacing the list at 145 leaves the invoice with
-        ' product lines only.
+        ' Only product lines are collected; the other invoice lines are kept when the list is
+        ' replaced at the end.
         For Each fl As modEntities.factura_linea In Me.Factura.lst_FacturaLinea.FindAll(Function(x) x.producto_id <> 0)
             Dim cantEnOE = fl.lst_OrdenEntregaLinea.Sum(Function(x) x.cantidad)
             ' When delivery lines exceed the invoice quantity, a line with producto_id 0 absorbs
@@ -173,7 +184,7 @@ Partial Public Class ClsFacturaVta
             FacLin = fl
             lstFactLinea.Add(FacLin)
         Next
-        Me.Factura.lst_FacturaLinea = lstFactLinea
+        Me.Factura.lst_FacturaLinea = Me.Factura.lst_FacturaLinea.FindAll(Function(x) x.producto_id = 0 OrElse lstFactLinea.Contains(x))
     End Sub
 
     Public Sub ActualizarOrdenEntregaLineas()
@@ -206,6 +217,7 @@ Partial Public Class ClsFacturaVta
         Dim ContinuarMensajes As Boolean = True
         Dim res As DialogResult
         Dim ActualizarLista As Boolean
+        Dim lstFacturasActualizadas As New List(Of modEntities.factura)
         For Each fac In lstFacturasVta
             If fac.conciliado Then
                 Continue For
@@ -249,8 +261,8 @@ Partial Public Class ClsFacturaVta
                                 ActualizarLista = False
                                 Exit For
                             ElseIf res = DialogResult.Cancel Then
-                                ' Cancel throws before the save loop at 330 runs. CTA CTE payments
-                                ' of earlier invoices were already written at 325.
+                                ' Cancel throws before the save loop runs, so nothing has been
+                                ' written yet.
                                 Throw New Exception("Se canceló la operación.")
                             ElseIf res = DialogResult.Yes Then
                                 ContinuarMensajes = CBool(Not frmfla.Tag)
@@ -379,20 +391,23 @@ Partial Public Class ClsFacturaVta
                 For Each pp In fac.lst_Pago.FindAll(Function(x) x.Forma_pago.tipo = "CTA CTE")
                     ' CTA CTE payments are set to the repriced invoice total.
                     pp.importe = fac.v_TotalFactura
-                    pp.InsertUpdate(modEntities.ClsVariablesSesion.Instancia.getConn, modEntities.ClsVariablesSesion.Instancia.getTrn)
                 Next
+                lstFacturasActualizadas.Add(fac)
             End If
         Next
 
-        ' Every invoice in the list is saved here, each in its own transaction. A failure rolls
+        ' Every repriced invoice is saved here, each in its own transaction. A failure rolls
         ' back only that invoice and adds it to lstFactError, and the loop goes on with the next
         ' one.
-        For Each fac In lstFacturasVta
+        For Each fac In lstFacturasActualizadas
             modEntities.ClsVariablesSesion.Instancia.IniciarTrn()
             Try
                 'ACTUALIZO PRECIOS
                 For Each dett In fac.lst_FacturaLinea
                     dett.Update(modEntities.ClsVariablesSesion.Instancia.getConn, modEntities.ClsVariablesSesion.Instancia.getTrn)
+                Next
+                For Each pp In fac.lst_Pago.FindAll(Function(x) x.Forma_pago.tipo = "CTA CTE")
+                    pp.InsertUpdate(modEntities.ClsVariablesSesion.Instancia.getConn, modEntities.ClsVariablesSesion.Instancia.getTrn)
                 Next
                 fac.Update(modEntities.ClsVariablesSesion.Instancia.getConn, modEntities.ClsVariablesSesion.Instancia.getTrn)
                 ' This is assigned before ReAsiento, which takes no invoice argument.

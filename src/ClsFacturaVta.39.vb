@@ -299,8 +299,8 @@ Partial Public Class ClsFacturaVta
     ''' </summary>
     Public Sub ControlarFacturaLineasParaEntrega()
         Dim LstFacLinea As New List(Of factura_linea)
-        ' Only lines with a product are rebuilt. Lines with producto_id 0 are not in the list
-        ' assigned back to Factura.
+        ' Only lines with a product are rebuilt. Lines with producto_id 0 are kept as they are in
+        ' the list assigned back to Factura.
         For Each FacLinea In Factura.lst_FacturaLinea.FindAll(Function(x) x.producto_id <> 0)
             Dim Total As Decimal = FacLinea.lst_OrdenEntregaLinea.Sum(Function(x) x.cantidad)
             ' Deliveries exceed the invoiced quantity. Example: invoiced 3 with deliveries 3 and 2
@@ -341,7 +341,7 @@ Partial Public Class ClsFacturaVta
             fl = FacLinea
             LstFacLinea.Add(fl)
         Next
-        Factura.lst_FacturaLinea = LstFacLinea
+        Factura.lst_FacturaLinea = Factura.lst_FacturaLinea.FindAll(Function(x) x.producto_id = 0 OrElse LstFacLinea.Contains(x))
     End Sub
 #End Region
 #Region "Actualizar Orden Entrega Lines"
