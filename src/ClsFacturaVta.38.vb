@@ -58,11 +58,12 @@ Partial Public Class ClsFacturaVta
                 End If
             End If
         Else
-            Dim frmIngresar As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
+            Using frmIngresar As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
             If frmIngresar.ShowDialog = DialogResult.OK Then
                 depAdicional = frmIngresar.Tag
             Else : Return False
             End If
+            End Using
         End If
 
         Return True
@@ -74,7 +75,7 @@ Partial Public Class ClsFacturaVta
     ''' </summary>
     Private Function anularPrefacSinOTAsociada(ByRef depAdicional As deposito, lstDeposito As List(Of deposito)) As Boolean
         Dim frmIngresar As New FrmIngresar("Ingrese el depósito de devolución de la mercadería.", "Depósito", lstDeposito, "id", "v_NombreDesc", "")
-        Dim frmI_2 As Form = frmIngresar
+        Using frmI_2 As Form = frmIngresar
         ' The style is applied before the dialog is shown.
         ClsEstilo.AplicarEstilo(frmI_2, ClsVariablesSesion.Instancia)
         frmIngresar = DirectCast(frmI_2, FrmIngresar)
@@ -82,6 +83,7 @@ Partial Public Class ClsFacturaVta
             depAdicional = frmIngresar.Tag
         Else : Return False
         End If
+        End Using
         Return True
     End Function
 
@@ -399,7 +401,7 @@ Partial Public Class ClsFacturaVta
             ' Only groups with a positive gross amount are kept, largest first, so grupos.First is
             ' the rate carrying the biggest gross amount.
             If Not grupos Is Nothing AndAlso grupos.Any Then
-                For Each fl In Facturatmp.lst_FacturaLinea.FindAll(Function(x) x.iva = grupos.First.iva AndAlso x.vTipoIvaAdic = grupos.First.vTipoIvaAdic)
+                For Each fl In Facturatmp.lst_FacturaLinea.FindAll(Function(x) Not (x.iva = grupos.First.iva AndAlso x.vTipoIvaAdic = grupos.First.vTipoIvaAdic))
                     fl.iva = grupos.First.iva
                     fl.vTipoIvaAdic = grupos.First.vTipoIvaAdic
                 Next
