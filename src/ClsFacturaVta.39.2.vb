@@ -168,14 +168,19 @@ Partial Public Class ClsFacturaVta
 
         Dim vY As Single = 0
         Dim ft As New Font("Courier New", 11)
+        Dim ft8 As New Font("Courier New", 8)
+        Dim ft9 As New Font("Courier New", 9)
+        Dim ft12 As New Font("Courier New", 12)
+        Dim ft12b As New Font("Courier New", 12, FontStyle.Bold)
         ' All coordinates below are in millimetres.
         e.Graphics.PageUnit = GraphicsUnit.Millimeter
         If Factura.Entidad.nro_documento > 0 Then obs = Factura.Entidad.nro_documento & " - "
+        Try
         Dim a As Short = 1
         While a <= 2
             With e.Graphics
                 .DrawString(CDate(Factura.fecha.Date), ft, Brushes.Black, 180 - Ocultar, 11 - vY)
-                .DrawString(Factura.nro_factura, New Font("Courier New", 12), Brushes.Black, 65 - Ocultar, 13 - vY)
+                .DrawString(Factura.nro_factura, ft12, Brushes.Black, 65 - Ocultar, 13 - vY)
 
                 .DrawString(obs & Factura.Entidad.AyN, ft, Brushes.Black, 65 - Ocultar, 34 - vY)
                 .DrawString(Factura.Entidad.domicilio & " " & Factura.Entidad.v_telefonos, ft, Brushes.Black, 65 - Ocultar, 41 - vY)
@@ -197,21 +202,21 @@ Partial Public Class ClsFacturaVta
                 .DrawString("Importe", ft, Brushes.Black, 198 - Ocultar, 58 - vY)
                 For Each Articulo In Factura.lst_FacturaLinea
                     i += 4
-                    .DrawString(Articulo.cod_bar, New System.Drawing.Font("Courier New", 9), Brushes.Black, 42 - Ocultar, 58 - vY + i)
-                    .DrawString(Articulo.cantidad, New System.Drawing.Font("Courier New", 9), Brushes.Black, 75 - Ocultar, 58 - vY + i)
+                    .DrawString(Articulo.cod_bar, ft9, Brushes.Black, 42 - Ocultar, 58 - vY + i)
+                    .DrawString(Articulo.cantidad, ft9, Brushes.Black, 75 - Ocultar, 58 - vY + i)
                     Dim txt As String = Articulo.descripcion
                     ' Texts over 39 characters are cut to 38. A text of exactly 39 characters
                     ' prints whole.
                     If txt.Length > 39 Then txt = txt.Substring(0, 38)
-                    .DrawString(txt, New System.Drawing.Font("Courier New", 9), Brushes.Black, 90 - Ocultar, 58 - vY + i)
-                    .DrawString(String.Format("{0:c}", Articulo.precio), New System.Drawing.Font("Courier New", 9), Brushes.Black, 170 - Ocultar, 58 - vY + i)
-                    .DrawString(String.Format("{0:c}", Articulo.v_Subtotal), New System.Drawing.Font("Courier New", 9), Brushes.Black, 198 - Ocultar, 58 - vY + i)
+                    .DrawString(txt, ft9, Brushes.Black, 90 - Ocultar, 58 - vY + i)
+                    .DrawString(String.Format("{0:c}", Articulo.precio), ft9, Brushes.Black, 170 - Ocultar, 58 - vY + i)
+                    .DrawString(String.Format("{0:c}", Articulo.v_Subtotal), ft9, Brushes.Black, 198 - Ocultar, 58 - vY + i)
                     ' This total is the sum of the printed line subtotals only.
                     Total += Articulo.v_Subtotal
                 Next
 
-                .DrawString(String.Format("{0:c}", Total), New System.Drawing.Font("Courier New", 12, FontStyle.Bold), Brushes.Black, 200 - Ocultar, 121 - vY)
-                .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, New System.Drawing.Font("Courier New", 9), Brushes.Black, 38 - Ocultar, 117 - vY + i)
+                .DrawString(String.Format("{0:c}", Total), ft12b, Brushes.Black, 200 - Ocultar, 121 - vY)
+                .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, ft9, Brushes.Black, 38 - Ocultar, 117 - vY + i)
                 Dim Tarjetas = ""
                 For Each LPagoTarjeta In Factura.lst_Pago.Where(Function(p) p.Forma_pago.tipo <> "EFECTIVO" And p.Forma_pago.tipo <> "CTA CTE") _
                                                         .OrderBy(Function(p) p.forma_pago_id).ToList
@@ -220,12 +225,12 @@ Partial Public Class ClsFacturaVta
                     i += 4
                     If LPagoTarjeta.PagoTarjeta.id > 0 Then
                         ' The label is drawn only before the first card line.
-                        If Tarjetas = "" Then .DrawString("Tjetas: ", New System.Drawing.Font("Courier New", 8), Brushes.Black, 37 - Ocultar, 121 - vY + i)
+                        If Tarjetas = "" Then .DrawString("Tjetas: ", ft8, Brushes.Black, 37 - Ocultar, 121 - vY + i)
                         Tarjetas = "$" & LPagoTarjeta.PagoTarjeta.importe.ToString & " " & LPagoTarjeta.PagoTarjeta.Tarjeta_Cobro.Tarjeta.nombre & " Lt:" & LPagoTarjeta.PagoTarjeta.Lote_.nro_lote & " Cp:" & LPagoTarjeta.PagoTarjeta.cupon
-                        .DrawString(Tarjetas, New System.Drawing.Font("Courier New", 8), Brushes.Black, 49 - Ocultar, 121 - vY + i)
+                        .DrawString(Tarjetas, ft8, Brushes.Black, 49 - Ocultar, 121 - vY + i)
                     ElseIf LPagoTarjeta.ChequeMovimiento.id > 0 Then
                         Dim CHQs = LPagoTarjeta.ChequeMovimiento.Cheque.vDetalle
-                        .DrawString(CHQs, New System.Drawing.Font("Courier New", 8), Brushes.Black, 37 - Ocultar, 121 - vY + i)
+                        .DrawString(CHQs, ft8, Brushes.Black, 37 - Ocultar, 121 - vY + i)
                     End If
                 Next
                 If Factura.lst_Pago.Exists(Function(p) p.Forma_pago.tipo = "CTA CTE") Then
@@ -233,10 +238,10 @@ Partial Public Class ClsFacturaVta
                     ' of the item and card rows.
                     i = 8
                     ' The amount delivered is every non-current-account payment, in pesos.
-                    .DrawString("Entrega: " & String.Format("{0:c}", Factura.lst_Pago.FindAll(Function(p) p.Forma_pago.tipo <> "CTA CTE").Sum(Function(p) p.ImportePesos)), New System.Drawing.Font("Courier New", 8), Brushes.Black, 195 - Ocultar, 121 - vY + i)
+                    .DrawString("Entrega: " & String.Format("{0:c}", Factura.lst_Pago.FindAll(Function(p) p.Forma_pago.tipo <> "CTA CTE").Sum(Function(p) p.ImportePesos)), ft8, Brushes.Black, 195 - Ocultar, 121 - vY + i)
                     For Each LPagoCtacte In Factura.lst_Pago.Where(Function(p) p.Forma_pago.tipo = "CTA CTE").ToList
                         i += 4
-                        .DrawString("Cuotas (" & LPagoCtacte.PagoCtaCte.cuotas & "): " & String.Format("{0:c}", LPagoCtacte.v_importe_cuota), New System.Drawing.Font("Courier New", 8), Brushes.Black, 195 - Ocultar, 121 - vY + i)
+                        .DrawString("Cuotas (" & LPagoCtacte.PagoCtaCte.cuotas & "): " & String.Format("{0:c}", LPagoCtacte.v_importe_cuota), ft8, Brushes.Black, 195 - Ocultar, 121 - vY + i)
                     Next
                 End If
             End With
@@ -245,6 +250,13 @@ Partial Public Class ClsFacturaVta
             vY -= 155
             a += 1
         End While
+        Finally
+            ft.Dispose()
+            ft8.Dispose()
+            ft9.Dispose()
+            ft12.Dispose()
+            ft12b.Dispose()
+        End Try
     End Sub
 #End Region
 
