@@ -103,7 +103,7 @@ Partial Public Class ClsFacturaVta : Inherits ClsMain
             If Not LimpiarPagos Then
                 ' Re-adds client-applicable payments other than advances and account credit, and
                 ' counts them as already paid.
-                Dim pagosEliminados As List(Of pago) = lstPagos.FindAll(Function(x) x.Forma_pago.tipo.Trim.ToUpper <> "ANTICIPO" AndAlso x.Forma_pago.tipo.Trim.ToUpper <> "CTA CTE" And x.Forma_pago.aplicable.Trim.ToUpper.Contains("CLIENTE"))
+                Dim pagosEliminados As List(Of pago) = lstPagos.FindAll(Function(x) x.EstadoFila <> "D" AndAlso x.Forma_pago.tipo.Trim.ToUpper <> "ANTICIPO" AndAlso x.Forma_pago.tipo.Trim.ToUpper <> "CTA CTE" And x.Forma_pago.aplicable.Trim.ToUpper.Contains("CLIENTE"))
                 total_pagado += pagosEliminados.Sum(Function(x) x.v_total)
                 Factura.lst_Pago.AddRange(pagosEliminados)
             End If
