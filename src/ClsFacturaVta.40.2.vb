@@ -28,6 +28,7 @@ Partial Public Class ClsFacturaVta
         Dim _mmLeft As Single = 27, _mmTop As Single = 0
 
         _fuente = New Font("Courier New", 11)
+        Dim _fuenteDetalle As New Font("Courier New", 9)
         e.Graphics.PageUnit = GraphicsUnit.Millimeter
 
         Dim pag As Int16 = 1
@@ -43,6 +44,7 @@ Partial Public Class ClsFacturaVta
 
                 '.Título
                 .DrawString(Factura.nro_factura, _fuenteTitulo, Brushes.Black, 180 - _mmLeft, 0 - _mmTop)
+                _fuenteTitulo.Dispose()
 
                 '.Fecha
                 .DrawString(Factura.fecha.Date, _fuente, Brushes.Black, 180 - _mmLeft, 10 - _mmTop)
@@ -76,48 +78,48 @@ Partial Public Class ClsFacturaVta
                     ' mm and each later row 4 mm lower. There is no page break, however many lines
                     ' there are.
                     cant = cant + 4
-                    .DrawString(fl.cantidad, New Font("Courier New", 9), Brushes.Black, 47 - _mmLeft, 53 - _mmTop + cant)
+                    .DrawString(fl.cantidad, _fuenteDetalle, Brushes.Black, 47 - _mmLeft, 53 - _mmTop + cant)
 
                     Dim descripcion As String
                     descripcion = fl.descripcion
                     If descripcion.Length > 50 Then descripcion = descripcion.Substring(0, 49)
-                    .DrawString(descripcion, New Font("Courier New", 9), Brushes.Black, 75 - _mmLeft, 53 - _mmTop + cant)
+                    .DrawString(descripcion, _fuenteDetalle, Brushes.Black, 75 - _mmLeft, 53 - _mmTop + cant)
 
                     ' Types A and M print net unit price and net subtotal, and the other types
                     ' print gross amounts.
                     If Factura.tipo = "A" Or Factura.tipo = "M" Then
-                        .DrawString(String.Format("{0:c}", fl.v_PrecioSinIva), New Font("Courier New", 9), Brushes.Black, 173 - _mmLeft, 53 - _mmTop + cant)
-                        .DrawString(String.Format("{0:c}", fl.v_Subtotal - fl.v_montoIvaPeso), New Font("Courier New", 9), Brushes.Black, 208 - _mmLeft, 53 - _mmTop + cant)
+                        .DrawString(String.Format("{0:c}", fl.v_PrecioSinIva), _fuenteDetalle, Brushes.Black, 173 - _mmLeft, 53 - _mmTop + cant)
+                        .DrawString(String.Format("{0:c}", fl.v_Subtotal - fl.v_montoIvaPeso), _fuenteDetalle, Brushes.Black, 208 - _mmLeft, 53 - _mmTop + cant)
 
                     Else
-                        .DrawString(String.Format("{0:c}", fl.precio), New Font("Courier New", 9), Brushes.Black, 173 - _mmLeft, 53 - _mmTop + cant)
-                        .DrawString(String.Format("{0:c}", fl.v_Subtotal), New Font("Courier New", 9), Brushes.Black, 208 - _mmLeft, 53 - _mmTop + cant)
+                        .DrawString(String.Format("{0:c}", fl.precio), _fuenteDetalle, Brushes.Black, 173 - _mmLeft, 53 - _mmTop + cant)
+                        .DrawString(String.Format("{0:c}", fl.v_Subtotal), _fuenteDetalle, Brushes.Black, 208 - _mmLeft, 53 - _mmTop + cant)
                     End If
 
                 Next
 
-                .DrawString(mCopia, New Font("Courier New", 9), Brushes.Black, 30 - _mmLeft, 163 - _mmTop)
+                .DrawString(mCopia, _fuenteDetalle, Brushes.Black, 30 - _mmLeft, 163 - _mmTop)
 
-                .DrawString("TOTAL: PESOS " + Numero2Letras(Factura.v_TotalFactura.ToString).ToUpper, New Font("Courier New", 9), Brushes.Black, 30 - _mmLeft, 166 - _mmTop)
+                .DrawString("TOTAL: PESOS " + Numero2Letras(Factura.v_TotalFactura.ToString).ToUpper, _fuenteDetalle, Brushes.Black, 30 - _mmLeft, 166 - _mmTop)
 
-                .DrawString("EXPEDIENTE Nº: " + Factura.ticket_proforma, New Font("Courier New", 9), Brushes.Black, 30 - _mmLeft, 169 - _mmTop)
+                .DrawString("EXPEDIENTE Nº: " + Factura.ticket_proforma, _fuenteDetalle, Brushes.Black, 30 - _mmLeft, 169 - _mmTop)
 
                 Dim observ As String
                 observ = Factura.observacion
                 If observ.Length > 80 Then observ = observ.Substring(0, 79)
-                .DrawString(observ, New Font("Courier New", 9), Brushes.Black, 35 - _mmLeft, 171 - _mmTop)
+                .DrawString(observ, _fuenteDetalle, Brushes.Black, 35 - _mmLeft, 171 - _mmTop)
 
                 ' The net, tax and IVA breakdown is printed only for types A and M.
                 If Factura.tipo = "A" Or Factura.tipo = "M" Then
-                    .DrawString(String.Format("{0:c}", Round(Factura.v_TotalFactura - Factura.v_TotalIva, 2)), New Font("Courier New", 9), Brushes.Black, 33 - _mmLeft, 188 - _mmTop)
-                    .DrawString(Factura.v_TotalImpuestos, New Font("Courier New", 9), Brushes.Black, 67 - _mmLeft, 188 - _mmTop)
-                    .DrawString(Round(Factura.v_TotalIva, 2), New Font("Courier New", 9), Brushes.Black, 120 - _mmLeft, 188 - _mmTop)
+                    .DrawString(String.Format("{0:c}", Round(Factura.v_TotalFactura - Factura.v_TotalIva, 2)), _fuenteDetalle, Brushes.Black, 33 - _mmLeft, 188 - _mmTop)
+                    .DrawString(Factura.v_TotalImpuestos, _fuenteDetalle, Brushes.Black, 67 - _mmLeft, 188 - _mmTop)
+                    .DrawString(Round(Factura.v_TotalIva, 2), _fuenteDetalle, Brushes.Black, 120 - _mmLeft, 188 - _mmTop)
                 End If
 
-                .DrawString(String.Format("{0:c}", Factura.v_TotalFactura), New Font("Courier New", 9), Brushes.Black, 203 - _mmLeft, 188 - _mmTop)
+                .DrawString(String.Format("{0:c}", Factura.v_TotalFactura), _fuenteDetalle, Brushes.Black, 203 - _mmLeft, 188 - _mmTop)
 
             End With
-            If pag > 1 Then
+            If pag < 2 Then
                 e.HasMorePages = True
             Else
                 e.HasMorePages = False
@@ -125,6 +127,8 @@ Partial Public Class ClsFacturaVta
 
             pag += 1
         Loop While pag <= 2
+        _fuenteDetalle.Dispose()
+        _fuente.Dispose()
     End Sub
 
     Protected Sub ArmarImpresionTicket(impresora As String)
@@ -388,7 +392,7 @@ Partial Public Class ClsFacturaVta
                 If Factura.Comunicacion_linea.EstadoFila = "U" Then
                     .Update(getConn, gettrn)
                 Else
-                    .Insert(getConn, gettrn)
+                    Factura.comunicacion_linea_id = .Insert(getConn, gettrn)
                 End If
             End If
         End With
