@@ -20,6 +20,7 @@ Partial Public Class ClsFacturaVta
         ' Starts True so the first zero price always shows the dialog.
         Dim PrecioDistinto As Boolean = True
         Dim Res As DialogResult
+        Dim lstFacturasGuardar As New List(Of factura)
 
         For Each FacturaVta As factura In lstFacturasVta
             ' Only unreconciled invoices have their prices recalculated.
@@ -82,9 +83,7 @@ Partial Public Class ClsFacturaVta
                                         Exit For
                                     ElseIf Res = DialogResult.Cancel Then
                                         ' The throw leaves the method before the saving loop, so
-                                        ' no line or invoice is written, although cta cte payments
-                                        ' of earlier invoices were already saved in the first
-                                        ' pass.
+                                        ' no line, invoice or payment is written.
                                         Throw New Exception("Se canceló la operación.")
                                     ElseIf Res <> vbYes Then
                                         ' Any other result leaves the Select; the line still gets
@@ -92,14 +91,14 @@ Partial Public Class ClsFacturaVta
                                         Exit Select
                                     Else
                                         PrecioDistinto = Not Win.Tag
-                                        Exit For
+                                        Exit Select
                                     End If
                                 Else
-                                    ' Res holds the last answer given. Yes ends this invoice's
-                                    ' line loop and keeps it for saving; anything else ends the
+                                    ' Res holds the last answer given. Yes moves on to the next
+                                    ' line and keeps the invoice for saving; anything else ends the
                                     ' loop and marks it not to be saved.
                                     If Res = DialogResult.Yes Then
-                                        Exit For
+                                        Exit Select
                                     Else
                                         GuardarFactura = False
                                         Exit For
@@ -146,11 +145,11 @@ Partial Public Class ClsFacturaVta
                                         Exit Select
                                     Else
                                         PrecioDistinto = Not Win.Tag
-                                        Exit For
+                                        Exit Select
                                     End If
                                 Else
                                     If Res = DialogResult.Yes Then
-                                        Exit For
+                                        Exit Select
                                     Else
                                         GuardarFactura = False
                                         Exit For
@@ -193,11 +192,11 @@ Partial Public Class ClsFacturaVta
                                         Exit Select
                                     Else
                                         PrecioDistinto = Not Win.Tag
-                                        Exit For
+                                        Exit Select
                                     End If
                                 Else
                                     If Res = DialogResult.Yes Then
-                                        Exit For
+                                        Exit Select
                                     Else
                                         GuardarFactura = False
                                         Exit For
@@ -229,23 +228,26 @@ Partial Public Class ClsFacturaVta
                         ' Every CTA CTE payment receives the whole invoice total, so two such
                         ' payments would each carry it.
                         PagoCtaCte.importe = FacturaVta.v_TotalFactura
-                        PagoCtaCte.InsertUpdate(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
                     Next
+                    lstFacturasGuardar.Add(FacturaVta)
                 End If
 
             End If
 
         Next
 
-        ' This pass writes every invoice in the list, including reconciled ones and ones where
-        ' GuardarFactura ended False, with whatever line changes were already made in memory. Each
+        ' This pass writes only the unreconciled invoices whose GuardarFactura stayed True, with
+        ' their cta cte payments. Each
         ' invoice gets its own transaction; a failure rolls back only that invoice, adds it to
         ' lstFactError and the loop goes on.
-        For Each FacturaVta As factura In lstFacturasVta
+        For Each FacturaVta As factura In lstFacturasGuardar
             ClsVariablesSesion.Instancia.IniciarTrn()
             Try
                 For Each FactLinea As factura_linea In FacturaVta.lst_FacturaLinea
                     FactLinea.Update(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+                Next
+                For Each PagoCtaCte As pago In FacturaVta.lst_Pago.FindAll(Function(x) x.Forma_pago.tipo = "CTA CTE")
+                    PagoCtaCte.InsertUpdate(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
                 Next
                 FacturaVta.Update(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
                 ' ReAsiento reads Factura, so it must be set before the call.

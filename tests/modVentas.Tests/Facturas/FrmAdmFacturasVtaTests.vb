@@ -259,6 +259,28 @@ Public Class FrmAdmFacturasVtaMenuTests
         Assert.NotEmpty(g.getAdicional("fe_cae"))
     End Sub
 
+    ''' <summary>Ante un producto con precio actual cero, la "Opción 1" sigue con la línea siguiente, que toma su precio actual.</summary>
+    <Fact>
+    Public Sub ActualizarPreciosSigueConLaLineaSiguienteTrasUnPrecioCero()
+        Dim prod As producto = Nothing
+        Dim venta = ClsFacturaVtaTests.NuevaVenta(prod)
+        Dim otro As New producto With {.descripcion = "PRUEBA PRECIO NUEVO", .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12), .precio_vta = 150D}
+        otro.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        producto_cantidad.ActualizarStkCantidad(ClsVariablesSesion.Instancia.getConn, Nothing, otro.id, 10D, 1)
+        ' Una factura de prueba, sin IVA, en cuenta corriente.
+        venta.conciliado = False
+        venta.lst_FacturaLinea(0).iva = 0D
+        venta.lst_FacturaLinea.Add(New factura_linea With {.producto_id = otro.id, .descripcion = otro.descripcion, .cantidad = 1D, .precio = 100D, .deposito_id = 1})
+        venta.lst_Pago(0).forma_pago_id = 3000
+        venta.lst_Pago(0).importe = 342D
+        venta.lst_Pago(0).PagoCtaCte = New pago_ctacte With {.cuotas = 1, .vencimiento = ClsMain.FechaHoy}
+        Dim fac = ClsFacturaVtaTests.Facturar(venta).Factura
+        Using frm = ListaDe(fac), t = DialogosFacturas.Contestar()
+            Clic(frm, "btnActualizarPrecios_Click")
+        End Using
+        Assert.Equal(150D, Guardada(fac).lst_FacturaLinea.Single(Function(l) l.producto_id = otro.id).precio)
+    End Sub
+
     Private Shared Function Controles(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Controles(x)))
     End Function
