@@ -237,6 +237,7 @@ Partial Public Class ClsFacturaVta
                         errCupones &= err & vbCrLf
                     End If
                 Catch ex As Exception
+                    Throw
                 End Try
             ElseIf p.NombreFormaPago.ToLower.Contains("cheque") Then
                 ' Insert returns the new cheque id.
@@ -280,6 +281,7 @@ Partial Public Class ClsFacturaVta
         Next
         If errCupones.Trim <> "" Then
             errCupones = "** Errores de Cálculos de Cupones - Factura Nro " & lFactura.nro_factura & " **" & vbCrLf & vbCrLf & errCupones
+            MessageBox.Show(errCupones)
         End If
     End Sub
 #End Region
