@@ -15,6 +15,7 @@ Partial Public Class ClsFacturaVta
         Dim izq As Single = 27
         Dim arriba As Single = 0
         fuente = New Font("Courier New", 11)
+        Dim fuenteDet As New Font("Courier New", 9)
         e.Graphics.PageUnit = GraphicsUnit.Millimeter
         If Factura.Entidad.nro_documento > 0 Then
             nombre = Factura.Entidad.nro_documento & " - "
@@ -40,17 +41,17 @@ Partial Public Class ClsFacturaVta
                 For Each UnDet As factura_linea In Factura.lst_FacturaLinea
                     Dim des As String
                     reglon += 4
-                    .DrawString(UnDet.cod_bar, New Font("Courier New", 9), Brushes.Black, 42 - izq, 58 - arriba + reglon)
-                    .DrawString(UnDet.cantidad, New Font("Courier New", 9), Brushes.Black, 75 - izq, 58 - arriba + reglon)
+                    .DrawString(UnDet.cod_bar, fuenteDet, Brushes.Black, 42 - izq, 58 - arriba + reglon)
+                    .DrawString(UnDet.cantidad, fuenteDet, Brushes.Black, 75 - izq, 58 - arriba + reglon)
                     des = UnDet.descripcion
                     ' A description longer than 39 characters is cut to 38; one of exactly 39 is
                     ' printed whole.
                     If des.Length > 39 Then
                         des = des.Substring(0, 38)
                     End If
-                    .DrawString(des, New Font("Courier New", 9), Brushes.Black, 90 - izq, 58 - arriba + reglon)
-                    .DrawString(String.Format("{0:c}", UnDet.precio), New Font("Courier New", 9), Brushes.Black, 170 - izq, 58 - arriba + reglon)
-                    .DrawString(String.Format("{0:c}", UnDet.v_Subtotal), New Font("Courier New", 9), Brushes.Black, 198 - izq, 58 - arriba + reglon)
+                    .DrawString(des, fuenteDet, Brushes.Black, 90 - izq, 58 - arriba + reglon)
+                    .DrawString(String.Format("{0:c}", UnDet.precio), fuenteDet, Brushes.Black, 170 - izq, 58 - arriba + reglon)
+                    .DrawString(String.Format("{0:c}", UnDet.v_Subtotal), fuenteDet, Brushes.Black, 198 - izq, 58 - arriba + reglon)
                     total += UnDet.v_Subtotal
                 Next
                 .DrawString(String.Format("{0:c}", total), New Font("Courier New", 12, FontStyle.Bold), Brushes.Black, 200 - izq, 121 - arriba)
@@ -97,6 +98,7 @@ Partial Public Class ClsFacturaVta
             ' example, the date moves from 11 mm to 166 mm.
             arriba = arriba - 155
         Next
+        fuenteDet.Dispose()
     End Sub
 
     Private Sub ArmarImpresionFacturaPreImpresa(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
@@ -161,9 +163,9 @@ Partial Public Class ClsFacturaVta
                 .DrawString(String.Format("{0:c}", Factura.v_TotalFactura), New Font("Courier New", 9), Brushes.Black, 203 - izq, 188 - arriba)
             End With
             If p > 1 Then
-                e.HasMorePages = True
-            Else
                 e.HasMorePages = False
+            Else
+                e.HasMorePages = True
             End If
         Next
 
@@ -173,8 +175,10 @@ Partial Public Class ClsFacturaVta
         tk.impresora = impresora
         tk.TextoIzquierda(Factura.UsuarioNombre)
         tk.TextoDerecha(factura.Sucursal.nombre)
-        ' Any tipo_factura other than "VENTA" is printed with the NC heading.
-        If factura.tipo_factura <> "VENTA" Then
+        ' A debit note gets the ND heading; any other tipo_factura than "VENTA" is printed with the NC heading.
+        If factura.tipo_factura = "NOTA DE DEBITO" Then
+            tk.TextoCentro("ND:  " & Factura.nro_factura)
+        ElseIf factura.tipo_factura <> "VENTA" Then
             tk.TextoCentro("NC:  " & Factura.nro_factura)
         Else
             tk.TextoCentro("TICKET " & Factura.nro_factura)
@@ -416,7 +420,7 @@ Partial Public Class ClsFacturaVta
                 If Factura.Comunicacion_linea.EstadoFila = "U" Then
                     .Update(getConn, gettrn)
                 Else
-                    .Insert(getConn, gettrn)
+                    Factura.comunicacion_linea_id = .Insert(getConn, gettrn)
                 End If
             End If
         End With
