@@ -68,6 +68,7 @@ Partial Public Class ClsFacturaVta
                     'Cheques
                 ElseIf pago.Forma_pago.tipo = "CHEQUE TERCERO" OrElse pago.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO" Then
                     .vencimiento = pago.ChequeMovimiento.Cheque.vencimiento
+                    pago.ChequeMovimiento.LibroDiario = LibroDiario
                     lstLibroDiario.Add(LibroDiario)
                 ElseIf pago.Forma_pago.tipo.ToLower.Contains("vale") Then 'Vales
                     ' One debit is made per vale line, each with its own amount, installment
