@@ -98,7 +98,7 @@ Partial Public Class ClsFacturaVta
 
                 ' With no origin line set, the first line of the original invoice is used; if that
                 ' invoice has no lines, the id may stay 0 and the link is skipped below.
-                If obj.CredDeb.factura_linea_id = 0 Then
+                If obj.CredDeb.factura_linea_id = 0 AndAlso FacturaDeNota IsNot Nothing Then
 
                     If FacturaDeNota.lst_FacturaLinea.Count > 0 Then
                         obj.CredDeb.Factura_linea = FacturaDeNota.lst_FacturaLinea.First
@@ -264,8 +264,8 @@ Partial Public Class ClsFacturaVta
                         .proceso_id = obj.proceso_id
                         .Insert(getConn, gettrn)
                     End With
-                    ' Coupon cost failures are swallowed so the save goes on, and calculation
-                    ' messages are only collected.
+                    ' Coupon cost failures stop the save, and calculation messages are
+                    ' collected and shown once all payments are saved.
                     Try
                         Dim msg As String = c.CalcularGastosCupon(obj.PagoTarjeta)
                         For Each gasto As tarjeta_cupon_gastos In obj.PagoTarjeta.lst_TarjetaCuponGastos
@@ -281,6 +281,7 @@ Partial Public Class ClsFacturaVta
                         End If
                     Catch ex As Exception
                         'punto de parada para verificar los gastos general del pago
+                        Throw
                     End Try
 
                 ElseIf obj.NombreFormaPago.ToLower.Contains("cheque") Then
@@ -344,6 +345,7 @@ Partial Public Class ClsFacturaVta
         If errores.Trim <> "" Then
 
             errores = "** Errores de Cálculos de Cupones - Factura Nro " & Factura.nro_factura & " **" & vbCrLf & vbCrLf & errores
+            MessageBox.Show(errores)
 
         End If
     End Sub
