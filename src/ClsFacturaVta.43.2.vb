@@ -160,6 +160,7 @@ Partial Public Class ClsFacturaVta
         While trCOS.Status <> TaskStatus.RanToCompletion
             System.Windows.Forms.Application.DoEvents()
             If trCOS.IsFaulted Then
+                FuncUtiles.CerrarBarraDeProgreso(prog)
                 Throw trCOS.Exception
             End If
         End While
@@ -200,6 +201,7 @@ Partial Public Class ClsFacturaVta
         While trGrabDatos.Status <> TaskStatus.RanToCompletion
             System.Windows.Forms.Application.DoEvents()
             If trGrabDatos.IsFaulted Then
+                FuncUtiles.CerrarBarraDeProgreso(prog)
                 Throw trGrabDatos.Exception
             End If
         End While

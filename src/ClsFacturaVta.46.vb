@@ -39,6 +39,7 @@ Partial Public Class ClsFacturaVta
         While trCOS.Status <> TaskStatus.RanToCompletion
             System.Windows.Forms.Application.DoEvents()
             If trCOS.IsFaulted Then
+                modFunciones.FuncUtiles.CerrarBarraDeProgreso(prog)
                 Throw trCOS.Exception
             End If
         End While
@@ -79,6 +80,7 @@ Partial Public Class ClsFacturaVta
         While trGrabDatos.Status <> TaskStatus.RanToCompletion
             System.Windows.Forms.Application.DoEvents()
             If trGrabDatos.IsFaulted Then
+                modFunciones.FuncUtiles.CerrarBarraDeProgreso(prog)
                 Throw trGrabDatos.Exception
             End If
         End While
