@@ -64,6 +64,7 @@ Partial Public Class ClsFacturaVta
                     lstAsientos.Add(_asiento)
                 ElseIf _pago.Forma_pago.tipo = "CHEQUE TERCERO" OrElse _pago.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO" Then
                     .vencimiento = _pago.ChequeMovimiento.Cheque.vencimiento
+                    _pago.ChequeMovimiento.LibroDiario = _asiento
                     lstAsientos.Add(_asiento)
                 ElseIf _pago.Forma_pago.tipo.ToLower().Contains("vale") Then
                     For Each _valeLinea In _pago.PagoVale.lstPagoValeLinea
@@ -189,7 +190,7 @@ Partial Public Class ClsFacturaVta
         ' cheque movements and the ids come from this save.
         libro_diario.AsientoContable(lstAsientos, getConn, gettrn)
 
-        For Each _pago In Factura.lst_Pago.Where(Function(pg) pg.Forma_pago.tipo = "CHEQUE TERCERO" OrElse pg.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO").ToList()
+        For Each _pago In Factura.lst_Pago.Where(Function(pg) pg.moneda_id = M.id AndAlso (pg.Forma_pago.tipo = "CHEQUE TERCERO" OrElse pg.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO")).ToList()
             _pago.ChequeMovimiento.libro_diario_id = _pago.ChequeMovimiento.LibroDiario.id
             _pago.ChequeMovimiento.InsertUpdate(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
         Next
