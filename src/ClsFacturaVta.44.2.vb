@@ -17,8 +17,8 @@ Partial Public Class ClsFacturaVta
             ' source order inside each group.
             For Each pcH As producto_calculo_historico In prodHist.OrderByDescending(
                     Function(x) x.fechahora).GroupBy(
-                    Function(x) New With {.tipo_producto_calculo_id = x.tipo_producto_calculo_id,
-                        .moneda_id = x.moneda_id},
+                    Function(x) New With {Key .tipo_producto_calculo_id = x.tipo_producto_calculo_id,
+                        Key .moneda_id = x.moneda_id},
                     Function(a, b) New With {.tipo_producto_calculo_id = a.tipo_producto_calculo_id, .moneda_id = a.moneda_id, .Group = b}).Select(
                     Function(a) a.Group.First()).ToList
                 Dim pC As producto_calculo = producto_calculo.FromProductoCalculoHistorico(pcH)
@@ -32,9 +32,9 @@ Partial Public Class ClsFacturaVta
             Dim prodHistLP As List(Of producto_calculo_historico) = prodHistAll.Where(Function(x) x.moneda_id = f.Moneda.id).OrderBy(
                     Function(x) x.fechahora).GroupBy(
                     Function(x) New With {
-                        .tipo_producto_calculo_id = x.tipo_producto_calculo_id,
-                        .moneda_id = x.moneda_id,
-                        .lista_precio_id = x.lista_precio_id},
+                        Key .tipo_producto_calculo_id = x.tipo_producto_calculo_id,
+                        Key .moneda_id = x.moneda_id,
+                        Key .lista_precio_id = x.lista_precio_id},
                     Function(a, b) New With {
                         .tipo_producto_calculo_id = a.tipo_producto_calculo_id,
                         .moneda_id = a.moneda_id,
@@ -160,7 +160,7 @@ Partial Public Class ClsFacturaVta
         lstPagoCtaCte = Factura.lst_Pago.FindAll(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.Forma_pago.tipo.ToUpper = "CTA CTE")
         totFactura = Factura.v_TotalFactura
         ' The sum is negated, so promotion and advance lines totalling -100 give 100.
-        totPromoAnticipo = -1 * Factura.lst_FacturaLinea.FindAll(Function(x) x.vEsLineaPromocion OrElse x.vEsAnticipoUtilizado).Sum(Function(x) x.v_Subtotal)
+        totPromoAnticipo = -1 * Factura.lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D" AndAlso (x.vEsLineaPromocion OrElse x.vEsAnticipoUtilizado)).Sum(Function(x) x.v_Subtotal)
         totFacSinIntxAnticipo = totFactura + totPromoAnticipo
         ' Guards the division by this value in the proration below.
         If totFacSinIntxAnticipo = 0 Then
