@@ -27,7 +27,7 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
             ' each notice. For example, 60 mails per hour gives 3600 / 60 * 1000 = 60000 ms, one
             ' minute. It waits whether or not the send succeeded, and is skipped when no report
             ' was built.
-            Threading.Thread.Sleep(CInt(3600 / cantidadMailsPorHora * 1000))
+            If cantidadMailsPorHora > 0 Then Threading.Thread.Sleep(CInt(3600 / cantidadMailsPorHora * 1000))
         Else
             msjError = msjError + String.Format("No se pudo generar el reporte del comprobante para enviarlo por mail.{0}", vbNewLine)
         End If
