@@ -40,7 +40,7 @@ Partial Public Class ClsFacturaVta
 
         Dim num As Integer
         For Each gp In lstGrupoIva
-            For Each pg In (From p In Factura.lst_Pago Where p.Forma_pago.tipo.Trim.ToUpper = "TARJETA" AndAlso p.recargo <> 0).ToList
+            For Each pg In (From p In Factura.lst_Pago Where p.EstadoFila <> "D" AndAlso p.Forma_pago.tipo.Trim.ToUpper = "TARJETA" AndAlso p.recargo <> 0).ToList
                 Dim lineaInteres As factura_linea = Factura.lst_FacturaLinea.Find(Function(x) x.id = 0 AndAlso x.servicio_id = pg.PagoTarjeta.Tarjeta_Cobro.servicio_id AndAlso x.getAdicional(factura_linea.vNombreAdicionalNumOrden) = pg.PagoTarjeta.id)
                 If lineaInteres Is Nothing Then
                     lineaInteres = New factura_linea
