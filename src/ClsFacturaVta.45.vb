@@ -29,6 +29,10 @@ Partial Public Class ClsFacturaVta
         PosActualCen = 27
         PosActualVer = 0
         OFont = New Font("Courier New", 11)
+        Dim OFont8 As New Font("Courier New", 8)
+        Dim OFont9 As New Font("Courier New", 9)
+        Dim OFont12 As New Font("Courier New", 12)
+        Dim OFont12B As New Font("Courier New", 12, FontStyle.Bold)
 
 
         ' Every coordinate below is in millimetres on the pre-printed form.
@@ -73,12 +77,12 @@ Partial Public Class ClsFacturaVta
                     ' Each item takes 4 mm below the column headings. pos starts at 4, so the
                     ' first item is printed at 8 mm below the headings.
                     pos = pos + 4
-                    .DrawString(renglon.v_CodigoBarra, New Font("Courier New", 9), Brushes.Black, 42 - PosActualCen, 58 - PosActualVer + pos)
-                    .DrawString(renglon.cant, New Font("Courier New", 9), Brushes.Black, 67 - PosActualCen, 58 - PosActualVer + pos)
+                    .DrawString(renglon.v_CodigoBarra, OFont9, Brushes.Black, 42 - PosActualCen, 58 - PosActualVer + pos)
+                    .DrawString(renglon.cant, OFont9, Brushes.Black, 67 - PosActualCen, 58 - PosActualVer + pos)
                     Dim x_Descripcion As String = cutString(renglon.descrip, 38)    'Permite mandar la descripcion con saltos de linea para que en la impresión sea mas claro
-                    .DrawString(x_Descripcion, New Font("Courier New", 9), Brushes.Black, 90 - PosActualCen, 58 - PosActualVer + pos)
-                    .DrawString(String.Format("{0:c}", renglon.v_PrecioBonificado), New Font("Courier New", 9), Brushes.Black, 170 - PosActualCen, 58 - PosActualVer + pos)
-                    .DrawString(String.Format("{0:c}", renglon.v_Subtotal), New Font("Courier New", 9), Brushes.Black, 198 - PosActualCen, 58 - PosActualVer + pos)
+                    .DrawString(x_Descripcion, OFont9, Brushes.Black, 90 - PosActualCen, 58 - PosActualVer + pos)
+                    .DrawString(String.Format("{0:c}", renglon.v_PrecioBonificado), OFont9, Brushes.Black, 170 - PosActualCen, 58 - PosActualVer + pos)
+                    .DrawString(String.Format("{0:c}", renglon.v_Subtotal), OFont9, Brushes.Black, 198 - PosActualCen, 58 - PosActualVer + pos)
                     x_Subtotal += renglon.v_Subtotal
                     ' Each Chr(13) in the cut description adds a printed line. For example, two
                     ' breaks give three parts, so pos grows by 2 × 4 = 8 mm more.
@@ -98,18 +102,18 @@ Partial Public Class ClsFacturaVta
                 ' The totals then follow the items and only one copy is printed.
                 If pos > 80 Then
                     'Si tiene más de 20 renglones, acá la última hoja junta las pre factura                    
-                    .DrawString(Factura.tipo_factura, New Font("Courier New", 12), Brushes.Black, 62 - PosActualCen, 115 - PosActualVer + pos)
-                    .DrawString(Factura.tipo & " " & Factura.nro_factura, New Font("Courier New", 11), Brushes.Black, 62 - PosActualCen, 120 - PosActualVer + pos)
-                    .DrawString(Factura.ticket_proforma, New Font("Courier New", 12), Brushes.Black, 140 - PosActualCen, 125 - PosActualVer + pos)
-                    .DrawString(String.Format("{0:c}", x_Subtotal), New Font("Courier New", 12, FontStyle.Bold), Brushes.Black, 230 - PosActualCen, 130 - PosActualVer + pos, prmLineaFact)
-                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, New Font("Courier New", 9), Brushes.Black, 37 - PosActualCen, 135 - PosActualVer + pos)
+                    .DrawString(Factura.tipo_factura, OFont12, Brushes.Black, 62 - PosActualCen, 115 - PosActualVer + pos)
+                    .DrawString(Factura.tipo & " " & Factura.nro_factura, OFont, Brushes.Black, 62 - PosActualCen, 120 - PosActualVer + pos)
+                    .DrawString(Factura.ticket_proforma, OFont12, Brushes.Black, 140 - PosActualCen, 125 - PosActualVer + pos)
+                    .DrawString(String.Format("{0:c}", x_Subtotal), OFont12B, Brushes.Black, 230 - PosActualCen, 130 - PosActualVer + pos, prmLineaFact)
+                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, OFont9, Brushes.Black, 37 - PosActualCen, 135 - PosActualVer + pos)
                     x_Finaliza = True
                 Else
-                    .DrawString(Factura.tipo_factura, New Font("Courier New", 12), Brushes.Black, 62 - PosActualCen, 115 - PosActualVer)
-                    .DrawString(Factura.tipo & " " & Factura.nro_factura, New Font("Courier New", 11), Brushes.Black, 62 - PosActualCen, 120 - PosActualVer)
-                    .DrawString(Factura.ticket_proforma, New Font("Courier New", 12), Brushes.Black, 140 - PosActualCen, 120 - PosActualVer)
-                    .DrawString(String.Format("{0:c}", x_Subtotal), New Font("Courier New", 12, FontStyle.Bold), Brushes.Black, 230 - PosActualCen, 121 - PosActualVer, prmLineaFact)
-                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, New Font("Courier New", 9), Brushes.Black, 37 - PosActualCen, 121 - PosActualVer + pos)
+                    .DrawString(Factura.tipo_factura, OFont12, Brushes.Black, 62 - PosActualCen, 115 - PosActualVer)
+                    .DrawString(Factura.tipo & " " & Factura.nro_factura, OFont, Brushes.Black, 62 - PosActualCen, 120 - PosActualVer)
+                    .DrawString(Factura.ticket_proforma, OFont12, Brushes.Black, 140 - PosActualCen, 120 - PosActualVer)
+                    .DrawString(String.Format("{0:c}", x_Subtotal), OFont12B, Brushes.Black, 230 - PosActualCen, 121 - PosActualVer, prmLineaFact)
+                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, OFont9, Brushes.Black, 37 - PosActualCen, 121 - PosActualVer + pos)
                 End If
 
                 Dim LineaTarjeta As String = ""
@@ -121,14 +125,14 @@ Partial Public Class ClsFacturaVta
                         ' LineaTarjeta is still empty only before the first card, so the "Tjetas:"
                         ' label is printed once.
                         If LineaTarjeta = "" Then
-                            .DrawString("Tjetas: ", New Font("Courier New", 8), Brushes.Black, 37 - PosActualCen, 121 - PosActualVer + pos)
+                            .DrawString("Tjetas: ", OFont8, Brushes.Black, 37 - PosActualCen, 121 - PosActualVer + pos)
                         End If
 
                         LineaTarjeta = "$" & pa.PagoTarjeta.importe.ToString & " " & pa.PagoTarjeta.Tarjeta_Cobro.Tarjeta.nombre & " Lt:" & pa.PagoTarjeta.Lote_.nro_lote & " Cp:" & pa.PagoTarjeta.cupon
-                        .DrawString(LineaTarjeta, New Font("Courier New", 8), Brushes.Black, 49 - PosActualCen, 121 - PosActualVer + pos)
+                        .DrawString(LineaTarjeta, OFont8, Brushes.Black, 49 - PosActualCen, 121 - PosActualVer + pos)
                     ElseIf pa.ChequeMovimiento.id > 0 Then
                         Dim x_Texto As String = pa.ChequeMovimiento.Cheque.vDetalle
-                        .DrawString(x_Texto, New Font("Courier New", 8), Brushes.Black, 37 - PosActualCen, 121 - PosActualVer + pos)
+                        .DrawString(x_Texto, OFont8, Brushes.Black, 37 - PosActualCen, 121 - PosActualVer + pos)
                     End If
                 Next
                 If Factura.lst_Pago.Exists(Function(p) p.Forma_pago.tipo = "CTA CTE") Then
@@ -138,11 +142,11 @@ Partial Public Class ClsFacturaVta
                     pos = 8
 
                     ' The down payment is the sum of every payment that is not current account.
-                    .DrawString("Entrega: " & String.Format("{0:c}", Factura.lst_Pago.FindAll(Function(p) p.Forma_pago.tipo <> "CTA CTE").Sum(Function(p) p.ImportePesos)), New Font("Courier New", 8), Brushes.Black, 195 - PosActualCen, 121 - PosActualVer + pos)
+                    .DrawString("Entrega: " & String.Format("{0:c}", Factura.lst_Pago.FindAll(Function(p) p.Forma_pago.tipo <> "CTA CTE").Sum(Function(p) p.ImportePesos)), OFont8, Brushes.Black, 195 - PosActualCen, 121 - PosActualVer + pos)
                     For Each pa In Factura.lst_Pago.Where(Function(p) p.Forma_pago.tipo = "CTA CTE").ToList
                         pos = pos + 4
                         Dim lineaCuotas As String = "Cuotas (" & pa.PagoCtaCte.cuotas & "): " & String.Format("{0:c}", pa.v_importe_cuota)
-                        .DrawString(lineaCuotas, New Font("Courier New", 8), Brushes.Black, 195 - PosActualCen, 121 - PosActualVer + pos)
+                        .DrawString(lineaCuotas, OFont8, Brushes.Black, 195 - PosActualCen, 121 - PosActualVer + pos)
                     Next
                 End If
 
@@ -161,6 +165,12 @@ Partial Public Class ClsFacturaVta
 
         ' Both copies always go on one page. Long invoices are not continued on another sheet.
         e.HasMorePages = False
+
+        OFont.Dispose()
+        OFont8.Dispose()
+        OFont9.Dispose()
+        OFont12.Dispose()
+        OFont12B.Dispose()
 
     End Sub
 
