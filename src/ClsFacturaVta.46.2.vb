@@ -177,8 +177,8 @@ Partial Public Class ClsFacturaVta
 
             ' This runs after all commits and changes only the first selected invoice in selection
             ' order, not number order. Its lines become one line with quantity 1 whose price is
-            ' the plain sum of line prices, e.g. 100 and 50 give 150. fcs.First throws when no
-            ' rows are selected.
+            ' the sum of price times quantity per line, e.g. 2 x 100 and 50 give 250. fcs.First
+            ' throws when no rows are selected.
             If (unaSolaLinea) Then
                 Dim factUnaLinea As factura = fcs.First
 
@@ -186,7 +186,7 @@ Partial Public Class ClsFacturaVta
 
                 linea.descripcion = parametro.GetValor("Texto_factura_una_linea", "Productos Libros Varios", "Texto que va a la hora de imprimir las facturas consolidando todas las lineas en una sola")
                 linea.cantidad = 1
-                linea.precio = factUnaLinea.lst_FacturaLinea.Sum(Function(x) x.precio)
+                linea.precio = factUnaLinea.lst_FacturaLinea.Sum(Function(x) x.precio * x.cantidad)
                 linea.moneda_id = ClsEnumerados.Instancia.lst_Moneda.First.id
                 factUnaLinea.lst_FacturaLinea.Clear()
 
