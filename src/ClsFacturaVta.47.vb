@@ -28,7 +28,7 @@ Partial Public Class ClsFacturaVta
             Dim totalaSumarAplicablePorLineaContable As Decimal
             Dim totalAplicablePorLineaContable As Decimal = Factura.v_TotalFactura
             Dim mult As Decimal = -1
-            totalaSumarAplicablePorLineaContable = mult * (From x In Factura.lst_FacturaLinea Where x.vEsLineaPromocion OrElse x.vEsAnticipoUtilizado Select x.v_Subtotal).Sum
+            totalaSumarAplicablePorLineaContable = mult * (From x In Factura.lst_FacturaLinea Where x.EstadoFila <> "D" AndAlso (x.vEsLineaPromocion OrElse x.vEsAnticipoUtilizado) Select x.v_Subtotal).Sum
             Dim aumentarTotalAplicablePorLineaContable As Decimal = totalAplicablePorLineaContable + totalaSumarAplicablePorLineaContable
 
             If aumentarTotalAplicablePorLineaContable = 0 Then aumentarTotalAplicablePorLineaContable = 1 'Para evitar la division por cero.
@@ -125,10 +125,10 @@ Partial Public Class ClsFacturaVta
 
         For Each Sucess In sucessLstFLsByRecargo
             'ENTONCES RECORRO PARA CADA PAGO CON RECARGO CUOTA Y CREO LA LINEA DE INTERES: TODAS LAS LINEAS CON RECARGOS ID IGUAL TIENEN IGUAL INTERES
-            For Each pagoTarConRecargo In Factura.lst_Pago.FindAll(Function(x) x.Forma_pago.tipo.Trim.ToUpper = "TARJETA" AndAlso x.recargo <> 0).ToList
+            For Each pagoTarConRecargo In Factura.lst_Pago.FindAll(Function(x) x.EstadoFila <> "D" AndAlso x.Forma_pago.tipo.Trim.ToUpper = "TARJETA" AndAlso x.recargo <> 0).ToList
                 ' One interest line per VAT rate is reused, so several surcharged payments add up
                 ' in it.
-                Dim flInteres As modEntities.factura_linea = Factura.lst_FacturaLinea.Find(Function(x) x.Servicio.tipo.ToUpper.Contains("INTERES TARJETA") _
+                Dim flInteres As modEntities.factura_linea = Factura.lst_FacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.Servicio.tipo.ToUpper.Contains("INTERES TARJETA") _
                                                       AndAlso x.iva = Sucess.iva())
                 If flInteres Is Nothing Then
 
@@ -210,7 +210,7 @@ Partial Public Class ClsFacturaVta
             Dim aumentarTotalAplicablePorLinea As Decimal
             Dim mult As Decimal = -1
             Dim totalaSumarAplicablePorLinea As Decimal
-            totalaSumarAplicablePorLinea = mult * (From x In Factura.lst_FacturaLinea Where x.vEsLineaPromocion OrElse x.vEsAnticipoUtilizado Select x.v_Subtotal).Sum
+            totalaSumarAplicablePorLinea = mult * (From x In Factura.lst_FacturaLinea Where x.EstadoFila <> "D" AndAlso (x.vEsLineaPromocion OrElse x.vEsAnticipoUtilizado) Select x.v_Subtotal).Sum
             aumentarTotalAplicablePorLinea = totalAplicablePorLinea + totalaSumarAplicablePorLinea
 
             Dim acumulado As Integer = 0
