@@ -247,13 +247,13 @@ Partial Public Class ClsFacturaVta
             If unaSolaLinea Then
                 Dim firstFactura = FacturasSeleccionadas.First
 
-                ' The precio values are added up without multiplying by cantidad. Lines at 100 and
+                ' The precio values are multiplied by cantidad and added up. Lines at 100 and
                 ' 50 become one line of quantity 1 at 150.
                 Dim fcL As New factura_linea With
                         {
                             .descripcion = parametro.GetValor("Texto_factura_una_linea", "Productos Libros Varios", "Texto que va a la hora de imprimir las facturas consolidando todas las lineas en una sola"),
                             .cantidad = 1,
-                            .precio = firstFactura.lst_FacturaLinea.Sum(Function(x) x.precio),
+                            .precio = firstFactura.lst_FacturaLinea.Sum(Function(x) x.precio * x.cantidad),
                             .moneda_id = ClsEnumerados.Instancia.lst_Moneda.First.id
                         }
                 firstFactura.lst_FacturaLinea.Clear()
