@@ -234,11 +234,10 @@ Partial Public Class ClsFacturaVta
                             fd.CredDeb.factura_linea_id = Val(CdNroFacturaLineaOrigen)
                             fd.CredDeb.observaciones = fDet.getAdicional("motivo_devolucion")
 
-                            ' When a credited line is not available for return, the loop stops.
-                            ' The lines not yet copied are left out, and the payment below still
-                            ' uses the total of the lines already inserted.
+                            ' When a credited line is not available for return, that line is
+                            ' skipped and the loop goes on with the next one.
                             If LineaDisponibleParaDevolucion(fd.CredDeb.Factura_linea, False, False, True) = False Then
-                                Exit For
+                                Continue For
                             End If
 
                         End If
