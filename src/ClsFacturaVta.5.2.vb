@@ -16,6 +16,7 @@ Partial Public Class ClsFacturaVta
         Dim Body As New Form
         Dim prgBar As New ProgressBar
         Dim lblCont As New Label
+        Dim pagoRecibido As modEntities.pago = Pago
         Try
             Body = modFunciones.FuncUtiles.FormularioProgreso(prgBar, lblCont)
             prgBar.Value = 0
@@ -59,10 +60,6 @@ Partial Public Class ClsFacturaVta
                         ' A null address or null order note throws here.
                         Me.Factura.observacion = .ClienteSucursal.direccion.Trim & vbCrLf & pedido.observaciones.Trim
 
-                        Me.Factura.Proceso = New modEntities.proceso("FACTURA VENTA", Me.Factura.nro_factura, Me.Factura.fecha, "")
-                        Me.Factura.Proceso.fecha_operacion = Me.Factura.fecha
-                        Me.Factura.proceso_id = Me.Factura.Proceso.Insert(getConn, gettrn)
-
 
                         Me.Factura.cliente_sucursal_id = pedido.cliente_sucursal_id
 
@@ -89,6 +86,10 @@ Partial Public Class ClsFacturaVta
                         Catch ex As Exception
                             Throw New Exception("No se encontro el punto de venta configurado en paramentros." & ex.Message)
                         End Try
+
+                        Me.Factura.Proceso = New modEntities.proceso("FACTURA VENTA", Me.Factura.nro_factura, Me.Factura.fecha, "")
+                        Me.Factura.Proceso.fecha_operacion = Me.Factura.fecha
+                        Me.Factura.proceso_id = Me.Factura.Proceso.Insert(getConn, gettrn)
 
                         ' The invoice must be inserted before its lines so that its id exists
                         ' for the lines and stock movements.
@@ -175,6 +176,7 @@ Partial Public Class ClsFacturaVta
                         Next
 
                         'Creo el nuevo pago
+                        Pago = pagoRecibido
                         If Pago Is Nothing Then
                             Pago = New modEntities.pago
                             Pago.factura_id = Factura.id
@@ -214,12 +216,12 @@ Partial Public Class ClsFacturaVta
                         End If
                     End With
 
+                    ' The accounting entry always uses the first listed currency.
+                    Dim m As New modEntities.moneda
+                    m = modEntities.ClsEnumerados.Instancia.lst_Moneda.First
+                    ';creacion del asiento contable
+                    ClsVentaContable.VentaContable(Me.Factura, m, modEntities.ClsVariablesSesion.Instancia, Nothing)
                 End If
-                ' The accounting entry always uses the first listed currency.
-                Dim m As New modEntities.moneda
-                m = modEntities.ClsEnumerados.Instancia.lst_Moneda.First
-                ';creacion del asiento contable
-                ClsVentaContable.VentaContable(Me.Factura, m, modEntities.ClsVariablesSesion.Instancia, Nothing)
             Next
             Body.Close()
         Catch ex As Exception
