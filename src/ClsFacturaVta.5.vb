@@ -341,7 +341,7 @@ Partial Public Class ClsFacturaVta
                     oFacturaElectronica.GuardarPDF(lstFacturas, PtoVta)
                     FuncUtiles.CerrarBarraDeProgreso(wfrm)
                 Else
-                    Dim frm As New FrmConsultaReports
+                    Using frm As New FrmConsultaReports
                     Dim rpt As Object
                     ' The report format comes from the point of sale's comprobante setting,
                     ' trimmed and uppercased. Unknown values show a message and print nothing.
@@ -366,6 +366,7 @@ Partial Public Class ClsFacturaVta
                     ' is closed.
                     FuncUtiles.CerrarBarraDeProgreso(wfrm)
                     frm.ShowDialog()
+                    End Using
                 End If
             Else
                 FuncUtiles.CerrarBarraDeProgreso(wfrm)
