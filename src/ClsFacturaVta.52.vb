@@ -628,12 +628,12 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
         Get
             If _lstPlanFinEmpresa Is Nothing Then
                 _lstPlanFinEmpresa = New List(Of planes_financiacion)
-                _lstPlanesFinanciacion = ClsEnumerados.Instancia.lst_PlanesFinanciacion.Where(Function(p) p.empresa_id = ClsVariablesSesion.Instancia.Empresa.id).ToList
+                _lstPlanFinEmpresa = ClsEnumerados.Instancia.lst_PlanesFinanciacion.Where(Function(p) p.empresa_id = ClsVariablesSesion.Instancia.Empresa.id).ToList
             End If
-            Return _lstPlanesFinanciacion
+            Return _lstPlanFinEmpresa
         End Get
         Set(value As List(Of planes_financiacion))
-            _lstPlanesFinanciacion = value
+            _lstPlanFinEmpresa = value
         End Set
     End Property
 

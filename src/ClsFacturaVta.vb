@@ -858,8 +858,7 @@ Partial Public Class ClsFacturaVta
 
     Private _lstPlanesFinanciacion As List(Of planes_financiacion)
     ''' <summary>
-    ''' This list is not created on read. It returns Nothing until it is assigned or until
-    ''' lstPlanFinEmpresa is read.
+    ''' This list is not created on read. It returns Nothing until it is assigned.
     ''' </summary>
     Public Property LstPlanesFinanciacion() As List(Of planes_financiacion)
         Get
@@ -871,23 +870,18 @@ Partial Public Class ClsFacturaVta
     End Property
 
     Private _lstPlanFinEmpresa As List(Of planes_financiacion)
-    ''' <summary>
-    ''' The getter and setter both use the field behind LstPlanesFinanciacion. Reading this property
-    ''' therefore replaces that list the first time, and setting either property changes what both
-    ''' return.
-    ''' </summary>
     Public Property lstPlanFinEmpresa() As List(Of planes_financiacion)
         Get
             If _lstPlanFinEmpresa Is Nothing Then
                 _lstPlanFinEmpresa = New List(Of planes_financiacion)
                 ' Only plans of the session's current company are kept. The filter runs on the
                 ' first read only, because _lstPlanFinEmpresa is no longer Nothing afterwards.
-                _lstPlanesFinanciacion = ClsEnumerados.Instancia.lst_PlanesFinanciacion.Where(Function(p) p.empresa_id = ClsVariablesSesion.Instancia.Empresa.id).ToList()
+                _lstPlanFinEmpresa = ClsEnumerados.Instancia.lst_PlanesFinanciacion.Where(Function(p) p.empresa_id = ClsVariablesSesion.Instancia.Empresa.id).ToList()
             End If
-            Return _lstPlanesFinanciacion
+            Return _lstPlanFinEmpresa
         End Get
         Set(ByVal value As List(Of planes_financiacion))
-            _lstPlanesFinanciacion = value
+            _lstPlanFinEmpresa = value
         End Set
     End Property
 
