@@ -45,12 +45,24 @@ Partial Public Class ClsFacturaVta
                         ' The due date is the invoicing date.
                         Factura.vencimiento = fechaDefacturacion
 
+                        Dim ptovta As New pto_vta
+
+                        ' An explicit point of sale wins. Otherwise the first active,
+                        ' non-reconciled one of the branch is used, and facturing stops if
+                        ' none exists.
+                        If puntoVenta IsNot Nothing Then
+                            ptovta = puntoVenta
+                        Else
+                            ptovta = ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(x) Not x.conciliado AndAlso Not x.v_Baja)
+                            If ptovta Is Nothing OrElse ptovta.id = 0 Then Throw New Exception("No se encontró un punto de venta conciliado y activo para facturar.")
+                        End If
+
                         ' The first invoice type from getTipoDeFactura is used. If it returns
                         ' none, the type is picked from the customer's IVA condition.
                         Dim TipoFactura As String = factura.getTipoDeFactura(ClsVariablesSesion.Instancia.Empresa.condicion_iva,
                                                               pedido.ClienteSucursal.Cliente.iva,
-                                                              False, puntoVenta.vEsImpresoraFiscal, True,
-                                                              puntoVenta.conciliado, False).FirstOrDefault
+                                                              False, ptovta.vEsImpresoraFiscal, True,
+                                                              ptovta.conciliado, False).FirstOrDefault
                         If TipoFactura IsNot Nothing Then
                             Factura.tipo = TipoFactura
                         Else
@@ -76,24 +88,7 @@ Partial Public Class ClsFacturaVta
                         ' order's own notes.
                         Factura.observacion = .ClienteSucursal.direccion.Trim & vbNewLine & pedido.observaciones.Trim
 
-                        Factura.Proceso = New proceso("FACTURA VENTA", Factura.nro_factura, Factura.fecha, "")
-                        Factura.Proceso.fecha_operacion = Factura.fecha
-                        ' The process row is inserted before the invoice. That gives
-                        ' proceso_id, which the invoice and its payment both share.
-                        Factura.proceso_id = Factura.Proceso.Insert(getConn, gettrn)
                         Factura.cliente_sucursal_id = .cliente_sucursal_id
-
-                        Dim ptovta As New pto_vta
-
-                        ' An explicit point of sale wins. Otherwise the first active,
-                        ' non-reconciled one of the branch is used, and facturing stops if
-                        ' none exists.
-                        If puntoVenta IsNot Nothing Then
-                            ptovta = puntoVenta
-                        Else
-                            ptovta = ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(x) Not x.conciliado AndAlso Not x.v_Baja)
-                            If ptovta Is Nothing OrElse ptovta.id = 0 Then Throw New Exception("No se encontró un punto de venta conciliado y activo para facturar.")
-                        End If
 
                         Try
                             Factura.conciliado = ptovta.conciliado
@@ -108,6 +103,12 @@ Partial Public Class ClsFacturaVta
 
                             Throw New Exception("No se encontro el punto de venta configurado en paramentros." & ex.Message)
                         End Try
+
+                        Factura.Proceso = New proceso("FACTURA VENTA", Factura.nro_factura, Factura.fecha, "")
+                        Factura.Proceso.fecha_operacion = Factura.fecha
+                        ' The process row is inserted before the invoice. That gives
+                        ' proceso_id, which the invoice and its payment both share.
+                        Factura.proceso_id = Factura.Proceso.Insert(getConn, gettrn)
 
                         ' The invoice must be inserted before its lines, because every line
                         ' takes Factura.id.
@@ -162,7 +163,7 @@ Partial Public Class ClsFacturaVta
                                 _movCantidad.Insert(getConn, gettrn)
                             End If
 
-                            Dim _OrdenEntregaLinea = New orden_entrega_linea With {.cantidad = FacturaLinea.cantidad, .cod_bar = FacturaLinea.Producto.cod_bar, .descripcion = FacturaLinea.Producto.descripcion, .tipo_entrega = "ENTREGA A DOMICILIO"}
+                            Dim _OrdenEntregaLinea = New orden_entrega_linea With {.cantidad = FacturaLinea.cantidad, .cod_bar = If(FacturaLinea.Producto Is Nothing, FacturaLinea.cod_bar, FacturaLinea.Producto.cod_bar), .descripcion = If(FacturaLinea.Producto Is Nothing, FacturaLinea.descripcion, FacturaLinea.Producto.descripcion), .tipo_entrega = "ENTREGA A DOMICILIO"}
                             _OrdenEntregaLinea.orden_entrega_id = ordenENtrega.id
 
                             _OrdenEntregaLinea.factura_linea_id = FacturaLinea.id
@@ -172,8 +173,10 @@ Partial Public Class ClsFacturaVta
 
                             ' The branch/depot stock for the product is reduced by the
                             ' invoiced quantity and saved in the same transaction.
-                            pl.Producto.v_ProductoCantidadSucursalDeposito(_OrdenEntregaLinea.deposito_id).cantidad -= pl.cantidad
-                            pl.Producto.v_ProductoCantidadSucursalDeposito(_OrdenEntregaLinea.deposito_id).Update(getConn, gettrn)
+                            If pl.Producto IsNot Nothing Then
+                                pl.Producto.v_ProductoCantidadSucursalDeposito(_OrdenEntregaLinea.deposito_id).cantidad -= pl.cantidad
+                                pl.Producto.v_ProductoCantidadSucursalDeposito(_OrdenEntregaLinea.deposito_id).Update(getConn, gettrn)
+                            End If
 
                             pl.factura_linea_id = FacturaLinea.id
                             pl.Update(getConn, gettrn)
@@ -227,14 +230,16 @@ Partial Public Class ClsFacturaVta
 
                         End If
 
+                        Pago = Nothing
+
                     End With
 
+                    Dim _moneda = New moneda
+                    _moneda = ClsEnumerados.Instancia.lst_Moneda.First
+
+                    Call ClsVentaContable.VentaContable(Factura, _moneda, ClsVariablesSesion.Instancia, Nothing)
+
                 End If
-
-                Dim _moneda = New moneda
-                _moneda = ClsEnumerados.Instancia.lst_Moneda.First
-
-                Call ClsVentaContable.VentaContable(Factura, _moneda, ClsVariablesSesion.Instancia, Nothing)
 
             Next
 
