@@ -99,10 +99,9 @@ Partial Public Class ClsFacturaVta
             Dim vFiscalLoteLinea As modEntities.fiscal_lote_linea
 
             For Each p As pago In .lst_Pago
-                ' This deletes every movement of the cheque, not only the one tied to this
-                ' payment.
+                ' Only the cheque movement tied to this payment is deleted here.
                 For Each cm As cheque_movimiento In p.ChequeMovimiento.Cheque.lstChequeMovimiento
-                    cm.Delete(getConn, gettrn)
+                    If cm.id = p.ChequeMovimiento.id Then cm.Delete(getConn, gettrn)
                 Next
             Next
             For Each ld As libro_diario In .Proceso.lst_libro_diario
@@ -333,9 +332,9 @@ Partial Public Class ClsFacturaVta
         ' A passed invoice replaces Factura for the rest of this instance's use.
         If FactProductos IsNot Nothing Then Factura = FactProductos
         With Factura
-            ' AndAlso binds tighter than OrElse, so any line with producto_stk_id <> 0 is checked
-            ' even when its EstadoFila is "D".
-            For Each fl As factura_linea In .lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D" AndAlso x.producto_id <> 0 OrElse x.producto_stk_id <> 0)
+            ' Lines whose EstadoFila is "D" are skipped; the rest are checked when they have a
+            ' producto_id or a producto_stk_id.
+            For Each fl As factura_linea In .lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D" AndAlso (x.producto_id <> 0 OrElse x.producto_stk_id <> 0))
                 If fl.Producto.Rubro.cuenta_id > 0 Then
                     ' Both the receivable and income accounts must be set and exist in Cuentas;
                     ' the first failing line shows one message and stops the check.
