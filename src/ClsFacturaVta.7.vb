@@ -178,7 +178,7 @@ Partial Public Class ClsFacturaVta
                 Dim horaDesdeCadena = franjaHoraria.Substring(0, primerIndice).Substring(0, 2)
                 Dim segundoIndice = franjaHoraria.IndexOf("-")
                 Dim lenFranja = franjaHoraria.Length
-                Dim lenN1 = lenFranja - segundoIndice - primerIndice
+                Dim lenN1 = lenFranja - segundoIndice - 1
                 Dim horaHastaCadena = franjaHoraria.Substring(primerIndice + 1, lenN1).Substring(0, 2)
                 ' The delivery keeps the selected date, with the range's starting hour and zero
                 ' minutes.
@@ -379,12 +379,13 @@ Partial Public Class ClsFacturaVta
                     If lc.producto_id > 0 Then
                         ' A modal dialog opens inside the open transaction for each product line.
                         ' Cancel stores an empty reason.
-                        Dim FRMMOT As New FrmMotivoNC(lc.descripcion)
-                        If FRMMOT.ShowDialog = DialogResult.OK Then
-                            cd.observaciones = CType(FRMMOT.Tag, String)
-                        Else
-                            cd.observaciones = ""
-                        End If
+                        Using FRMMOT As New FrmMotivoNC(lc.descripcion)
+                            If FRMMOT.ShowDialog = DialogResult.OK Then
+                                cd.observaciones = CType(FRMMOT.Tag, String)
+                            Else
+                                cd.observaciones = ""
+                            End If
+                        End Using
                     End If
                     cd.Insert(getConn, gettrn)
                 End If

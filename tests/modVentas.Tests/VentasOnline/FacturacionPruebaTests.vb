@@ -28,6 +28,10 @@ Public Class FacturacionPruebaTests
                                                 .fechaEnvioSeleccionada = Date.Today.ToString("yyyy-MM-dd"), .franjaHoraria = "09-13 hs",
                                                 .datosAdicionales = New With {.cartId = 4, .pagoEnLaEntrega = True, .medioDePagoEnLaEntrega = medio},
                                                 .orderItems = {New With {.productId = idWeb, .productName = "PRODUCTO WEB PRUEBA", .productPrice = 121, .quantity = 2}}})).ToList
+        ' Una franja con sólo las horas ("09-13") también se factura, con la entrega hasta las 13.
+        Dim otra = Cargar("/orders", New With {.CustomerId = usuario, .CustomerName = "LUZ WEB", .orderStatus = "20", .orderDate = Date.Today, .orderTotal = 121,
+                                               .paymentMethod = "CTA", .billingAddress = dir, .shippingAddress = dir, .fechaEnvioSeleccionada = Date.Today.ToString("yyyy-MM-dd"), .franjaHoraria = "09-13",
+                                               .datosAdicionales = New With {.cartId = 5, .pagoEnLaEntrega = True}, .orderItems = {New With {.productId = idWeb, .productName = "PRODUCTO WEB PRUEBA", .productPrice = 121, .quantity = 1}}})
 
         ClsZalritix.FacturarCarritosPendientes("")
         BaseDatos.AbrirSesion()
@@ -42,5 +46,8 @@ Public Class FacturacionPruebaTests
             ' Sólo la oficial lleva el IVA de la venta.
             Assert.Equal(If(fac.conciliado, 42D, 0D), asiento.Where(Function(x) x.cuenta_id = impuesto.getCuentaId("IVA", "DEBITO", 21)).Sum(Function(x) x.haber))
         Next
+
+        Dim facOtra = Assert.Single(factura.FillListbyIdWeb(otra, ClsVariablesSesion.Instancia.getConn))
+        Assert.Equal(13, Assert.Single(TablaDB.ClsEntidadAbstract.FillListWhere(Of orden_entrega)(Nothing, "nro_factura = @p0 AND entidad_id = @p1", facOtra.nro_factura, facOtra.entidad_id)).vHoraHastaAdic.Hour)
     End Sub
 End Class
