@@ -162,7 +162,6 @@ Partial Public Class ClsFacturaVta
                     ln.Update(getConn, gettrn)
                 End If
             End If
-            ln.Update(getConn, gettrn)
         Next
         logStr &= " Pagos Agregados: "
         Me.PersistirPagos()
@@ -230,6 +229,7 @@ Partial Public Class ClsFacturaVta
                 ' payments in the same batch persist it once.
                 Dim unlote = lstLotes.Find(Function(l) l.nro_lote = pag.PagoTarjeta.Lote_.nro_lote AndAlso l.Matricula.puntoventa_id = pag.PagoTarjeta.PuntoVenta.id)
                 If unlote Is Nothing Then
+                    clsLote.Lote = pag.PagoTarjeta.Lote_
                     ' A batch number of zero is never persisted.
                     If pag.PagoTarjeta.Lote_.nro_lote > 0 Then
                         clsLote.Lote = pag.PagoTarjeta.Lote_
