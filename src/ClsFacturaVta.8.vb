@@ -141,10 +141,9 @@ Partial Public Class ClsFacturaVta
 
         'Cheques
         For Each p As modEntities.pago In fac.lst_Pago
-            ' All movements of each paid cheque are deleted, not only the one tied to this
-            ' payment.
+            ' Only the cheque movement tied to this payment is deleted here.
             For Each cm As modEntities.cheque_movimiento In p.ChequeMovimiento.Cheque.lstChequeMovimiento
-                cm.Delete(getConn, gettrn)
+                If cm.id = p.ChequeMovimiento.id Then cm.Delete(getConn, gettrn)
             Next
         Next
 
@@ -358,6 +357,7 @@ Partial Public Class ClsFacturaVta
                                                     Factura.lst_Pago.Add(vPagoAjuste)
                                                 End With
 
+                                                ClsEnumerados.Instancia.lstServicio = Nothing
                                                 Return True
 
                                             Else
@@ -406,9 +406,8 @@ Partial Public Class ClsFacturaVta
 
         With Factura
 
-            ' AndAlso binds tighter than OrElse. Lines with producto_stk_id <> 0 are checked even
-            ' when EstadoFila is "D".
-            For Each FacturaLinea As factura_linea In .lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.producto_id <> 0 OrElse x.producto_stk_id <> 0)
+            ' Only lines not marked "D" that have a product or stock product id are checked.
+            For Each FacturaLinea As factura_linea In .lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D" AndAlso (x.producto_id <> 0 OrElse x.producto_stk_id <> 0))
                 With FacturaLinea
                     ' The rubro needs an account, and that account needs both receivable and
                     ' income accounts set. Both must exist in Cuentas. The first failing line
@@ -475,7 +474,7 @@ Partial Public Class ClsFacturaVta
                 If unPago.PagoTarjeta.id > 0 AndAlso Not unPago.PagoTarjeta.v_EnSucursal Then Throw New Exception("El cupón " & unPago.PagoTarjeta.v_cuponLote & " no se encuentra disponible.")
                 If unPago.ChequeMovimiento.id > 0 Then
                     Dim ub = unPago.ChequeMovimiento.Cheque.vUltimoMovimiento
-                    If Not .lst_Pago.Exists(Function(x) ub.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id Or
+                    If Not .lst_Pago.Exists(Function(x) ub.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id AndAlso
                         ub.Movimiento_estado.efecto = "INGRESO") Then Throw New Exception("El cheque " & unPago.ChequeMovimiento.Cheque.nro_cheque & " no se encuentra disponible.")
                 End If
                 If unPago.PagoVale.id > 0 Then
