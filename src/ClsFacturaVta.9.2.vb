@@ -184,6 +184,9 @@ Partial Public Class ClsFacturaVta
             End If
             If Not errorCupones.Trim = "" Then
                 errorCupones = "** Errores de Cálculos de Cupones - Factura Nro " & .nro_factura & " **" & Chr(13) + Chr(10) + Chr(13) + Chr(10) + errorCupones
+                Dim logCupones As New log("ERROR CALCULO CUPONES", "factura", errorCupones)
+                logCupones.setAdicional("id", .id)
+                logCupones.Insert(getConn, gettrn)
             End If
 
         End With
@@ -367,7 +370,7 @@ Partial Public Class ClsFacturaVta
     End Sub
 
     Public Sub ModificarComprobanteOrdenEntrega(ByVal ComprobanteAnterior As String, ByVal oe As orden_entrega)
-        If oe.nro_factura <> ComprobanteAnterior Then
+        If oe.nro_factura = ComprobanteAnterior Then
             oe.nro_factura = Factura.nro_factura
             oe.Update(getConn, gettrn)
         End If
