@@ -174,8 +174,6 @@ Partial Public Class ClsFacturaVta
                     item.Update(getConn, gettrn)
                 End If
             End If
-
-            item.Update(getConn, gettrn)
         Next
 
         logStr &= " Pagos Agregados: "
@@ -249,9 +247,9 @@ Partial Public Class ClsFacturaVta
             If pg.PagoTarjeta.lote_id = 0 Then
                 Dim unLote = lstLotes.Find(Function(l) l.nro_lote = pg.PagoTarjeta.Lote_.nro_lote And l.e_c = pg.PagoTarjeta.Lote_.e_c)
                 If unLote Is Nothing Then
+                    lotClass.Lote = pg.PagoTarjeta.Lote_
                     ' A batch number of 0 is never persisted as a lot.
                     If pg.PagoTarjeta.Lote_.nro_lote > 0 Then
-                        lotClass.Lote = pg.PagoTarjeta.Lote_
                         lotClass.PersistirLote(getConn, gettrn)
                         lstLotes.Add(pg.PagoTarjeta.Lote_)
                     End If
