@@ -365,6 +365,8 @@ Partial Public Class ClsFacturaVta : Inherits ClsMain
                     ' Only the message text is kept.
                     Throw New Exception(ex.Message)
                 End If
+            Finally
+                If _tran Is Nothing AndAlso ClsVariablesSesion.Instancia.getTrnActiva() IsNot Nothing Then ClsVariablesSesion.Instancia.getTrn.Rollback()
             End Try
             ' The tordatia notice is shown after the Try, whether the void succeeded or failed.
             If String.IsNullOrWhiteSpace(infoTordatiasAAnular) = False Then

@@ -94,7 +94,7 @@ Partial Public Class ClsFacturaVta
                 ' this number.
                 If String.IsNullOrWhiteSpace(cuentaCero) OrElse Not IsNumeric(cuentaCero) Then Throw New Exception("No está configurado el parámetro 'CUENTA AJUSTE FACTURA CERO'")
                 facturaLinea.Servicio = ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.cuenta = cuentaCero)
-                If facturaLinea.Servicio.id = 0 Then Throw New Exception("No se encontró el servicio para la cuenta " & cuentaCero)
+                If facturaLinea.Servicio Is Nothing OrElse facturaLinea.Servicio.id = 0 Then Throw New Exception("No se encontró el servicio para la cuenta " & cuentaCero)
                 facturaLinea.servicio_id = facturaLinea.Servicio.id
                 facturaLinea.moneda_id = 1
                 ' A symbolic 0.01 net with 21% IVA gives 0.0021 of tax on one unit, so the invoice
@@ -244,6 +244,7 @@ Partial Public Class ClsFacturaVta
         Using _cmd As New MySqlCommand()
             If _tran Is Nothing Then ClsVariablesSesion.Instancia.IniciarTrn()
             Dim strDelicoin As String = ""
+            Dim trnCerrada As Boolean = False
 
             Try
                 Dim depActual As New deposito
@@ -353,11 +354,14 @@ Partial Public Class ClsFacturaVta
             Catch ex As Exception
                 'Manejar el error si surgió debido a un roolback o al Try
                 If _tran Is Nothing Then
+                    trnCerrada = True
                     ClsVariablesSesion.Instancia.getTrn.Rollback()
                     MessageBox.Show(ex.Message)
                 Else
                     Throw New Exception(ex.Message)
                 End If
+            Finally
+                If _tran Is Nothing AndAlso Not resp AndAlso Not trnCerrada Then ClsVariablesSesion.Instancia.getTrn.Rollback()
             End Try
 
             ' Shown after commit or rollback, and it does not undo the void.
