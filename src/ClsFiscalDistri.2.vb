@@ -232,6 +232,7 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
+            CerrarSesionTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -242,6 +243,7 @@ Public Class ClsFiscalDistri
             ImpFiscalHasar.ReimprimirComprobante()
             InicializarFinalizar(False)
         Catch ex As Exception
+            CerrarSesionTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Sub
@@ -256,6 +258,7 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
+            CerrarSesionTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -302,12 +305,14 @@ Public Class ClsFiscalDistri
                 Else
                     ultimonro = ImpFiscalHasar.UltimoDocumentoFiscalBC
                 End If
+                InicializarFinalizar(False)
             Case "NOTA DE CREDITO"
                 If tipo = "A" Then
                     ultimonro = ImpFiscalHasar.UltimaNotaCreditoA
                 Else
                     ultimonro = ImpFiscalHasar.UltimaNotaCreditoBC
                 End If
+                InicializarFinalizar(False)
             Case Else
                 InicializarFinalizar(False)
         End Select
@@ -323,6 +328,7 @@ Public Class ClsFiscalDistri
                 InicializarFinalizar(False)
                 Return True
             Catch ex As Exception
+                CerrarSesionTrasError()
                 Return False
             End Try
         Else
@@ -355,6 +361,17 @@ Public Class ClsFiscalDistri
     ''' </summary>
     Public Sub TratarDeCancelarTodo()
         ImpFiscalHasar.TratarDeCancelarTodo()
+    End Sub
+
+    Private Sub CerrarSesionTrasError()
+        Try
+            ImpFiscalHasar.TratarDeCancelarTodo()
+        Catch
+        End Try
+        Try
+            ImpFiscalHasar.Finalizar()
+        Catch
+        End Try
     End Sub
 
     ''' <summary>
@@ -391,6 +408,7 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
+            CerrarSesionTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function
