@@ -216,6 +216,10 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
+            Try
+                InicializarFinalizar(False)
+            Catch
+            End Try
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -229,6 +233,10 @@ Public Class ClsFiscalDistri
             ImpFiscalHasar.ReimprimirComprobante()
             InicializarFinalizar(False)
         Catch ex As Exception
+            Try
+                InicializarFinalizar(False)
+            Catch
+            End Try
             Throw New Exception(ex.Message)
         End Try
     End Sub
@@ -239,6 +247,10 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
+            Try
+                InicializarFinalizar(False)
+            Catch
+            End Try
             Throw New Exception(ex.Message)
         End Try
 
@@ -291,12 +303,14 @@ Public Class ClsFiscalDistri
                 Else
                     nro = ImpFiscalHasar.UltimoDocumentoFiscalBC
                 End If
+                InicializarFinalizar(False)
             Case "NOTA DE CREDITO"
                 If tipo = "A" Then
                     nro = ImpFiscalHasar.UltimaNotaCreditoA
                 Else
                     nro = ImpFiscalHasar.UltimaNotaCreditoBC
                 End If
+                InicializarFinalizar(False)
             Case Else
                 InicializarFinalizar(False)
         End Select
@@ -310,6 +324,10 @@ Public Class ClsFiscalDistri
                 InicializarFinalizar(False)
                 Return True
             Catch ex As Exception
+                Try
+                    InicializarFinalizar(False)
+                Catch
+                End Try
                 Return False
             End Try
         Else
@@ -383,6 +401,10 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
+            Try
+                InicializarFinalizar(False)
+            Catch
+            End Try
             Throw New Exception(ex.Message)
         End Try
     End Function
