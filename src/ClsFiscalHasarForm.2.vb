@@ -43,7 +43,7 @@ Public Class ClsFiscalHasarForm
             Return HasarForm.FechaHoraFiscal
         End Get
         Set(ByVal value As Date)
-            FechaHora = value
+            HasarForm.FechaHoraFiscal = value
         End Set
     End Property
 
@@ -63,10 +63,6 @@ Public Class ClsFiscalHasarForm
             HasarForm.Transporte = CType((From p As parametro In ClsEnumerados.Instancia.lst_Parametros Where p.nombre.Contains("TipoPuerto") And p.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id Select p.valor).First, TiposDeTransporte)
             HasarForm.Baudios = CType((From p As parametro In ClsEnumerados.Instancia.lst_Parametros Where p.nombre.Contains("Baudios") And p.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id Select p.valor).First, Integer)
             HasarForm.Puerto = CType((From p As parametro In ClsEnumerados.Instancia.lst_Parametros Where p.nombre.Contains("NroPuerto") And p.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id Select p.valor).First, Integer)
-            HasarForm.Modelo = ModelosDeImpresoras.MODELO_P330
-            HasarForm.Transporte = TiposDeTransporte.PUERTO_SERIE
-            HasarForm.Baudios = 9600
-            HasarForm.Puerto = 3
             Return True
         Else
             Return False
@@ -256,6 +252,7 @@ Public Class ClsFiscalHasarForm
         Catch ex As Exception
             ' Callers get a plain Exception carrying only the original message. The original type
             ' and stack are not kept.
+            FinalizarSinError()
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -368,9 +365,9 @@ Public Class ClsFiscalHasarForm
                     Ultimo = HasarForm.UltimaNotaCreditoBC
                 End If
             Case Else
-                InicializarFinalizar(False)
 
         End Select
+        InicializarFinalizar(False)
         Return Ultimo
 
 
@@ -386,6 +383,7 @@ Public Class ClsFiscalHasarForm
                 InicializarFinalizar(False)
                 Return True
             Catch ex As Exception
+                FinalizarSinError()
                 Return False
             End Try
         Else
@@ -416,6 +414,13 @@ Public Class ClsFiscalHasarForm
         HasarForm.TratarDeCancelarTodo()
     End Sub
 
+    Private Sub FinalizarSinError()
+        Try
+            HasarForm.Finalizar()
+        Catch
+        End Try
+    End Sub
+
     Private Function ControlarErrores() As Exception
 
         Dim estado As FiscalBits
@@ -439,7 +444,8 @@ Public Class ClsFiscalHasarForm
             InicializarFinalizar(True)
 
             HasarForm.DatosCliente(RazonSocial, NroDocumento, TipoDeDocumento, TipoDeResponsabilidad, Domicilio)
-            ControlarErrores()
+            Dim errorFiscal As Exception = ControlarErrores()
+            If errorFiscal IsNot Nothing Then Throw errorFiscal
 
             ' The customer data has already been sent by this point. Items, subtotal, payments and
             ' discount then follow in that order until the document is closed.
@@ -499,7 +505,8 @@ Public Class ClsFiscalHasarForm
                 End If
             End If
 
-            ControlarErrores()
+            errorFiscal = ControlarErrores()
+            If errorFiscal IsNot Nothing Then Throw errorFiscal
 
             HasarForm.CerrarComprobanteFiscal(Missing.Value, Missing.Value)
 
@@ -508,6 +515,7 @@ Public Class ClsFiscalHasarForm
             Return True
 
         Catch ex As Exception
+            FinalizarSinError()
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -535,9 +543,9 @@ Public Class ClsFiscalHasarForm
 
 
                 Dim dif As Decimal = 0
-                ' Flips the sign of the line subtotal (150 becomes -150) and sends it as the item
-                ' price.
-                dif = linea.v_Subtotal * -1
+                ' Divides the line subtotal by the quantity and flips the sign (300 / 2 becomes
+                ' -150), and sends it as the item price.
+                dif = linea.v_Subtotal / linea.cantidad * -1
 
 
                 HasarForm.ImprimirItem(linea.descripcion, CDbl(linea.cantidad), CDbl(dif), linea.iva)
