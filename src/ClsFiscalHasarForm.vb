@@ -38,7 +38,7 @@ Public Class ClsFiscalHasarForm
             Return HasarForm.FechaHoraFiscal
         End Get
         Set(value As Date)
-            FechaHora = value
+            HasarForm.FechaHoraFiscal = value
         End Set
     End Property
 
@@ -57,11 +57,6 @@ Public Class ClsFiscalHasarForm
             HasarForm.Transporte = ClsEnumerados.Instancia.lst_Parametros.Where(Function(p) p.nombre.Contains("TipoPuerto") And p.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id).Select(Function(p) p.valor).First
             HasarForm.Baudios = ClsEnumerados.Instancia.lst_Parametros.Where(Function(p) p.nombre.Contains("Baudios") And p.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id).Select(Function(p) p.valor).First
             HasarForm.Puerto = ClsEnumerados.Instancia.lst_Parametros.Where(Function(p) p.nombre.Contains("NroPuerto") And p.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id).Select(Function(p) p.valor).First
-
-            HasarForm.Modelo = FiscalPrinterLib.ModelosDeImpresoras.MODELO_P330
-            HasarForm.Transporte = FiscalPrinterLib.TiposDeTransporte.PUERTO_SERIE ' (",PUERTO_PARALELO,""PUERTO_SERIE,""PUERTO_ETHERNET"
-            HasarForm.Baudios = 9600
-            HasarForm.Puerto = 3
 
             Return True
         Else
@@ -211,6 +206,7 @@ Public Class ClsFiscalHasarForm
 
             Return True
         Catch ex As Exception
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
 
@@ -223,6 +219,7 @@ Public Class ClsFiscalHasarForm
             HasarForm.ReimprimirComprobante()
             InicializarFinalizar(False)
         Catch ex As Exception
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
 
@@ -239,6 +236,7 @@ Public Class ClsFiscalHasarForm
 
             Return True
         Catch ex As Exception
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
 
@@ -299,8 +297,9 @@ Public Class ClsFiscalHasarForm
                     nroComprobante = HasarForm.UltimaNotaCreditoBC
                 End If
             Case Else
-                InicializarFinalizar(False)
         End Select
+
+        InicializarFinalizar(False)
 
         Return nroComprobante
 
@@ -319,6 +318,7 @@ Public Class ClsFiscalHasarForm
 
                 Return True
             Catch ex As Exception
+                FinalizarTrasError()
                 Return False
             End Try
         Else
@@ -349,6 +349,13 @@ Public Class ClsFiscalHasarForm
         HasarForm.TratarDeCancelarTodo()
     End Sub
 
+    Private Sub FinalizarTrasError()
+        Try
+            HasarForm.Finalizar()
+        Catch
+        End Try
+    End Sub
+
     ''' <summary>
     ''' This returns the error instead of throwing it. It reports fiscal errors, mechanical errors
     ''' and missing paper, and returns Nothing when none of these is present.
@@ -372,7 +379,7 @@ Public Class ClsFiscalHasarForm
     Public Function ImprimirFacturaCantidad(Factura As factura) As Boolean
 
 
-        SetearConfiguracionFiscalByParametros()
+        If Not SetearConfiguracionFiscalByParametros() Then Return False
 
         SetearDatosClienteFactura(Factura.Cliente)
 
@@ -382,20 +389,21 @@ Public Class ClsFiscalHasarForm
 
             HasarForm.DatosCliente(RazonSocial, NroDocumento, TipoDeDocumento, TipoDeResponsabilidad, Domicilio)
 
-            ControlarErrores()
+            Dim errorImpresora As Exception = ControlarErrores()
+            If errorImpresora IsNot Nothing Then Throw errorImpresora
 
             HasarForm.AbrirComprobanteFiscal(DocumentoFiscal)
 
             For Each linea In Factura.lst_FacturaLinea
                 Dim item As String = linea.descripcion
-                ' CType rounds to the nearest even integer, so 2.5 becomes 2 and 3.5 becomes 4.
-                Dim cantidad As Integer = CType(linea.cantidad, Integer)
-                ' The unit price is the line subtotal divided by the rounded quantity. For
-                ' example, a subtotal of 300 with quantity 3 prints 100 each. Quantity must round
-                ' to a nonzero integer, or this division throws.
+                ' The quantity keeps its fractional part, so 2.5 stays 2.5.
+                Dim cantidad As Decimal = CType(linea.cantidad, Decimal)
+                ' The unit price is the line subtotal divided by the quantity. For
+                ' example, a subtotal of 300 with quantity 3 prints 100 each. Quantity must be
+                ' nonzero, or this division throws.
                 Dim subtotal As Decimal = linea.v_Subtotal / cantidad
                 Dim alicuotaIVA As Decimal = linea.iva
-                HasarForm.ImprimirItem(item, cantidad, CType(subtotal, Double), CType(alicuotaIVA, Double), 0)
+                HasarForm.ImprimirItem(item, CType(cantidad, Double), CType(subtotal, Double), CType(alicuotaIVA, Double), 0)
             Next
 
             HasarForm.Subtotal(True)
@@ -414,7 +422,8 @@ Public Class ClsFiscalHasarForm
                 End If
             End If
 
-            ControlarErrores()
+            errorImpresora = ControlarErrores()
+            If errorImpresora IsNot Nothing Then Throw errorImpresora
 
             HasarForm.CerrarComprobanteFiscal()
 
@@ -422,15 +431,18 @@ Public Class ClsFiscalHasarForm
 
             Return True
         Catch ex As Exception
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function
 
     ''' <summary>
-    ''' Neither the client fields nor the printer settings are set here. This method uses whatever
-    ''' values an earlier call left in them.
+    ''' The client fields are taken from the credit note's client. The printer settings are not set
+    ''' here; this method uses whatever values an earlier call left in them.
     ''' </summary>
     Public Function ImprimirNotaCreditoCantidad(NotaCredito As factura, nroFacFiscal As Integer) As Boolean
+        SetearDatosClienteNotaCredito(NotaCredito.Cliente.AyN, NotaCredito.Cliente.domicilio, NotaCredito.Cliente.iva, NotaCredito.Cliente.nro_documento, NotaCredito.Cliente.cuil)
+
         Try
             InicializarFinalizar(True)
 
@@ -445,9 +457,9 @@ Public Class ClsFiscalHasarForm
 
             For Each linea In NotaCredito.lst_FacturaLinea
                 Dim precio As Decimal = 0
-                ' Credit note items send the whole line subtotal negated, not a unit price. For
-                ' example, a subtotal of 150 prints as -150.
-                precio = linea.v_Subtotal * -1
+                ' Credit note items send the unit price negated: the line subtotal divided by the
+                ' quantity. For example, a subtotal of 150 with quantity 3 prints as -50.
+                precio = linea.v_Subtotal / linea.cantidad * -1
                 HasarForm.ImprimirItem(linea.descripcion, linea.cantidad, CType(precio, Double), CType(linea.iva, Double), 0)
             Next
 
@@ -457,6 +469,7 @@ Public Class ClsFiscalHasarForm
 
             Return True
         Catch ex As Exception
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function

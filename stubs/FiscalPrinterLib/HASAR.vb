@@ -197,10 +197,14 @@ Namespace FiscalPrinterLib
             Return $"A {UltimoDocumentoFiscalA} BC {UltimoDocumentoFiscalBC} NCA {UltimaNotaCreditoA} NCBC {UltimaNotaCreditoBC}"
         End Function
 
-        Public ReadOnly Property FechaHoraFiscal As Date
+        Private _desfaseReloj As TimeSpan
+        Public Property FechaHoraFiscal As Date
             Get
-                Return Now
+                Return Now + _desfaseReloj
             End Get
+            Set(value As Date)
+                _desfaseReloj = value - Now
+            End Set
         End Property
 
         Public ReadOnly Property NombreDeFantasia(linea As Integer) As String
