@@ -183,9 +183,11 @@ Public Class ClsIndicaciones
                             If Not String.IsNullOrWhiteSpace(idRubDft) AndAlso idRubDft <> 0 Then
                                 .rubro_id = _rubro.id
                             Else
+                                Me.gettrn.Rollback()
                                 Continue For
                             End If
                         Else
+                            Me.gettrn.Rollback()
                             Continue For
 
                         End If
@@ -197,7 +199,8 @@ Public Class ClsIndicaciones
                     End With
                     Me.gettrn.Commit()
                 Catch ex As Exception
-                    Me.gettrn.Commit()
+                    Me.gettrn.Rollback()
+                    Throw
                 End Try
             Else
                 Dim lstProdsConHijos As New List(Of producto)
@@ -216,17 +219,20 @@ Public Class ClsIndicaciones
                                     'para eso tomo el producto id y el dep_id, asi siempre encuentra un producto, incl. si es composicion (SOLO LOS PADRES)
                                     Dim lstStock = getStockPCAgrupado(p.id, idDepSelecc)
                                     ' tieneStock is True when the grouped stock is below the
-                                    ' demand. When stock covers the demand, each stock row is set
-                                    ' to the whole demand and later children are skipped. When it
+                                    ' demand. When stock covers the demand, rows are taken in
+                                    ' order up to the demand and later children are skipped. When it
                                     ' falls short, rows are taken in order until the demand is
                                     ' used up.
                                     Dim tieneStock As Boolean = lstStock.Sum(Function(x) x.cantidad) < sumaCant
                                     If Not tieneStock Then
                                         'si no la tiene se cargan todos los que esten en el depósito seleccionado (normalmente seria el único pero por las dudas...)
                                         For Each psk In lstStock
-                                            psk.cantidad = sumaCant
-                                            lstResult.Add(New npProductoExistencia(psk))
-                                            laprimera = False
+                                            If sumaCant > 0 AndAlso psk.cantidad > 0 Then
+                                                psk.cantidad = Math.Min(psk.cantidad, sumaCant)
+                                                lstResult.Add(New npProductoExistencia(psk))
+                                                sumaCant -= psk.cantidad
+                                                laprimera = False
+                                            End If
                                         Next
                                     Else
                                         ' A row with zero or negative stock is set to the
@@ -383,11 +389,10 @@ Public Class ClsIndicaciones
             Dim actuales = lstPERetiros.FindAll(Function(x) x.producto_id = ProductoExistencia.producto_id AndAlso x.seleccionada AndAlso x.esIndicacion)
             Dim sumaActuales As Decimal = actuales.Sum(Function(p) p.cantidad)
             Dim margen = sumaActuales - ProductoExistencia.cantidad
-            ' margen is sumaActuales minus the line's quantity, so cantMax always works out to the
-            ' line's current quantity. For example, a selected total of 8 with this line at 5
-            ' gives margen 3 and cantMax 5. The dialog can therefore only keep or lower it, and
-            ' stock caps it further.
-            Dim cantMax As Integer = sumaActuales - margen
+            ' margen is the quantity on the other selected lines, so cantMax is the ordered
+            ' demand left for this line. For example, an order of 10 with other lines at 3
+            ' gives cantMax 7, and stock caps it further.
+            Dim cantMax As Integer = cantindi - margen
 
             If cantMax > sumaStock Then
                 cantMax = sumaStock
@@ -411,9 +416,9 @@ Public Class ClsIndicaciones
             'agarro los productos relacionados al que está seleccionado y obtengo todo el stock de cada deposito
             ' primero si el que esta seleccionado es el padre....entonces muestro sólo el padre
             Dim mipadre = New producto
-            ' Alternatives come only from the parent's children; for a product with no parent the
-            ' search starts from a new, empty producto.
-            If ProductoExistencia.Producto.padre_producto_id > 0 Then mipadre = ProductoExistencia.Producto.PadreProducto
+            ' Alternatives come only from the parent's children; a product with no parent is
+            ' itself used as the parent.
+            If ProductoExistencia.Producto.padre_producto_id > 0 Then mipadre = ProductoExistencia.Producto.PadreProducto Else mipadre = ProductoExistencia.Producto
 
             '3ro. EL PADRE en sí, debe traer TODO SU STOCK, porque lo usa para enternd de Sucursales
             Dim lstStockTotalProd As New List(Of producto_cantidad)
@@ -432,14 +437,14 @@ Public Class ClsIndicaciones
             'restarle las cantidades de lo que ya esta por retirar
             If lstStockTotalProd.Count > 0 AndAlso lstPesTildados IsNot Nothing Then
                 ' Any stock row already picked by a selected line, with the same product and
-                ' warehouse, is dropped from the choices. This includes the current line's own row
-                ' when it is selected.
+                ' warehouse, is reduced by the picked amount and dropped when nothing is left.
+                ' This includes the current line's own row when it is selected.
                 For Each s In lstPesTildados
                     Dim st = lstStockTotalProd.Find(Function(x) x.producto_id = s.producto_id And x.deposito_id = s.deposito_id)
                     If st IsNot Nothing Then
                         '4to. Satisfecha la demanda, descontarle a lo total disponible de ese Producto ese consumo
-                        st.cantidad = (0)
-                        If st.cantidad = 0 Then lstStockTotalProd.Remove(st)
+                        st.cantidad -= s.cantidad
+                        If st.cantidad <= 0 Then lstStockTotalProd.Remove(st)
                     End If
                 Next
             End If
@@ -507,6 +512,7 @@ Public Class ClsIndicaciones
                         .apellido = sectorCliente.Valor
                         .nombre = sectorCliente.Descripcion
                         .iva = "CONSUMIDOR FINAL"
+                        clienteSector.iva = .iva
                         .localidad_id = ClsVariablesSesion.Instancia.Sucursal.localidad_id
                         .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
                         .profesion_id = ClsEnumerados.Instancia.Profesiones().First().id
@@ -571,7 +577,7 @@ Public Class ClsIndicaciones
                         End Select
                     End If
                 End With
-                .nro_factura = it.GetPrefijoNroFactura(tipoComp, ptovta)
+                .nro_factura = it.GetPrefijoNroFactura(.tipo, ptovta)
                 oCtrlFV.Factura.lst_FacturaLinea.Clear()
 
                 For Each pe In lstPERetiros.FindAll(Function(x) x.seleccionada)
@@ -634,7 +640,7 @@ Public Class ClsIndicaciones
 
                     Dim lstFormas_Pago As New List(Of forma_pago)
                     lstFormas_Pago = (From f In ClsEnumerados.Instancia.Formas_Pago Where (f.lst_forma_pago_sucursal.Exists(Function(x) x.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id)) And f.aplicable.ToLower.Contains("cliente") Order By f.orden).ToList
-                    Dim formaPagoEFEC As New forma_pago
+                    Dim formaPagoEFEC As forma_pago = Nothing
                     If lstFormas_Pago.Any Then
                         ' Cash is the first form of type EFECTIVO enabled for this branch and
                         ' applicable to clients.
@@ -709,7 +715,7 @@ Public Class ClsIndicaciones
         CtrlFV.Factura.FillByfactura(Me.Factura.id, ClsVariablesSesion.Instancia.getConn)
 
         CtrlFV.Factura.lst_FacturaLinea = Nothing
-        CtrlFV.ImprimirReporteComprobanteVenta(False, False, True, False, False, True, "", True, "")
+        CtrlFV.ImprimirReporteComprobanteVenta(enviarPorMail, ConsultarSiEstaSeguro, cargarFirma, reimprimiendo, mensajesPorConsola, permitirSeleccionarMailDest, msjError, pedirObser, "")
 
     End Sub
 End Class
