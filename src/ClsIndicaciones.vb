@@ -202,10 +202,12 @@ Public Class ClsIndicaciones
                     nuevoProdAGuardar.detalles = ""
                     nuevoProdAGuardar.es_producto_stk = False
                     If String.IsNullOrWhiteSpace(idMarcaDefectoProdExistentes) OrElse idMarcaDefectoProdExistentes = 0 Then
+                        gettrn.Rollback()
                         Continue For
                     Else
                         nuevoProdAGuardar.marca = marcaDefaultProdExistentes.descripcion
                         If String.IsNullOrWhiteSpace(idRubroDefectoProdExistentes) OrElse idRubroDefectoProdExistentes = 0 Then
+                            gettrn.Rollback()
                             Continue For
                         Else
                             nuevoProdAGuardar.rubro_id = rubroDefaultProdExistentes.id
@@ -219,7 +221,7 @@ Public Class ClsIndicaciones
                     End If
                     gettrn.Commit()
                 Catch ex As Exception
-                    gettrn.Commit()
+                    gettrn.Rollback()
                 End Try
 
                 Continue For
@@ -240,12 +242,15 @@ Public Class ClsIndicaciones
                             If cont Then
                                 Dim pcAgrupados = getStockPCAgrupado(h.id, idDepSelecc)
                                 ' When this variant's stock lines together cover the requirement,
-                                ' they are added with the requirement as their quantity. cont then
+                                ' they are added until the requirement is covered, never above it. cont then
                                 ' goes False, so later variants of this product add nothing.
                                 If pcAgrupados.Sum(Function(x) x.cantidad) >= cantIndicGrupo Then
                                     For Each pc In pcAgrupados
-                                        pc.cantidad = cantIndicGrupo
-                                        lstPE.Add(New npProductoExistencia(pc))
+                                        If cantIndicGrupo > 0 AndAlso pc.cantidad > 0 Then
+                                            If pc.cantidad > cantIndicGrupo Then pc.cantidad = cantIndicGrupo
+                                            lstPE.Add(New npProductoExistencia(pc))
+                                            cantIndicGrupo = cantIndicGrupo - pc.cantidad
+                                        End If
                                         cont = False
                                     Next
                                 Else
@@ -414,13 +419,12 @@ Public Class ClsIndicaciones
             Dim lstPEIguales = Me.lstPERetiros.FindAll(Function(x) x.producto_id = ProductoExistencia.producto_id AndAlso x.seleccionada AndAlso x.esIndicacion)
             Dim sumCantPEIguales As Decimal = lstPEIguales.Sum(Function(p) p.cantidad)
 
-            ' These two lines reduce to the line's current quantity. With 10 selected in total and
-            ' 4 on this line, cantXIngresarNew is 6 and cantMaximaXIngresar is 4. The dialog
-            ' therefore never allows more than the current value, and allows less when stock is
-            ' lower.
+            ' cantXIngresarNew is the quantity on the other selected lines, so the maximum is the
+            ' ordered demand left for this line. With 10 ordered and 6 on the other lines,
+            ' cantMaximaXIngresar is 4, and it is lowered when stock is lower.
             Dim cantXIngresarNew As Decimal = sumCantPEIguales - ProductoExistencia.cantidad
             ' Assigning the Decimal to an Integer rounds it, with halves going to the even number.
-            Dim cantMaximaXIngresar As Integer = sumCantPEIguales - cantXIngresarNew
+            Dim cantMaximaXIngresar As Integer = sumCantIndic - cantXIngresarNew
             If cantMaximaXIngresar > cantStockDispPActual Then cantMaximaXIngresar = cantStockDispPActual
 
             Dim s = New FrmIngresar("Ingrese la cantidad para el Producto", "Cantidad", ProductoExistencia.cantidad, "I"c, cantMaximaXIngresar, True, False)
@@ -439,7 +443,7 @@ Public Class ClsIndicaciones
 
             Dim prodOri = New producto
 
-            If ProductoExistencia.Producto.padre_producto_id > 0 Then prodOri = ProductoExistencia.Producto.PadreProducto
+            If ProductoExistencia.Producto.padre_producto_id > 0 Then prodOri = ProductoExistencia.Producto.PadreProducto Else prodOri = ProductoExistencia.Producto
 
             Dim pcLstTodos = New List(Of producto_cantidad)
             For Each h In prodOri.lst_HijoProducto
@@ -457,12 +461,12 @@ Public Class ClsIndicaciones
 
             If pcLstTodos.Count > 0 AndAlso lstPCPE_Agrupados IsNot Nothing Then
                 ' Stock lines already used by a selected line, the current one included, are
-                ' dropped, so the same product and depot are not offered twice.
+                ' reduced by the amount used and dropped when nothing is left.
                 For Each pc In lstPCPE_Agrupados
                     Dim itemEncontrado = pcLstTodos.Find(Function(x) x.producto_id = pc.producto_id And x.deposito_id = pc.deposito_id)
                     If itemEncontrado IsNot Nothing Then
-                        itemEncontrado.cantidad = 0
-                        If itemEncontrado.cantidad = 0 Then pcLstTodos.Remove(itemEncontrado)
+                        itemEncontrado.cantidad -= pc.cantidad
+                        If itemEncontrado.cantidad <= 0 Then pcLstTodos.Remove(itemEncontrado)
                     End If
                 Next
             End If
@@ -538,6 +542,7 @@ Public Class ClsIndicaciones
                         .profesion_id = ClsEnumerados.Instancia.Profesiones.First.id
                         .ocupacion_id = ClsEnumerados.Instancia.Ocupaciones.First.id
                         Entity.id = .InsertUpdate(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
+                        Entity.iva = .iva
 
                         Dim categ2 = ClsEnumerados.Instancia.lstClienteCategoria.FirstOrDefault(Function(x) x.categoria = "EXPEDICION")
                         If categ2 IsNot Nothing AndAlso categ2.id <> 0 Then
@@ -597,7 +602,7 @@ Public Class ClsIndicaciones
                     End If
                 End With
 
-                .nro_factura = _FactVtaCant.GetPrefijoNroFactura(tipoFact, ptoVta)
+                .nro_factura = _FactVtaCant.GetPrefijoNroFactura(.tipo, ptoVta)
 
                 _FacturaVta.Factura.lst_FacturaLinea.Clear()
                 For Each pe In lstPERetiros.FindAll(Function(x) x.seleccionada)
@@ -670,7 +675,7 @@ Public Class ClsIndicaciones
                                    Order By f.orden).ToList
                     formas_pago = forma_pago.ExcluirIncobrable(formas_pago)
 
-                    Dim formaPagoDefault As New forma_pago
+                    Dim formaPagoDefault As forma_pago = Nothing
                     If formas_pago.Any Then formaPagoDefault = formas_pago.Find(Function(x) x.tipo = "EFECTIVO")
                     If formaPagoDefault IsNot Nothing Then
                         .forma_pago_id = formaPagoDefault.id
@@ -729,7 +734,7 @@ Public Class ClsIndicaciones
 
     ''' <summary>
     ''' Prints the invoice stored in Factura, reloaded from the database by its id, so
-    ''' CargarYPersistirFactura must have run first. The print options are fixed below.
+    ''' CargarYPersistirFactura must have run first. The print options are the ones passed in.
     ''' </summary>
     Public Sub ImprimirReporteComprobante(enviarPorMail As Boolean, ConsultarSiEstaSeguro As Boolean, cargarFirma As Boolean, reimprimiendo As Boolean, Optional mensajesPorConsola As Boolean = False, Optional permitirSeleccionarMailDest As Boolean = True, Optional ByRef msjError As String = "", Optional pedirObser As Boolean = True)
         Dim _FacturaVta As New ClsFacturaVta
@@ -737,14 +742,7 @@ Public Class ClsIndicaciones
         _FacturaVta.Factura.FillByfactura(Me.Factura.id, ClsVariablesSesion.Instancia.getConn)
         _FacturaVta.Factura.lst_FacturaLinea = Nothing
 
-        Dim verDetallesProd As Boolean = False
-        Dim verCodigoBarra As Boolean = False
-        Dim obs As Boolean = True
-        Dim modoResumido As Boolean = False
-        Dim usarPrefijoPresupuestoMod As Boolean = False
-        Dim imprimirFechaDeHoy As Boolean = True
-
-        _FacturaVta.ImprimirReporteComprobanteVenta(verDetallesProd, verCodigoBarra, obs, modoResumido, usarPrefijoPresupuestoMod, imprimirFechaDeHoy, "", True, "")
+        _FacturaVta.ImprimirReporteComprobanteVenta(enviarPorMail, ConsultarSiEstaSeguro, cargarFirma, reimprimiendo, mensajesPorConsola, permitirSeleccionarMailDest, msjError, pedirObser, "")
     End Sub
 
 End Class
