@@ -151,7 +151,7 @@ Public Class ClsNotaCreditoDebito
                 If Factura.Comunicacion_linea.EstadoFila = "U" Then
                     .Update(getConn, gettrn)
                 Else
-                    .Insert(getConn, gettrn)
+                    Factura.comunicacion_linea_id = .Insert(getConn, gettrn)
                 End If
             End If
         End With
@@ -190,7 +190,7 @@ Public Class ClsNotaCreditoDebito
                         ' it goes back to the portfolio or is marked as rejected at the supplier.
                         lin.Cheque_Movimiento.Cheque.v_UltimoMovimientoSuc = lin.Cheque_Movimiento.Cheque.lstChequeMovimiento.OrderByDescending(Function(x) x.fechahora).ToList.Find(Function(x) x.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id)
                         'poner el estado del mov segun tipo de nota debito/credito y segun si es efectivizado o no
-                        If lin.Cheque_Movimiento.Cheque.v_UltimoMovimientoSuc.Movimiento_estado.efecto = "INGRESO" Then
+                        If lin.Cheque_Movimiento.Cheque.v_UltimoMovimientoSuc IsNot Nothing AndAlso lin.Cheque_Movimiento.Cheque.v_UltimoMovimientoSuc.Movimiento_estado.efecto = "INGRESO" Then
                             .movimiento_estado_id = movimiento_estado.getIdEstado("EN CARTERA - A DEVOLVER", "INGRESO")
                         Else
                             .movimiento_estado_id = movimiento_estado.getIdEstado("EN PROVEEDOR - RECHAZADO AL CLIENTE", "NEUTRO")
@@ -241,8 +241,8 @@ Public Class ClsNotaCreditoDebito
                         My.Settings.Save()
                     End If
 
-                    ' Failures while computing card charges are swallowed so the rest of the
-                    ' payments are still saved.
+                    ' Failures while computing or saving card charges are passed on, so the
+                    ' note is not saved without them.
                     Try 'CALCULO PERCEPCIONES
                         Dim allert As String = _calculos.CalcularGastosCupon(Pag.PagoTarjeta)
                         For Each tarjGasto In Pag.PagoTarjeta.lst_TarjetaCuponGastos
@@ -255,6 +255,7 @@ Public Class ClsNotaCreditoDebito
                             errCuponCalculo &= allert + vbNewLine
                         End If
                     Catch ex As Exception
+                        Throw
                     End Try
                 ElseIf Pag.NombreFormaPago.ToLower.Contains("cheque") Then
                     'cheque
@@ -303,6 +304,7 @@ Public Class ClsNotaCreditoDebito
             Next
             If errCuponCalculo.Trim <> "" Then
                 errCuponCalculo = "** Errores de Cálculos de Cupones - Factura Nro " + .nro_factura + " **" + vbNewLine + vbNewLine + errCuponCalculo
+                MsgBox(errCuponCalculo, MsgBoxStyle.Exclamation)
             End If
         End With
     End Sub
@@ -330,6 +332,7 @@ Public Class ClsNotaCreditoDebito
                     listLd.Add(ld)
                 ElseIf pag.Forma_pago.tipo = "CHEQUE TERCERO" Or pag.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO" Then
                     .vencimiento = pag.ChequeMovimiento.Cheque.vencimiento
+                    pag.ChequeMovimiento.LibroDiario = ld
                     listLd.Add(ld)
 
                 ElseIf pag.Forma_pago.tipo.ToLower.Contains("vale") Then
