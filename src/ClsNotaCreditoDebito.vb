@@ -147,7 +147,7 @@ Public Class ClsNotaCreditoDebito
                 If Me.Factura.Comunicacion_linea.EstadoFila = "U" Then
                     .Update(getConn, gettrn)
                 Else
-                    .Insert(getConn, gettrn)
+                    Factura.comunicacion_linea_id = .Insert(getConn, gettrn)
                 End If
             End If
         End With
@@ -186,12 +186,11 @@ Public Class ClsNotaCreditoDebito
 
                             .cheque_id = .Cheque.id
                             .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
-                            ' Latest movement of this cheque at the current branch. The cheque
-                            ' needs at least one movement there, or the next line has nothing to
-                            ' read.
+                            ' Latest movement of this cheque at the current branch. A cheque with
+                            ' no movement there is marked as rejected at the supplier.
                             .Cheque.v_UltimoMovimientoSuc = .Cheque.lstChequeMovimiento.OrderByDescending(Function(x) x.fechahora).ToList.Find(Function(x) x.sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id)
 
-                            If .Cheque.v_UltimoMovimientoSuc.Movimiento_estado.efecto = "INGRESO" Then
+                            If .Cheque.v_UltimoMovimientoSuc IsNot Nothing AndAlso .Cheque.v_UltimoMovimientoSuc.Movimiento_estado.efecto = "INGRESO" Then
                                 .movimiento_estado_id = movimiento_estado.getIdEstado("EN CARTERA - A DEVOLVER", "INGRESO")
                             Else
                                 .movimiento_estado_id = movimiento_estado.getIdEstado("EN PROVEEDOR - RECHAZADO AL CLIENTE", "NEUTRO")
@@ -258,6 +257,7 @@ Public Class ClsNotaCreditoDebito
 
                         If m_msg.Trim <> "" Then msg &= m_msg & vbCrLf
                     Catch ex As Exception
+                        Throw
                     End Try
                 ElseIf pag.NombreFormaPago.ToLower.Contains("cheque") Then
                     ' The cheque is created here, and its id goes into the movement.
@@ -309,6 +309,7 @@ Public Class ClsNotaCreditoDebito
             Next
 
             If msg.Trim <> "" Then msg = "** Errores de Cálculos de Cupones - Factura Nro " & .nro_factura & " **" & vbCrLf & vbCrLf & msg
+            If msg.Trim <> "" Then MsgBox(msg, MsgBoxStyle.Exclamation)
 
         End With
     End Sub
@@ -347,6 +348,7 @@ Public Class ClsNotaCreditoDebito
 
                     ElseIf pago.Forma_pago.tipo = "CHEQUE TERCERO" OrElse pago.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO" Then
                         .vencimiento = pago.ChequeMovimiento.Cheque.vencimiento
+                        pago.ChequeMovimiento.LibroDiario = lc
                         lcCol.Add(lc)
 
                     ElseIf pago.Forma_pago.tipo.ToLower.Contains("vale") Then
@@ -452,7 +454,7 @@ Public Class ClsNotaCreditoDebito
             ' updates must follow it.
             libro_diario.AsientoContable(lcCol, Me.getConn, Me.gettrn)
 
-            For Each pgChe In .lst_Pago.Where(Function(pg) pg.Forma_pago.tipo = "CHEQUE TERCERO" OrElse pg.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO").ToList
+            For Each pgChe In pagos.Where(Function(pg) pg.Forma_pago.tipo = "CHEQUE TERCERO" OrElse pg.Forma_pago.tipo = "E-CHEQ CHEQUE TERCERO").ToList
                 pgChe.ChequeMovimiento.libro_diario_id = pgChe.ChequeMovimiento.LibroDiario.id
                 pgChe.ChequeMovimiento.InsertUpdate(ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
             Next
