@@ -163,13 +163,14 @@ Public Class ClsOrdenBeneficio
             If p.Forma_pago.tipo = "CTA CTE" Then
                 Dim PorcenCompra As Decimal = Factura.ProveedorOrdenBeneficio.vCaracteristicaProveedorComision
                 ' Per-payment amounts, e.g. importe 1000, 3 cuotas and a 10 percent provider
-                ' commission give montoCuota 333.33…, montoTotalPorcenCompra 100 and
+                ' commission give montoCuota 333.33…, montoPorcenCompraPago 100 and
                 ' cuotaProveedor 33.33…; cuotas of zero throws DivideByZeroException.
                 Dim montoCuota As Decimal = (p.importe / p.PagoCtaCte.cuotas)
-                ' Overwritten for every CTA CTE payment, so the service lines below use the last
-                ' such payment's value, or 0 when there is none.
-                montoTotalPorcenCompra = p.importe * PorcenCompra / 100
-                cuotaProveedor = montoTotalPorcenCompra / p.PagoCtaCte.cuotas
+                ' Summed over every CTA CTE payment, so the service lines below use the total,
+                ' or 0 when there is none.
+                Dim montoPorcenCompraPago As Decimal = p.importe * PorcenCompra / 100
+                montoTotalPorcenCompra += montoPorcenCompraPago
+                cuotaProveedor = montoPorcenCompraPago / p.PagoCtaCte.cuotas
                 Dim UltimoDiaMesVenc As Date
                 Dim UltimoDiaMesAcred As Date
                 'RECORRO LAS CUOTAS DE CADA PAGO. SU VENCIMIENTO DETERMINA CUAL ES SU MES
@@ -185,7 +186,7 @@ Public Class ClsOrdenBeneficio
                         linea = New libro_diario(p.Forma_pago.cuenta_id, montoPrimerCuota, 0, Factura.conciliado, UltimoDiaMesVenc, Factura.proceso_id, Factura.entidad_id, MonPeso.id, Factura.reg_real, Factura.nro_factura, i, p.PagoCtaCte.cuotas)
                         lstLineas.Add(linea)
                         'Cuenta Proveedores (por Cta Cte) 21110001
-                        Dim montoPrimerCuotaProveedor As Decimal = FuncUtiles.PrimerCuota(montoTotalPorcenCompra, p.PagoCtaCte.cuotas)
+                        Dim montoPrimerCuotaProveedor As Decimal = FuncUtiles.PrimerCuota(montoPorcenCompraPago, p.PagoCtaCte.cuotas)
                         ' Account 21110001 is credited with the instalment minus the provider's
                         ' share, under the provider's entity rather than the member's.
                         linea = New libro_diario(21110001, 0, montoPrimerCuota - montoPrimerCuotaProveedor, Factura.conciliado, UltimoDiaMesAcred, Factura.proceso_id, Factura.ProveedorOrdenBeneficio.entidad_id, MonPeso.id, Factura.reg_real, Factura.nro_factura, i, p.PagoCtaCte.cuotas)
@@ -207,10 +208,10 @@ Public Class ClsOrdenBeneficio
                 ' When the commission-to-invoice account is configured it replaces the service
                 ' account; this matches the comision_diferida flag set when saving.
                 Dim CuentaDestinoServ As Integer = If(CuentaComisionFacturarId > 0, CuentaComisionFacturarId, fl.Servicio.cuenta_id)
-                ' Each service line credits the whole montoTotalPorcenCompra, so two service lines
-                ' credit it twice.
+                ' The whole montoTotalPorcenCompra is credited once, on the first service line.
                 linea = New libro_diario(CuentaDestinoServ, 0, montoTotalPorcenCompra, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, MonPeso.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura, 0, 0)
                 lstLineas.Add(linea)
+                Exit For
             End If
         Next
         libro_diario.AsientoContable(lstLineas, ClsVariablesSesion.Instancia.getConn, ClsVariablesSesion.Instancia.getTrn)
