@@ -175,8 +175,9 @@ Public Class ClsOrdenBeneficio
                 ' 1; Decimal division by zero throws. Example: importe 12000 in 3 cuotas gives
                 ' 4000 per cuota.
                 Dim tmpImporte As Decimal = p.importe / p.PagoCtaCte.cuotas
-                decServicios = p.importe * CaracteristicaProveedorComision / 100
-                Dim decServiciosCuota As Decimal = decServicios / p.PagoCtaCte.cuotas
+                Dim decServiciosPago As Decimal = p.importe * CaracteristicaProveedorComision / 100
+                decServicios += decServiciosPago
+                Dim decServiciosCuota As Decimal = decServiciosPago / p.PagoCtaCte.cuotas
 
                 Dim fechaPrimerVencimiento As Date
                 Dim fechaSegundoVencimiento As Date
@@ -194,7 +195,7 @@ Public Class ClsOrdenBeneficio
                         Dim decTotPrimeraCuota As Decimal = PrimerCuota(p.importe, p.PagoCtaCte.cuotas)
                         LD = New libro_diario(p.Forma_pago.cuenta_id, decTotPrimeraCuota, 0, Factura.conciliado, fechaPrimerVencimiento, Factura.proceso_id, Factura.entidad_id, unaMoneda.id, Factura.reg_real, Factura.nro_factura, cuota, p.PagoCtaCte.cuotas)
                         lstLd.Add(LD)
-                        Dim decTotPrimeraCuotaServicio As Decimal = PrimerCuota(decServicios, p.PagoCtaCte.cuotas)
+                        Dim decTotPrimeraCuotaServicio As Decimal = PrimerCuota(decServiciosPago, p.PagoCtaCte.cuotas)
                         ' Supplier side credit under the supplier's entity: the instalment minus
                         ' its share of commission. Example: 4000 - 400 = 3600 for each later
                         ' cuota.
@@ -215,13 +216,14 @@ Public Class ClsOrdenBeneficio
         ' El costo de servicio lo cargo por cada servicio prestado (Registro y siempre al debe)
         Dim cuentaIDcomisionAFacturar = If(cfg_Configuracion.Param_ID_CUENTA_COMISION_A_FACTURAR > 0, cfg_Configuracion.Param_ID_CUENTA_COMISION_A_FACTURAR, 0)
 
-        ' Each line with a servicio_id posts decServicios as a credit. A configured
+        ' The first line with a servicio_id posts decServicios as a credit. A configured
         ' commission-to-invoice account replaces the service's own account.
         For Each ifl In Factura.lst_FacturaLinea
             If ifl.servicio_id > 0 Then
                 Dim cuentaContable = If(cuentaIDcomisionAFacturar > 0, cuentaIDcomisionAFacturar, ifl.Servicio.cuenta_id)
                 LD = New libro_diario(cuentaContable, 0, decServicios, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, unaMoneda.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                 lstLd.Add(LD)
+                Exit For
             End If
         Next
 
