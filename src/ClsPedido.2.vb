@@ -406,6 +406,7 @@ Public Class ClsPedido
         If ofrm.ShowDialog() = DialogResult.OK Then
             cargarFormaPago = DirectCast(ofrm.Tag, pago).Forma_pago
         End If
+        ofrm.Dispose()
     End Function
 
     Private Function CalcularTotalPedido(Optional fechaCotizacion As DateTime = Nothing) As Decimal
@@ -828,6 +829,8 @@ Public Class ClsPedido
                             Exit Select
                         Case Else
                             MessageBox.Show(String.Format("No se encontró el reporte {0} configurado", repo.ToUpper))
+                            CerrarBarraDeProgreso(frmProgreso)
+                            Exit Sub
                     End Select
                 Else
                     'asignamos la seleccion del combo al reporte factura
@@ -870,10 +873,10 @@ Public Class ClsPedido
                     Dim importe_item As Decimal
                     If perc.rubro_id > 0 Then
                         ' Rubro-scoped perceptions count only product lines of that rubro.
-                        importeGravado = pedido.lst_Pedido_linea.FindAll(Function(x) x.producto_id > 0 AndAlso x.Producto.rubro_id > 0 AndAlso x.Producto.rubro_id = perc.rubro_id).Sum(Function(l) (l.v_SubTotal / (1 + (l.iva / 100))))
+                        importeGravado = pedido.lst_Pedido_linea.FindAll(Function(x) x.EstadoFila <> "D" AndAlso x.producto_id > 0 AndAlso x.Producto.rubro_id > 0 AndAlso x.Producto.rubro_id = perc.rubro_id).Sum(Function(l) (l.v_SubTotal / (1 + (l.iva / 100))))
                         importe_item = ((perc.Impuesto.valor * importeGravado) / 100)
                     Else
-                        importeGravado = pedido.lst_Pedido_linea.Sum(Function(x) x.v_SubTotal / (1 + (x.iva / 100))) 'calculamos el importe sobre el que se aplica la percepcion
+                        importeGravado = pedido.lst_Pedido_linea.Where(Function(x) x.EstadoFila <> "D").Sum(Function(x) x.v_SubTotal / (1 + (x.iva / 100))) 'calculamos el importe sobre el que se aplica la percepcion
                         importe_item = ((perc.Impuesto.valor * importeGravado) / 100)
                     End If
 
