@@ -401,6 +401,7 @@ Public Class ClsPedido
         If (frm.ShowDialog() = DialogResult.OK) Then
             _forma_pago = CType(frm.Tag, pago).Forma_pago
         End If
+        frm.Dispose()
 
         Return _forma_pago
     End Function
@@ -453,7 +454,7 @@ Public Class ClsPedido
 
         ' Any nonzero product id passes this check.
         If pedLin IsNot Nothing AndAlso pedLin.producto_id Then
-            Dim lstPedLin = Pedido.lst_Pedido_linea.FindAll(Function(x) x.EstadoFila <> "D" AndAlso x.vEsCambio = False AndAlso x.producto_id > 0 AndAlso x.producto_id = pedLin.producto_id AndAlso Not x.vEsLineaPromoFacturaCliente).ToList
+            Dim lstPedLin = Pedido.lst_Pedido_linea.FindAll(Function(x) x IsNot pedLin AndAlso x.EstadoFila <> "D" AndAlso x.vEsCambio = False AndAlso x.producto_id > 0 AndAlso x.producto_id = pedLin.producto_id AndAlso Not x.vEsLineaPromoFacturaCliente).ToList
             ' The edited line adds nothing when it is excluded, is a swap or is marked deleted, so
             ' the total reflects its removal.
             Dim cantNueva As Decimal = If(ExluirPedidoLinea Or pedLin.vEsCambio Or pedLin.EstadoFila = "D", 0, pedLin.cantidad)
@@ -963,6 +964,8 @@ Public Class ClsPedido
                         rptComprobante = rpt
                     Else
                         MessageBox.Show($"No se encontró el reporte {rptCodigo.ToUpper} configurado")
+                        FuncUtiles.CerrarBarraDeProgreso(frmEspera)
+                        Exit Sub
                     End If
                 Else
                     rptComprobante = New rptPedidoCliente
@@ -998,10 +1001,10 @@ Public Class ClsPedido
                     If item.rubro_id > 0 Then
                         ' The base is net of VAT: a subtotal of 121 at 21% → 100, and a 3%
                         ' perception on it gives 3.
-                        Dim importePedLin = pedido.lst_Pedido_linea.FindAll(Function(l) l.producto_id > 0 AndAlso l.Producto.rubro_id > 0 AndAlso l.Producto.rubro_id = item.rubro_id).Sum(Function(l) l.v_SubTotal / (1 + (l.iva / 100)))
+                        Dim importePedLin = pedido.lst_Pedido_linea.FindAll(Function(l) l.EstadoFila <> "D" AndAlso l.producto_id > 0 AndAlso l.Producto.rubro_id > 0 AndAlso l.Producto.rubro_id = item.rubro_id).Sum(Function(l) l.v_SubTotal / (1 + (l.iva / 100)))
                         importeCalculado = item.Impuesto.valor * importePedLin / 100
                     Else
-                        importeCalculado = item.Impuesto.valor * pedido.lst_Pedido_linea.Sum(Function(x) x.v_SubTotal / (1 + (x.iva / 100))) / 100
+                        importeCalculado = item.Impuesto.valor * pedido.lst_Pedido_linea.Where(Function(x) x.EstadoFila <> "D").Sum(Function(x) x.v_SubTotal / (1 + (x.iva / 100))) / 100
                     End If
 
                     facturaImpuesto = New factura_impuesto()

@@ -196,7 +196,12 @@ Public Class PedidosPantallaTests
     <Fact>
     Public Sub ModificarElPedidoDesdeLaListaGuardaLaNuevaCantidad()
         Dim cs As cliente_sucursal = Nothing
-        Dim id = PedidosTests.PedidoGuardado(cs).Pedido.id
+        Dim ped = PedidosTests.PedidoGuardado(cs).Pedido
+        Dim id = ped.id
+        ' Con una promoción automática del producto, la cantidad nueva de la línea no se cuenta dos veces.
+        Dim prom As New promocion With {.descripcion = "AUTOMATICA " & id, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .descripcion = "DIEZ", .tipo = "PORCENTAJE", .descuento = 10D, .aplicable = "FACTURA LINEA CLIENTE", .producto_id = ped.lst_Pedido_linea.First.producto_id, .vAutomaticaAdic = True}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
         Dim hecho = False
         Using adm = Lista(cs)
             Pantalla.ConDialogos(Sub() Pantalla.Clic(adm, "btnModificar_Click"),
