@@ -248,7 +248,7 @@ Public Class ClsPresupuesto
     End Sub
 
     Public Sub CargarPresupuestosPorVehiculo(desde As Date, hasta As Date, Vehiculo As vehiculo)
-        lst_Presupuesto = modEntities.presupuesto.FillListByVehiculo(Me.Vehiculo.id, ClsVariablesSesion.Instancia.getConn)
+        lst_Presupuesto = modEntities.presupuesto.FillListByVehiculo(Vehiculo.id, ClsVariablesSesion.Instancia.getConn)
         ' Both bounds are inclusive and compared with the time of day. A hasta at 00:00 keeps only
         ' quotes up to that exact instant.
         lst_Presupuesto = lst_Presupuesto.FindAll(Function(x) x.fechahora >= desde AndAlso x.fechahora <= hasta)
@@ -644,6 +644,7 @@ Public Class ClsPresupuesto
         If lstPresLn.Find(Function(x) x.producto_id > 0) Is Nothing Then Return True
 
         For Each pl In lstPresLn
+            If pl.producto_id = 0 Then Continue For
             If pl.Producto.es_producto_stk Then
                 'Hay que cargar los producto_stk
                 vlstPS = producto_stk.FillListByParameters(False, (From lst As presupuesto_linea In lstPresLn Where lst.Producto.es_producto_stk Select lst.producto_id).ToList,
@@ -686,7 +687,9 @@ Public Class ClsPresupuesto
                 Dim lstPCReemp As New List(Of producto_cantidad)
                 ' Unlike the total check above, this picks a single deposit: the lowest
                 ' deposito_id whose own cantidad is at least the line quantity.
-                lstPCReemp.Add((From pc As producto_cantidad In vlstProdCant Where pc.producto_id = pl.producto_id And pc.cantidad >= pl.cantidad Order By pc.deposito_id).First)
+                Dim pcElegido As producto_cantidad = (From pc As producto_cantidad In vlstProdCant Where pc.producto_id = pl.producto_id And pc.cantidad >= pl.cantidad Order By pc.deposito_id).FirstOrDefault
+                If pcElegido Is Nothing Then Return False
+                lstPCReemp.Add(pcElegido)
                 pl.v_ProductoCantidad.AddRange(lstPCReemp)
                 ' The chosen entry's cantidad is overwritten with the line quantity, so
                 ' v_ProductoCantidad holds what is taken rather than what the deposit has.

@@ -272,8 +272,8 @@ Public Class ClsPresupuesto
     End Sub
 
     Public Sub CargarPresupuestosPorVehiculo(desde As Date, hasta As Date, Vehiculo As vehiculo)
-        ' The vehicle id comes from this instance's Vehiculo property.
-        lst_Presupuesto = presupuesto.FillListByVehiculo(Me.Vehiculo.id, ClsVariablesSesion.Instancia.getConn)
+        ' The vehicle id comes from the Vehiculo passed in.
+        lst_Presupuesto = presupuesto.FillListByVehiculo(Vehiculo.id, ClsVariablesSesion.Instancia.getConn)
         ' The filter runs in memory, inclusive at both ends, and compares the time of day too.
         ' With hasta at midnight, quotes from later that day are left out.
         lst_Presupuesto = lst_Presupuesto.FindAll(Function(x) x.fechahora >= desde AndAlso x.fechahora <= hasta)
@@ -719,8 +719,10 @@ Public Class ClsPresupuesto
             Dim lstProdStock As New List(Of producto_cantidad)
             ' This takes the lowest deposito_id that alone holds the whole quantity. Stock spread
             ' over several deposits is summed in the check above but is not split across them
-            ' here.
-            lstProdStock.Add(lstProductoCantidad.Where(Function(pc) pc.producto_id = pln.producto_id And pc.cantidad >= pln.cantidad).OrderBy(Function(pc) pc.deposito_id).First)
+            ' here: when no single deposit holds it, the method returns False.
+            Dim pcElegido As producto_cantidad = lstProductoCantidad.Where(Function(pc) pc.producto_id = pln.producto_id And pc.cantidad >= pln.cantidad).OrderBy(Function(pc) pc.deposito_id).FirstOrDefault
+            If pcElegido Is Nothing Then Return False
+            lstProdStock.Add(pcElegido)
             pln.v_ProductoCantidad.AddRange(lstProdStock)
 
             ' From here on, this record's cantidad holds the amount to take for the line, not the
