@@ -159,7 +159,7 @@ Public Class ClsProducto
             Dim Prod As producto = (From pr As producto In lstProducto Where pr.id = DataRowIterator.Cells("producto_id").Value).First()
             Dim Texto As String = Prod.DescMarc
             mensaje += Texto & ControlChars.NewLine
-            If contador = 50 Then
+            If contador = 50 AndAlso filas.Count > 50 Then
                 mensaje += "y " & filas.Count - 50 & " mas... "
                 Exit For
             End If
