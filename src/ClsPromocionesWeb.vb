@@ -190,7 +190,11 @@ Public Class ClsPromocionesWeb
                     For Each p In adic.Properties
                         ' A string keeps its plain text, and a nested object or array is kept as
                         ' its JSON text.
-                        calc.Adicionales(p.Name) = p.Value.ToString()
+                        If p.Value.Type = JTokenType.Float OrElse p.Value.Type = JTokenType.Integer Then
+                            calc.Adicionales(p.Name) = CType(p.Value, JValue).ToString(CultureInfo.InvariantCulture)
+                        Else
+                            calc.Adicionales(p.Name) = p.Value.ToString()
+                        End If
                     Next
                 End If
                 res.Lineas.Add(calc)
@@ -341,6 +345,7 @@ Public Class ClsPromocionesWeb
                 raw = Post(urlWeb & "/api/auth/handoff/redeem-calculo", cuerpoCanje, Nothing)
                 Exit For
             Catch wex As WebException When intento < 3 AndAlso EsNoAutorizado(wex)
+                wex.Response.Close()
                 Threading.Thread.Sleep(400)
             End Try
         Next
