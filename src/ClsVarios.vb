@@ -299,8 +299,8 @@ Public Class ClsVarios
                 Return True
             ElseIf Me.Deposito.EstadoFila = "U" Then
                 Deposito.Update(Me.getConn, Me.gettrn)
-                gettrn.Commit()
             End If
+            gettrn.Commit()
         Catch ex As Exception
             gettrn.Rollback()
             MessageBox.Show(ex.Message)
