@@ -17,13 +17,13 @@ Partial Public Class ClsVentaAgilProdCant
         Dim lineas As List(Of modEntities.factura_linea) = getLineasMismoProductoServicio(prodCant.producto_id, servicio.id, listaPrecioId, promocionLinea.id, Deposito.id)
 
         Dim linea As modEntities.factura_linea = Nothing
+        Dim cantLineas As Decimal = 0
 
         If lineas.Count > 0 Then
-            'Si encuntra lineas con las caracteriticas, se toma la primera para el resto de la logica y las cantidades de todas las encontradas se suman en la linea tomada
+            'Si encuntra lineas con las caracteriticas, se toma la primera para el resto de la logica
             linea = lineas.First
-            ' The quantities of all matching lines are added into the first one. From here on,
-            ' that first line carries the total for the product.
-            linea.cantidad = lineas.FindAll(Function(l) l.cantidad).Select(Function(l) l.cantidad).Sum()
+            ' The quantities of all matching lines are summed; each line keeps its own.
+            cantLineas = lineas.Sum(Function(l) l.cantidad)
         End If
 
         ' Si no encontré, CREO la LINEA
@@ -124,7 +124,7 @@ Partial Public Class ClsVentaAgilProdCant
                 If Factura.tipo_factura = "NOTA DE CREDITO" Then
                     linea.cantidad += prodCant.v_CantidadSeleccionada
                 Else
-                    Dim cantSuma = linea.cantidad + prodCant.v_CantidadSeleccionada
+                    Dim cantSuma = cantLineas + prodCant.v_CantidadSeleccionada
                     ModificarCantidadLineaFactura(lineas, cantSuma)
                     AgregarPromocionAutomatica(linea)
                 End If

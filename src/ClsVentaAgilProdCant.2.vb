@@ -26,10 +26,11 @@ Partial Public Class ClsVentaAgilProdCant
         Dim lineas As List(Of factura_linea) = Me.getLineasMismoProductoServicio(prodCant.producto_id,
                                                                                  servicio.id, listaPrecioId, promocionLinea.id, Deposito.id)
         Dim facturaLinea As factura_linea = Nothing
+        Dim cantLineas As Decimal = 0
 
         If lineas.Count > 0 Then
             facturaLinea = lineas.First
-            facturaLinea.cantidad = lineas.FindAll(Function(l) l.cantidad).Select(Function(l) l.cantidad).Sum
+            cantLineas = lineas.Sum(Function(l) l.cantidad)
         End If
 
         If facturaLinea Is Nothing Then
@@ -142,7 +143,7 @@ Partial Public Class ClsVentaAgilProdCant
                 If Me.Factura.tipo_factura = "NOTA DE CREDITO" Then
                     facturaLinea.cantidad += prodCant.v_CantidadSeleccionada
                 Else
-                    Dim cant As Decimal = facturaLinea.cantidad + prodCant.v_CantidadSeleccionada
+                    Dim cant As Decimal = cantLineas + prodCant.v_CantidadSeleccionada
                     ModificarCantidadLineaFactura(lineas, cant)
                     Me.AgregarPromocionAutomatica(facturaLinea)
                 End If
