@@ -186,10 +186,10 @@ Partial Public Class ClsVentaAgilProdCant
                         Factura.lst_FacturaLinea.RemoveAll(Function(x) x.cantidad = Decimal.Zero AndAlso x.servicio_id > 0)
                     End If
 
-                    Dim sumaCant = Factura.lst_FacturaLinea.FindAll(Function(x) x.producto_id > 0).Select(Function(x) x.cantidad).Sum
+                    Dim sumaCant = Factura.lst_FacturaLinea.FindAll(Function(x) x.producto_id > 0 AndAlso lstFl.Contains(x)).Select(Function(x) x.cantidad).Sum
 
-                    ' The edited line is forced to equal the sum of all product lines in the
-                    ' invoice, and zero-quantity product lines are removed afterwards.
+                    ' The edited line is forced to equal the sum of the selected product lines
+                    ' still in the invoice, and zero-quantity product lines are removed afterwards.
                     If sumaCant <> laFac.cantidad Then laFac.cantidad = sumaCant
                     Factura.lst_FacturaLinea.RemoveAll(Function(x) x.cantidad = Decimal.Zero AndAlso x.producto_id > 0)
 
