@@ -216,10 +216,7 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
-            Try
-                InicializarFinalizar(False)
-            Catch
-            End Try
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -233,10 +230,7 @@ Public Class ClsFiscalDistri
             ImpFiscalHasar.ReimprimirComprobante()
             InicializarFinalizar(False)
         Catch ex As Exception
-            Try
-                InicializarFinalizar(False)
-            Catch
-            End Try
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Sub
@@ -247,10 +241,7 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
-            Try
-                InicializarFinalizar(False)
-            Catch
-            End Try
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
 
@@ -324,10 +315,7 @@ Public Class ClsFiscalDistri
                 InicializarFinalizar(False)
                 Return True
             Catch ex As Exception
-                Try
-                    InicializarFinalizar(False)
-                Catch
-                End Try
+                FinalizarTrasError()
                 Return False
             End Try
         Else
@@ -355,6 +343,13 @@ Public Class ClsFiscalDistri
     End Sub
     Public Sub TratarDeCancelarTodo()
         ImpFiscalHasar.TratarDeCancelarTodo()
+    End Sub
+
+    Private Sub FinalizarTrasError()
+        Try
+            ImpFiscalHasar.Finalizar()
+        Catch
+        End Try
     End Sub
     ''' <summary>
     ''' Returns Nothing when neither the fiscal nor the mechanical error flag is set. Otherwise it
@@ -401,10 +396,7 @@ Public Class ClsFiscalDistri
             InicializarFinalizar(False)
             Return True
         Catch ex As Exception
-            Try
-                InicializarFinalizar(False)
-            Catch
-            End Try
+            FinalizarTrasError()
             Throw New Exception(ex.Message)
         End Try
     End Function
