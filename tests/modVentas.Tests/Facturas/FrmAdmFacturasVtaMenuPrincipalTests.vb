@@ -260,11 +260,8 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(pdf.foto, 0, 4))
     End Sub
 
-    <Fact>
-    Public Sub EliminarLaFacturaDevuelveElStock()
-        Dim prod As producto = Nothing
-        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
-        Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
+    ''' <summary>Elimina la factura con el menú contextual de la lista, contestando sus preguntas.</summary>
+    Private Shared Sub EliminarDesdeLaLista(fac As factura)
         Using frm = ListaDesdeElMenu(fac)
             Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
             grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
@@ -273,6 +270,14 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
             End Using
             grilla.ContextMenuStrip.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub EliminarLaFacturaDevuelveElStock()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Assert.Equal(8D, ClsFacturaVtaTests.Existencia(prod.id))
+        EliminarDesdeLaLista(fac)
         Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "id", fac.id))
         Assert.Equal(10D, ClsFacturaVtaTests.Existencia(prod.id))
     End Sub
@@ -282,14 +287,7 @@ Public Class FrmAdmFacturasVtaMenuPrincipalTests
         Dim prod As producto = Nothing
         Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
         Dim fl = ClsFacturaVtaTests.DosOrdenesDeEntrega(fac)
-        Using frm = ListaDesdeElMenu(fac)
-            Dim grilla = Control(Of DataGridView)(frm, "dgvFacturas")
-            grilla.ContextMenuStrip.Show(grilla, New Point(5, 5))
-            Using t = DialogosFacturas.Contestar()
-                grilla.ContextMenuStrip.Items("btnEliminarFactura").PerformClick()
-            End Using
-            grilla.ContextMenuStrip.Close()
-        End Using
+        EliminarDesdeLaLista(fac)
         Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of factura)(Nothing, "id", fac.id))
         Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of orden_entrega_linea)(Nothing, "factura_linea_id", fl.id))
     End Sub
