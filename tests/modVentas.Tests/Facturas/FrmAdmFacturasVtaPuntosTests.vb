@@ -13,7 +13,7 @@ Public Class FrmAdmFacturasVtaPuntosTests
         End Using
     End Function
 
-    ''' <summary>La nota de crédito de una de las dos unidades quita la mitad de los puntos de la orden.</summary>
+    ''' <summary>La nota de crédito quita los puntos de lo devuelto: todos los de la orden, o la mitad si se devuelve una de las dos unidades.</summary>
     <Theory>
     <InlineData(2, 30)>
     <InlineData(1, 55)>
