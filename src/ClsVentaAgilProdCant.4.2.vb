@@ -53,6 +53,8 @@ Partial Public Class ClsVentaAgilProdCant
 
             Dim CalcularTotalFactura = TotalFactura + TotalIntPromoAnt
 
+            If CalcularTotalFactura = 0 Then CalcularTotalFactura = 1
+
             Dim ContSinServ = 0
 
             Dim TotalIntAplicado = 0D
@@ -84,6 +86,7 @@ Partial Public Class ClsVentaAgilProdCant
 
                 Fl.setAdicional(factura_linea.vNombreAdicPorcInteres, Math.Round(PagoCtaCte.recargo, 4, MidpointRounding.AwayFromZero))
                 Fl.setAdicional(factura_linea.vNombreAdicImporteFinanciado, Math.Round(ImporteFinanciado, 4, MidpointRounding.AwayFromZero))
+                Fl.interes = Interes
 
                 'Si es una NC me fijo si hay que devolver intereses 
                 If Factura.tipo_factura = "NOTA DE CREDITO" Then
@@ -304,8 +307,9 @@ Partial Public Class ClsVentaAgilProdCant
                         ContSinServ += 1
                         ' When no previous quantity is given, the remaining quantity of the
                         ' matching line on FacturaDeNC is used.
-                        If cantAnt = 0 Then
-                            cantAnt = FacturaDeNC.lst_FacturaLinea.Find(Function(x) fl.Equals(x)).v_CantidadRemanente
+                        Dim cantLinea = cantAnt
+                        If cantLinea = 0 Then
+                            cantLinea = FacturaDeNC.lst_FacturaLinea.Find(Function(x) fl.Equals(x)).v_CantidadRemanente
                         End If
 
                         fl.setAdicional(factura_linea.vNombreAdicPorcPromocion, 0)
@@ -325,7 +329,7 @@ Partial Public Class ClsVentaAgilProdCant
 
                         'Si es una NC me fijo si hay que devolver intereses 
                         If "1" = parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", ClsEnumerados.Acceso.Todos, "CONTABLE, VENTA") Then
-                            Dim InteresFinancioUnitarioOri = fl.interes / cantAnt
+                            Dim InteresFinancioUnitarioOri = fl.interes / cantLinea
                             Dim InteresFinancioCant = InteresFinancioUnitarioOri * fl.cantidad
                             fl.interes = InteresFinancioCant
                         Else
@@ -425,15 +429,16 @@ Partial Public Class ClsVentaAgilProdCant
 
                     ListadoParsed.Add(texto)
 
-                    Dim frmMex As New FrmIngresar($"Indique el siguiente dato:", texto, campo, "S"c, 0D, True, True)
-                    AplicarEstilo(frmMex, ClsVariablesSesion.Instancia)
+                    Using frmMex As New FrmIngresar($"Indique el siguiente dato:", texto, campo, "S"c, 0D, True, True)
+                        AplicarEstilo(frmMex, ClsVariablesSesion.Instancia)
 
-                    If frmMex.ShowDialog = DialogResult.OK Then
-                        textoOrigen = textoOrigen.Replace("{" + tag + "}", frmMex.Tag)
-                    Else
-                        ' On cancel, answers already given stay in textoOrigen.
-                        Return False
-                    End If
+                        If frmMex.ShowDialog = DialogResult.OK Then
+                            textoOrigen = textoOrigen.Replace("{" + tag + "}", frmMex.Tag)
+                        Else
+                            ' On cancel, answers already given stay in textoOrigen.
+                            Return False
+                        End If
+                    End Using
 
                 End If
 
