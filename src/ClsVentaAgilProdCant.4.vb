@@ -89,6 +89,7 @@ Partial Public Class ClsVentaAgilProdCant
                 totalDescPromos = totalDescPromos * -1
             End If
             Dim totalFacturaConPromo As Decimal = TotalFactura + totalDescPromos
+            If totalFacturaConPromo = 0 Then totalFacturaConPromo = 1
 
             Dim indexLinea As Integer = 0
             Dim SumaInt As Decimal = 0
@@ -111,10 +112,11 @@ Partial Public Class ClsVentaAgilProdCant
                 Dim importeMonetizadoLinea As Decimal = (PorcentajeDelTotalPagado * sub_promoDistrib_Linea) / 100
                 Dim intLinealPeso As Decimal = (importeMonetizadoLinea * pagoIncial.recargo) / 100
                 If indexLinea = lstlineasCompletas.Count Then
-                    Dim A = porcInt - SumaInt
+                    intLinealPeso = porcInt - SumaInt
                 End If
                 linea.setAdicional(factura_linea.vNombreAdicPorcInteres, Math.Round(pagoIncial.recargo, 4, MidpointRounding.AwayFromZero))
                 linea.setAdicional(factura_linea.vNombreAdicImporteFinanciado, Math.Round(importeMonetizadoLinea, 4, MidpointRounding.AwayFromZero))
+                linea.interes = intLinealPeso
 
                 'El cliente PIDIO que los intereses anteriores al 18/01/2021 NO se actualicen para las NC que tengan pago CTA CTE.
                 'SE CONTROLA PARAMETRO 
@@ -265,9 +267,11 @@ Partial Public Class ClsVentaAgilProdCant
 
         If frmDestino.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Factura.lst_Pago = DirectCast(frmDestino.Tag, List(Of pago))
+            frmDestino.Dispose()
             Return True
 
         Else
+            frmDestino.Dispose()
             Return False
         End If
 
@@ -389,9 +393,9 @@ Partial Public Class ClsVentaAgilProdCant
                     End If
 
                     objPago.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo = TipoFacturaFP And x.signo = -1 And x.idioma_pais_id = 1 And x.operacion_conciliada = "NO")
-                    ' An id of 0 means no cash form of payment with sign -1 exists for this
-                    ' document type, and the save is stopped with an exception.
-                    If objPago.Forma_pago.id = 0 Then
+                    ' No match, or an id of 0, means no cash form of payment with sign -1 exists
+                    ' for this document type, and the save is stopped with an exception.
+                    If objPago.Forma_pago Is Nothing OrElse objPago.Forma_pago.id = 0 Then
                         Throw New Exception(String.Format("No se encontró una forma de pago EFECTIVO ($) para {0} CLIENTE.", Factura.tipo_factura))
                     Else
                         objPago.forma_pago_id = objPago.Forma_pago.id
@@ -443,9 +447,11 @@ Partial Public Class ClsVentaAgilProdCant
                         ' placeholder is still asked again, but its second answer has nothing left
                         ' to replace.
                         textoOrigen = textoOrigen.Replace("{" & contenidoBloque & "}", FrmD.Tag)
+                        FrmD.Dispose()
                     Else
                         ' textoOrigen is ByRef, so the caller keeps the values replaced before the
                         ' cancel.
+                        FrmD.Dispose()
                         Return False
                     End If
                 End If
