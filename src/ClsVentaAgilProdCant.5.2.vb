@@ -169,7 +169,7 @@ Partial Public Class ClsVentaAgilProdCant
             If conciliado AndAlso ptoVta.vEsFiscal Then
                 If ptoVta.PtoVtaFiscal.marca = "EPSON_TICKET" Then
                     Dim oFiscal As New ClsFiscalEPSONTICKET(ptoVta)
-                    If Not oFiscal.ControlarSiTieneFiscal Then Throw New Exception(iFiscal.oFiscalElectronica.Errmensaje & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
+                    If Not oFiscal.ControlarSiTieneFiscal Then Throw New Exception("No se pudo conectar con la impresora fiscal. " & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
                 Else
                     If Not iFiscal.ControlarSiTieneFiscal(ptoVta.PtoVtaFiscal) Then Throw New Exception(iFiscal.oFiscalElectronica.Errmensaje & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
                 End If
