@@ -182,7 +182,7 @@ Partial Public Class ClsVentaAgilProdCant
             'Si no usa control de caja lo buscamos por sucursal y no tenido en cuenta la jurisdicción del usuario logueado
             Dim lst = ClsEnumerados.Instancia.lstPtoVtaSucursal.FindAll(Function(x) Not x.conciliado And Not x.v_Baja)
             ' Among active, unreconciled sales points, the one with the lowest orden is used.
-            Return lst.OrderBy(Function(x) x.orden).First
+            Return lst.OrderBy(Function(x) x.orden).FirstOrDefault()
         End If
     End Function
 
