@@ -162,9 +162,9 @@ Partial Public Class ClsVentaAgilProdCant
                                                                                                                   0,
                                                                                                                   "",
                                                                                                                   Factura.entidad_id)
-            ' This takes the first non-deleted promotion line of the whole invoice, whatever its
-            ' product.
-            Dim fLnAuto As modEntities.factura_linea = Factura.lst_FacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.vEsLineaPromocion)
+            ' This takes the first non-deleted promotion line of the invoice for this product and
+            ' price list.
+            Dim fLnAuto As modEntities.factura_linea = Factura.lst_FacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.vEsLineaPromocion AndAlso x.producto_id = consLstFL.producto_id AndAlso x.vAdicListaPrecioId = consLstFL.vAdicListaPrecioId)
             Dim fLnBase As modEntities.factura_linea = Factura.lst_FacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.producto_id = consLstFL.producto_id AndAlso x.vAdicListaPrecioId = consLstFL.vAdicListaPrecioId AndAlso Not x.vEsLineaPromocion AndAlso x.vAdicProductoIDPromocion = consLstFL.vAdicProductoIDPromocion AndAlso EsIgualPromocionFacturaLineas(x, consLstFL))
             Dim hayPromocionEsImporte As Boolean = False
             ' A non-empty QUITAR_PROMO extra suppresses the promotion. Only the first promotion
@@ -276,6 +276,7 @@ Partial Public Class ClsVentaAgilProdCant
         If lstFlProm.Count > 0 Then
             Dim continuoCargaPromo As Boolean = False
             For Each fp As modEntities.factura_linea In lstFlProm
+                continuoCargaPromo = False
                 'ver si tiene parametros
                 Dim Prom As modEntities.promocion_linea = modEntities.promocion_linea.FillListByPromocionLinea(fp.promocion_linea_id,
                                                                                                                ClsVariablesSesion.Instancia.getConn).First
