@@ -30,7 +30,7 @@ Partial Public Class ClsVentaAgilProdCant
                             Dim v As New ClsFiscalEPSONTICKET(ptoVta)
                             If Not v.ControlarSiTieneFiscal Then
 
-                                Throw New Exception(iFiscal.oFiscalElectronica.Errmensaje & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
+                                Throw New Exception("No se pudo conectar con la impresora fiscal. " & "Verifique la conexión, seleccione otro punto de venta, o guarde sin imprimir.")
                             End If
 
                         Else
@@ -380,20 +380,24 @@ Partial Public Class ClsVentaAgilProdCant
                     '> O < , NO PASO NADA, SOLO ACTUALIZO LA CUOTA 
                     If lstp.Sum(Function(x) x.ImportePesos) >= fgarantia.vTotalFacturaAFecha Then
                         ldgpgCtaCte.AddRange(lstp)
+                        Dim totalCtaCte As Decimal = CDec(ldgpgCtaCte.Sum(Function(x) x.ImportePesos))
                         'Actualizar los pagos de la garantia
                         For Each p In ldgpgCtaCte
                             Dim pn = New pago
                             pn.recargo = p.recargo
 
-                            ' Every copied current-account payment receives the whole outstanding
-                            ' total, not a share of it.
+                            ' Every copied current-account payment receives its share of the
+                            ' outstanding total, in proportion to its amount.
                             Dim importeprorrateado As Decimal = fgarantia.vTotalFacturaAFecha
+                            If totalCtaCte <> 0 Then
+                                importeprorrateado = fgarantia.vTotalFacturaAFecha * CDec(p.ImportePesos) / totalCtaCte
+                            End If
 
                             'SI TUVO RECARGO TENGO QUE HACER EL CALCULO ABAJO.
                             If pn.recargo <> 0 Then
-                                ' Removes the surcharge from the total. For example, 1100 with a
+                                ' Removes the surcharge from the share. For example, 1100 with a
                                 ' 10 percent surcharge gives 1100 / 1.10 = 1000.
-                                importeprorrateado = fgarantia.vTotalFacturaAFecha / (1 + (pn.recargo / 100))
+                                importeprorrateado = importeprorrateado / (1 + (pn.recargo / 100))
                             End If
 
 
