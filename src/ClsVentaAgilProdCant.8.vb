@@ -670,9 +670,9 @@ Partial Public Class ClsVentaAgilProdCant
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function getLineasMismoProductoServicio(producto_id As Integer, servicio_id As Integer, lista_precio_id As Integer, promocion_linea_id As Integer, deposito_id As Integer) As List(Of factura_linea)
-        ' A line matches only when all five values are equal, with producto_cantidad_id compared
+        ' A line matches only when all five values are equal, with the line's producto_id compared
         ' to the producto_id argument. If nothing matches, an empty list is returned.
-        Return Me.Factura.lst_FacturaLinea.FindAll(Function(y) y.producto_cantidad_id = producto_id _
+        Return Me.Factura.lst_FacturaLinea.FindAll(Function(y) y.producto_id = producto_id _
                                                         AndAlso y.servicio_id = servicio_id _
                                                         AndAlso y.lista_precio_id = lista_precio_id _
                                                         AndAlso y.promocion_linea_id = promocion_linea_id _
