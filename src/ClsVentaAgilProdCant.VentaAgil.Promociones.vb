@@ -73,6 +73,13 @@ Partial Public Class ClsVentaAgilProdCant
                         fl.cantidad = CantAfec
                         Factura.lst_FacturaLinea.Add(flPromoPrincipal)
                     End If
+                    ' The other matching lines were already counted in cantSumada.
+                    For Each otra In flList
+                        If otra IsNot fl Then
+                            otra.cantidad = 0
+                            otra.EstadoFila = "D"
+                        End If
+                    Next
                 End If
                 flPromoPrincipal.cantidad = cantBonif
                 flPromoPrincipal.descripcion = String.Format("{0} {1}", pl.descripcion, fl.vDescripcionResguardo)
@@ -255,7 +262,8 @@ Partial Public Class ClsVentaAgilProdCant
         ' A line is manual when its promotion applies to customer invoices or credit notes and the
         ' web service does not list it as automatic.
         Dim esManual As Func(Of factura_linea, Boolean) =
-            Function(fl) (fl.Promocion_linea.vAplicableA(ETIQ_FACTURA_CLIENTE) OrElse
+            Function(fl) fl.Promocion_linea IsNot Nothing AndAlso
+                         (fl.Promocion_linea.vAplicableA(ETIQ_FACTURA_CLIENTE) OrElse
                           fl.Promocion_linea.vAplicableA(ETIQ_NOTA_DE_CREDITO) OrElse
                           fl.Promocion_linea.vAplicableA(ETIQ_NOTA_DE_CREDITO_PROVEEDOR)) AndAlso
                              Not res.Automaticas.Contains(fl.promocion_linea_id)
