@@ -146,7 +146,7 @@ Public Class ClsVentaContable
             If _lstServicioSenia Is Nothing Then
                 _lstServicioSenia = New List(Of servicio)
                 Dim lsta = ClsEnumerados.Instancia.lstServicio.FindAll(Function(x) x.vEsTipo("SENIA"))
-                If lsta IsNot Nothing Then
+                If lsta IsNot Nothing AndAlso lsta.Count > 0 Then
                     _lstServicioSenia = lsta
                 Else
                     Dim sServicioSenia As String = modEntities.parametro.GetValor("SERVICIO SENA", False)
@@ -804,7 +804,7 @@ Public Class ClsVentaContable
                     lstDiario.Add(Diario)
                 End If
                 If fl.suntuario <> 0 Then
-                    Dim CuentaImpuesto As Integer = modEntities.impuesto.getCuentaId("SUNTUARIO", "DEBITO", fl.iva)
+                    Dim CuentaImpuesto As Integer = modEntities.impuesto.getCuentaId("SUNTUARIO", "DEBITO", Decimal.Zero)
                     If CuentaImpuesto = 0 Then
                         Throw New Exception(String.Format("No se encuentra configurado el impuesto SUNTUARIO {0}% para la línea: {1} {2}.", fl.suntuario, fl.cod_bar, fl.descripcion))
                     End If
@@ -932,7 +932,7 @@ Public Class ClsVentaContable
                     If Not Diario.v_Importe = 0 Then lstDiario.Add(Diario)
                     If fl.suntuario <> 0 Then
                         Dim ivaSuntuario As Decimal = (fl.Moneda.Cotizar(fl.bonificacion) - importeAntesBonificacion) * fl.suntuario / (100 + fl.iva + fl.suntuario)
-                        Diario = New libro_diario(modEntities.impuesto.getCuentaId("SUNTUARIO", "DEBITO", Decimal.Zero), ivaSuntuario * proporcion, 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
+                        Diario = New libro_diario(modEntities.impuesto.getCuentaId("SUNTUARIO", "DEBITO", Decimal.Zero), M.CotizarDePeso(ivaSuntuario * proporcion), 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                         If Not Diario.v_Importe = 0 Then lstDiario.Add(Diario)
                     End If
 
@@ -1188,7 +1188,7 @@ Public Class ClsVentaContable
             ' evenly over the instalments, each dated at its due date. Example: 121 interest at
             ' 21% in 3 instalments gives 21 VAT and three credits of 100 / 3, before conversion
             ' and proporcion.
-            For Each f In lstFlCtaCte.Where(Function(fl) fl.interes <> 0).GroupBy(Function(fl) fl.iva, Function(iva, a) New With {iva, .Group = a}).Select(Function(a) New With {a.iva, .interesPeso = a.Group.Sum(Function(x) x.interes), .ivaInteresPeso = a.Group.Sum(Function(x) x.vMontoIvaInteresPeso)}).ToList
+            For Each f In lstFlCtaCte.Where(Function(fl) fl.interes <> 0).GroupBy(Function(fl) fl.iva, Function(iva, a) New With {iva, .Group = a}).Select(Function(a) New With {a.iva, .interesPeso = a.Group.Sum(Function(x) x.vInteresPeso), .ivaInteresPeso = a.Group.Sum(Function(x) x.vMontoIvaInteresPeso)}).ToList
                 Diario = New libro_diario(modEntities.impuesto.getCuentaId("IVA", "DEBITO", f.iva), 0, M.CotizarDePeso(f.ivaInteresPeso * proporcion), Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                 lstDiario.Add(Diario)
                 For cuota As Integer = 1 To pc.PagoCtaCte.cuotas
