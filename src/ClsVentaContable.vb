@@ -161,7 +161,7 @@ Public Class ClsVentaContable
             If _lstServicioSenia Is Nothing Then
                 _lstServicioSenia = New List(Of servicio)
                 Dim l = modEntities.ClsEnumerados.Instancia.lstServicio.FindAll(Function(x) x.vEsTipo("SENIA"))
-                If l IsNot Nothing Then
+                If l IsNot Nothing AndAlso l.Count > 0 Then
                     _lstServicioSenia = l
                 Else
                     Dim strSSenia As String
@@ -242,6 +242,7 @@ Public Class ClsVentaContable
         ' accounting number must be in place before the first entry is built. The original number
         ' is put back at the end.
         Factura.nro_factura = Factura.vNroComprobanteContable
+        Try
 
         ' Convierte los pagos a la moneda en pesos 
         totalPagado = 0.0
@@ -329,7 +330,9 @@ Public Class ClsVentaContable
         ' movement.
         InsertarMovimientosCheques()
 
-        Factura.nro_factura = NroFactAnt
+        Finally
+            Factura.nro_factura = NroFactAnt
+        End Try
     End Sub
 
     ''' <summary>
@@ -711,16 +714,17 @@ Public Class ClsVentaContable
 
                 '' HACER LOS ASIENTOS
                 ' 1
-                Diario = New libro_diario(fl.Servicio.Cuenta.ingreso, 0, Importe, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
+                Dim srvSenia As servicio = If(lstServicioSeniaIds.Contains(fl.servicio_id), fl.Servicio, fl.CredDeb.Factura_linea.Servicio)
+                Diario = New libro_diario(srvSenia.Cuenta.ingreso, 0, Importe, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                 lstDiario.Add(Diario)
                 ' 2
                 Importe = M.CotizarDePeso(fl.v_SubtotalSinBonificacion)
                 ' When a branch of origin is set, it receives entries 2 and 3. Entry 1 always
                 ' stays in the invoice's branch.
                 If fl.vSucursalOrigenId > 0 Then
-                    Diario = New libro_diario(fl.Servicio.cuenta_id, 0, Importe, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, fl.vSucursalOrigenId, Factura.vRealAdic, Factura.nro_factura)
+                    Diario = New libro_diario(srvSenia.cuenta_id, 0, Importe, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, fl.vSucursalOrigenId, Factura.vRealAdic, Factura.nro_factura)
                 Else
-                    Diario = New libro_diario(fl.Servicio.cuenta_id, 0, Importe, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
+                    Diario = New libro_diario(srvSenia.cuenta_id, 0, Importe, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                 End If
                 If fl.v_LibroDiario.id > 0 Then
                     Diario.comprobante = fl.v_LibroDiario.comprobante
@@ -807,7 +811,7 @@ Public Class ClsVentaContable
         For Each osp In fl.Orden.lst_OrdenProducto_stk.FindAll(Function(x) x.tipo = "FORNITURA" And x.PromocionLinea.Promocion.tipo <> "ANULACION")
             ' These amounts include taxes, so the net share is 100 / (100 + iva + suntuario). For
             ' example, 1210 at 21 % with no suntuario gives 1000. Credit notes negate the amount.
-            Importe_i = (osp.precio_pactado * 100) / (100 + fl.iva + fl.suntuario)
+            Importe_i = M.CotizarDePeso((osp.precio_pactado * 100) / (100 + fl.iva + fl.suntuario) * proporcion)
             If fl.Factura.tipo_factura = "NOTA DE CREDITO" Then
                 Importe_i = Importe_i * -1
             End If
@@ -819,7 +823,7 @@ Public Class ClsVentaContable
         Next
         Dim Importe_m As Decimal
         For Each om In fl.Orden.lst_OrdenMaterial.FindAll(Function(x) x.pertenece = "TALLER" And x.PromocionLinea.Promocion.tipo <> "ANULACION")
-            Importe_m = (om.importe * 100) / (100 + fl.iva + fl.suntuario)
+            Importe_m = M.CotizarDePeso((om.importe * 100) / (100 + fl.iva + fl.suntuario) * proporcion)
             If fl.Factura.tipo_factura = "NOTA DE CREDITO" Then
                 Importe_m = Importe_m * -1
             End If
@@ -830,7 +834,7 @@ Public Class ClsVentaContable
             importe -= Importe_m
         Next
         For Each ot In fl.Orden.lst_OrdenTrabajo.FindAll(Function(x) x.PromocionLineaCliente.Promocion.tipo <> "ANULACION")
-            Dim Imp As Decimal = (ot.precio_pactado * 100) / (100 + fl.iva + fl.suntuario)
+            Dim Imp As Decimal = M.CotizarDePeso((ot.precio_pactado * 100) / (100 + fl.iva + fl.suntuario) * proporcion)
             If fl.Factura.tipo_factura = "NOTA DE CREDITO" Then
                 Imp = Imp * -1
             End If
@@ -863,7 +867,7 @@ Public Class ClsVentaContable
                     lstDiario.Add(Diario)
                 End If
                 If fl.suntuario <> 0 Then
-                    CtaImp = impuesto.getCuentaId("SUNTUARIO", "DEBITO", fl.iva)
+                    CtaImp = impuesto.getCuentaId("SUNTUARIO", "DEBITO", 0)
                     If CtaImp = 0 Then Throw New Exception(String.Format("No se encuentra configurado el impuesto SUNTUARIO {0}% para la línea: {1} {2}.", fl.suntuario, fl.cod_bar, fl.descripcion))
                     Diario = New libro_diario(CtaImp, 0, M.CotizarDePeso(fl.v_montoSuntuarioPeso * proporcion),
                                               Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
@@ -995,7 +999,7 @@ Public Class ClsVentaContable
                     If Diario.v_Importe <> 0 Then lstDiario.Add(Diario)
                     If fl.suntuario <> 0 Then
                         Importe = Math.Round(((fl.Moneda.Cotizar(fl.bonificacion) - bonifSobreOT) * fl.suntuario) / (100 + fl.iva + fl.suntuario), 2)
-                        Diario = New libro_diario(impuesto.getCuentaId("SUNTUARIO", "DEBITO", 0), Importe * proporcion, 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
+                        Diario = New libro_diario(impuesto.getCuentaId("SUNTUARIO", "DEBITO", 0), M.CotizarDePeso(Importe * proporcion), 0, Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                         If Diario.v_Importe <> 0 Then lstDiario.Add(Diario)
                     End If
                 End If
@@ -1203,7 +1207,7 @@ Public Class ClsVentaContable
             End If
 
             'Si el pago es en cuenta corriente y recargo en los pagos el mismo tiene que ser por cuotas y no por objeto.
-            For Each ivaAgrup In (From fl In lstFlCtaCte Where fl.interes <> 0 Group By fl.iva Into Group Select iva, interesPeso = Group.Sum(Function(x) x.interes), ivaInteresPeso = Group.Sum(Function(x) x.vMontoIvaInteresPeso)).ToList()
+            For Each ivaAgrup In (From fl In lstFlCtaCte Where fl.interes <> 0 Group By fl.iva Into Group Select iva, interesPeso = Group.Sum(Function(x) x.vInteresPeso), ivaInteresPeso = Group.Sum(Function(x) x.vMontoIvaInteresPeso)).ToList()
                 'AGREGAR ASIENTOS DE IVA DE CADA LINEA
                 Diario = New libro_diario(impuesto.getCuentaId("IVA", "DEBITO", ivaAgrup.iva), 0, M.CotizarDePeso(ivaAgrup.ivaInteresPeso * proporcion), Factura.conciliado, Factura.fecha, Factura.proceso_id, Factura.entidad_id, M.id, Factura.sucursal_id, Factura.vRealAdic, Factura.nro_factura)
                 lstDiario.Add(Diario)
