@@ -24,6 +24,7 @@ Public Class ClsZalritix
         Dim ObjFactura As New ClsFacturaVta
         Dim SucursalCambiada As Boolean = False
         Dim guardo As Boolean = False
+        Dim commiteado As Boolean = False
 
         Dim lstProdSinIVA As New List(Of producto)
 
@@ -65,6 +66,7 @@ Public Class ClsZalritix
             ' The invoice is committed before the web order is marked FACTURADA. The status
             ' change, the receipt mail and ObtenerDatosMobbex all run after the commit.
             ClsVariablesSesion.Instancia.getTrn.Commit()
+            commiteado = True
 
             ' For a new invoice FacturaFromOrder has already set the session branch when it was
             ' empty. The flag makes the session get discarded at the end, so the next order starts
@@ -80,7 +82,7 @@ Public Class ClsZalritix
 
             guardo = True
         Catch ex As Exception
-            If ClsVariablesSesion.Instancia.getTrn IsNot Nothing Then
+            If Not commiteado AndAlso ClsVariablesSesion.Instancia.getTrn IsNot Nothing Then
                 ClsVariablesSesion.Instancia.getTrn.Rollback()
             End If
             Dim strError As String = My.Resources.ERROR_GUARDAR & vbCrLf & ex.Message
@@ -706,10 +708,10 @@ Public Class ClsZalritix
             Return ultimoLote.First
         Else
             With lote_
-                ' Day, month and year are joined without padding, so day 5 of month 3 gives "53"
-                ' followed by the four-digit year.
-                .nro_lote = ClsVariablesSesion.Instancia.FechaHora.Day &
-                                ClsVariablesSesion.Instancia.FechaHora.Month &
+                ' Day and month are left-padded to two digits and joined with the year, so day 5
+                ' of month 3 gives "0503" followed by the four-digit year.
+                .nro_lote = FuncUtiles.CerosAIzq(ClsVariablesSesion.Instancia.FechaHora.Day, 2, "0", True) &
+                                FuncUtiles.CerosAIzq(ClsVariablesSesion.Instancia.FechaHora.Month, 2, "0", True) &
                                 ClsVariablesSesion.Instancia.FechaHora.Year
                 .fecha_apertura = ClsVariablesSesion.Instancia.FechaHora
                 .fecha_cierre = modFunciones.FuncUtiles.FechaHoraHastaFin(ClsVariablesSesion.Instancia.FechaHora)
