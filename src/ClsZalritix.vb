@@ -25,6 +25,7 @@ Public Class ClsZalritix
         Dim ClsFactura As New ClsFacturaVta
         Dim ExitoFacturacion As Boolean = False
         Dim CambioSector As Boolean = False
+        Dim TrnConfirmada As Boolean = False
         Dim lstProdSinIVA As New List(Of producto)
 
         EscribirLinea($"* Venta de: {Ord.CustomerName}{IIf(Not conciliado, " (Prueba)", "")}")
@@ -54,6 +55,7 @@ Public Class ClsZalritix
             ' fails, the invoice stays saved. On the next run, FillListbyIdWeb finds it, so
             ' only the order state is retried and no second invoice is created.
             ClsVariablesSesion.Instancia.getTrn.Commit()
+            TrnConfirmada = True
 
             'Aqui una vez terminada la insercion en la base de datos, seteo la variable de entorno
             If ClsVariablesSesion.Instancia.Sucursal.id = 0 AndAlso ClsFactura.Factura.sucursal_id > 0 Then
@@ -69,10 +71,11 @@ Public Class ClsZalritix
 
             ExitoFacturacion = True
         Catch ex As Exception
-            If ClsVariablesSesion.Instancia.getTrn IsNot Nothing Then
+            If Not TrnConfirmada AndAlso ClsVariablesSesion.Instancia.getTrn IsNot Nothing Then
                 ClsVariablesSesion.Instancia.getTrn.Rollback()
             End If
             Dim StrMje As String = My.Resources.Resources.ERROR_GUARDAR & vbCrLf & ex.Message
+            strErrores += StrMje & vbCrLf
             If usarInterfazGrafica Then
                 MessageBox.Show(StrMje, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Else
@@ -121,12 +124,12 @@ Public Class ClsZalritix
                         EscribirLinea($"(x) El cliente no posee mail para enviar el comprobante.")
                     End If
                 End If
-                Dim StrExito As String = $" Factura {ClsFactura.Factura.tipo} {ClsFactura.Factura.nro_factura}."
-                If usarInterfazGrafica Then
-                    MessageBox.Show(My.Resources.Resources.EXITO_GUARDAR & StrExito, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Else
-                    EscribirLinea("--- EXITO ---")
-                End If
+            End If
+            Dim StrExito As String = $" Factura {ClsFactura.Factura.tipo} {ClsFactura.Factura.nro_factura}."
+            If usarInterfazGrafica Then
+                MessageBox.Show(My.Resources.Resources.EXITO_GUARDAR & StrExito, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Else
+                EscribirLinea("--- EXITO ---")
             End If
 
             ' Runs for every saved invoice, whether or not a mail was sent.
@@ -677,9 +680,8 @@ Public Class ClsZalritix
         Else
             'Genero lote nuevo
             With loteNuevo
-                ' Day, month and year are concatenated without padding, so a single-digit day
-                ' or month adds only one digit.
-                .nro_lote = ClsVariablesSesion.Instancia.FechaHora.Day & ClsVariablesSesion.Instancia.FechaHora.Month & ClsVariablesSesion.Instancia.FechaHora.Year
+                ' Day and month are left-padded to two digits and joined with the year.
+                .nro_lote = CerosAIzq(ClsVariablesSesion.Instancia.FechaHora.Day, 2, "0", True) & CerosAIzq(ClsVariablesSesion.Instancia.FechaHora.Month, 2, "0", True) & ClsVariablesSesion.Instancia.FechaHora.Year
                 .fecha_apertura = ClsVariablesSesion.Instancia.FechaHora
                 .fecha_cierre = FechaHoraHastaFin(ClsVariablesSesion.Instancia.FechaHora)
                 .usuario_id = ClsVariablesSesion.Instancia.Usuario.id
