@@ -84,6 +84,7 @@ Public Class DlgGiftCardEmitida
     End Sub
 
     Private Sub btnCopiar_Click(sender As Object, e As EventArgs) Handles btnCopiar.Click
+        If lstTarjetas.Count = 0 Then Return
         Dim separador As String = Environment.NewLine
         ' Each card goes on its own line as the code, two spaces, then the amount.
         Clipboard.SetText(String.Join(separador, lstTarjetas.Select(Function(g) $"{g.codigo}  {g.importe_inicial:C2}")))
