@@ -44,7 +44,7 @@ Public Class DlgPedidos
         End If
     End Sub
 
-    Private Sub txtBuscar_KeyDown(sender As Object, e As KeyEventArgs) Handles txtBuscar.KeyDown
+    Private Sub txtBuscar_KeyUp(sender As Object, e As KeyEventArgs) Handles txtBuscar.KeyUp
         If (txtBuscar.TextLength > 0) Then
             ' Filtering binds a new list, so the full list stays intact and an empty box restores
             ' it.
@@ -60,10 +60,12 @@ Public Class DlgPedidos
             ' The order is marked "D" and persisted inside one transaction; on failure it is
             ' rolled back and the grid keeps its old data.
             Cls.IniciarTrn()
+            Dim confirmado As Boolean = False
             Try
                 Cls.Pedido.EstadoFila = "D"c
                 Cls.PersistirPedido()
                 Cls.gettrn.Commit()
+                confirmado = True
                 ' Reload only after commit so the deleted order drops out of the list.
                 Cls.CargarPedidosPendientes()
                 ' The deleted order's row stops being current before the shorter list is bound.
@@ -71,14 +73,14 @@ Public Class DlgPedidos
                 bgsPedido.DataSource = Cls.lstPedido
                 bgsPedido.ResetBindings(False)
             Catch ex As Exception
-                Cls.gettrn.Rollback()
+                If Not confirmado Then Cls.gettrn.Rollback()
                 MessageBox.Show(ex.Message())
             End Try
         End If
     End Sub
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
         ' The chosen order is handed back through Tag when the result is OK.
-        If dgvLineasPedido.SelectedRows.Count > 0 Then Me.Tag = Cls.Pedido : Me.DialogResult = Windows.Forms.DialogResult.OK
+        If dgvPedidos.SelectedRows.Count > 0 Then Me.Tag = Cls.Pedido : Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
         Me.Close()
