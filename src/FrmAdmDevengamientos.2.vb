@@ -78,6 +78,7 @@ Public Class FrmAdmDevengamientos
             frmProgreso = modFunciones.FuncUtiles.FormularioProgreso(pbProgreso, lblProgreso)
             pbProgreso.Maximum = lstFacturas.Count
             frmProgreso.Show()
+            Try
 
             Dim cantArchGuardados As Integer = 0
             ' More invoices than the configured count are saved as PDF files instead of printed.
@@ -113,7 +114,9 @@ Public Class FrmAdmDevengamientos
                 Next
             End If
 
-            frmProgreso.Close()
+            Finally
+                frmProgreso.Close()
+            End Try
         End If
     End Sub
 
