@@ -75,6 +75,7 @@ Public Class FrmAdmDevengamientos
         progress = FuncUtiles.FormularioProgreso(pbar, lbl)
         pbar.Maximum = lstFacturas.Count
         progress.Show()
+        Try
 
         ' Nothing sets this Integer to 0.
         Dim cantidadFacturasGuardadas As Integer = Nothing
@@ -118,7 +119,9 @@ Public Class FrmAdmDevengamientos
             Next
         End If
 
-        progress.Close()
+        Finally
+            progress.Close()
+        End Try
     End Sub
 
     Protected Overrides Sub btnCancelar_Click(sender As Object, e As EventArgs)
