@@ -11,6 +11,7 @@ Imports modFunciones
 Public Class FrmAdmGiftCards
     Private ClsEst As New ClsEstilo(Nothing)
     Private ClsFV As New ClsFacturaVta
+    Private fntAnulada As Font
 
     Private Sub FrmAdmGiftCards_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ClsEst.AplicarEstilo(Me, False)
@@ -99,7 +100,8 @@ Public Class FrmAdmGiftCards
         ' Option Compare Text makes these status comparisons case-insensitive.
         If estado = "ANULADA" Then
             e.CellStyle.ForeColor = Color.Gray
-            e.CellStyle.Font = New Font(dgvGiftCards.DefaultCellStyle.Font, FontStyle.Strikeout)
+            If fntAnulada Is Nothing Then fntAnulada = New Font(dgvGiftCards.DefaultCellStyle.Font, FontStyle.Strikeout)
+            e.CellStyle.Font = fntAnulada
         ElseIf estado = "CONSUMIDA" Then
             e.CellStyle.ForeColor = Color.DimGray
         Else
@@ -171,5 +173,12 @@ Public Class FrmAdmGiftCards
 
     Private Sub btnCerrar_Click(sender As Object, e As EventArgs) Handles btnCerrar.Click
         Me.Close()
+    End Sub
+
+    Private Sub FrmAdmGiftCards_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If fntAnulada IsNot Nothing Then
+            fntAnulada.Dispose()
+            fntAnulada = Nothing
+        End If
     End Sub
 End Class
