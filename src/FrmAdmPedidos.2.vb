@@ -209,6 +209,9 @@ Public Class FrmAdmPedidos
             dgvPedidoLineas.DataSource = New SortList(Of pedido_linea)(
                     Cls.Pedido.lst_Pedido_linea.OrderBy(Function(x) x.vOrdenAdic).ThenBy(Function(x) x.promocion_linea_id > 0 AndAlso x.producto_id = 0).ToList())
 
+        Else
+            Cls.Pedido = New pedido
+            dgvPedidoLineas.DataSource = Nothing
         End If
     End Sub
 
