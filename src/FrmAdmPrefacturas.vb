@@ -174,7 +174,7 @@ Public Class FrmAdmPrefacturas
             row.Selected = False
         Next
         For Each row As DataGridViewRow In dgvPreFacturas.Rows
-            If DirectCast(row.DataBoundItem, factura).id = unaFactura.id Then
+            If DirectCast(row.DataBoundItem, prefactura).factura_id = unaFactura.id Then
                 row.Selected = True
                 dgvPreFacturas.CurrentCell = row.Cells(colFacNro.Index)
                 Exit For
@@ -297,7 +297,7 @@ Public Class FrmAdmPrefacturas
             ' a factura_id, the list is stale, so it is reloaded and this menu is cancelled.
             If ClsFV.Cliente.id = 0 AndAlso PrefacturaSeleccionada.factura_id > 0 Then
                 MessageBox.Show("Otro proceso modifico los datos del formulario. Se van a refrescar los datos.")
-                btnBuscar_Click(sender, e)
+                btnBuscar_Click(btnActualizarPrefacturas, Nothing)
                 e.Cancel = True
                 Exit Sub
             End If
@@ -351,6 +351,7 @@ Public Class FrmAdmPrefacturas
             btnFacturarPruebaAOtroCliente.Enabled = btnCargarFacturaPrueba.Enabled
 
             btnImprimir.Visible = cfg_Configuracion.Param_IMPRIME_COMPROBANTE_PREFACTURA
+            btnImprimir.Enabled = True
 
             If btnPfDistBelvitix.Visible Then
                 btnPfDistBelvitix.Enabled = True
