@@ -109,15 +109,19 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
         If SolicitarTipoYDescuento() Then
             If MessageBox.Show("¿Está seguro que desea guardar los cambios?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
                 Dim valido As Boolean = False
+                Dim hayError As Boolean = False
+                Dim lstGuardadas As New List(Of promocion_linea)
                 ' Every promotion that has listed lines is persisted in its own transaction, even
                 ' when none of its lines were selected. A failure in one promotion does not stop
                 ' the others.
                 For Each promo In lstPromocinLineaTodas.GroupBy(Function(x) x.promocion_id).ToList
                     Cls.Promocion = promo.First.Promocion
+                    Dim lstPromo As New List(Of promocion_linea)
 
                     For Each i In lstSeleccionadas
                         Dim pl = Cls.Promocion.lstPromocionLinea.Find(Function(x) x.id = i.id)
                         If pl IsNot Nothing Then
+                            lstPromo.Add(i)
                             pl.descuento = Me.descuentoNuevo
                             pl.tipo = Me.tipoNuevo
                             ' Lines still marked "N" keep that state so they are inserted rather
@@ -133,20 +137,24 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                         Cls.PersistirPromocion()
                         Cls.gettrn.Commit()
 
+                        lstGuardadas.AddRange(lstPromo)
                         valido = True
                     Catch ex As Exception
                         Cls.gettrn.Rollback()
+                        hayError = True
                         MessageBox.Show(My.Resources.Resources.ERROR_GUARDAR & vbCrLf & ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End Try
                 Next
 
                 ' This is set as soon as any one promotion commits, so the store update and reload
-                ' run even if other promotions failed.
+                ' run even if other promotions failed, but only committed lines reach the store.
                 If valido Then
-                    ' No products are passed for removal; the selected lines go only as the lines
+                    ' No products are passed for removal; the committed selected lines go only as the lines
                     ' whose state is sent to SimpleCommerce.
-                    ActualizarSimpleCommerce(Nothing, lstSeleccionadas)
-                    MessageBox.Show("La promoción se guardó correctamente en el sistema.", "Éxito", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    ActualizarSimpleCommerce(Nothing, lstGuardadas)
+                    If Not hayError Then
+                        MessageBox.Show("La promoción se guardó correctamente en el sistema.", "Éxito", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
 
                     CargarPromocionesProntoConsumoEnStock()
                 End If
@@ -159,13 +167,16 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
             Dim lstSeleccionadas As List(Of promocion_linea) = getLineasSeleccionadas()
 
             Dim valido As Boolean = False
+            Dim lstGuardadas As New List(Of promocion_linea)
             ' As with modify, all promotions are saved one by one, each under its own transaction.
             For Each promo In lstPromocinLineaTodas.GroupBy(Function(x) x.promocion_id).ToList
                 Cls.Promocion = promo.First.Promocion
+                Dim lstPromo As New List(Of promocion_linea)
 
                 For Each i In lstSeleccionadas
                     Dim pl = Cls.Promocion.lstPromocionLinea.Find(Function(x) x.id = i.id)
                     If pl IsNot Nothing Then
+                        lstPromo.Add(i)
                         pl.EstadoFila = "D"
                     End If
                 Next
@@ -175,6 +186,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                     Cls.PersistirPromocion()
                     Cls.gettrn.Commit()
 
+                    lstGuardadas.AddRange(lstPromo)
                     valido = True
                 Catch ex As Exception
                     Cls.gettrn.Rollback()
@@ -192,7 +204,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
             ' Stock records of the clone products are processed only after at least one promotion
             ' committed.
             If valido Then
-                ActualizarSimpleCommerce(Nothing, lstSeleccionadas)
+                ActualizarSimpleCommerce(Nothing, lstGuardadas)
                 MessageBox.Show("La promoción se guardó correctamente en el sistema.", "Éxito", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 Dim frmProgreso As New Form
@@ -200,12 +212,12 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                 Dim lblMs As New Label
                 lblMs.Text = "Aguarde un momento..."
                 frmProgreso = FuncUtiles.FormularioProgreso(pB, lblMs)
-                ' The bar's maximum is one step per selected line.
-                pB.Maximum = lstSeleccionadas.Count
+                ' The bar's maximum is one step per saved line.
+                pB.Maximum = lstGuardadas.Count
                 frmProgreso.Show()
 
                 Dim oClsStock As New modStock.ClsProducto
-                oClsStock.ProcesarBajaPromoProductosClones(lstSeleccionadas)
+                oClsStock.ProcesarBajaPromoProductosClones(lstGuardadas)
 
                 frmProgreso.Close()
             End If
