@@ -74,10 +74,12 @@ Public Class FrmAdmVencimientoProductos
         Dim f As New Form
         f = FuncUtiles.CargarBarraDeProgreso("Aguarde un momento, por favor...")
 
-        Me.Cls.lstProductoLote = producto_lote.FillListByParameters(ClsVariablesSesion.Instancia.getConn, d0, d1, 0, i_Deposito, False, "", Nothing, Nothing, Nothing, Nothing)
-        producto_lote.CargarRelaciones(Cls.lstProductoLote)
-
-        FuncUtiles.CerrarBarraDeProgreso(f)
+        Try
+            Me.Cls.lstProductoLote = producto_lote.FillListByParameters(ClsVariablesSesion.Instancia.getConn, d0, d1, 0, i_Deposito, False, "", Nothing, Nothing, Nothing, Nothing)
+            producto_lote.CargarRelaciones(Cls.lstProductoLote)
+        Finally
+            FuncUtiles.CerrarBarraDeProgreso(f)
+        End Try
 
         ' Relations are loaded before binding. The context menu reads Deposito.Sector from each
         ' bound batch.
@@ -118,7 +120,7 @@ Public Class FrmAdmVencimientoProductos
     Private Sub dgvProductos_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvProductos.CellContentClick
         ' The grid and colSelecc are read-only, so the tick is toggled here by hand on a content
         ' click.
-        If e.ColumnIndex = Me.colSelecc.Index Then Me.dgvProductos.Rows(e.RowIndex).Cells(Me.colSelecc.Index).Value = Not Me.dgvProductos.Rows(e.RowIndex).Cells(Me.colSelecc.Index).Value
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex = Me.colSelecc.Index Then Me.dgvProductos.Rows(e.RowIndex).Cells(Me.colSelecc.Index).Value = Not Me.dgvProductos.Rows(e.RowIndex).Cells(Me.colSelecc.Index).Value
     End Sub
 
     Private Sub rbtnTodos_CheckedChanged(sender As Object, e As EventArgs) Handles rbtnTodos.CheckedChanged, rbtnNinguno.CheckedChanged
@@ -179,6 +181,7 @@ Public Class FrmAdmVencimientoProductos
         ClsEstilo.AplicarEstilo(frmI, ClsVariablesSesion.Instancia)
         If frmI.ShowDialog = DialogResult.OK Then
             gt = CType(frmI.Tag, gasto_tipo)
+        Else : Exit Sub
         End If
 
         Dim esPrueba As Boolean = sender Is Me.btnBajaDeStock
