@@ -92,9 +92,12 @@ Public Class FrmAdmVencimientoProductos
 
         Dim fBarraProg As New Form
         fBarraProg = FuncUtiles.CargarBarraDeProgreso("Aguarde un momento, por favor...")
-        Cls.lstProductoLote = producto_lote.FillListByParameters(ClsVariablesSesion.Instancia.getConn, desde, hasta, 0, deposito_id)
-        producto_lote.CargarRelaciones(Cls.lstProductoLote)
-        FuncUtiles.CerrarBarraDeProgreso(fBarraProg)
+        Try
+            Cls.lstProductoLote = producto_lote.FillListByParameters(ClsVariablesSesion.Instancia.getConn, desde, hasta, 0, deposito_id)
+            producto_lote.CargarRelaciones(Cls.lstProductoLote)
+        Finally
+            FuncUtiles.CerrarBarraDeProgreso(fBarraProg)
+        End Try
         dgvProductos.DataSource = Cls.lstProductoLote
     End Sub
 
@@ -134,11 +137,13 @@ Public Class FrmAdmVencimientoProductos
 
         If Not btnQuitarDeDepositoVencidos.Enabled Then
             btnQuitarDeDepositoVencidos.ToolTipText = "No se puede mover ya que existen productos seleccionados pertenecientes a un depósito distinto a VENCIDOS"
+        Else
+            btnQuitarDeDepositoVencidos.ToolTipText = ""
         End If
     End Sub
 
     Private Sub dgvProductos_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvProductos.CellContentClick
-        If e.ColumnIndex = colSelecc.Index Then
+        If e.ColumnIndex = colSelecc.Index AndAlso e.RowIndex >= 0 Then
             ' colSelecc is read-only, so clicking the checkbox is toggled here by hand.
             dgvProductos.Rows(e.RowIndex).Cells(colSelecc.Index).Value = Not dgvProductos.Rows(e.RowIndex).Cells(colSelecc.Index).Value
         End If
@@ -200,10 +205,11 @@ Public Class FrmAdmVencimientoProductos
                                         ClsEnumerados.Instancia.lst_Gasto_tipo.FindAll(Function(x) x.pertenece = "GASTOS BAJA"),
                                         "id", "descripcion", "", "Tipo Gasto a Imputar")
         ClsEstilo.AplicarEstilo(frmGsTip, ClsVariablesSesion.Instancia)
-        ' If this dialog is cancelled, tipoGasto remains the empty instance created above and is
-        ' still passed on.
+        ' Cancelling this dialog cancels the write-off.
         If frmGsTip.ShowDialog = DialogResult.OK Then
             tipoGasto = frmGsTip.Tag
+        Else
+            Exit Sub
         End If
 
         ' True for the real "Baja de Stock" item, False for the test item.
