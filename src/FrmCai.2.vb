@@ -35,6 +35,7 @@ Public Class FrmCai
         ' no lines show for a code no longer listed.
         If dgvCai.RowCount = 0 Then
             dgvCaiLinea.DataSource = New List(Of cai_linea)
+            Cls.cai = Nothing
         End If
     End Sub
 
@@ -64,6 +65,7 @@ Public Class FrmCai
         If frm.ShowDialog() = DialogResult.OK Then
             RefrescarLstCai(True)
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub btnModificar_Click(sender As Object, e As EventArgs) Handles btnModificar.Click
@@ -72,6 +74,7 @@ Public Class FrmCai
         If frm.ShowDialog() = DialogResult.OK Then
             RefrescarLstCai(True)
         End If
+        frm.Dispose()
     End Sub
 
     Private Sub tbxBuscar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbxBuscar.KeyPress
