@@ -59,17 +59,19 @@ Public Class FrmCai
     End Sub
 
     Private Sub btnAgregarCAI_Click_1(sender As Object, e As EventArgs) Handles btnAgregarCAI.Click
-        Dim form As New Form
-        If ClsPermisos.loadForm(New FrmCaiAltaModificar, True).ShowDialog() = DialogResult.OK Then
-            RefrescarLstCai(True)
-        End If
+        Using form As Form = ClsPermisos.loadForm(New FrmCaiAltaModificar, True)
+            If form.ShowDialog() = DialogResult.OK Then
+                RefrescarLstCai(True)
+            End If
+        End Using
     End Sub
 
     Private Sub btnModificar_Click(sender As Object, e As EventArgs) Handles btnModificar.Click
-        Dim form As New Form
-        If ClsPermisos.loadForm(New FrmCaiAltaModificar(Cls.cai), True).ShowDialog() = DialogResult.OK Then
-            RefrescarLstCai(True)
-        End If
+        Using form As Form = ClsPermisos.loadForm(New FrmCaiAltaModificar(Cls.cai), True)
+            If form.ShowDialog() = DialogResult.OK Then
+                RefrescarLstCai(True)
+            End If
+        End Using
     End Sub
 
     Private Sub tbxBuscar_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbxBuscar.KeyPress
