@@ -281,6 +281,7 @@ Public Class FrmCaiAltaModificar
                         MessageBox.Show("No se pudo realizar la operación" & Chr(13) & Chr(10) & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 End If
+                frm.Dispose()
             End If
             ' Runs whether the update was confirmed, declined or rolled back. The header stays
             ' locked from here on.
@@ -347,7 +348,9 @@ Public Class FrmCaiAltaModificar
                             MessageBox.Show("No se puedo realizar la transacción " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End Try
                     End If
+                    frm2.Dispose()
                 End If
+                frm1.Dispose()
             End If
         End If
     End Sub
@@ -373,6 +376,10 @@ Public Class FrmCaiAltaModificar
     End Sub
 
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
+        If dgv.RowCount > 0 AndAlso dgv.CurrentRow IsNot Nothing Then
+            Cls.cai_linea = CType(dgv.CurrentRow.DataBoundItem, cai_linea)
+            CargarGbxDatosComprobante()
+        End If
         HabilitarDatosComprobantes(False)
         HabilitarGrilla(True)
         HabilitarNuevo(True)
