@@ -174,7 +174,8 @@ Public Class FrmComisionCondicion
 
     Private Sub txtLimiteInferior_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtLimiteInferior.Validating
         If txtLimiteInferior.Text.Length > 0 Then
-            If CDec(txtLimiteInferior.Text) < 0 Then
+            Dim limiteInferior As Decimal
+            If Not Decimal.TryParse(txtLimiteInferior.Text, limiteInferior) OrElse limiteInferior < 0 Then
                 ErrorProvider1.SetError(txtLimiteInferior, "Debe ingresar un valor No negativo")
                 e.Cancel = True
             Else
@@ -191,7 +192,8 @@ Public Class FrmComisionCondicion
             ' then only checked against 0.
             Dim limiteInferior As Double = 0
             Double.TryParse(txtLimiteInferior.Text, limiteInferior)
-            If txtLimiteSuperior.Text <= 0 Then
+            Dim limiteSuperior As Double
+            If Not Double.TryParse(txtLimiteSuperior.Text, limiteSuperior) OrElse limiteSuperior <= 0 Then
                 ErrorProvider1.SetError(txtLimiteSuperior, "Debe ingresar un valor No negativo")
                 e.Cancel = True
             ElseIf CDbl(txtLimiteSuperior.Text) <= limiteInferior Then
