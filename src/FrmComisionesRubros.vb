@@ -81,11 +81,13 @@ Public Class FrmComisionesRubros
 
     ' This first instance is built only to check the permission; the instance shown is created
     ' separately below.
-    If ClsPermisos.getPermisoForm(New FrmComision(True, True)) Then
+    Dim frmPermiso As New FrmComision(True, True)
+    If ClsPermisos.getPermisoForm(frmPermiso) Then
       frm = New FrmComision(True, True)
     Else
       frm = New FrmComision(False, True)
     End If
+    frmPermiso.Dispose()
     If frm.ShowDialog = DialogResult.OK Then
       ComisionSel = frm.Tag
     Else
@@ -93,6 +95,7 @@ Public Class FrmComisionesRubros
       ' choice.
       ComisionSel = New comision
     End If
+    frm.Dispose()
 
     Return ComisionSel
   End Function
