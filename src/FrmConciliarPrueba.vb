@@ -45,6 +45,9 @@ Public Class FrmConciliarPrueba
 
         Me.MostrarSeccionDatos()
 
+        ' Read before binding the points of sale, because the number lookup marks the invoice as conciliated.
+        Dim facturaConciliada As Boolean = Cls.Factura.conciliado
+
         Dim cbxf As ComboBox = cbxFiscal
         With cbxf
             .ValueMember = "id"
@@ -77,6 +80,7 @@ Public Class FrmConciliarPrueba
                     Else
                         MessageBox.Show("No puede realizar la operación sin tener una caja abierta o autorizacion para CONCILIAR FACTURA SIN CONTROL DE CAJA", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Me.Close()
+                        Exit Sub
                     End If
                 End If
             End If
@@ -89,7 +93,7 @@ Public Class FrmConciliarPrueba
 
         ' Invoices not yet conciliated start on the branch's first conciliated fiscal point of
         ' sale.
-        If Not Cls.Factura.conciliado Then
+        If Not facturaConciliada Then
             If ClsEnumerados.Instancia.lstPtoVtaSucursal.Where(Function(pt) pt.conciliado And pt.fiscal).Count > 0 Then
                 cbxPV.SelectedValue = ClsEnumerados.Instancia.lstPtoVtaSucursal.Where(Function(pt) pt.conciliado And pt.fiscal).First.id
             End If
@@ -436,6 +440,12 @@ Public Class FrmConciliarPrueba
             ' to find the unofficial voucher being replaced.
             Dim Nrofactvj = Cls.Factura.nro_factura
 
+            Dim nroNuevo As Integer
+            If Not Integer.TryParse(txtNroFact.Text, nroNuevo) Then
+                MessageBox.Show("El número de factura indicado no es válido.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Exit Sub
+            End If
+
             Dim rta = MessageBox.Show(String.Format("¿Está seguro de que desea conciliar la {0}{1} " &
                                                     "Nro: {2}{3}al Nro: {4}-{5}?", vbNewLine, Cls.Factura.v_TipoComprobante, Nrofactvj,
                                                     vbNewLine, cbxPtoVta.Text, txtNroFact.Text), "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
@@ -446,7 +456,7 @@ Public Class FrmConciliarPrueba
                     .fecha = dtpFecha.Value
                     ' The full number is the point-of-sale text plus the number padded to 8
                     ' digits. For example, "0003" and "125" give "0003-00000125".
-                    .nro_factura = cbxPtoVta.Text & "-" & modFunciones.FuncUtiles.CerosAIzq(CInt(txtNroFact.Text), 8, 0, True)
+                    .nro_factura = cbxPtoVta.Text & "-" & modFunciones.FuncUtiles.CerosAIzq(nroNuevo, 8, 0, True)
                     .tipo = cbxTipo.Text
                     .pto_vta_id = cbxPtoVta.SelectedValue
 
