@@ -43,6 +43,7 @@ Public Class FrmConfigurarComisionObjetivo
         btnNuevo.Enabled = Not valor
         btnEditar.Enabled = Not valor
         btnEliminar.Enabled = Not valor
+        btnBuscar.Enabled = Not valor
         dgvComision.Enabled = Not valor
     End Sub
 
@@ -143,7 +144,8 @@ Public Class FrmConfigurarComisionObjetivo
 
                 e.Cancel = True
             Else
-                If CDec(txtObjetivo.Text) < 0 Then
+                Dim valorObjetivo As Decimal
+                If Not Decimal.TryParse(txtObjetivo.Text, valorObjetivo) OrElse valorObjetivo < 0 Then
                     .SetError(txtObjetivo, "Debe ingresar un valor No negativo")
 
                     e.Cancel = True
@@ -265,7 +267,13 @@ Public Class FrmConfigurarComisionObjetivo
                 End If
                 nombre &= nodo.Text
             End If
-            StrNombreNodosCheckeados(nodo.Nodes)
+            Dim nombreHijos As String = If(nodo.Checked, "", StrNombreNodosCheckeados(nodo.Nodes))
+            If nombreHijos <> "" Then
+                If nombre <> "" Then
+                    nombre &= ", "
+                End If
+                nombre &= nombreHijos
+            End If
         Next
         Return nombre
     End Function
