@@ -415,8 +415,8 @@ Partial Public Class FrmContratoServicio
                 End With
             End If
 
-            ' After either branch the line is always left in state "N".
-            Cls.ContratoServicio.EstadoFila = "N"
+            ' After either branch a line not yet saved is left in state "N", a saved one in "U".
+            Cls.ContratoServicio.EstadoFila = If(Cls.ContratoServicio.id = 0, "N", "U")
             nudCant.Value = 1
             txtImporteServ.Text = Cls.Servicio.importe
         End If
