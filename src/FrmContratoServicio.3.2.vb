@@ -400,7 +400,7 @@ Partial Public Class FrmContratoServicio
                 End With
             End If
 
-            Cls.ContratoServicio.EstadoFila = "N"
+            Cls.ContratoServicio.EstadoFila = If(Cls.ContratoServicio.id = 0, "N", "U")
             nudCant.Value = 1
             txtImporteServ.Text = Cls.Servicio.importe
         End If
