@@ -163,8 +163,8 @@ Partial Public Class FrmContratoServicio
             clbDias.Items.Clear()
             For Each fuentePubli In ClsEnumerados.Instancia.lstDiasSemana
                 ' A day stays offered only while no delivery row's modalidad contains it. Rows
-                ' marked "D" are in the list too, so their days also stay hidden.
-                If Not Cls.Contrato.lstContratoEntrega.Exists(Function(x) x.modalidad.Contains(fuentePubli)) Then
+                ' marked "D" are not checked.
+                If Not Cls.Contrato.lstContratoEntrega.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.modalidad.Contains(fuentePubli)) Then
                     clbDias.Items.Add(fuentePubli)
                 End If
             Next
@@ -203,7 +203,7 @@ Partial Public Class FrmContratoServicio
                 End If
 
             End With
-
+            dlgNuevaDireccion.Dispose()
 
         End Sub
 
@@ -229,6 +229,7 @@ Partial Public Class FrmContratoServicio
                     End If
 
                 End With
+                dlgNuevaDireccion.Dispose()
 
             End If
         End Sub
@@ -471,6 +472,10 @@ Partial Public Class FrmContratoServicio
         If dgvProductos.SelectedRows.Count = 0 Then
             For Each it As ToolStripItem In cmsProductos.Items
                 it.Enabled = False
+            Next
+        Else
+            For Each it As ToolStripItem In cmsProductos.Items
+                it.Enabled = True
             Next
         End If
     End Sub
