@@ -91,8 +91,8 @@ Partial Public Class FrmContratoServicio
         Me.clbDias.Items.Clear()
         For Each dia In ClsEnumerados.Instancia.lstDiasSemana
             ' A day is offered only if no delivery row's modalidad string already contains it.
-            ' Every row in lstContratoEntrega is checked, whatever its EstadoFila.
-            If Not Me.Cls.Contrato.lstContratoEntrega.Exists(Function(x) x.modalidad.Contains(dia)) Then
+            ' Rows marked "D" are not checked.
+            If Not Me.Cls.Contrato.lstContratoEntrega.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.modalidad.Contains(dia)) Then
                 Me.clbDias.Items.Add(dia)
             End If
         Next
@@ -341,6 +341,10 @@ Partial Public Class FrmContratoServicio
         If Me.dgvProductos.SelectedRows.Count = 0 Then
             For Each itm As ToolStripItem In Me.cmsProductos.Items
                 itm.Enabled = False
+            Next
+        Else
+            For Each itm As ToolStripItem In Me.cmsProductos.Items
+                itm.Enabled = True
             Next
         End If
     End Sub
