@@ -125,6 +125,7 @@ Public Class FrmContratoServicioExcepcion
                 Call refrescarCombo()
             End If
         End With
+        g.Dispose()
     End Sub
 
     Private Sub btnModificarClienteSuc_Click(sender As Object, e As EventArgs) Handles btnModificarClienteSuc.Click
@@ -140,6 +141,7 @@ Public Class FrmContratoServicioExcepcion
                 'Recargamos el combo de sucursales
                 refrescarCombo()
             End If
+            g.Dispose()
             g = Nothing
         End If
     End Sub
