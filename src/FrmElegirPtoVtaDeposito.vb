@@ -187,7 +187,7 @@ Public Class FrmElegirPtoVtaDeposito
     End Sub
 
     Private Sub rdlPtoVta_Validating(sender As Object, e As CancelEventArgs) Handles cbxPtoVta.Validating
-        If Me.cbxPtoVta.Text.Length = 0 And Me.cbxPtoVta.SelectedIndex = -1 Then
+        If Me.cbxPtoVta.Text.Length = 0 Or Me.cbxPtoVta.SelectedIndex = -1 Then
             ErrorProvider1.SetError(Me.cbxPtoVta, "Debe Seleccionar un Punto de Venta de Facturación.")
             e.Cancel = True
         Else
