@@ -73,6 +73,9 @@ Public Class FrmFECompConsultar
 
             Catch ex As Exception
                 CerrarBarraDeProgreso(frm)
+                dgvFacturas.DataSource = Nothing
+                lblCantNoBD.Text = ""
+                MessageBox.Show(ex.GetBaseException().Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
 
         End If
@@ -81,7 +84,7 @@ Public Class FrmFECompConsultar
 
     Private Sub CargarFacturas(ptoVta As pto_vta, ComprobanteAfip As afip_tablas, listaNros As List(Of Integer))
 
-        Dim t As New Task(Sub() Cls.ConsultarComprobantesEmitidosWSAfip(ptoVta, ComprobanteAfip.codigo, ArmarListaNrosComprobantes()))
+        Dim t As New Task(Sub() Cls.ConsultarComprobantesEmitidosWSAfip(ptoVta, ComprobanteAfip.codigo, listaNros))
         t.Start()
         ' Polls while pumping the message loop so the progress form keeps painting. A faulted task
         ' is rethrown as its AggregateException, which the caller's Catch receives.
@@ -131,7 +134,7 @@ Public Class FrmFECompConsultar
 
     Private Sub cmsFacturasAfip_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsFacturasAfip.Opening
         btnInsertarFE.Enabled = False
-        btnActualizarFE.Enabled = True
+        btnActualizarFE.Enabled = False
         btnExportarExcel.Enabled = (dgvFacturas.Rows.Count <> 0)
 
         ' Insert is enabled only for a selected row that has no stored factura.
@@ -266,6 +269,7 @@ Public Class FrmFECompConsultar
     Private Sub btnCopiar_Click(sender As Object, e As EventArgs) Handles btnCopiar.Click
         ' Only checks that a row is selected; the text copied comes from the current cell.
         If dgvFacturas.SelectedRows.Count = 0 Then Return
+        If dgvFacturas.CurrentCell Is Nothing OrElse String.IsNullOrEmpty(Convert.ToString(dgvFacturas.CurrentCell.Value)) Then Return
         My.Computer.Clipboard.SetText(dgvFacturas.CurrentCell.Value.ToString)
 
     End Sub
