@@ -73,6 +73,9 @@ Public Class FrmFECompConsultar
                 ' The progress form is also closed when the query fails, so it never stays open
                 ' over this form.
                 FuncUtiles.CerrarBarraDeProgreso(f)
+                dgvFacturas.DataSource = Nothing
+                lblCantNoBD.Text = ""
+                MessageBox.Show(ex.GetBaseException.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End If
     End Sub
@@ -80,7 +83,7 @@ Public Class FrmFECompConsultar
     Private Sub CargarFacturas(ByVal ptoVta As pto_vta, ComprobanteAfip As afip_tablas, listaNros As List(Of Integer))
         ' Runs the web service query off the UI thread. Its results are left in Cls.lstFe, which
         ' btnConsultar_Click reads afterwards.
-        Dim task As New System.Threading.Tasks.Task(Sub() Cls.ConsultarComprobantesEmitidosWSAfip(ptoVta, ComprobanteAfip.codigo, ArmarListaNrosComprobantes))
+        Dim task As New System.Threading.Tasks.Task(Sub() Cls.ConsultarComprobantesEmitidosWSAfip(ptoVta, ComprobanteAfip.codigo, listaNros))
         task.Start()
         ' Pumps the message loop while waiting so the progress form keeps painting. A faulted task
         ' is rethrown here as an AggregateException and caught by btnConsultar_Click.
@@ -127,7 +130,7 @@ Public Class FrmFECompConsultar
         ' Insert starts disabled on every opening, so a previously selected row cannot leave it
         ' enabled.
         btnInsertarFE.Enabled = False
-        btnActualizarFE.Enabled = True
+        btnActualizarFE.Enabled = False
         btnExportarExcel.Enabled = If(dgvFacturas.Rows.Count = 0, False, True)
         ' Insertion is only offered for a single selected row with no stored invoice.
         If dgvFacturas.SelectedRows.Count = 1 Then
@@ -271,7 +274,10 @@ Public Class FrmFECompConsultar
             Exit Sub
         End If
         ' Copies the current cell, not the whole row, even though the grid selects full rows.
-        My.Computer.Clipboard.SetText(dgvFacturas.CurrentCell.Value.ToString())
+        Dim texto As String = Convert.ToString(dgvFacturas.CurrentCell.Value)
+        If Not String.IsNullOrEmpty(texto) Then
+            My.Computer.Clipboard.SetText(texto)
+        End If
     End Sub
 
     Private Sub FrmFECompConsultar_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
