@@ -92,6 +92,7 @@ Public Class FrmFECompRecibidos
 
         Catch ex As Exception
             FuncUtiles.CerrarBarraDeProgreso(frmBarra)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         If cnt > 0 Then
@@ -101,6 +102,9 @@ Public Class FrmFECompRecibidos
             btnEnviarMail.Enabled = True
         Else
             lblCantNoBD.Text = ""
+
+            ckbSeleccionarTodos.Enabled = False
+            btnEnviarMail.Enabled = False
         End If
 
     End Sub
@@ -186,7 +190,7 @@ Public Class FrmFECompRecibidos
         If Not (seEnvio) Then
             ' The error names the supplier and its first mail address, so the user can follow up
             ' by hand.
-            msjError = $"Error: No se pudo enviar la factura por mail - Proveedor: {prov.ApellidoProv} / {prov.Entidad.v_FirstMail} {vbNewLine}"
+            msjError &= $"Error: No se pudo enviar la factura por mail - Proveedor: {prov.ApellidoProv} / {prov.Entidad.v_FirstMail} {vbNewLine}"
         End If
     End Sub
 
@@ -194,7 +198,7 @@ Public Class FrmFECompRecibidos
         If dgvFacturas.Rows.Count > 0 Then
             If ckbSeleccionarTodos.Checked Then
                 For Each dgvRw As DataGridViewRow In dgvFacturas.Rows
-                    If dgvRw.Index >= 1 Then
+                    If dgvRw.Index >= 0 Then
                         ' Red marks the rows found missing during binding, so only those are
                         ' selected.
                         If dgvRw.DefaultCellStyle.BackColor = Color.Red Then
@@ -204,7 +208,7 @@ Public Class FrmFECompRecibidos
                 Next
             Else
                 For Each dgvRw As DataGridViewRow In dgvFacturas.Rows
-                    If dgvRw.Index >= 1 Then
+                    If dgvRw.Index >= 0 Then
                         dgvRw.Cells("colSeleccionar").Value = False
                     End If
                 Next
@@ -228,9 +232,11 @@ Public Class FrmFECompRecibidos
                 dgvFacturas.CurrentRow.Cells("colSeleccionar").Value = (Not dgvFacturas.CurrentRow.Cells("colSeleccionar").Value)
 
                 If Not dgvFacturas.CurrentRow.Cells("colSeleccionar").Value Then
-                    ' Clearing the box raises its CheckedChanged event, which also unchecks the
-                    ' other rows from index 1 on.
+                    ' The box is cleared with its CheckedChanged handler detached, so the other
+                    ' rows keep their selection.
+                    RemoveHandler ckbSeleccionarTodos.CheckedChanged, AddressOf ckbSeleccionarTodos_CheckedChanged
                     ckbSeleccionarTodos.Checked = False
+                    AddHandler ckbSeleccionarTodos.CheckedChanged, AddressOf ckbSeleccionarTodos_CheckedChanged
                 End If
             End If
         End If
