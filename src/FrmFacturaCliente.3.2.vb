@@ -20,6 +20,8 @@ Imports modTesoreria
 Partial Public Class FrmFacturaCliente
     Inherits Form
 
+    Private bSaltandoPtoVtaSinFiscal As Boolean
+
 
     ''' <summary>
     ''' With toda False, only the product and service entry fields are cleared, and totals, number
@@ -62,12 +64,14 @@ Partial Public Class FrmFacturaCliente
                         ' neighbouring point is checked in turn. With a single point the
                         ' unreachable one stays selected, and the exit skips loading printers,
                         ' lots and the invoice number.
-                        If cbxPtoVta.Items.Count > 1 Then
+                        If cbxPtoVta.Items.Count > 1 AndAlso Not bSaltandoPtoVtaSinFiscal Then
+                            bSaltandoPtoVtaSinFiscal = True
                             If cbxPtoVta.SelectedIndex = 0 Then
                                 cbxPtoVta.SelectedIndex += 1
                             Else
                                 cbxPtoVta.SelectedIndex -= 1
                             End If
+                            bSaltandoPtoVtaSinFiscal = False
                         End If
                         Exit Sub
                     End If
@@ -222,9 +226,11 @@ Partial Public Class FrmFacturaCliente
 
         ' Everything starts disabled, and each branch enables only what applies to the selected
         ' line.
-        For Each oItem In cmsLinea.Controls
+        For Each oItem In cmsLinea.Items
             oItem.enabled = False
         Next
+        ' The price change is shown or hidden below, never disabled.
+        btnModificarImporte.Enabled = True
         btnAgregarAnticipo.Enabled = Factura.tipo_factura = "VENTA"
 
         ' Texts are reset because a previous opening on a promotion line may have switched them to
