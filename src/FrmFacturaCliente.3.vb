@@ -12,6 +12,8 @@ Imports modServicios
 Partial Public Class FrmFacturaCliente
     Inherits Form
 
+    Private cambiandoPtoVta As Boolean
+
 #Region "Formulario"
     Private Sub txtNroFact_Leave(sender As Object, e As EventArgs) Handles txtNroFact.Leave
         txtNroFact.Text = CerosAIzq(txtNroFact.Text, 8, "0", True) 'Me aseguro que al salir del campo se agreguen los ceros
@@ -45,15 +47,20 @@ Partial Public Class FrmFacturaCliente
                         MessageBox.Show("No se pudo establecer la comunicacion con la impresora Fiscal" & vbNewLine &
                                       Cls.iFiscal.oFiscalElectronica.Errmensaje, "Error Comunicacion",
                                      MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        ' When the printer cannot be reached, the selection moves to a
+                        ' When the printer cannot be reached, the selection moves once to a
                         ' neighbouring point of sale. With only one point of sale, the failing one
                         ' stays selected and nothing else in this method runs.
-                        If cbxPtoVta.Items.Count > 1 Then
-                            If cbxPtoVta.SelectedIndex = 0 Then
-                                cbxPtoVta.SelectedIndex += 1
-                            Else
-                                cbxPtoVta.SelectedIndex -= 1
-                            End If
+                        If cbxPtoVta.Items.Count > 1 AndAlso Not cambiandoPtoVta Then
+                            cambiandoPtoVta = True
+                            Try
+                                If cbxPtoVta.SelectedIndex = 0 Then
+                                    cbxPtoVta.SelectedIndex += 1
+                                Else
+                                    cbxPtoVta.SelectedIndex -= 1
+                                End If
+                            Finally
+                                cambiandoPtoVta = False
+                            End Try
                         End If
                         Exit Sub
                     Else
@@ -179,9 +186,11 @@ Partial Public Class FrmFacturaCliente
     End Sub
 
     Private Sub cmsLinea_Opening(sender As Object, e As CancelEventArgs) Handles cmsLinea.Opening
-        For Each child As Object In Me.cmsLinea.Controls
+        For Each child As Object In Me.cmsLinea.Items
             child.enabled = False
         Next
+        ' The price change is shown or hidden below, never disabled.
+        btnModificarImporte.Enabled = True
         ' Advances can only be added to invoices of type "VENTA".
         btnAgregarAnticipo.Enabled = Cls.Factura.Tipo_factura = "VENTA"
 
