@@ -49,7 +49,7 @@ Partial Public Class FrmFacturaCliente
                 ' Financing is rescaled from the old quantity, so this must run before cantidad is
                 ' overwritten below. For example, 300 financed over 3 units becomes 100 × 5 = 500
                 ' for a new quantity of 5.
-                Dim FinanciacionUnitaria As Decimal = Cls.FacturaLinea.vAdicImporteFinanciado / Cls.FacturaLinea.cantidad * frm.Tag
+                Dim FinanciacionUnitaria As Decimal = Cls.FacturaLinea.vAdicImporteFinanciado / If(Cls.FacturaLinea.cantidad <> 0, Cls.FacturaLinea.cantidad, 1D) * frm.Tag
 
                 Cls.FacturaLinea.setAdicional(factura_linea.vNombreAdicImporteFinanciado, FinanciacionUnitaria)
                 Cls.FacturaLinea.cantidad = frm.Tag
@@ -69,7 +69,7 @@ Partial Public Class FrmFacturaCliente
         ' The credit balance can come back negative, and it is compared as a positive amount.
         If importe < 0 Then importe *= -1
         ' Advance lines hold a negative price, so the suggested value is negated.
-        Dim frm As New FrmIngresar("Utilizar anticipos del cliente por un total de $" & importe, "Importe", Math.Round(factLin.precio * -1), "D", 0, True, True)
+        Dim frm As New FrmIngresar("Utilizar anticipos del cliente por un total de $" & importe, "Importe", Math.Round(factLin.precio * -1, 2), "D", 0, True, True)
 
         If frm.ShowDialog = DialogResult.OK Then
             ' The sign the user types is ignored, and the magnitude is used.
