@@ -50,7 +50,10 @@ Partial Public Class FrmFacturaCliente
                 Cls.FacturaLinea.bonificacion = Cls.FacturaLinea.vBonificacionUnitaria * FrmCantidad.Tag
 
                 'Recalculo importe. el importe financiado
-                Dim vTotalImporteFinanciadoNueva As Decimal = Cls.FacturaLinea.vAdicImporteFinanciado / Cls.FacturaLinea.cantidad * FrmCantidad.Tag
+                Dim vTotalImporteFinanciadoNueva As Decimal = Cls.FacturaLinea.vAdicImporteFinanciado
+                If Cls.FacturaLinea.cantidad <> 0 Then
+                    vTotalImporteFinanciadoNueva = Cls.FacturaLinea.vAdicImporteFinanciado / Cls.FacturaLinea.cantidad * FrmCantidad.Tag
+                End If
 
                 ' The financed amount is rescaled with the quantity the line still has, so this
                 ' must stay before the quantity is overwritten. Example: 300 financed over 3
@@ -69,6 +72,7 @@ Partial Public Class FrmFacturaCliente
                     ActualizarLineas()
                 End If
             End If
+            FrmCantidad.Dispose()
         End If
     End Sub
 
@@ -76,9 +80,9 @@ Partial Public Class FrmFacturaCliente
         With Cls.FacturaLinea
             Dim vTotal As Decimal = Math.Round(.v_LibroDiario.v_ImporteAcreedor, 2)
             If vTotal < 0 Then vTotal *= -1
-            ' Advance lines carry a negative price. The default shown is that price made positive
-            ' and rounded to whole units, while the available total keeps 2 decimals.
-            Dim FrmModificar As New FrmIngresar("Utilizar anticipos del cliente por un total de $" & vTotal, "Importe", Math.Round(.precio * -1), "D", Nothing, True, True)
+            ' Advance lines carry a negative price. The default shown is that price made positive,
+            ' with 2 decimals like the available total.
+            Dim FrmModificar As New FrmIngresar("Utilizar anticipos del cliente por un total de $" & vTotal, "Importe", Math.Round(.precio * -1, 2), "D", Nothing, True, True)
             If FrmModificar.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim vTotalUtilizar As Decimal
                 vTotalUtilizar = IIf(FrmModificar.Tag < 0, FrmModificar.Tag * -1, FrmModificar.Tag)
