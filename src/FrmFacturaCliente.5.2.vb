@@ -209,10 +209,14 @@ Partial Public Class FrmFacturaCliente
                             End If
                         Catch ex As Exception
                             MessageBox.Show(ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            Cls.QuitarAjusteFacturaCero()
                             Exit Sub
                         End Try
 
-                        If ControlarPagos(sender, e) = False Then Exit Sub
+                        If ControlarPagos(sender, e) = False Then
+                            Cls.QuitarAjusteFacturaCero()
+                            Exit Sub
+                        End If
 
                         If Cls.Factura.tipo_factura = "NOTA DE CREDITO" Then
                             Cls.VincularLineasFacturaNC()
