@@ -182,10 +182,12 @@ Partial Public Class FrmFacturaCliente
                                     End If
                                 Catch ex As Exception
                                     MessageBox.Show(ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                    Me.Cls.QuitarAjusteFacturaCero()
                                     Exit Sub
                                 End Try
 
                                 If Not Me.ControlarPagos(sender, e) Then
+                                    Me.Cls.QuitarAjusteFacturaCero()
                                     Exit Sub
                                 End If
                                 ' Credit note lines are linked to their source lines before the
