@@ -163,7 +163,7 @@ Partial Public Class FrmFacturaCliente
 
                 Next
                 'Pago con efectivo
-                For Each pagoEfectivo As pago In Cls.Factura.lst_Pago.Where(Function(pag) pag.Forma_pago.tipo.ToLower.Contains("efectivo") And pag.Forma_pago.moneda_id <> 1)
+                For Each pagoEfectivo As pago In Cls.Factura.lst_Pago.Where(Function(pag) pag.Forma_pago.tipo.ToLower.Contains("efectivo") And pag.Forma_pago.moneda_id <> 1).ToList
 
                     ' Foreign-currency cash must be broken down into notes that add up to the
                     ' amount, e.g. an amount of 150 entered as 100 + 20 = 120 opens the dialog.
@@ -203,7 +203,7 @@ Partial Public Class FrmFacturaCliente
                 Next
 
                 'Pago con retencion
-                For Each pagoRetencion As pago In Cls.Factura.lst_Pago.Where(Function(pag) pag.Forma_pago.tipo.ToLower = "retencion")
+                For Each pagoRetencion As pago In Cls.Factura.lst_Pago.Where(Function(pag) pag.Forma_pago.tipo.ToLower = "retencion").ToList
                     Dim pr As pago_retencion = pagoRetencion.PagoRetencion
                     ' A withholding is incomplete if it has a blank number, no withholding type
                     ' (id 0) or a zero net amount.
