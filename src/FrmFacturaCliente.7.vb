@@ -18,7 +18,7 @@ Partial Public Class FrmFacturaCliente
             Dim lst_Lineas As List(Of factura_linea) = dgvLineas.CurrentRow.DataBoundItem.lstLineas
             lst_producto_stk = lst_Lineas.Select(Function(fl) fl.Producto_stk).ToList
             If Not lst_producto_stk Is Nothing AndAlso lst_producto_stk.Count <> 0 Then
-                Dim dlgDetField As New DlgProductoStkDetallePropiedades(lst_producto_stk, True)
+                Using dlgDetField As New DlgProductoStkDetallePropiedades(lst_producto_stk, True)
                 dlgDetField.CargarListaProductoStk(lst_producto_stk, False)
                 If dlgDetField.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     For Each lineaAg In lst_producto_stk
@@ -28,6 +28,7 @@ Partial Public Class FrmFacturaCliente
                         Next
                     Next
                 End If
+                End Using
             End If
         End If
     End Sub
