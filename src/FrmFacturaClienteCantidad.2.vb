@@ -46,7 +46,7 @@ Partial Public Class FrmFacturaClienteCantidad
                 End If
 
                 'Agrego la orden de entrega a la lista de la factura_linea
-                fl.lst_OrdenEntregaLinea.AddRange(OrdenEntrega.lstOrdenEntregaLinea)
+                fl.lst_OrdenEntregaLinea.Add(oel)
 
                 Dim final As Boolean = False
                 .lst_FacturaLinea.Add(fl)
