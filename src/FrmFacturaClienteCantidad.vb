@@ -62,9 +62,8 @@ Partial Public Class FrmFacturaClienteCantidad
                 Else
                     fl.iva = 0
                 End If
-                ' Each invoice line receives every delivery line of the order, not only its own.
-                ' An order with 3 lines gives each of the 3 invoice lines all 3 delivery lines.
-                fl.lst_OrdenEntregaLinea.AddRange(OrdenEntrega.lstOrdenEntregaLinea)
+                ' Each invoice line receives only its own delivery line of the order.
+                fl.lst_OrdenEntregaLinea.Add(Linea)
                 .lst_FacturaLinea.Add(fl)
             Next
         End With
