@@ -66,7 +66,9 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                     f.MdiParent = Nothing
                     ' Cancelling returns at once, and the remaining payments in this and later
                     ' sections are not checked.
-                    If f.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
+                    f.Dispose()
+                    If resDialogo <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 Next
@@ -110,7 +112,9 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                     End With
                 End If
                 f.MdiParent = Nothing
-                If f.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
+                f.Dispose()
+                If resDialogo <> Windows.Forms.DialogResult.OK Then
                     Return True
                 End If
             Next
@@ -154,7 +158,9 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                         End With
                     End If
                     f.MdiParent = Nothing
-                    If f.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
+                    f.Dispose()
+                    If resDialogo <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 End If
@@ -198,7 +204,9 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                         End With
                     End If
                     f.MdiParent = Nothing
-                    If f.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
+                    f.Dispose()
+                    If resDialogo <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 End If
@@ -244,7 +252,9 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                         End With
                     End If
                     f.MdiParent = Nothing
-                    If f.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
+                    f.Dispose()
+                    If resDialogo <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 End If
