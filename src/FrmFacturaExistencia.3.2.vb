@@ -97,9 +97,11 @@ Partial Public Class FrmFacturaExistencia
             End If
             If usaEquipo Then MostrarEquipo()
             If usaVehiculo Then MostrarVehiculo()
-            Cls.Factura.observacion = observaciones
         End If
         Constructor(strComprobantesPermitidos, mostrarImportes, conciliado, ent)
+        If strComprobantesPermitidos.ToUpper = "PRESUPUESTO" Then
+            Cls.Factura.observacion = observaciones
+        End If
         ' Lots are loaded only after Constructor has run NuevaOperacionVenta and set the customer.
         ' A null or empty list leaves the operation as Constructor prepared it.
         If lstProdLote IsNot Nothing AndAlso lstProdLote.Any Then
