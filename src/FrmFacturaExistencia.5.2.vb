@@ -37,7 +37,6 @@ Partial Public Class FrmFacturaExistencia
 
     Private existePlantillaMail = ClsEnumerados.Instancia.lstSalutacionPlantillaActiva.Exists(Function(x) x.Salutacion_categoria.vTipoAdic = "FACTURA CLIENTE")
 
-    Protected Friend WithEvents frmImg As New FrmImagenes(True, False, "IMAGEN", True, True, True, True, False, True)
     ''' <summary>
     ''' The default 0 converts to False, so photos come from the database unless the parameter
     ''' is set.
