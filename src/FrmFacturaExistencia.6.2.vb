@@ -76,7 +76,9 @@ Partial Public Class FrmFacturaExistencia
                         ' A form that is still an MDI child cannot be shown modally, and
                         ' ShowDialog would throw.
                         frm.MdiParent = Nothing
-                        If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                        Dim resultado As System.Windows.Forms.DialogResult = frm.ShowDialog()
+                        frm.Dispose()
+                        If resultado = System.Windows.Forms.DialogResult.OK Then
                             bgsPagos.ResetBindings(False)
                         Else
                             ' Cancelling any dialog aborts the whole check.
@@ -115,7 +117,9 @@ Partial Public Class FrmFacturaExistencia
                     End With
                 End If
                 frm.MdiParent = Nothing
-                If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                Dim resultado As System.Windows.Forms.DialogResult = frm.ShowDialog()
+                frm.Dispose()
+                If resultado = System.Windows.Forms.DialogResult.OK Then
                     bgsPagos.ResetBindings(False)
                 Else
                     Return False
@@ -152,7 +156,9 @@ Partial Public Class FrmFacturaExistencia
                         End With
                     End If
                     frm.MdiParent = Nothing
-                    If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    Dim resultado As System.Windows.Forms.DialogResult = frm.ShowDialog()
+                    frm.Dispose()
+                    If resultado = System.Windows.Forms.DialogResult.OK Then
                         bgsPagos.ResetBindings(False)
                     Else
                         Return False
@@ -190,7 +196,9 @@ Partial Public Class FrmFacturaExistencia
                         End With
                     End If
                     frm.MdiParent = Nothing
-                    If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    Dim resultado As System.Windows.Forms.DialogResult = frm.ShowDialog()
+                    frm.Dispose()
+                    If resultado = System.Windows.Forms.DialogResult.OK Then
                         bgsPagos.ResetBindings(False)
                     Else
                         Return False
@@ -228,7 +236,9 @@ Partial Public Class FrmFacturaExistencia
                         End With
                     End If
                     frm.MdiParent = Nothing
-                    If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    Dim resultado As System.Windows.Forms.DialogResult = frm.ShowDialog()
+                    frm.Dispose()
+                    If resultado = System.Windows.Forms.DialogResult.OK Then
                         bgsPagos.ResetBindings(False)
                     Else
                         Return False
