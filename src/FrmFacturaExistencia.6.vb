@@ -64,7 +64,9 @@ Partial Public Class FrmFacturaExistencia
                         ' A form that is an MDI child cannot be shown with ShowDialog, so it is
                         ' detached first.
                         pFrm.MdiParent = Nothing
-                        If pFrm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                        Dim pResultado As Windows.Forms.DialogResult = pFrm.ShowDialog()
+                        pFrm.Dispose()
+                        If pResultado = Windows.Forms.DialogResult.OK Then
                             ' False keeps the column metadata and only refreshes the values shown
                             ' for the edited payment.
                             Me.bgsPagos.ResetBindings(False)
@@ -105,7 +107,9 @@ Partial Public Class FrmFacturaExistencia
                                 End With
                             End If
                             frm.MdiParent = Nothing
-                            If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                            Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
+                            frm.Dispose()
+                            If resultado = Windows.Forms.DialogResult.OK Then
                                 Me.bgsPagos.ResetBindings(False)
                             Else
                                 Return False
@@ -144,7 +148,9 @@ Partial Public Class FrmFacturaExistencia
                                 End With
                             End If
                             frm.MdiParent = Nothing
-                            If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                            Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
+                            frm.Dispose()
+                            If resultado = Windows.Forms.DialogResult.OK Then
                                 Me.bgsPagos.ResetBindings(False)
                             Else
                                 Return False
@@ -183,7 +189,9 @@ Partial Public Class FrmFacturaExistencia
                                 End With
                             End If
                             frm.MdiParent = Nothing
-                            If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                            Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
+                            frm.Dispose()
+                            If resultado = Windows.Forms.DialogResult.OK Then
                                 Me.bgsPagos.ResetBindings(False)
                             Else
                                 Return False
@@ -221,7 +229,9 @@ Partial Public Class FrmFacturaExistencia
                             End With
                         End If
                         frm.MdiParent = Nothing
-                        If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                        Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
+                        frm.Dispose()
+                        If resultado = Windows.Forms.DialogResult.OK Then
                             Me.bgsPagos.ResetBindings(False)
                         Else
                             Return False
