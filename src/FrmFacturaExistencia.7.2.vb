@@ -288,9 +288,9 @@ Partial Public Class FrmFacturaExistencia
                         Dim tipoReporte As String = ""
                         Dim originalNameReporte As String = ""
                         tipoReporte = modServicios.ClsPresupuesto.IngresarTipoReporte(Nothing, originalNameReporte)
-                        ' With no report type chosen, the method ends here after the commit, so
-                        ' nothing is printed and no confirmation is shown.
-                        If String.IsNullOrWhiteSpace(tipoReporte) Then Exit Sub
+                        ' With no report type chosen, nothing is printed, but the confirmation is
+                        ' still shown.
+                        If Not String.IsNullOrWhiteSpace(tipoReporte) Then
                         Dim imprimiSegunPlantilla As Boolean = False
                         Dim plantParam As modEntities.salutacion = salutacion.getPlantilla("PRESUPUESTO")
                         ' Template printing applies only when the "PRESUPUESTO" template exists
@@ -319,6 +319,7 @@ Partial Public Class FrmFacturaExistencia
                                     CType(clsPres, modServicios.ClsPresupuesto).ImprimirPresupuesto(imprimiSegunPlantilla, False, True, tipoReporte, "PESOS")
                                 End If
                             End If
+                        End If
                         End If
                     Else
                         clsPres.ImprimirPresupuestoConfigurado(Me, False, False)
