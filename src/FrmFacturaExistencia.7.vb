@@ -341,13 +341,11 @@ Partial Public Class FrmFacturaExistencia
                     Dim imprimePresupuestoDirecto As Boolean
                     Dim plantilla As salutacion
 
-                    ' The quote is already committed at this point. Leaving on a blank report type
-                    ' only skips printing and the success message.
+                    ' The quote is already committed at this point. A blank report type only
+                    ' skips printing.
                     tipoPresupuesto = modServicios.ClsPresupuesto.IngresarTipoReporte(Nothing, "")
 
-                    If String.IsNullOrWhiteSpace(tipoPresupuesto) Then
-                        Exit Sub
-                    End If
+                    If Not String.IsNullOrWhiteSpace(tipoPresupuesto) Then
 
                     imprimePresupuestoDirecto = False
 
@@ -387,6 +385,7 @@ Partial Public Class FrmFacturaExistencia
                             End If
                         End If
 
+                    End If
                     End If
                 Else
                     clsPres.ImprimirPresupuestoConfigurado(Me, False, False)
