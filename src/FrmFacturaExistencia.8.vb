@@ -119,6 +119,7 @@ Partial Public Class FrmFacturaExistencia
             If Not Cls.Factura.Pto_vta.hasAdicional("TIPO_FACTURA", "E") Then Cls.iFiscal.puedeImprimir(Cls.Factura)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Cls.QuitarAjusteFacturaCero()
             Return
         End Try
 
@@ -126,7 +127,10 @@ Partial Public Class FrmFacturaExistencia
 
         Dim pagosOk As Boolean = ControlarPagos(sender, e)
 
-        If Not pagosOk Then Return
+        If Not pagosOk Then
+            Cls.QuitarAjusteFacturaCero()
+            Return
+        End If
 
         If Cls.Factura.tipo_factura = "NOTA DE CREDITO" Then
             ' Lines are linked to the original invoice before TratarNCdeFCE runs.
