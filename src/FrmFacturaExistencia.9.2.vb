@@ -50,7 +50,7 @@ Partial Public Class FrmFacturaExistencia
                 ' Nro 10 12  <due date> " plus a new line and the observation.
                 If Cls.Factura.lst_FacturaLinea.Exists(Function(l) l.Contrato IsNot Nothing AndAlso l.Contrato.numero > 0) Then
                     Dim _prefijoNroContrato As String = "Contrato Nro "
-                    For Each _grpContrato In Cls.Factura.lst_FacturaLinea.GroupBy(Function(g) g.Contrato_id).ToList
+                    For Each _grpContrato In Cls.Factura.lst_FacturaLinea.Where(Function(l) l.Contrato IsNot Nothing).GroupBy(Function(g) g.Contrato_id).ToList
                         _prefijoNroContrato = _prefijoNroContrato & _grpContrato.First.Contrato.numero & " "
                     Next
                     Dim vencimientoFormateado As String = FuncUtiles.FormatoStringFechaVtoFactura(.vencimiento, FormatoVtoFactura)
@@ -107,6 +107,7 @@ Partial Public Class FrmFacturaExistencia
                 End If
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Cls.QuitarAjusteFacturaCero()
                 Exit Sub
             End Try
 
@@ -114,7 +115,10 @@ Partial Public Class FrmFacturaExistencia
 
             ' Payments are checked only after the fiscal print check, so a save that cannot print
             ' never reaches the payment step.
-            If Not ControlarPagos(sender, e) Then Exit Sub
+            If Not ControlarPagos(sender, e) Then
+                Cls.QuitarAjusteFacturaCero()
+                Exit Sub
+            End If
 
             If Cls.Factura.tipo_factura = "NOTA DE CREDITO" Then
                 Cls.VincularLineasFacturaNC()
@@ -247,7 +251,10 @@ Partial Public Class FrmFacturaExistencia
                                 ' Read the first observation returned by the electronic invoicing
                                 ' service before throwing, so the catch block can still show it
                                 ' after the rollback.
-                                msgFE = CType(CType(oFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp.First, FEDetResponse).Observaciones.First, wsfev1.Obs).Msg
+                                Dim _detResp As FEDetResponse = CType(oFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp.FirstOrDefault, FEDetResponse)
+                                If _detResp IsNot Nothing AndAlso _detResp.Observaciones IsNot Nothing AndAlso _detResp.Observaciones.Any Then
+                                    msgFE = CType(_detResp.Observaciones.First, wsfev1.Obs).Msg
+                                End If
                             End If
                             Throw New Exception(oFiscal.oFiscalElectronica.Errmensaje)
                         End If
@@ -308,7 +315,7 @@ Partial Public Class FrmFacturaExistencia
 
                 'si el lote se genero cuando intento persistir 
                 For Each _c As pago In Cls.Factura.lst_Pago
-                    If _c.PagoTarjeta.lote_id > 0 Then
+                    If _c.PagoTarjeta IsNot Nothing AndAlso _c.PagoTarjeta.lote_id > 0 Then
                         Dim _lote As New lote
                         _lote.FillBylote(_c.PagoTarjeta.lote_id, Cls.getConn)
                         If _lote.id = 0 Then
