@@ -13,6 +13,10 @@ Public Class FrmFacturarContratos
     ''' Only points of sale whose COMPROBANTE list contains this value are offered.
     ''' </summary>
     Private Comprobante As String = "FACTURA"
+    ''' <summary>
+    ''' Set while the handler moves away from an unreachable fiscal point of sale.
+    ''' </summary>
+    Private CambiandoPtoVta As Boolean = False
 #End Region
 
 #Region "Metodos iniciales"
@@ -170,12 +174,17 @@ Public Class FrmFacturarContratos
                                     "Error Comunicacion", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     ' Moving to a neighbouring point of sale fires this handler again. Exiting
                     ' here avoids computing a number for the unreachable device.
-                    If cbxPtoVta.Items.Count > 1 Then
-                        If cbxPtoVta.SelectedIndex = 0 Then
-                            cbxPtoVta.SelectedIndex += 1
-                        Else
-                            cbxPtoVta.SelectedIndex -= 1
-                        End If
+                    If cbxPtoVta.Items.Count > 1 AndAlso Not CambiandoPtoVta Then
+                        CambiandoPtoVta = True
+                        Try
+                            If cbxPtoVta.SelectedIndex = 0 Then
+                                cbxPtoVta.SelectedIndex += 1
+                            Else
+                                cbxPtoVta.SelectedIndex -= 1
+                            End If
+                        Finally
+                            CambiandoPtoVta = False
+                        End Try
                         Exit Sub
                     Else
                         Exit Sub
