@@ -476,6 +476,7 @@ Public Class FrmGestionCliente
         For Each dr As DataGridViewRow In dgvRecibos.Rows
             ' Every row is bound to a recibo, because the grid's source is a SortList(Of recibo).
             If DirectCast(dr.DataBoundItem, recibo).id = unRecibo.id Then
+                dgvRecibos.CurrentCell = dr.Cells(colImg.Index)
                 dr.Selected = True
                 Exit For
             End If
@@ -697,11 +698,12 @@ Public Class FrmGestionCliente
 
     Private Sub btnConciliarRecibo_Click(sender As Object, e As EventArgs) Handles btnConciliarRecibo.Click
         If dgvRecibos.SelectedRows.Count = 1 Then
-            Dim frm As New FrmConciliarReciboPrueba(ClsVariablesSesion.Instancia, dgvRecibos.CurrentRow.DataBoundItem)
-            If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                btnBuscarRecibo_Click(Nothing, Nothing)
-                RefrescarSaldo()
-            End If
+            Using frm As New FrmConciliarReciboPrueba(ClsVariablesSesion.Instancia, dgvRecibos.CurrentRow.DataBoundItem)
+                If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                    btnBuscarRecibo_Click(Nothing, Nothing)
+                    RefrescarSaldo()
+                End If
+            End Using
         End If
     End Sub
 
