@@ -29,6 +29,8 @@ Public Class FrmGestionCliente
     Private selBackColCelda As Color
     Private cargandoPantalla As Boolean = True
     Private recibosCargados As Boolean = False
+    Private fuenteAnulado As Font
+    Private fuenteNormal As Font
     Const MARGEN_DERECHO As Integer = 5
     Const MARGEN_INFERIOR As Integer = 12
 #End Region
@@ -600,6 +602,7 @@ Public Class FrmGestionCliente
         Next
         For Each r As DataGridViewRow In dgvRecibos.Rows
             If CType(r.DataBoundItem, recibo).id = unRecibo.id Then
+                dgvRecibos.CurrentCell = r.Cells(colImg.Index)
                 r.Selected = True
                 Exit For
             End If
@@ -754,7 +757,7 @@ Public Class FrmGestionCliente
     End Sub
 
     Private Sub btnModificarCobradorRecibo_Click(sender As Object, e As EventArgs) Handles btnModificarCobradorRecibo.Click
-        Dim frmAut As New modPermisos.FrmAutorizar(ClsVariablesSesion.Instancia, "MODIFICAR COBRADOR RECIBO", "")
+        Using frmAut As New modPermisos.FrmAutorizar(ClsVariablesSesion.Instancia, "MODIFICAR COBRADOR RECIBO", "")
         ' OrElse shows the authorisation dialog only when the user lacks the permission.
         If usuario_autorizado.EstaAutorizado("MODIFICAR COBRADOR RECIBO", "Permite modificar el cobrador de un Recibo registrado previamente", 0) OrElse frmAut.ShowDialog = Windows.Forms.DialogResult.OK Then
 
@@ -785,7 +788,9 @@ Public Class FrmGestionCliente
                     btnBuscarRecibo_Click(Nothing, Nothing)
                 End If
             End If
+            frm.Dispose()
         End If
+        End Using
     End Sub
 
 
@@ -840,10 +845,12 @@ Public Class FrmGestionCliente
 
     Private Sub btnConciliarRecibo_Click(sender As Object, e As EventArgs) Handles btnConciliarRecibo.Click
         If Me.dgvRecibos.SelectedRows.Count = 1 Then
-            If (New modTesoreria.FrmConciliarReciboPrueba(ClsVariablesSesion.Instancia, CType(Me.dgvRecibos.CurrentRow.DataBoundItem, recibo))).ShowDialog = Windows.Forms.DialogResult.OK Then
-                btnBuscarRecibo_Click(Nothing, Nothing)
-                RefrescarSaldo()
-            End If
+            Using frm As New modTesoreria.FrmConciliarReciboPrueba(ClsVariablesSesion.Instancia, CType(Me.dgvRecibos.CurrentRow.DataBoundItem, recibo))
+                If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    btnBuscarRecibo_Click(Nothing, Nothing)
+                    RefrescarSaldo()
+                End If
+            End Using
         End If
     End Sub
 
@@ -895,11 +902,13 @@ Public Class FrmGestionCliente
         For Each r As DataGridViewRow In Me.dgvRecibos.Rows
             With CType(r.DataBoundItem, recibo)
                 Dim lst As New List(Of Image)
-                ' Voided receipts are drawn struck through, and each row gets its own Font object.
+                ' Voided receipts are drawn struck through, and all rows share the same Font objects.
                 If .anulado > 0 Then
-                    r.DefaultCellStyle.Font = New Font(dgvRecibos.DefaultCellStyle.Font.FontFamily, dgvRecibos.DefaultCellStyle.Font.Size, FontStyle.Strikeout)
+                    If fuenteAnulado Is Nothing Then fuenteAnulado = New Font(dgvRecibos.DefaultCellStyle.Font.FontFamily, dgvRecibos.DefaultCellStyle.Font.Size, FontStyle.Strikeout)
+                    r.DefaultCellStyle.Font = fuenteAnulado
                 Else
-                    r.DefaultCellStyle.Font = New Font(dgvRecibos.DefaultCellStyle.Font.FontFamily, dgvRecibos.DefaultCellStyle.Font.Size, FontStyle.Regular)
+                    If fuenteNormal Is Nothing Then fuenteNormal = New Font(dgvRecibos.DefaultCellStyle.Font.FontFamily, dgvRecibos.DefaultCellStyle.Font.Size, FontStyle.Regular)
+                    r.DefaultCellStyle.Font = fuenteNormal
                 End If
                 With .lst_ReciboCaracteristica
                     ' Only characteristics of type "RECIBO.COMPROBANTE_ENVIADO" count, oldest
