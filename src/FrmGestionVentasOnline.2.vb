@@ -47,7 +47,7 @@ Public Class FrmGestionVentasOnline
         ' Field initializers run before this body, so FACTURADO is already set here. First throws
         ' if no cart has that status, and fechaIni takes the date of whichever billed cart the
         ' query returns first.
-        fechaIni = carrito.FillListByFilters(ClsVariablesSesion.Instancia.getConn, FACTURADO, Nothing, "").First.fechahora
+        fechaIni = carrito.FillListByFilters(ClsVariablesSesion.Instancia.getConn, "", Nothing, FACTURADO).First.fechahora
         dtpDesde.Value = fechaIni
         dtpHasta.Value = ClsVariablesSesion.Instancia.FechaHoy
         lst_estados.AddRange((From x As carrito_estado_tipo In ClsEnumerados.Instancia.lst_CarritoEstadoTipo.FindAll(Function(t) t.tipo = estado) Select x.tipo).ToList)
@@ -65,9 +65,11 @@ Public Class FrmGestionVentasOnline
         dtpDesde.Value = fechaIni
         dtpHasta.Value = ClsVariablesSesion.Instancia.FechaHoy
 
-        lst_estados.Add("Todos")
-        lst_estados.AddRange((From x As carrito_estado_tipo In ClsEnumerados.Instancia.lst_CarritoEstadoTipo Select x.tipo).ToList)
-        lst_estados.Remove("Sin Stock")
+        If lst_estados.Count = 0 Then
+            lst_estados.Add("Todos")
+            lst_estados.AddRange((From x As carrito_estado_tipo In ClsEnumerados.Instancia.lst_CarritoEstadoTipo Select x.tipo).ToList)
+            lst_estados.Remove("Sin Stock")
+        End If
         cbxMostrar.ComboBox.DataSource = lst_estados
         cbxMostrar.SelectedIndex = 0
 
@@ -219,6 +221,7 @@ Public Class FrmGestionVentasOnline
                     End If
 
                 End If
+                FormIngresar.Dispose()
 
             End If
 
@@ -301,6 +304,7 @@ Public Class FrmGestionVentasOnline
                 End If
 
             End If
+            FormIngresar.Dispose()
 
         End If
 
@@ -346,7 +350,7 @@ Public Class FrmGestionVentasOnline
 
         Dim lstUsuEnt As List(Of Integer) = Nothing
 
-        If Not IsNumeric(txtCliente) And txtCliente.Text <> "" Then
+        If Not IsNumeric(txtCliente.Text) And txtCliente.Text <> "" Then
 
             ' The same text is matched against both first and last name.
             lstUsuEnt = (From x As entidad In ClsVO.Carrito.Entidad.FillListByNombreApellido(txtCliente.Text, txtCliente.Text, ClsVariablesSesion.Instancia.getConn) Select x.id).ToList
