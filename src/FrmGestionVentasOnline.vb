@@ -37,9 +37,13 @@ Public Class FrmGestionVentasOnline
 
     Public Sub New(estado As String)
         InitializeComponent()
-        ' This needs at least one FACTURADO cart, because First throws on an empty result. The
-        ' earliest date is whatever order FillListByFilters returns.
-        fechaIni = carrito.FillListByFilters(ClsVariablesSesion.Instancia.getConn, FACTURADO, Nothing, "").First.fechahora
+        ' The start date is the earliest FACTURADO cart. With none, the default start date is used.
+        Dim lstFacturados = carrito.FillListByFilters(ClsVariablesSesion.Instancia.getConn, "", Nothing, FACTURADO)
+        If lstFacturados IsNot Nothing AndAlso lstFacturados.Any() Then
+            fechaIni = lstFacturados.Min(Function(x) x.fechahora)
+        Else
+            fechaIni = DateSerial(ClsVariablesSesion.Instancia.FechaHoy.Year, ClsVariablesSesion.Instancia.FechaHoy.Month, -1)
+        End If
         dtpDesde.Value = fechaIni
         dtpHasta.Value = ClsVariablesSesion.Instancia.FechaHoy
         ' This adds the tipo text once for each state type that matches estado.
@@ -56,11 +60,13 @@ Public Class FrmGestionVentasOnline
         dgvCarritoLinea.AutoGenerateColumns = False
         dtpDesde.Value = fechaIni
         dtpHasta.Value = ClsVariablesSesion.Instancia.FechaHoy
-        lst_estados.Add("Todos")
-        lst_estados.AddRange( _
-         ClsEnumerados.Instancia.lst_CarritoEstadoTipo.Select(Function(x) x.tipo).ToList)
-        ' Remove drops only the first "Sin Stock" entry, so that type is not offered as a filter.
-        lst_estados.Remove("Sin Stock")
+        If lst_estados.Count = 0 Then
+            lst_estados.Add("Todos")
+            lst_estados.AddRange( _
+             ClsEnumerados.Instancia.lst_CarritoEstadoTipo.Select(Function(x) x.tipo).ToList)
+            ' Remove drops only the first "Sin Stock" entry, so that type is not offered as a filter.
+            lst_estados.Remove("Sin Stock")
+        End If
         cbxMostrar.ComboBox.DataSource = lst_estados
         cbxMostrar.SelectedIndex = 0
         listarCarritos()
@@ -149,6 +155,7 @@ Public Class FrmGestionVentasOnline
                         tsbBuscar_Click(Nothing, Nothing)
                     End If
                 End If
+                frm.Dispose()
             End If
         Else
             MessageBox.Show("No es posible anular un carrito ya facturado.", "Antención",
@@ -208,6 +215,7 @@ Public Class FrmGestionVentasOnline
                     tsbBuscar_Click(Nothing, Nothing)
                 End If
             End If
+            frm.Dispose()
         End If
     End Sub
 
@@ -239,7 +247,7 @@ Public Class FrmGestionVentasOnline
         dgvCarritos.DataSource = Nothing
         Dim lstEnt As List(Of Integer) = Nothing
         ' A typed name narrows the search to matching entity ids. An empty box passes Nothing.
-        If Not IsNumeric(txtCliente) And txtCliente.Text <> "" Then
+        If Not IsNumeric(txtCliente.Text) And txtCliente.Text <> "" Then
             lstEnt = ClsVO.Carrito.Entidad.FillListByNombreApellido(txtCliente.Text, txtCliente.Text, ClsVariablesSesion.Instancia.getConn).Select(Function(x) x.id).ToList
         End If
         ' Case labels must match the tipo text from lst_CarritoEstadoTipo. A type with no Case
