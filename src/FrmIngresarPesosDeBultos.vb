@@ -145,6 +145,11 @@ Public Class FrmIngresarPesosDeBultos
             DialogResult = False
         End If
 
+        If Not DialogResult AndAlso CType(sender, TextBox).Text.Length <> 0 Then
+            MessageBox.Show(Mensaje, "Peso invalido", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            e.Cancel = True
+        End If
+
         ' The total is refreshed on every Validating, even when the entry is rejected. Empty boxes
         ' add nothing.
         Sumar()
@@ -157,8 +162,8 @@ Public Class FrmIngresarPesosDeBultos
         Dim Suma As Decimal = 0
         For Each c In Me.Contenedor.Controls
             If c.GetType Is GetType(TextBox) Then
-                If DirectCast(c, TextBox).Text.Length Then
-                    Suma += CDbl(DirectCast(c, TextBox).Text)
+                If IsNumeric(DirectCast(c, TextBox).Text) Then
+                    Suma += CDec(DirectCast(c, TextBox).Text)
                 End If
             End If
         Next
@@ -172,8 +177,8 @@ Public Class FrmIngresarPesosDeBultos
         For Each c In Me.Contenedor.Controls
 
             If c.GetType Is GetType(TextBox) Then
-                ' One empty box stops the accept and keeps the dialog open.
-                If DirectCast(c, TextBox).Text.Length <> 0 Then
+                ' One empty, non-numeric or zero box stops the accept and keeps the dialog open.
+                If IsNumeric(DirectCast(c, TextBox).Text) AndAlso CDec(DirectCast(c, TextBox).Text) <> 0 Then
 
                     Dim bulto As Decimal = Nothing
                     bulto = DirectCast(c, TextBox).Text
