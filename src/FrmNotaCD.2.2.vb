@@ -84,6 +84,7 @@ Partial Public Class FrmNotaCD
     End Sub
 
     Public Sub New(tipoNota As String, factura As factura, conciliado As Boolean?, clsVarSes As ClsVariablesSesion, Optional permitirDevolCheques As Boolean = False)
+        ClsVariablesSesion.Instancia = clsVarSes
         ' Llamada necesaria para el diseñador.
         InitializeComponent()
 
@@ -156,9 +157,9 @@ Partial Public Class FrmNotaCD
         btnEliminarPago.Image = My.Resources.borrar
         btnVuelto.Image = My.Resources.gastos
         erpInfo.Icon = My.Resources.info
-        ' Close does not leave this handler, so the setup below still runs after it.
         If ClsVariablesSesion.Instancia.Usuario.CajaValida(True) = False Then
             Close()
+            Exit Sub
         End If
         If Cls.Factura.tipo_factura = "NOTA DE CREDITO" Then
             Cls.Factura.setAdicional(factura.vNombreAdicTipoNota, "CONCEPTO")
