@@ -93,6 +93,7 @@ Partial Public Class FrmNotaCD
     ''' </summary>
     Public Sub New(tipoNota As String, factura As factura, conciliado As Nullable(Of Boolean), clsVarSes As ClsVariablesSesion, Optional permitirDevolCheques As Boolean = False)
         ' Llamada necesaria al Diseñador.
+        ClsVariablesSesion.Instancia = clsVarSes
         InitializeComponent()
         Me.PermiteCheques = permitirDevolCheques
         ' Agregue cualquier inicialización después de la llamada a InitializeComponent().
@@ -178,7 +179,10 @@ Partial Public Class FrmNotaCD
         btnVuelto.Image = My.Resources.Resources.gastos
         erpInfo.Icon = My.Resources.Resources.info
 
-        If Not ClsVariablesSesion.Instancia.Usuario.CajaValida(True) Then Me.Close()
+        If Not ClsVariablesSesion.Instancia.Usuario.CajaValida(True) Then
+            Me.Close()
+            Exit Sub
+        End If
 
         ' Credit notes always carry the CONCEPTO additional. Debit notes clear the payment-total
         ' notice.
