@@ -18,7 +18,7 @@ Partial Public Class FrmNotaCD
             Dim servicioAnterior As servicio = .Servicio
             Dim servicioSelec As New servicio
             Dim descrStr As String = Cls.FacturaLinea.descripcion
-            Dim precio As Decimal = 0
+            Dim precio As Decimal = .precio
             Dim servicio_id As Int32
             Dim iva As Decimal
             Dim mensaje As String = ""
@@ -82,6 +82,8 @@ Partial Public Class FrmNotaCD
                     ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
                     If frmImporte.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         precio = CDec(frmImporte.Tag)
+                    ElseIf borraImporte Then
+                        Exit Sub
                     End If
                 End If
                 If servicioSelec IsNot Nothing Then
