@@ -308,7 +308,7 @@ Partial Public Class FrmNotaCD
                                                 Cls.Factura.Update(Cls.getConn, Cls.gettrn)
 
                                                 If ClsFiscal.oFiscalElectronica.Errmensaje IsNot Nothing Then
-                                                    If ClsFiscal.oFiscalElectronica._objFECAEResponse IsNot Nothing AndAlso ClsFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp IsNot Nothing Then
+                                                    If ClsFiscal.oFiscalElectronica._objFECAEResponse IsNot Nothing AndAlso ClsFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp IsNot Nothing AndAlso ClsFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp.Any AndAlso ClsFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp.First.Observaciones IsNot Nothing AndAlso ClsFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp.First.Observaciones.Any Then
                                                         ' Capture the service observation before throwing,
                                                         ' so the Catch can report it after the rollback.
                                                         MsjFE = ClsFiscal.oFiscalElectronica._objFECAEResponse.FeDetResp.First.Observaciones.First.Msg
@@ -392,7 +392,6 @@ Partial Public Class FrmNotaCD
                                     End If
 
                                     'Imprimo billetes utilizados en el pago
-                                    Dim frm_b As New FrmConsultaReports()
 
                                     Dim lst_bille As New List(Of billete)
                                     ' Only payments with banknotes contribute, and the banknote
@@ -402,6 +401,7 @@ Partial Public Class FrmNotaCD
                                     Next
                                     'Para imprimir los billetes en el reporte, se agrega la factura (con los datos necesarios para mostrar en pantalla y NO GUARDAR NADA) a la cual se le pueden cargar las nc en factura_credito
                                     If lst_bille.Count > 0 Then
+                                        Dim frm_b As New FrmConsultaReports()
                                         Dim rpt_billete As New rptBilletes(ClsVariablesSesion.Instancia)
                                         rpt_billete.CargarDatos(lst_bille, Cls.Factura, Nothing, Nothing)
                                         frm_b.ReportViewer1.Report = rpt_billete
