@@ -88,6 +88,7 @@ Partial Public Class FrmPedido
             calcularTotales()
             lblCantidadDeProductosCargados.Text = "#Lineas:  " & dgvLnPedidos.RowCount
         End If
+        dlgNuevaPromo.Dispose()
     End Sub
 
     Private Sub AvisarPromocionNoSeRecalcula()
@@ -108,14 +109,15 @@ Partial Public Class FrmPedido
     Private Function SolicitarDescripcionLinea(descripcionActual As String) As String
         If usuario_autorizado.EstaAutorizado("CAMBIAR DESCRIPCION FACTURA", "Permite cambiar la descripción de una línea de factura.", 0) Then
 
-            Dim dlgDescripcion As Form = New FrmIngresar("Ingrese la nueva Descripción:", "Descripción", descripcionActual, "S"c, 0, True, True)
-            modEstilos.ClsEstilo.AplicarEstilo(dlgDescripcion, ClsVariablesSesion.Instancia)
-            Application.DoEvents()
-            If dlgDescripcion.ShowDialog = DialogResult.OK Then
-                If dlgDescripcion.Tag IsNot Nothing Then
-                    Return dlgDescripcion.Tag
+            Using dlgDescripcion As Form = New FrmIngresar("Ingrese la nueva Descripción:", "Descripción", descripcionActual, "S"c, 0, True, True)
+                modEstilos.ClsEstilo.AplicarEstilo(dlgDescripcion, ClsVariablesSesion.Instancia)
+                Application.DoEvents()
+                If dlgDescripcion.ShowDialog = DialogResult.OK Then
+                    If dlgDescripcion.Tag IsNot Nothing Then
+                        Return dlgDescripcion.Tag
+                    End If
                 End If
-            End If
+            End Using
         End If
         Return ""
     End Function
