@@ -162,6 +162,9 @@ Public Class FrmPresupuesto
             lblTitDatosCliente.ForeColor = Color.Gray
             lblTitDatosCliente.Visible = True
         End If
+        While pnlDatosCliente.Controls.Count > 0
+            pnlDatosCliente.Controls(0).Dispose()
+        End While
         pnlDatosCliente.Controls.Clear()
         pnlDatosCliente.Controls.Add(modEntidad.ClsCliente.getTableDatosCliente(Cls.Presupuesto.Cliente, Nothing, False, 0))
         CargarFormasPago()
@@ -488,7 +491,7 @@ Public Class FrmPresupuesto
     ''' Blocks saving through ValidateChildren when the quote has no lines.
     ''' </summary>
     Private Sub dgvPresupuestoLinea_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles dgvPresupuestoLinea.Validating
-        If Cls.Presupuesto.lstPresupuestoLinea.Count = 0 Then
+        If Not Cls.Presupuesto.lstPresupuestoLinea.Exists(Function(x) x.EstadoFila <> "D") Then
             ErrorProvider1.SetError(dgvPresupuestoLinea, "Agregue al menos una línea")
             e.Cancel = True
         Else
@@ -561,10 +564,16 @@ Public Class FrmPresupuesto
     End Sub
 
     ''' <summary>
-    ''' Only Cls is replaced. mostrarCostos and the client button's enabled state carry over.
+    ''' Only Cls is replaced, keeping the client while the client button is disabled. mostrarCostos
+    ''' and the client button's enabled state carry over.
     ''' </summary>
     Private Sub ReiniciarPantalla()
+        Dim clienteActual = Cls.Presupuesto.Cliente
         Cls = New ClsPresupuesto
+        If Not btnBuscarCliente.Enabled Then
+            Cls.Presupuesto.Cliente = clienteActual
+            Cls.Presupuesto.entidad_id = clienteActual.id
+        End If
         FrmPresupuesto_Load(Me, New System.EventArgs)
     End Sub
 
