@@ -181,6 +181,9 @@ Public Sub New()
         End If
 
         ' Cleared first so only one client table is ever in the panel.
+        While pnlDatosCliente.Controls.Count > 0
+            pnlDatosCliente.Controls(0).Dispose()
+        End While
         pnlDatosCliente.Controls.Clear()
         pnlDatosCliente.Controls.Add(modEntidad.ClsCliente.getTableDatosCliente(Cls.Presupuesto.Cliente, Nothing, False, 0))
 
@@ -584,7 +587,7 @@ Public Sub New()
     End Sub
 
     Private Sub dgvPresupuestoLinea_Validating(sender As Object, e As CancelEventArgs) Handles dgvPresupuestoLinea.Validating
-        If Cls.Presupuesto.lstPresupuestoLinea.Count = 0 Then
+        If Not Cls.Presupuesto.lstPresupuestoLinea.Exists(Function(x) x.EstadoFila <> "D") Then
             ErrorProvider1.SetError(Me.dgvPresupuestoLinea, "Agregue al menos una línea")
             e.Cancel = True
         Else
@@ -659,10 +662,15 @@ Private Sub btnConfirmar_Click(sender As Object, e As EventArgs) Handles btnAcep
 
     ''' <summary>
     ''' A fresh ClsPresupuesto followed by the Load logic rebinds the grid and recomputes the
-    ''' number, date and client.
+    ''' number, date and client. While the client button is disabled, the client is kept.
     ''' </summary>
     Private Sub ReiniciarPantalla()
+        Dim clienteActual = Cls.Presupuesto.Cliente
         Cls = New ClsPresupuesto
+        If Not Me.btnBuscarCliente.Enabled Then
+            Cls.Presupuesto.Cliente = clienteActual
+            Cls.Presupuesto.entidad_id = clienteActual.id
+        End If
 
         Me.FrmPresupuesto_Load(Me, New EventArgs)
     End Sub
