@@ -7,6 +7,7 @@ Imports modEstilos
 
 Public Class FrmProcesarArchivoConvenio
     Dim Cls As New ClConvenios
+    Dim esDDImportado As Boolean = True
     Public Sub FrmProcesarArchivoConvenio_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ClsEstilo.AplicarEstilo(Me, ClsVariablesSesion.Instancia)
@@ -44,10 +45,10 @@ Public Class FrmProcesarArchivoConvenio
             ' Clearing first means a failed import shows an empty grid instead of the previous
             ' file's rows.
             VaciarRegistros()
-            ' Index 0 is DD because of the item order in ConfigurarFormatos, and btnAceptar_Click
-            ' relies on the same order.
+            ' Index 0 is DD because of the item order in ConfigurarFormatos.
             Dim isDD As Boolean = (cmbFormato.SelectedIndex = 0)
             Cls.ImportarArchivo(isDD)
+            esDDImportado = isDD
 
             dgvDescEcom.DataSource = New SortList(Of ClConvenios.ArchivoRespBco)(Cls.lstArchivoRespBco)
             btnAceptar.Enabled = True
@@ -130,7 +131,7 @@ Public Class FrmProcesarArchivoConvenio
 
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
         Dim tipoDebito As String
-        If cmbFormato.SelectedIndex = 0 Then
+        If esDDImportado Then
             tipoDebito = "Débito Directo (DD)"
         Else
             tipoDebito = "Débito Automático (DA)"
