@@ -172,6 +172,7 @@ Public Class FrmPromocionCupon
         End If
 
         With pl
+            If Not String.IsNullOrEmpty(.tipo) Then cbxTipoDescuento.SelectedItem = .tipo
             txtCodigo.Text = .codigo
             txtDescuento.Text = .descuento
             txtTope.Text = .tope
@@ -197,6 +198,13 @@ Public Class FrmPromocionCupon
         ' While editing, pl is the selected line object itself, so the assignments below write
         ' straight into it.
         If editando Then pl = Cls.Promocion_linea
+        If editando Then
+            ' Every client line of the edited code takes the new code.
+            Dim codigoAnterior As String = pl.codigo
+            For Each plCod In Cls.Promocion.lstPromocionLinea.FindAll(Function(x) x.codigo = codigoAnterior AndAlso x.EstadoFila <> "D" AndAlso Not String.IsNullOrWhiteSpace(x.aplicable))
+                plCod.codigo = txtCodigo.Text
+            Next
+        End If
         pl.codigo = txtCodigo.Text
         pl.tipo = cbxTipoDescuento.SelectedValue
         ' A non-numeric field leaves the earlier value in pl: the defaults for a new line, the old
@@ -447,8 +455,9 @@ Public Class FrmPromocionCupon
     End Sub
 
     Private Sub btnPromModificar_Click(sender As Object, e As EventArgs) Handles btnPromModificar.Click
-        ' When modifying, the start date cannot be moved past today.
-        dtpDesde.MaxDate = ClsVariablesSesion.Instancia.FechaHoy
+        ' When modifying, the start date cannot be moved past today, or past its own date if
+        ' that is later.
+        dtpDesde.MaxDate = If(Cls.Promocion.fecha_inicio > ClsVariablesSesion.Instancia.FechaHoy, Cls.Promocion.fecha_inicio, ClsVariablesSesion.Instancia.FechaHoy)
         gbxPromocion.Text = "Modificar Promoción"
         CargarPromocion()
         HabilitarEdicion(True)
@@ -514,7 +523,7 @@ Public Class FrmPromocionCupon
                 .empresa_id = ClsVariablesSesion.Instancia.Empresa.id
                 ' An existing account is kept. Only a promotion with cuenta_id 0 takes the
                 ' configured one.
-                If .cuenta_id = 0 Then .cuenta_id = ctaDesc.id
+                If .cuenta_id = 0 AndAlso ctaDesc IsNot Nothing Then .cuenta_id = ctaDesc.id
                 .tipo = "NORMAL"
 
                 ' Only a promotion without an order gets one: the highest orden among active
@@ -554,6 +563,7 @@ Public Class FrmPromocionCupon
         ' The coupon panel is closed first, which resets editando and the fields. The search then
         ' rebinds the grid and reloads the selected promotion.
         btnLineaCancelar_Click(Nothing, Nothing)
+        dtpDesde.MaxDate = DateTimePicker.MaximumDateTime
         Dim promID As Integer = Cls.Promocion.id
         Cls.Promocion.Refresh()
         HabilitarEdicion(False)
@@ -652,13 +662,15 @@ Public Class FrmPromocionCupon
     End Sub
 
     Private Sub btnAgregarCliente_Click(sender As Object, e As EventArgs) Handles btnAgregarCliente.Click
-        Dim dlg = New modEntidad.DlgCliente
-        dlg.MdiParent = Nothing
-        If dlg.ShowDialog = DialogResult.OK Then
-            ' The client chosen in the dialog comes back in Tag.
-            Cls.lstEntidad.Add(dlg.Tag)
-            MostrarEntidades()
-        End If
+        Using dlg = New modEntidad.DlgCliente
+            dlg.MdiParent = Nothing
+            If dlg.ShowDialog = DialogResult.OK Then
+                ' The client chosen in the dialog comes back in Tag.
+                Cls.Entidad = dlg.Tag
+                If EntidadValida() Then Cls.lstEntidad.Add(dlg.Tag)
+                MostrarEntidades()
+            End If
+        End Using
     End Sub
 
     Private Sub cmsClientes_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsClientes.Opening
