@@ -335,15 +335,14 @@ Public Class FrmPromocionProntoConsumo
 
         If dgvPromocionLinea.SelectedRows.Count > 0 Then
             For Each fila As DataGridViewRow In dgvPromocionLinea.SelectedRows
-                ' DataBoundItem is an anonymous type from the grouping query, so promoLinea is
+                ' DataBoundItem is an anonymous type from the grouping query, so lst_prom_linea is
                 ' resolved late-bound at run time. Renaming that member in the query breaks this
                 ' line only when it runs, not when it compiles.
-                Dim pl As promocion_linea = fila.DataBoundItem.promoLinea
-                lst.Add(pl)
+                lst.AddRange(CType(fila.DataBoundItem.lst_prom_linea, List(Of promocion_linea)))
             Next
         Else
             If dgvPromocionLinea.CurrentRow IsNot Nothing Then
-                lst.Add(dgvPromocionLinea.CurrentRow.DataBoundItem.promoLinea)
+                lst.AddRange(CType(dgvPromocionLinea.CurrentRow.DataBoundItem.lst_prom_linea, List(Of promocion_linea)))
             End If
         End If
 
@@ -413,8 +412,8 @@ Public Class FrmPromocionProntoConsumo
         ' field (description, discount, cap, product, category, entity, brand, type,
         ' applicability, order, automatic detail) become one grid row. For example, two lines that
         ' differ only by price list show as one row whose listaAplica is "A | B". Each row exposes
-        ' the group's first line as promoLinea, and that is the line the edit, delete and
-        ' selection handlers read.
+        ' the group's first line as promoLinea, which the selection handler reads, and all its
+        ' lines as lst_prom_linea, which the edit and delete handlers read.
         dgvPromocionLinea.DataSource = (From linea As promocion_linea In Cls.Promocion.lstPromocionLinea
                                         Where linea.EstadoFila <> "D" AndAlso Not linea.vDadaDeBaja
                                         Group linea By linea.descripcion,
