@@ -169,9 +169,14 @@ Public Class FrmReporteProductoRefinanciacion
                 FuncUtiles.CerrarBarraDeProgreso(frm)
 
             Catch ex As Exception
-                ' A failed query only closes the progress form. consulta keeps the previous
-                ' search's result, so the grid check and the totals below use that old list.
+                ' A failed query closes the progress form, clears the previous results and
+                ' reports the error.
                 FuncUtiles.CerrarBarraDeProgreso(frm)
+                consulta = Nothing
+                dgvFacturas.DataSource = Nothing
+                MessageBox.Show("Error al realizar la consulta: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                CalcularTotales(consulta)
+                Exit Sub
             End Try
             ' consulta is declared As Object, so Count is resolved late at run time.
             If consulta IsNot Nothing AndAlso consulta.Count > 0 Then
