@@ -173,9 +173,11 @@ Public Class FrmReporteProductoRefinanciacion
                 CerrarBarraDeProgreso(frmProgress)
 
             Catch ex As Exception
-                ' The exception is not shown. consulta keeps the value from the previous query,
-                ' and the code after the Try uses it.
+                ' The exception is shown and the code after the Try is skipped, so the previous
+                ' results stay as they were.
                 CerrarBarraDeProgreso(frmProgress)
+                MessageBox.Show(ex.GetBaseException().Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
             If consulta IsNot Nothing AndAlso consulta.Count > 0 Then
