@@ -281,8 +281,9 @@ Public Class FrmServicios
     End Sub
 
     Private Sub btnHistorialPrecios_Click(sender As Object, e As EventArgs) Handles btnHistorialPrecios.Click
-        Dim frm As New FrmHistorialPreciosServicio(Cls.Servicio)
-        frm.ShowDialog()
+        Using frm As New FrmHistorialPreciosServicio(Cls.Servicio)
+            frm.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
@@ -343,7 +344,7 @@ Public Class FrmServicios
     End Sub
 
     Private Sub btnBuscarCuenta_Click(sender As Object, e As EventArgs) Handles btnBuscarCuenta.Click
-        Dim DlgCta As New DlgCuenta(ClsVariablesSesion.Instancia)
+        Using DlgCta As New DlgCuenta(ClsVariablesSesion.Instancia)
 
         If DlgCta.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Cls.Servicio.Cuenta = CType(DlgCta.Tag, cuenta)
@@ -356,6 +357,7 @@ Public Class FrmServicios
                 ToolTip1.SetToolTip(lblCuenta, "Seleccione una cuenta")
             End If
         End If
+        End Using
     End Sub
 
     Private Sub btnQuitarCuenta_Click(sender As Object, e As EventArgs) Handles btnQuitarCuenta.Click
@@ -561,7 +563,7 @@ Public Class FrmServicios
     End Sub
 
     Private Sub dgvServicios_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgvServicios.CellMouseDown
-        If e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 Then
+        If e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
             ' Right-click makes the row under the mouse current, so the history menu acts on it.
             dgvServicios.CurrentCell = dgvServicios.Rows(e.RowIndex).Cells(e.ColumnIndex)
         End If
