@@ -163,12 +163,14 @@ Public Class FrmServicios
             End If
 
             ' A percentage service is priced from the invoice line's product. For example, 10% of
-            ' a base of 2500 gives 250. Without a product, the price box keeps its previous text.
+            ' a base of 2500 gives 250. Without a product, the price box shows the service's importe.
             If .vPorcentajeAdic <> 0 Then 'Es porcentual
                 If Me.FactLinea.producto_id <> 0 Then
                     Dim listaPrecio_id As Integer = .vListaPrecioAdic.id
                     Dim importeBase As Decimal = Me.FactLinea.Producto.vPrecioVta(0, listaPrecio_id)
                     txtImporte.Text = .vPorcentajeAdic * importeBase / 100
+                Else
+                    txtImporte.Text = .importe
                 End If
             Else
                 txtImporte.Text = .importe
@@ -236,6 +238,7 @@ Public Class FrmServicios
     Private Sub btnHistorialPrecios_Click(sender As Object, e As EventArgs) Handles btnHistorialPrecios.Click
         Dim frmHistorial As New FrmHistorialPreciosServicio(Cls.Servicio)
         frmHistorial.ShowDialog()
+        frmHistorial.Dispose()
     End Sub
 
     Private Sub dgvServicios_SelectionChanged(sender As Object, e As EventArgs) Handles dgvServicios.SelectionChanged
@@ -296,6 +299,7 @@ Public Class FrmServicios
                 ToolTip1.SetToolTip(lblCuenta, "Seleccione una cuenta")
             End If
         End If
+        frmCta.Dispose()
     End Sub
 
     Private Sub btnQuitarCuenta_Click(sender As Object, e As EventArgs) Handles btnQuitarCuenta.Click
@@ -485,7 +489,7 @@ Public Class FrmServicios
     End Sub
 
     Private Sub dgvServicios_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvServicios.CellDoubleClick
-        btnAceptar_Click(Nothing, Nothing)
+        If Not modoAbm Then btnAceptar_Click(Nothing, Nothing)
     End Sub
 
     Private Sub dgvServicios_KeyDown(sender As Object, e As KeyEventArgs) Handles dgvServicios.KeyDown
@@ -497,7 +501,7 @@ Public Class FrmServicios
     End Sub
 
     Private Sub dgvServicios_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgvServicios.CellMouseDown
-        If e.Button = Windows.Forms.MouseButtons.Right AndAlso e.RowIndex >= 0 Then
+        If e.Button = Windows.Forms.MouseButtons.Right AndAlso e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 Then
 
             ' Right-click makes that row current, so the context menu acts on the row under the
             ' cursor.
