@@ -36,7 +36,9 @@ Public Class FrmTest
             e.HasMorePages = True
         Else
             e.HasMorePages = False
+            linea = 1
         End If
+        customFont.Dispose()
 
 
 
