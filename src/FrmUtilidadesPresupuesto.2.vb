@@ -69,7 +69,7 @@ Public Class FrmUtilidadesPresupuesto
             End If
         ElseIf linea.trabajo_precio_id > 0 Then
             'Es una linea con trabajo
-            Dim newPro = Cls.lstFacturaLinea.Find(Function(x) x.producto_id = linea.producto_id)
+            Dim newPro = Cls.lstFacturaLinea.Find(Function(x) x.trabajo_precio_id = linea.trabajo_precio_id)
             If newPro IsNot Nothing Then
                 If linea.cantidad = 0 Then
                     'Se hace 0 la linea que se modifico por lo que se quita de la lista
