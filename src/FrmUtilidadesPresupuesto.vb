@@ -68,7 +68,7 @@ Public Class FrmUtilidadesPresupuesto
                 Me.CalcularTotales()
             End If
         ElseIf linea.trabajo_precio_id > 0 Then
-            Dim actLinea = Me.Cls.lstFacturaLinea.Find(Function(x) x.producto_id = linea.producto_id)
+            Dim actLinea = Me.Cls.lstFacturaLinea.Find(Function(x) x.trabajo_precio_id = linea.trabajo_precio_id)
             If actLinea IsNot Nothing Then
                 If linea.cantidad = 0 Then
                     Me.Cls.lstFacturaLinea.Remove(linea)
