@@ -39,7 +39,8 @@ Partial Public Class FrmVentaAgilProdCant
             txtNro.Text = "…"
             btnGuardarVenta.Enabled = False
 
-            frmBannerArca = CargarBarraDeProgreso("Conectando con Arca. Aguarde un instante…")
+            Dim vBannerArca = CargarBarraDeProgreso("Conectando con Arca. Aguarde un instante…")
+            frmBannerArca = vBannerArca
 
             Dim tareaArca As Task(Of ResultadoArca) = Task.Run(Function() ConsultarArca(pto, vTipo))
             ' The delay only bounds the wait; the service call is not cancelled and keeps running
@@ -47,8 +48,8 @@ Partial Public Class FrmVentaAgilProdCant
             Dim completada As Task = Await Task.WhenAny(tareaArca, Task.Delay(vSegundosEsperaConexionArca * 1000))
 
             ' The banner closes on both outcomes, even when the result is discarded.
-            CerrarBarraDeProgreso(frmBannerArca)
-            frmBannerArca = Nothing
+            CerrarBarraDeProgreso(vBannerArca)
+            If frmBannerArca Is vBannerArca Then frmBannerArca = Nothing
 
             ' Only the latest query may apply its result; if the user picked another point
             ' meanwhile, the counter has moved on and this answer is dropped.
@@ -66,6 +67,7 @@ Partial Public Class FrmVentaAgilProdCant
 
 
         Else
+            contadorConsultaArca += 1
             ObtenerProximoNroFacturaDB(pto)
         End If
 
