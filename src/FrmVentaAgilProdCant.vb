@@ -49,6 +49,7 @@ Partial Public Class FrmVentaAgilProdCant
         ' database and skip the query. A null point of sale does nothing.
         If pv Is Nothing OrElse Not pv.vEsFiscal OrElse pv.PtoVtaFiscal.pto_vta_id <= 0 Then
             If Not pv Is Nothing Then
+                contadorConsultaArca += 1
                 MostrarEstadoArca(EstadoArca.Ninguno, "")
                 ObtenerProximoNroFacturaDB(pv)
             End If
