@@ -148,10 +148,10 @@ Public Class ProductoResumen
     Public ReadOnly Property vPedido As Decimal
         Get
             ' Counts lines that have a product, are under 100 percent promotion and are not
-            ' exchanges, then subtracts vPromocion. For example, 10 regular units plus a 2-unit
-            ' free line give 8. CInt rounds each quantity to the nearest whole, with halves going
+            ' exchanges, so free units are already left out. For example, 10 regular units plus a 2-unit
+            ' free line give 10. CInt rounds each quantity to the nearest whole, with halves going
             ' to even, so 2.5 counts as 2.
-            Return Me.LstPedidoLineas.Sum(Function(x) CInt(IIf(x.producto_id > 0 AndAlso x.vAdicPorcPromocion < 100 AndAlso Not x.vEsCambio, x.cantidad, 0))) - vPromocion
+            Return Me.LstPedidoLineas.Sum(Function(x) CInt(IIf(x.producto_id > 0 AndAlso x.vAdicPorcPromocion < 100 AndAlso Not x.vEsCambio, x.cantidad, 0)))
         End Get
     End Property
 
