@@ -151,7 +151,7 @@ Partial Public Class ClsFacturaVta
     ''' </summary>
     Private Function SolicitarFirma() As Boolean
 
-        Dim Frm As New modImagenes.FrmFirmaDigital
+        Using Frm As New modImagenes.FrmFirmaDigital
         Dim newImage As Image
 
         If Frm.ShowDialog = DialogResult.OK Then
@@ -162,6 +162,7 @@ Partial Public Class ClsFacturaVta
         Else
             Return False
         End If
+        End Using
 
     End Function
 
@@ -192,6 +193,7 @@ Partial Public Class ClsFacturaVta
 
         ' The photo insert, the web service upload and the invoice update with foto_id are
         ' committed together. A failure in any of them rolls back all of them.
+        Dim fotoIdAnterior = Factura.getAdicional("foto_id")
         IniciarTrn()
 
         Try
@@ -213,13 +215,15 @@ Partial Public Class ClsFacturaVta
             gettrn.Commit()
         Catch ex As Exception
             gettrn.Rollback()
+            Factura.setAdicional("foto_id", fotoIdAnterior)
             If mensajesPorConsola Then
                 Console.WriteLine(My.Resources.Resources.ERROR_GUARDAR & vbNewLine & vbNewLine & ex.Message & vbNewLine)
             Else
                 MessageBox.Show(My.Resources.Resources.ERROR_GUARDAR & vbNewLine & vbNewLine & ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
+            foto.id = 0
         End Try
-        ' The photo is returned even after a rollback, so its id may not point to a stored row.
+        ' After a rollback the photo keeps its bytes but has no id, since no row was stored.
         Return foto
     End Function
     Private Function ObtenerPDFFactura() As modEntities.foto
@@ -245,8 +249,9 @@ Partial Public Class ClsFacturaVta
     End Function
 
     Private Sub MostrarPDFFactura(ByVal fot As modEntities.foto)
-        Dim Frm As New modImagenes.FrmImagen(New List(Of foto) From {fot}, fot, True, True)
+        Using Frm As New modImagenes.FrmImagen(New List(Of foto) From {fot}, fot, True, True)
         Frm.ShowDialog()
+        End Using
     End Sub
 
 
@@ -281,10 +286,11 @@ Partial Public Class ClsFacturaVta
         DocImprimir.DefaultPageSettings = PrintDefault
         DocImprimir.DocumentName = "Descripcion de Compra"
 
-        Dim dlg As New PrintPreviewDialog()
+        Using dlg As New PrintPreviewDialog()
         dlg.Document = DocImprimir
 
         dlg.ShowDialog()
+        End Using
     End Sub
     Private Sub DocImprimir_PrintPage(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs) Handles DocImprimir.PrintPage
         Dim Fuente As Font
@@ -301,6 +307,10 @@ Partial Public Class ClsFacturaVta
         desplazamientoY = 0
 
         Fuente = New Font("Courier New", 11)
+        Dim Fuente8 As New Font("Courier New", 8)
+        Dim Fuente9 As New Font("Courier New", 9)
+        Dim Fuente12 As New Font("Courier New", 12)
+        Dim Fuente12Negrita As New Font("Courier New", 12, FontStyle.Bold)
         ' From here on every coordinate and offset is in millimetres.
         e.Graphics.PageUnit = GraphicsUnit.Millimeter
 
@@ -351,15 +361,15 @@ Partial Public Class ClsFacturaVta
 
                 For Each item In Factura.getSourceLineas
                     renglon += 4
-                    .DrawString(item.v_CodigoBarra, New Font("Courier New", 9), Brushes.Black, 42 - DesplazamientoX, 58 - desplazamientoY + renglon)
-                    .DrawString(item.cant, New Font("Courier New", 9), Brushes.Black, 67 - DesplazamientoX, 58 - desplazamientoY + renglon)
+                    .DrawString(item.v_CodigoBarra, Fuente9, Brushes.Black, 42 - DesplazamientoX, 58 - desplazamientoY + renglon)
+                    .DrawString(item.cant, Fuente9, Brushes.Black, 67 - DesplazamientoX, 58 - desplazamientoY + renglon)
 
                     varDetalle = cutString(item.descrip, 38)
-                    .DrawString(varDetalle, New Font("Courier New", 9), Brushes.Black, 90 - DesplazamientoX, 58 - desplazamientoY + renglon)
+                    .DrawString(varDetalle, Fuente9, Brushes.Black, 90 - DesplazamientoX, 58 - desplazamientoY + renglon)
 
-                    .DrawString(String.Format("{0:c}", item.v_PrecioBonificado), New Font("Courier New", 9), Brushes.Black, 170 - DesplazamientoX, 58 - desplazamientoY + renglon)
+                    .DrawString(String.Format("{0:c}", item.v_PrecioBonificado), Fuente9, Brushes.Black, 170 - DesplazamientoX, 58 - desplazamientoY + renglon)
 
-                    .DrawString(String.Format("{0:c}", item.v_Subtotal), New Font("Courier New", 9), Brushes.Black, 198 - DesplazamientoX, 58 - desplazamientoY + renglon)
+                    .DrawString(String.Format("{0:c}", item.v_Subtotal), Fuente9, Brushes.Black, 198 - DesplazamientoX, 58 - desplazamientoY + renglon)
 
                     totalImporte += item.v_Subtotal
 
@@ -383,22 +393,22 @@ Partial Public Class ClsFacturaVta
                 ' at 199 mm.
                 If renglon > 80 Then
 
-                    .DrawString(Factura.tipo_factura, New Font("Courier New", 12), Brushes.Black, 62 - DesplazamientoX, 115 - desplazamientoY + renglon)
-                    .DrawString(Factura.tipo & " " & Factura.nro_factura, New Font("Courier New", 11), Brushes.Black, 62 - DesplazamientoX, 120 - desplazamientoY + renglon)
-                    .DrawString(Factura.ticket_proforma, New Font("Courier New", 12), Brushes.Black, 140 - DesplazamientoX, 125 - desplazamientoY + renglon)
+                    .DrawString(Factura.tipo_factura, Fuente12, Brushes.Black, 62 - DesplazamientoX, 115 - desplazamientoY + renglon)
+                    .DrawString(Factura.tipo & " " & Factura.nro_factura, Fuente, Brushes.Black, 62 - DesplazamientoX, 120 - desplazamientoY + renglon)
+                    .DrawString(Factura.ticket_proforma, Fuente12, Brushes.Black, 140 - DesplazamientoX, 125 - desplazamientoY + renglon)
                     ' Right-aligned, so the total ends at 203 mm.
-                    .DrawString(String.Format("{0:c}", totalImporte), New Font("Courier New", 12, FontStyle.Bold), Brushes.Black, 230 - DesplazamientoX, 130 - desplazamientoY + renglon, v_strF)
+                    .DrawString(String.Format("{0:c}", totalImporte), Fuente12Negrita, Brushes.Black, 230 - DesplazamientoX, 130 - desplazamientoY + renglon, v_strF)
 
-                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, New Font("Courier New", 9), Brushes.Black, 37 - DesplazamientoX, 135 - desplazamientoY + renglon)
+                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, Fuente9, Brushes.Black, 37 - DesplazamientoX, 135 - desplazamientoY + renglon)
 
                     aux = True
                 Else
-                    .DrawString(Factura.tipo_factura, New Font("Courier New", 12), Brushes.Black, 62 - DesplazamientoX, 115 - desplazamientoY)
-                    .DrawString(Factura.tipo & " " & Factura.nro_factura, New Font("Courier New", 11), Brushes.Black, 62 - DesplazamientoX, 120 - desplazamientoY)
-                    .DrawString(Factura.ticket_proforma, New Font("Courier New", 12), Brushes.Black, 140 - DesplazamientoX, 120 - desplazamientoY)
-                    .DrawString(String.Format("{0:c}", totalImporte), New Font("Courier New", 12, FontStyle.Bold), Brushes.Black, 230 - DesplazamientoX, 121 - desplazamientoY, v_strF)
+                    .DrawString(Factura.tipo_factura, Fuente12, Brushes.Black, 62 - DesplazamientoX, 115 - desplazamientoY)
+                    .DrawString(Factura.tipo & " " & Factura.nro_factura, Fuente, Brushes.Black, 62 - DesplazamientoX, 120 - desplazamientoY)
+                    .DrawString(Factura.ticket_proforma, Fuente12, Brushes.Black, 140 - DesplazamientoX, 120 - desplazamientoY)
+                    .DrawString(String.Format("{0:c}", totalImporte), Fuente12Negrita, Brushes.Black, 230 - DesplazamientoX, 121 - desplazamientoY, v_strF)
 
-                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, New Font("Courier New", 9), Brushes.Black, 37 - DesplazamientoX, 121 - desplazamientoY + renglon)
+                    .DrawString("Vddor: " & Factura.UsuarioNombre.ToUpper, Fuente9, Brushes.Black, 37 - DesplazamientoX, 121 - desplazamientoY + renglon)
                 End If
 
 
@@ -412,14 +422,14 @@ Partial Public Class ClsFacturaVta
                     If (itemPago.PagoTarjeta.id > 0) Then
                         ' The "Tjetas:" label is written only before the first card payment.
                         If auxTarjeta = "" Then
-                            .DrawString("Tjetas: ", New Font("Courier New", 8), Brushes.Black, 37 - DesplazamientoX, 121 - desplazamientoY + renglon)
+                            .DrawString("Tjetas: ", Fuente8, Brushes.Black, 37 - DesplazamientoX, 121 - desplazamientoY + renglon)
                         End If
                         auxTarjeta = "$" & itemPago.PagoTarjeta.importe.ToString & " " & itemPago.PagoTarjeta.Tarjeta_Cobro.Tarjeta.nombre & " Lt:" & itemPago.PagoTarjeta.Lote_.nro_lote & " Cp:" & itemPago.PagoTarjeta.cupon
-                        .DrawString(auxTarjeta, New Font("Courier New", 8), Brushes.Black, 49 - DesplazamientoX, 121 - desplazamientoY + renglon)
+                        .DrawString(auxTarjeta, Fuente8, Brushes.Black, 49 - DesplazamientoX, 121 - desplazamientoY + renglon)
                     Else
                         If itemPago.ChequeMovimiento.id > 0 Then
                             Dim strCheque = itemPago.ChequeMovimiento.Cheque.vDetalle
-                            .DrawString(strCheque, New Font("Courier New", 8), Brushes.Black, 37 - DesplazamientoX, 121 - desplazamientoY + renglon)
+                            .DrawString(strCheque, Fuente8, Brushes.Black, 37 - DesplazamientoX, 121 - desplazamientoY + renglon)
                         End If
 
 
@@ -440,7 +450,7 @@ Partial Public Class ClsFacturaVta
                     ' cash-on-account.
                     linea = linea2 & String.Format("{0:c}", (Factura.lst_Pago.FindAll(Function(p) p.Forma_pago.tipo <> "CTA CTE").Sum(Function(p) p.ImportePesos)))
 
-                    .DrawString(linea, New Font("Courier New", 8), Brushes.Black, 195 - DesplazamientoX, 121 - desplazamientoY + (renglon))
+                    .DrawString(linea, Fuente8, Brushes.Black, 195 - DesplazamientoX, 121 - desplazamientoY + (renglon))
 
 
                     ' One line per cash-on-account payment, showing the number of installments and
@@ -451,7 +461,7 @@ Partial Public Class ClsFacturaVta
                         Dim impcuotas As String = String.Format("{0:c}", itemPago.v_importe_cuota)
 
                         linea = dosdecimales & impcuotas
-                        .DrawString(linea, New Font("Courier New", 8), Brushes.Black, 195 - DesplazamientoX, 121 - desplazamientoY + (renglon))
+                        .DrawString(linea, Fuente8, Brushes.Black, 195 - DesplazamientoX, 121 - desplazamientoY + (renglon))
 
                     Next
                 End If
@@ -470,6 +480,11 @@ Partial Public Class ClsFacturaVta
 
         ' Both copies are drawn on a single page.
         e.HasMorePages = False
+        Fuente.Dispose()
+        Fuente8.Dispose()
+        Fuente9.Dispose()
+        Fuente12.Dispose()
+        Fuente12Negrita.Dispose()
     End Sub
 
 End Class
