@@ -156,7 +156,7 @@ Partial Public Class ClsFacturaVta
 
                     'PEDIDO LINEA
                     For Each pedLin As pedido_linea In ped.v_lstPedidoLineaPendiente.FindAll(
-                                                    Function(x) ProductoStockPositivo(x)).OrderBy(
+                                                    Function(x) dFacturamosConStk OrElse ProductoStockPositivo(x)).OrderBy(
                                                             Function(x) x.vOrdenAdic).ThenBy(
                                                                 Function(x) x.promocion_linea_id > 0 And
                                                                             x.producto_id = 0).ToList
@@ -446,6 +446,7 @@ Partial Public Class ClsFacturaVta
                             ' An unknown format stops printing for the whole batch.
                             MessageBox.Show(String.Format("No se encuentra bien configurado el formato de reporte a utilizar para el punto de venta {0} {1} para Facturación Masiva.",
                                                   PtoVta.vNro, PtoVta.descripcion))
+                            modFunciones.FuncUtiles.CerrarBarraDeProgreso(Barra)
                             Return
                     End Select
 
