@@ -192,11 +192,12 @@ Public Class ClsProducto
     Private Sub ActualizarProductosCalculos(Prod As producto)
         Dim lstPcAnt As New List(Of producto_calculo)
         lstPcAnt = modEntities.producto_calculo.FillListByProductoEmpresaSesion(Prod.id, getConn)
-        ' Only the sums of importe are compared. Old 100 + 20 and new 110 + 10 both give 120, so
-        ' nothing is written or historised.
+        ' The sums of importe are compared, and each new row is matched against the old rows by
+        ' type, amount and currency, so changes that keep the total are also written.
         Dim sumpcnew = Aggregate pc In Prod.lstProductoCalculo Into Sum(pc.importe)
         Dim sumpcAnt = Aggregate pc In lstPcAnt Into Sum(pc.importe)
-        If sumpcnew <> sumpcAnt Then
+        Dim cambio As Boolean = lstPcAnt.Count <> Prod.lstProductoCalculo.Count OrElse Prod.lstProductoCalculo.Any(Function(n) Not lstPcAnt.Any(Function(a) a.tipo_producto_calculo_id = n.tipo_producto_calculo_id AndAlso a.importe = n.importe AndAlso a.moneda_id = n.moneda_id))
+        If sumpcnew <> sumpcAnt OrElse cambio Then
             ' Each old row is copied to history and deleted before the new rows are inserted, all
             ' in the same transaction.
             For Each item In lstPcAnt
@@ -371,6 +372,7 @@ Public Class ClsProducto
             ' If the dialog is cancelled, the current price is returned unchanged.
             ret = precioact
         End If
+        Ing.Dispose()
         Return ret
     End Function
 
