@@ -284,9 +284,9 @@ Public Class ClsVarios
                     Return True
                 ElseIf .EstadoFila = "U" Then
                     .Update(getConn, gettrn)
-                    gettrn.Commit()
                 End If
             End With
+            gettrn.Commit()
             Return True
         Catch ex As Exception
             gettrn.Rollback()
