@@ -8,6 +8,7 @@ Public Class FrmAdmGiftCards
 
     Private ClsEst As New ClsEstilo
     Private ClsFV As New ClsFacturaVta
+    Private fntTachada As Drawing.Font
 
     Private Sub FrmAdmGiftCards_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ClsEst.AplicarEstilo(Me)
@@ -97,7 +98,10 @@ Public Class FrmAdmGiftCards
         Select Case CStr(drv!estado)
             Case "ANULADA"
                 e.CellStyle.ForeColor = Drawing.Color.Gray
-                e.CellStyle.Font = New Drawing.Font(dgvGiftCards.DefaultCellStyle.Font, Drawing.FontStyle.Strikeout)
+                If fntTachada Is Nothing Then
+                    fntTachada = New Drawing.Font(dgvGiftCards.DefaultCellStyle.Font, Drawing.FontStyle.Strikeout)
+                End If
+                e.CellStyle.Font = fntTachada
             Case "CONSUMIDA"
                 e.CellStyle.ForeColor = Drawing.Color.DimGray
             Case Else
@@ -173,6 +177,13 @@ Public Class FrmAdmGiftCards
 
     Private Sub btnCerrar_Click(sender As Object, e As EventArgs) Handles btnCerrar.Click
         Me.Close()
+    End Sub
+
+    Private Sub FrmAdmGiftCards_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        If fntTachada IsNot Nothing Then
+            fntTachada.Dispose()
+            fntTachada = Nothing
+        End If
     End Sub
 
 End Class
