@@ -64,6 +64,10 @@ Partial Public Class FrmContrato
                 ' The response is parsed before anything is saved. If the text is not valid JSON,
                 ' the client record is left unchanged.
                 Dim adJ = JsonConvert.DeserializeObject(Of payperticJson)(r)
+                If adJ Is Nothing OrElse String.IsNullOrEmpty(adJ.form_url) Then
+                    MessageBox.Show(CStr(r))
+                    Exit Sub
+                End If
                 ' The raw response is kept so that later clicks can copy form_url from it without
                 ' calling the service again.
                 Cls.Contrato.Cliente.setAdicional("PAYPERTIC_ADHESION", r)
@@ -108,15 +112,22 @@ Partial Public Class FrmContrato
 
     End Sub
 
+    Private fntFacturaAnulada As Font
+    Private fntFacturaNormal As Font
+
     Private Sub dgvFacturas_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles dgvFacturas.DataBindingComplete
+        If fntFacturaAnulada Is Nothing Then
+            fntFacturaAnulada = New Font(dgvFacturas.DefaultCellStyle.Font.FontFamily, dgvFacturas.DefaultCellStyle.Font.Size, FontStyle.Strikeout)
+            fntFacturaNormal = New Font(dgvFacturas.DefaultCellStyle.Font.FontFamily, dgvFacturas.DefaultCellStyle.Font.Size, FontStyle.Regular)
+        End If
         For Each row As DataGridViewRow In dgvFacturas.Rows
             Dim fact As factura = row.DataBoundItem
             ' Any anulado above zero marks a voided invoice, shown struck through. Each row gets
             ' its style set explicitly, so earlier styling never carries over.
             If fact.anulado > 0 Then
-                row.DefaultCellStyle.Font = New Font(dgvFacturas.DefaultCellStyle.Font.FontFamily, dgvFacturas.DefaultCellStyle.Font.Size, FontStyle.Strikeout)
+                row.DefaultCellStyle.Font = fntFacturaAnulada
             Else
-                row.DefaultCellStyle.Font = New Font(dgvFacturas.DefaultCellStyle.Font.FontFamily, dgvFacturas.DefaultCellStyle.Font.Size, FontStyle.Regular)
+                row.DefaultCellStyle.Font = fntFacturaNormal
             End If
             fact = Nothing
         Next
@@ -131,6 +142,9 @@ Partial Public Class FrmContrato
                 t.Enabled = False
             Next
         Else
+            For Each t As ToolStripItem In cmsContratos.Items
+                t.Enabled = True
+            Next
             ' The parameter defaults to "0", so the subscription menu stays hidden unless the
             ' parameter is set to "1".
             PayperticToolStripMenuItem.Visible = parametro.GetValor("USA_PAYPERTIC", "0", "¿Utiliza plataforma PayPertic?") = "1"
