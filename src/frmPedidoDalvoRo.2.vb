@@ -21,7 +21,7 @@ Public Class FrmPedidoDalvoRo
     End Sub
 
     Private Sub btnAltaDeCliente_Click(sender As Object, e As EventArgs) Handles btnAltaDeCliente.Click
-        Dim frm As Form = modPermisos.ClsPermisos.loadForm(New modEntidad.FrmCliente, True)
+        Using frm As Form = modPermisos.ClsPermisos.loadForm(New modEntidad.FrmCliente, True)
 
         If frm.ShowDialog = DialogResult.OK Then
             ' After OK, Tag must hold the saved cliente.
@@ -33,5 +33,6 @@ Public Class FrmPedidoDalvoRo
                 PrepararFormulario()
             End If
         End If
+        End Using
     End Sub
 End Class
