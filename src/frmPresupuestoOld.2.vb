@@ -116,6 +116,7 @@ Public Class frmPresupuestoOld
                 MessageBox.Show("No se puede presupuestar un producto con precio cero.", "Precio Cero", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
         End If
+        f.Dispose()
 
     End Sub
 
@@ -233,6 +234,7 @@ Public Class frmPresupuestoOld
     Private Sub btnAceptar_Click(sender As Object, e As EventArgs) Handles btnAceptar.Click
         ' For a new quote whose number is already taken, a fresh number is shown and the save goes
         ' on with it.
+        Cls.Presupuesto.nro_presupuesto = lblNroSuc.Text + "-" + lblNro.Text
         If Cls.Presupuesto.Exists And Cls.Presupuesto.EstadoFila = "N" Then
             MessageBox.Show("El numero de presupuesto " & Cls.Presupuesto.nro_presupuesto & " ya existe", "Atencion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             lblNro.Text = FuncUtiles.CerosAIzq(Cls.Presupuesto.ReturnLastNro, 8, "0", True)
@@ -457,6 +459,7 @@ Public Class frmPresupuestoOld
     End Sub
 
     Private Sub btnSeleccionarCantidad_Click(sender As Object, e As EventArgs) Handles btnSeleccionarCantidad.Click
+        If dgvPresupuestoLinea.CurrentRow Is Nothing Then Exit Sub
         Cls.PresupuestoLinea = dgvPresupuestoLinea.CurrentRow.DataBoundItem
         Dim a As New FrmIngresar("Ingresar la cantidad a presupuestar.", "Cantidad", 0, "D", 0, False, True)
         If a.ShowDialog = DialogResult.OK Then
@@ -478,7 +481,7 @@ Public Class frmPresupuestoOld
 
     Private Sub btnAgregarDesc_Click(sender As Object, e As EventArgs) Handles btnAgregarDesc.Click
         'Si se selecciono una sola linea
-        If dgvPresupuestoLinea.SelectedRows.Count = 1 And modPermisos.ClsPermisos.EstaAutorizadoPara(modEntities.ClsVariablesSesion.Instancia.Usuario, "MODIFICAR DESCRIPCION DE LINEA", True, "", "Creado dinamicamente, agregar descripcion") Then
+        If dgvPresupuestoLinea.SelectedRows.Count = 1 AndAlso modPermisos.ClsPermisos.EstaAutorizadoPara(modEntities.ClsVariablesSesion.Instancia.Usuario, "MODIFICAR DESCRIPCION DE LINEA", True, "", "Creado dinamicamente, agregar descripcion") Then
             Cls.PresupuestoLinea = dgvPresupuestoLinea.CurrentRow.DataBoundItem
             Dim a As Form = New FrmIngresar(New ClsVarios() With {.parMensaje = "Ingrese la nueva descripción:",
                                                                   .parNombreTxt = "Descripción",
@@ -505,11 +508,11 @@ Public Class frmPresupuestoOld
 
     Private Sub txtCantidad_Leave(sender As Object, e As EventArgs) Handles txtCantidad.Leave
         ' Leaving the box reformats the value to two decimals.
-        txtCantidad.Text = Convert.ToDecimal(txtCantidad.Text).ToString("N2")
+        txtCantidad.Text = If(IsNumeric(txtCantidad.Text), Convert.ToDecimal(txtCantidad.Text), 0D).ToString("N2")
     End Sub
 
     Private Sub txtPrecio_Leave(sender As Object, e As EventArgs) Handles txtPrecio.Leave
-        txtPrecio.Text = Convert.ToDecimal(txtPrecio.Text).ToString("N2")
+        txtPrecio.Text = If(IsNumeric(txtPrecio.Text), Convert.ToDecimal(txtPrecio.Text), 0D).ToString("N2")
     End Sub
 
     Private Sub frmPresupuesto_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
