@@ -141,6 +141,7 @@ Public Class frmPresupuestoOld
 
         End If
 
+        Frm.Dispose()
 
     End Sub
 
@@ -275,6 +276,7 @@ Public Class frmPresupuestoOld
 
         ' A new quote whose number is already taken has its shown number reloaded before the save
         ' below builds nro_presupuesto from the labels.
+        Cls.Presupuesto.nro_presupuesto = Me.lblNroSuc.Text + "-" + lblNro.Text
         If Cls.Presupuesto.Exists And Cls.Presupuesto.EstadoFila = "N" Then
             MessageBox.Show("El numero de presupuesto " + Cls.Presupuesto.nro_presupuesto + " ya existe", "Atencion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             lblNro.Text = CerosAIzq(Cls.Presupuesto.ReturnLastNro, 8, "0", True)
@@ -522,6 +524,7 @@ Public Class frmPresupuestoOld
     End Sub
 
     Private Sub btnSeleccionarCantidad_Click(sender As Object, e As EventArgs) Handles btnSeleccionarCantidad.Click
+        If dgvPresupuestoLinea.CurrentRow Is Nothing Then Exit Sub
         Cls.PresupuestoLinea = dgvPresupuestoLinea.CurrentRow.DataBoundItem
         Dim frm As New FrmIngresar("Ingresar la cantidad a presupuestar.", "Cantidad", 0, "D"c, 0D, False, True)
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -541,7 +544,7 @@ Public Class frmPresupuestoOld
 
     Private Sub btnAgregarDesc_Click(sender As Object, e As EventArgs) Handles btnAgregarDesc.Click
         ' Editing the description needs both a single selected row and the permission.
-        If dgvPresupuestoLinea.SelectedRows.Count = 1 And ClsPermisos.EstaAutorizadoPara(Instancia.Usuario, "MODIFICAR DESCRIPCION DE LINEA", True, "", "Creado dinamicamente, agregar descripcion") Then
+        If dgvPresupuestoLinea.SelectedRows.Count = 1 AndAlso ClsPermisos.EstaAutorizadoPara(Instancia.Usuario, "MODIFICAR DESCRIPCION DE LINEA", True, "", "Creado dinamicamente, agregar descripcion") Then
             Cls.PresupuestoLinea = dgvPresupuestoLinea.CurrentRow.DataBoundItem
             Dim frm03 As New FrmIngresar(New ClsVarios With {.parMensaje = "Ingrese la nueva descripción:",
                                                             .parNombreTxt = "Descripción",
@@ -570,12 +573,12 @@ Public Class frmPresupuestoOld
     End Sub
 
     Private Sub txtCantidad_Leave(sender As Object, e As EventArgs) Handles txtCantidad.Leave
-        ' Normalises to two decimals, e.g. 3 becomes 3.00.
-        txtCantidad.Text = Convert.ToDecimal(txtCantidad.Text).ToString("N2")
+        ' Normalises to two decimals, e.g. 3 becomes 3.00 and a blank box 0.00.
+        txtCantidad.Text = If(IsNumeric(txtCantidad.Text), Convert.ToDecimal(txtCantidad.Text), 0D).ToString("N2")
     End Sub
 
     Private Sub txtPrecio_Leave(sender As Object, e As EventArgs) Handles txtPrecio.Leave
-        txtPrecio.Text = Convert.ToDecimal(txtPrecio.Text).ToString("N2")
+        If IsNumeric(txtPrecio.Text) Then txtPrecio.Text = Convert.ToDecimal(txtPrecio.Text).ToString("N2")
     End Sub
 #End Region
 
