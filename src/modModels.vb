@@ -305,7 +305,7 @@ Public Class ProductoResumen
             ' 2.5 counts as 2 and 3.5 as 4. Exchange lines and lines without a positive
             ' producto_id are left out of this sum.
             Dim result = Me.LstPedidoLineas.Sum(Function(x) CInt(IIf(x.producto_id > 0 AndAlso x.vAdicPorcPromocion < 100 AndAlso x.vEsCambio = False, x.cantidad, 0)))
-            Return result - Me.vPromocion
+            Return result
         End Get
 
     End Property
