@@ -150,14 +150,15 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
     End Sub
 
     Private Function SolicitarFirma() As Boolean
-        Dim frm As New modImagenes.FrmFirmaDigital
-        If frm.ShowDialog = DialogResult.OK Then
-            Factura.vFirma = DirectCast(frm.Tag, Image)
-            Factura.vAclaracion = frm.aclaracion
-            Return True
-        Else
-            Return False
-        End If
+        Using frm As New modImagenes.FrmFirmaDigital
+            If frm.ShowDialog = DialogResult.OK Then
+                Factura.vFirma = DirectCast(frm.Tag, Image)
+                Factura.vAclaracion = frm.aclaracion
+                Return True
+            Else
+                Return False
+            End If
+        End Using
     End Function
 
     Private Function SubirPDFFactura(Optional mensajesPorConsola As Boolean = False, Optional rpt As Telerik.Reporting.IReportDocument = Nothing) As modEntities.foto
@@ -190,6 +191,7 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
         Dim objFoto As New modImagenes.ClsImagenFoto
         ' The photo insert and the invoice link update share one transaction, so either both are
         ' saved or both are rolled back.
+        Dim fotoIdAnterior = Factura.getAdicional("foto_id")
         Me.IniciarTrn()
         Try
             'guardo local el archivo y obtengo su id
@@ -214,6 +216,8 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
 
         Catch ex As Exception
             gettrn.Rollback()
+            Factura.setadicional("foto_id", fotoIdAnterior)
+            vFoto.id = 0
             If mensajesPorConsola Then
                 Console.WriteLine(My.Resources.ERROR_GUARDAR & vbNewLine & vbNewLine & ex.Message & vbNewLine)
             Else
@@ -221,8 +225,8 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
             End If
         End Try
 
-        ' The photo is returned even when saving failed. The error is only shown, never thrown, so
-        ' callers cannot tell the two cases apart by the return alone.
+        ' The photo is returned even when saving failed, with its bytes but, after a rollback, no
+        ' id, since no row was stored. The error is only shown, never thrown.
         Return vFoto
     End Function
 
@@ -244,8 +248,9 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
 
     Private Sub MostrarPDFFactura(fot As modEntities.foto)
         Dim vFot As New List(Of modEntities.foto) From {fot}
-        Dim frm As New modImagenes.FrmImagen(vFot, fot, True, True)
-        frm.ShowDialog()
+        Using frm As New modImagenes.FrmImagen(vFot, fot, True, True)
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Public Sub ImprimirCopiaFacturaVenta()
@@ -272,9 +277,10 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
         pagesettings.Margins = New Printing.Margins(0, 0, 0, 0)
         DocImprimir.DefaultPageSettings = pagesettings 'Asigno pagesetting por default al DocImprimir para que tome los margenes
         DocImprimir.DocumentName = "Descripcion de Compra"
-        Dim printerpreview As New PrintPreviewDialog
-        printerpreview.Document = DocImprimir
-        printerpreview.ShowDialog()
+        Using printerpreview As New PrintPreviewDialog
+            printerpreview.Document = DocImprimir
+            printerpreview.ShowDialog()
+        End Using
     End Sub
 
 #End Region
