@@ -756,4 +756,31 @@ Public Class VentaAgilTests
             Assert.Equal(4D, prod.v_ProductoCantidadSucursalDeposito(1).cantidad)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ElNumeroDeArcaQueLlegaTardeNoPisaElDelPuntoElegidoDespues()
+        BaseDatos.AbrirSesion()
+        Dim pv As New pto_vta With {.sucursal_id = 1, .nro = _azar.Next(100, 9999), .descripcion = "SIN ARCA", .conciliado = True, .orden = 98}
+        pv.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.lstPtoVtaSucursal = Nothing
+        Using frm = Pantalla()
+            Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
+            Dim nro As TextBox = Campo(frm, "txtNro")
+            ' Una venta en el 0003, que numera ARCA, para que su número no sea el primero como el del punto nuevo.
+            cbx.SelectedValue = 7000
+            EsperarNumero(frm)
+            Tipear(frm, ProductoConStock(20D, 5D).cod_bar)
+            ConPagos(Boton(frm, "btnGuardarVenta"), "EFECTIVO")
+            cbx.SelectedValue = pv.id
+            Dim nroPv = nro.Text
+            ' Se elige el 0003 y, sin esperar a ARCA, otra vez el punto nuevo.
+            cbx.SelectedValue = 7000
+            cbx.SelectedValue = pv.id
+            For i = 1 To 150
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Next
+            Assert.Equal(nroPv, nro.Text)
+        End Using
+    End Sub
 End Class
