@@ -13,6 +13,7 @@ Public Class FrmConciliarPrueba
     Dim Cls As New ClsFacturaVta
     Dim ClsR As New modStock.ClsRemito
     Dim mostrarDatos As Boolean = False
+    Dim cambiandoPtoVta As Boolean = False
 
     Public Sub New(ByVal Fac As modEntities.factura, ByVal mostrarMasDatos As Boolean)
         InitializeComponent()
@@ -189,16 +190,18 @@ Public Class FrmConciliarPrueba
                 If fis_crl.ControlarSiTieneFiscal = True Then fis_crl.InicializarFinalizar(False) Else Exit Sub
             Else
                 If ptoVta.vEsFiscal AndAlso ptoVta.PtoVtaFiscal.pto_vta_id > 0 Then
-                    ' On a communication failure the selection moves to a neighbouring point of
-                    ' sale, which raises this handler again. With a single point it stays put.
+                    ' On a communication failure the selection moves once to a neighbouring point
+                    ' of sale, which raises this handler again. With a single point it stays put.
                     If Not Cls.iFiscal.ControlarSiTieneFiscal(ptoVta.PtoVtaFiscal) Then
                         MessageBox.Show(Cls.iFiscal.oFiscalElectronica.Errmensaje, "Error Comunicacion", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        If cbxPtoVta.Items.Count > 1 Then
+                        If cbxPtoVta.Items.Count > 1 AndAlso Not cambiandoPtoVta Then
+                            cambiandoPtoVta = True
                             If cbxPtoVta.SelectedIndex = 0 Then
                                 cbxPtoVta.SelectedIndex += 1
                             Else
                                 cbxPtoVta.SelectedIndex -= 1
                             End If
+                            cambiandoPtoVta = False
                         End If
                         Exit Sub
                     Else
