@@ -241,7 +241,7 @@ Partial Class FrmFacturarContratos
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(48, 13)
         Me.Label3.TabIndex = 11
-        Me.Label3.Text = "Desde:"
+        Me.Label3.Text = "Hasta:"
         '
         'Label2
         '
