@@ -253,6 +253,7 @@ Public Class FrmDevengamientoIntPunitorios
             btnExportar.Enabled = True
             CalcularTotales()
         Else
+            btnConfirmar.Enabled = False
             lblCantRegistros.Visible = False
             lblTotalDeuda.Visible = False
             btnExportar.Enabled = False
