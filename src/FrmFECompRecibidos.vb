@@ -34,8 +34,8 @@ Public Class FrmFECompRecibidos
         'Creo un mensaje de completado para las filas si corresponde
         Dim msj As String = ""
 
-        ' Any exception stops the loop, so later rows keep no "Factura Cargada" or "Motivo" value.
-        ' The rows counted before the error still drive the label and buttons below.
+        ' Any exception stops the loop and is shown, so later rows keep no "Factura Cargada" or
+        ' "Motivo" value. The rows counted before the error still drive the label and buttons below.
         Try
             'Inicio la barra de Progreso
             frmBarProgress = modFunciones.FuncUtiles.CargarBarraDeProgreso("Procesando...")
@@ -106,6 +106,7 @@ Public Class FrmFECompRecibidos
         Catch ex As Exception
             'Cierro la barra de progreso
             modFunciones.FuncUtiles.CerrarBarraDeProgreso(frmBarProgress)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
         ' The checkbox and the mail button are only enabled here, when at least one row was not
@@ -120,6 +121,8 @@ Public Class FrmFECompRecibidos
             btnEnviarMail.Enabled = True
         Else
             lblCantNoBD.Text = ""
+            ckbSeleccionarTodos.Enabled = False
+            btnEnviarMail.Enabled = False
         End If
     End Sub
 
@@ -286,8 +289,11 @@ Public Class FrmFECompRecibidos
                     ' flipped here.
                     dgvFacturas.CurrentRow.Cells("colSeleccionar").Value = Not dgvFacturas.CurrentRow.Cells("colSeleccionar").Value
                     If Not dgvFacturas.CurrentRow.Cells("colSeleccionar").Value Then
-                        ' Setting Checked to False raises CheckedChanged, which unchecks every row.
+                        ' The box is cleared with its CheckedChanged handler detached, so the other
+                        ' rows keep their selection.
+                        RemoveHandler ckbSeleccionarTodos.CheckedChanged, AddressOf ckbSeleccionarTodos_CheckedChanged
                         ckbSeleccionarTodos.Checked = False
+                        AddHandler ckbSeleccionarTodos.CheckedChanged, AddressOf ckbSeleccionarTodos_CheckedChanged
                     End If
                 End If
             End If
