@@ -55,4 +55,26 @@ Public Class FrmCaiAltaModificarTests
         Assert.False(abierto)
         frm.Close()
     End Sub
+
+    ''' <summary>Nuevo y Cancelar vuelven a la línea elegida: Modificar y Guardar la cambian, no agregan otra.</summary>
+    <Fact>
+    Public Sub CancelarUnaLineaNuevaVuelveALaElegida()
+        AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim c As New cai With {.nro = "7" & Now.ToString("MMddHHmmssfff"), .fecha = Today, .vencimiento = Today.AddMonths(6), .notificar = Today.AddMonths(5)}
+        c.Insert(conn, Nothing)
+        Call New cai_linea With {.cai_id = c.id, .pto_vta_id = 1, .tipo_comprobante = "FACTURAS A", .nro_desde = 1, .cantidad_autorizada = 100}.Insert(conn, Nothing)
+        Using frm As New FrmCaiAltaModificar(c)
+            frm.Show()
+            Pulsar(frm, "btnNuevo")
+            Pulsar(frm, "btnCancelar")
+            Pulsar(frm, "btnModificar")
+            Control(Of TextBox)(frm, "tbxCantidadAutorizada").Text = "50"
+            ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Sub(d) d.Close())
+        End Using
+        c.lstCaiLinea = Nothing
+        Dim linea = Assert.Single(c.lstCaiLinea)
+        Assert.Equal(50D, CDec(linea.cantidad_autorizada))
+        Assert.Equal(1D, CDec(linea.nro_desde))
+    End Sub
 End Class
