@@ -327,6 +327,32 @@ Public Class ContratosTests
         Assert.Equal(10.5D, guardado.iva)
     End Sub
 
+    ''' <summary>Ventas → Servicios: elegido un servicio de precio fijo y después uno porcentual, Modificar y Guardar; el porcentual
+    ''' guarda su propio importe, no el del servicio elegido antes.</summary>
+    <Fact>
+    Public Sub ElServicioPorcentualGuardaSuImporte()
+        BaseDatos.AbrirSesion()
+        Dim desc = "PORCENTUAL " & Now.Ticks
+        Dim fijo As New servicio With {.codigo = "FIJO", .descripcion = desc & " A", .tipo = "SERVICIO", .aplicable = "CLIENTE", .cuenta_id = 4003, .iva = 21, .importe = 700D}
+        fijo.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Dim porc As New servicio With {.codigo = "PORC", .descripcion = desc & " B", .tipo = "SERVICIO", .aplicable = "CLIENTE", .cuenta_id = 4003, .iva = 21, .importe = 40D, .vPorcentajeAdic = 10}
+        porc.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        ClsEnumerados.Instancia.lstServicio = Nothing
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Servicios")
+            Control(Of ToolStripTextBox)(frm, "txtBuscar").Text = desc
+            Clic(frm, "btnBuscar")
+            Dim grilla = Control(Of DataGridView)(frm, "dgvServicios")
+            For Each s In {fijo, porc}
+                Pantalla.ClicEnFila(grilla, grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) DirectCast(r.DataBoundItem, servicio).id = s.id).Index)
+            Next
+            Clic(frm, "btnModificar")
+            Aceptando(Sub() Clic(frm, "btnGuardar"))
+        End Using
+        Dim guardado As New servicio
+        guardado.Fill(porc.id, ClsVariablesSesion.Instancia.getConn)
+        Assert.Equal(40D, guardado.importe)
+    End Sub
+
     ''' <summary>Con contratos de entidades (parámetro CONTRATOS DE ENTIDADES), el contrato nuevo lleva al titular y a la persona
     ''' agregada, y su relación con el titular queda guardada.</summary>
     <Fact>
