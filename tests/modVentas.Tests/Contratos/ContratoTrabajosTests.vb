@@ -74,6 +74,23 @@ Public Class ContratoTrabajosTests
         Assert.Equal(21D, cs.iva)
     End Sub
 
+    ''' <summary>Modificar: el servicio guardado, cambiada su cantidad y después quitado, se borra al guardar; queda el otro.</summary>
+    <Fact>
+    Public Sub ElServicioCambiadoYQuitadoSeBorra()
+        Dim cls = ContratosTests.ContratoGuardado(700D, 1)
+        Call New contrato_servicio With {.contrato_id = cls.Contrato.id, .servicio_id = 4000, .descripcion = "OTRO", .cantidad = 1, .importe = 300D, .iva = 21}.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Using frm = Pantalla(cls)
+            EnLaPantallaDelContrato(Sub() Clic(frm, "btnModificar_Click"),
+                                    Sub(d)
+                                        Clic(d, "ModificarToolStripMenuItem_Click")
+                                        Control(Of NumericUpDown)(d, "nudCant").Value = 3
+                                        Control(Of Button)(d, "btnAgregarServicio").PerformClick()
+                                        Clic(d, "btnQuitarServicio")
+                                    End Sub)
+        End Using
+        Assert.Equal(300D, Assert.Single(Leido(cls).lstContratoServicio).importe)
+    End Sub
+
     <Fact>
     Public Sub ModificarSoloImportesGuardaElPrecioYSuLog()
         Dim cls = ContratosTests.ContratoGuardado(700D, 1)
