@@ -41,4 +41,26 @@ Public Class FrmFECompRecibidosTests
             Assert.All(dgv.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.False(CBool(r.Cells("colSeleccionar").Value)))
         End Using
     End Sub
+
+    ''' <summary>Con Seleccionar Todos marcado, destildar la casilla de uno de los dos comprobantes que faltan deja elegido el otro.</summary>
+    <Fact>
+    Public Sub DestildarUnaFilaDejaElegidasLasOtras()
+        Dim tabla As New DataTable
+        For Each c In {"Fecha", "Tipo", "Punto de Venta", "Número Desde", "Nro# Doc# Emisor", "Factura Cargada", "motivo"}
+            tabla.Columns.Add(c)
+        Next
+        tabla.Rows.Add(Today.ToShortDateString, "1 - Factura A", "2", "16", "20999999990")
+        tabla.Rows.Add(Today.ToShortDateString, "1 - Factura A", "2", "17", "20999999990")
+        Using frm As New FrmFECompRecibidos
+            frm.Show()
+            Dim dgv = DirectCast(frm.Controls.Find("dgvFacturas", True).First, DataGridView)
+            dgv.DataSource = tabla
+            Clic(frm, "ckbSeleccionarTodos")
+            ' Pulsar la casilla de la primera fila: Mono no levanta CellContentClick en una grilla de sólo lectura, se levanta como en Windows.
+            Dim col = dgv.Columns("colSeleccionar").Index
+            dgv.CurrentCell = dgv.Rows(0).Cells(col)
+            GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dgv, {New DataGridViewCellEventArgs(col, 0)})
+            Assert.Equal({False, True}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(f) CBool(f.Cells("colSeleccionar").Value)).ToArray)
+        End Using
+    End Sub
 End Class
