@@ -238,6 +238,9 @@ Public Class FrmAdmPedidos
             dgvPedidoLineas.DataSource = New SortList(Of pedido_linea)(
                 (From x In Cls.Pedido.lst_Pedido_linea Order By x.vOrdenAdic).ThenBy(Function(x) x.promocion_linea_id > 0 AndAlso x.producto_id = 0).ToList)
 
+        Else
+            Cls.Pedido = New pedido
+            dgvPedidoLineas.DataSource = Nothing
         End If
     End Sub
 
