@@ -36,6 +36,7 @@ Public Class FrmPedidoDalvoRo
             End If
 
         End If
+        frm.Dispose()
     End Sub
 
 End Class
