@@ -205,4 +205,27 @@ Public Class PresupuestosTests
         Assert.Equal(String.Format("{0:c}", 242D), Pantalla.Control(Of Label)(frm, "lblTotal").Text)
         frm.Dispose()
     End Sub
+    <Fact>
+    Public Sub ElPresupuestoCuyaUnicaLineaSeQuitaNoSeGuarda()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "QUITAR", .ApeyNom = "CLIENTE QUITAR", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim prod As New producto With {.descripcion = "PRODUCTO QUITAR", .precio_vta = 121D, .cod_bar = Guid.NewGuid.ToString("N").Substring(0, 12)}
+        prod.Insert(conn, Nothing)
+        ' La cantidad que se pide al agregar y al quitar es 1; los avisos se cierran.
+        Dim responder = Sub(d As Form)
+                            If TypeOf d Is modFunciones.FrmIngresar Then d.Tag = 1D : d.DialogResult = DialogResult.OK Else d.Close()
+                        End Sub
+        Using frm = modPermisos.ClsPermisos.loadForm(New FrmPresupuesto(cli), False)
+            frm.Show()
+            Dim txt = Pantalla.Control(Of TextBox)(frm, "txtProducto")
+            txt.Text = prod.cod_bar
+            Pantalla.ConDialogos(Sub() GetType(FrmPresupuesto).GetMethod("txtProducto_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {txt, New KeyEventArgs(Keys.Enter)}), responder)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnQuitarLinea"), responder)
+            Assert.Equal(0, Pantalla.Control(Of DataGridView)(frm, "dgvPresupuestoLinea").Rows.Count)
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "btnAceptar"), responder)
+        End Using
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of presupuesto)(Nothing, "entidad_id", cli.id))
+    End Sub
 End Class
