@@ -84,6 +84,8 @@ Partial Public Class FrmNotaCD
                     ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
                     If frmImporte.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         precio = CDec(frmImporte.Tag)
+                    ElseIf borraImporte Then
+                        Exit Sub
                     End If
                 End If
                 If servicioSelec IsNot Nothing Then
