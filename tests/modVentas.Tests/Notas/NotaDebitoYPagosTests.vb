@@ -168,4 +168,19 @@ Public Class NotaDebitoYPagosTests
         Assert.Empty(cls.Factura.lst_FacturaLinea)
         frm.Close()
     End Sub
+
+    ''' <summary>Cancelar el importe del concepto que se agrega no agrega la línea.</summary>
+    <Fact>
+    Public Sub CancelarElImporteDelConceptoNuevoNoAgregaLaLinea()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim frm = NotasPantallaTests.Abrir(New FrmNotaCD("CREDITO", fac.Entidad, False, Nothing, False))
+        FacturaExistenciaTests.Respondiendo(Sub() Campo(Of Button)(frm, "btnServicioFactura").PerformClick(),
+            Function(f)
+                If TypeOf f Is modFunciones.FrmIngresar AndAlso CType(Campo(f, "cbxDato"), ComboBox).Items.Count = 0 Then Return DialogResult.Cancel
+                Return Ingresando()(f)
+            End Function)
+        Assert.Empty(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_FacturaLinea)
+        frm.Close()
+    End Sub
 End Class
