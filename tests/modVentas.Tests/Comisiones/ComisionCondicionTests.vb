@@ -38,4 +38,20 @@ Public Class ComisionCondicionTests
         Assert.Equal("IMPORTE", leida.tipo)
         frm.Close()
     End Sub
+
+    <Fact>
+    Public Sub UnLimiteInferiorQueNoEsUnNumeroSeMarcaYNoSeGuarda()
+        BaseDatos.AbrirSesion()
+        Dim nombre = "LETRAS " & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim frm = modPermisos.ClsPermisos.loadForm(New modVentas.FrmComisionCondicion(ClsVariablesSesion.Instancia), False)
+        frm.Show()
+        Pulsar(frm, "btnNuevo")
+        Control(Of TextBox)(frm, "txtNombre").Text = nombre
+        Control(Of ComboBox)(frm, "cbxTipo").SelectedItem = "IMPORTE"
+        Control(Of TextBox)(frm, "txtLimiteInferior").Text = "abc"
+        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+        Assert.Equal("Debe ingresar un valor No negativo", Campo(Of ErrorProvider)(frm, "ErrorProvider1").GetError(Control(Of TextBox)(frm, "txtLimiteInferior")))
+        Assert.Empty(TablaDB.ClsEntidadAbstract.FillListBy(Of comision_condicion)(ClsVariablesSesion.Instancia.getConn, "descripcion", nombre))
+        frm.Close()
+    End Sub
 End Class
