@@ -196,11 +196,10 @@ Partial Public Class FrmFacturaExistencia
             If ent IsNot Nothing AndAlso ent.id <> 0 Then presupuestoDeGestion = True
             If usaEquipo Then MostrarEquipo()
             If usaVehiculo Then MostrarVehiculo()
-
-            Cls.Factura.observacion = observaciones
         End If
 
         Constructor(strComprobantesPermitidos, mostrarImportes, conciliado, ent)
+        If strComprobantesPermitidos.ToUpper = "PRESUPUESTO" Then Cls.Factura.observacion = observaciones
 
         ' A Nothing or empty list skips the preload. The lots are loaded after Constructor, so
         ' they go into the invoice that NuevaOperacionVenta left in place.
