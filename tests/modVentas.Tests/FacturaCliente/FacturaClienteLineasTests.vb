@@ -174,6 +174,21 @@ Public Class FacturaClienteLineasTests
     End Sub
 
     <Fact>
+    Public Sub EnLaNotaDeCreditoElMenuDeLaLineaNoAgregaDescuento()
+        Dim prod As producto = Nothing
+        Dim fac = ClsFacturaVtaTests.Facturar(ClsFacturaVtaTests.NuevaVenta(prod)).Factura
+        Dim cli As New cliente
+        cli.Fill(fac.entidad_id, ClsVariablesSesion.Instancia.getConn)
+        Dim frm As New FrmFacturaCliente(cli, True, fac.lst_FacturaLinea.Select(Function(l) CType(l.Clone, factura_linea)).ToList, 1, 242D)
+        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        Dim dgv As DataGridView = Campo(frm, "dgvLineas")
+        dgv.CurrentCell = dgv.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        dgv.Rows(0).Selected = True
+        Contestando(Sub() Llamar(frm, "btnDescuento_Click"), "1", Promocion("PORCENTAJE", 10D))
+        Assert.Equal(0D, CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_FacturaLinea.Single.bonificacion)
+    End Sub
+
+    <Fact>
     Public Sub LaRetencionQueEntregaElClienteSeGuardaComoPago()
         BaseDatos.AbrirSesion()
         Dim fl As factura_linea = Nothing
