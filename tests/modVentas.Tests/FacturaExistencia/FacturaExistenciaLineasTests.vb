@@ -267,4 +267,28 @@ Public Class FacturaExistenciaLineasTests
             usa.valor = antes : usa.Update(conn, Nothing)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ElPresupuestoConVehiculoSinTipoDeReporteSeGuardaYLaPantallaTermina()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "VEHICULO", .ApeyNom = "CLIENTE SIN REPORTE", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim s = NuevoServicio("SERVICE " & Now.Ticks, "TRABAJO", 900D)
+        Dim antes = parametro.GetValor("USA VEHICULO", "0", "")
+        Dim usa = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(conn, "nombre", "USA VEHICULO", "sucursal_id", 0).Single
+        usa.valor = "1" : usa.Update(conn, Nothing)
+        Try
+            Dim frm = Abrir("PRESUPUESTO", cli)
+            Dim cls As ClsFacturaVta = Campo(frm, "Cls")
+            CType(Campo(frm, "txtCodigoTrabajo"), TextBox).Text = CStr(s.id)
+            Contestando(frm, "btnTrabajo_Click", "900")
+            ' El tipo de reporte no se elige: no se imprime, pero el guardado termina como siempre.
+            Dim avisos = Contestando(frm, "btnAceptar")
+            Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+        Finally
+            usa.valor = antes : usa.Update(conn, Nothing)
+        End Try
+    End Sub
 End Class
