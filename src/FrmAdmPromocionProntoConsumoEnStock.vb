@@ -111,6 +111,8 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                MessageBox.Show("¿Está seguro que desea guardar los cambios?", "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
 
             Dim result As Boolean = False
+            Dim hayError As Boolean = False
+            Dim lstGuardadas As New List(Of promocion_linea)
 
             ' Each promotion that has loaded lines is saved in its own transaction. A failure in
             ' one promotion rolls back only that promotion, and the loop goes on with the next.
@@ -119,6 +121,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                 ' Cls.Promocion is switched to each group's promotion before its lines are marked
                 ' and persisted.
                 Cls.Promocion = linea.g.First.Promocion
+                Dim lstPromo As New List(Of promocion_linea)
 
                 For Each item In lstPromociones
                     ' Selected lines are matched by id within this promotion's own line list. A
@@ -126,6 +129,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                     Dim lin = Cls.Promocion.lstPromocionLinea.Find(Function(x) x.id = item.id)
 
                     If lin IsNot Nothing Then
+                        lstPromo.Add(item)
                         lin.descuento = descuentoNuevo
                         lin.tipo = tipoNuevo
 
@@ -142,17 +146,19 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                 Try
                     Call Cls.PersistirPromocion()
                     Call Cls.gettrn.Commit()
+                    lstGuardadas.AddRange(lstPromo)
                     result = True
 
                 Catch ex As Exception
                     Call Cls.gettrn.Rollback()
+                    hayError = True
                     MessageBox.Show(My.Resources.Resources.ERROR_GUARDAR & vbNewLine & ex.Message, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
             Next
 
             If (result) Then
-                ActualizarSimpleCommerce(Nothing, lstPromociones)
-                MessageBox.Show("La promoción se guardó correctamente en el sistema.",
+                ActualizarSimpleCommerce(Nothing, lstGuardadas)
+                If Not hayError Then MessageBox.Show("La promoción se guardó correctamente en el sistema.",
                         "Éxito", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 CargarPromocionesProntoConsumoEnStock()
@@ -165,13 +171,16 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
             Windows.Forms.DialogResult.Yes) Then
             Dim lstPromociones As List(Of promocion_linea) = getLineasSeleccionadas()
             Dim result As Boolean = False
+            Dim lstGuardadas As New List(Of promocion_linea)
 
             For Each linea In (From x In lstPromocinLineaTodas Group By x.promocion_id Into g = Group).ToList
                 Cls.Promocion = linea.g.First.Promocion
+                Dim lstPromo As New List(Of promocion_linea)
 
                 For Each item In lstPromociones
                     Dim lin = Cls.Promocion.lstPromocionLinea.Find(Function(x) x.id = item.id)
                     If lin IsNot Nothing Then
+                        lstPromo.Add(item)
                         lin.EstadoFila = "D"
                     End If
                 Next
@@ -181,6 +190,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                 Try
                     Call Cls.PersistirPromocion()
                     Call Cls.gettrn.Commit()
+                    lstGuardadas.AddRange(lstPromo)
                     result = True
                 Catch ex As Exception
                     Call Cls.gettrn.Rollback()
@@ -198,7 +208,7 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
 
             If (result) Then
                 ' The online store is updated only if at least one promotion committed.
-                ActualizarSimpleCommerce(Nothing, lstPromociones)
+                ActualizarSimpleCommerce(Nothing, lstGuardadas)
                 MessageBox.Show("La promoción se guardó correctamente en el sistema.",
                         "Éxito", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -208,11 +218,11 @@ Public Class FrmAdmPromocionProntoConsumoEnStock
                 label.Text = "Aguarde un momento..."
 
                 frmProgreso = FuncUtiles.FormularioProgreso(ProgressBar1, label)
-                ProgressBar1.Maximum = lstPromociones.Count
+                ProgressBar1.Maximum = lstGuardadas.Count
                 frmProgreso.Show()
 
                 ' Clone products are processed only after the commit and the online update.
-                Call New modStock.ClsProducto().ProcesarBajaPromoProductosClones(lstPromociones)
+                Call New modStock.ClsProducto().ProcesarBajaPromoProductosClones(lstGuardadas)
 
                 frmProgreso.Close()
             End If
