@@ -84,6 +84,8 @@ Public Class FrmConciliarPrueba
 
             ' Binding the list raises SelectedIndexChanged, which runs
             ' cbxPV_Fis_SelectedIndexChanged, so the cbxFiscal members above must already be set.
+            ' Its number lookup marks the invoice as conciliated, so the flag is read first.
+            Dim facturaConciliada As Boolean = Cls.Factura.conciliado
             .DataSource = lista
 
             ' With a single point of sale the choice is fixed. An empty list leaves the combo
@@ -91,7 +93,7 @@ Public Class FrmConciliarPrueba
             If .DataSource.Count = 1 Then .Enabled = False
 
             ' The preselected id comes from the whole branch list, not from lista.
-            If Not Cls.Factura.conciliado AndAlso (modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal.Where(Function(pt As modEntities.pto_vta) pt.conciliado And pt.fiscal).Count > 0) Then
+            If Not facturaConciliada AndAlso (modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal.Where(Function(pt As modEntities.pto_vta) pt.conciliado And pt.fiscal).Count > 0) Then
                 .SelectedValue = (From pt In modEntities.ClsEnumerados.Instancia.lstPtoVtaSucursal Where pt.conciliado And pt.fiscal).First.id
             End If
 
@@ -398,6 +400,11 @@ Public Class FrmConciliarPrueba
         'Concile fc 
 
         Dim nroFacOriginal As String = Cls.Factura.nro_factura
+        Dim nroNuevo As Integer
+        If Not Integer.TryParse(txtNroFact.Text, nroNuevo) Then
+            MessageBox.Show("El número de factura indicado no es válido.", "Atención", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Exit Sub
+        End If
 
 
         If MessageBox.Show(String.Format("¿Está seguro de que desea conciliar la {0}{1} Nro: {2}{3}al Nro: {4}-{5}?", vbNewLine, Cls.Factura.v_TipoComprobante, nroFacOriginal, vbNewLine, cbxPtoVta.Text, txtNroFact.Text), "Atención", MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk) = Windows.Forms.DialogResult.Yes Then
@@ -405,7 +412,7 @@ Public Class FrmConciliarPrueba
             With Cls.Factura
                 .fecha = dtpFecha.Value
                 ' Esto es necesario porque en el setter de la propiedad ya se está concatenando el pto_vta y el tipo de factura, de forma tal de no tener que grabar problemas en la BD de grabar sólo el número partido
-                .nro_factura = cbxPtoVta.Text & "-" & CerosAIzq(CInt(txtNroFact.Text), 8, 0, True)
+                .nro_factura = cbxPtoVta.Text & "-" & CerosAIzq(nroNuevo, 8, 0, True)
                 .tipo = cbxTipo.Text
                 .pto_vta_id = CType(cbxPtoVta.SelectedValue, Integer)
             End With
