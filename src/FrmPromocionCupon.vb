@@ -208,6 +208,11 @@ Public Class FrmPromocionCupon
             ' selected row, set in dgvLineas_SelectionChanged.
             If editando Then
                 _plNueva = Cls.Promocion_linea
+                ' Every customer line of the edited code takes the new code.
+                Dim codigoAnterior As String = _plNueva.codigo
+                For Each plCod In Cls.Promocion.lstPromocionLinea.FindAll(Function(x) x.codigo = codigoAnterior AndAlso x.entidad_id > 0 AndAlso x.EstadoFila <> "D")
+                    plCod.codigo = txtCodigo.Text
+                Next
             End If
             _plNueva.codigo = txtCodigo.Text
             _plNueva.tipo = cbxTipoDescuento.SelectedValue
@@ -483,9 +488,9 @@ Public Class FrmPromocionCupon
     End Sub
 
     Private Sub btnPromModificar_Click(sender As Object, e As EventArgs) Handles btnPromModificar.Click
-        ' While modifying, the start date cannot go past FechaHoy. No other code in this form
-        ' changes MaxDate.
-        dtpDesde.MaxDate = ClsVariablesSesion.Instancia.FechaHoy
+        ' While modifying, the start date cannot go past FechaHoy, or past its own date if that
+        ' is later. Closing the edit lifts the limit again.
+        dtpDesde.MaxDate = If(Cls.Promocion.fecha_inicio > ClsVariablesSesion.Instancia.FechaHoy, Cls.Promocion.fecha_inicio, ClsVariablesSesion.Instancia.FechaHoy)
         gbxPromocion.Text = "Modificar Promoción"
         CargarPromocion()
         HabilitarEdicion(True)
@@ -568,7 +573,7 @@ Public Class FrmPromocionCupon
             .empresa_id = ClsVariablesSesion.Instancia.Empresa.id
             ' Existing promotions keep their account. Only one with no account takes the CUENTA
             ' PROMOCIONES VENTAS account.
-            If .cuenta_id = 0 Then .cuenta_id = ctaDesc.id
+            If .cuenta_id = 0 AndAlso ctaDesc IsNot Nothing Then .cuenta_id = ctaDesc.id
 
             .tipo = "NORMAL"
             'Sobreescribo el orden
@@ -609,6 +614,7 @@ Public Class FrmPromocionCupon
         ' Same order rule: closing the coupon editor reattaches cmsLineas, and
         ' HabilitarEdicion(False) below removes it.
         btnLineaCancelar_Click(Nothing, Nothing)
+        dtpDesde.MaxDate = DateTimePicker.MaximumDateTime
 
         Dim idPromocion As Integer = Cls.Promocion.id
         Cls.Promocion.Refresh()
@@ -725,14 +731,16 @@ Public Class FrmPromocionCupon
 #Region "Clientes"
 
     Private Sub btnAgregarCliente_Click(sender As Object, e As EventArgs) Handles btnAgregarCliente.Click
-        Dim dlgCliente As New modEntidad.DlgCliente
+        Using dlgCliente As New modEntidad.DlgCliente
 
         dlgCliente.MdiParent = Nothing
         If dlgCliente.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ' The dialog returns the chosen customer in Tag.
-            Cls.lstEntidad.Add(dlgCliente.Tag)
+            ' The dialog returns the chosen customer in Tag. One already in the list is not added again.
+            Cls.Entidad = dlgCliente.Tag
+            If EntidadValida() Then Cls.lstEntidad.Add(dlgCliente.Tag)
             MostrarEntidades()
         End If
+        End Using
 
     End Sub
 
