@@ -192,4 +192,30 @@ Public Class PromocionCuponTests
             Assert.False(leida().vDadaDeBaja)
         End Using
     End Sub
+
+    ''' <summary>Una promoción que empieza más adelante se lista sin el filtro de vigentes y se modifica sin cambiar su inicio.</summary>
+    <Fact>
+    Public Sub ModificaUnaPromocionQueEmpiezaMasAdelante()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim codigo = "FUT" & Guid.NewGuid.ToString("N").Substring(0, 6).ToUpper
+        Dim prom As New promocion With {.descripcion = "PRUEBA " & codigo, .tipo = "NORMAL", .fecha_inicio = ClsVariablesSesion.Instancia.FechaHoy.AddDays(5),
+                                        .fecha_fin = ClsVariablesSesion.Instancia.FechaHoy.AddDays(9)}
+        prom.Insert(conn, Nothing)
+        Call New promocion_linea With {.promocion_id = prom.id, .codigo = codigo, .descuento = 10D, .tipo = "PORCENTAJE"}.Insert(conn, Nothing)
+
+        Using frm As New modVentas.FrmPromocionCupon
+            frm.Show()
+            Control(Of TextBox)(frm, "txtBusTexto").Text = codigo
+            Control(Of CheckBox)(frm, "chkVigentes").Checked = False
+            Clic(frm, "btnBuscar_Click")
+            Clic(frm, "btnPromModificar_Click")
+            Control(Of TextBox)(frm, "txtPromDescripción").Text = "CAMBIADA " & codigo
+            Clic(frm, "btnPromGuardar_Click")
+        End Using
+        Dim leida As New promocion
+        leida.Fill(prom.id, conn)
+        Assert.Equal("CAMBIADA " & codigo, leida.descripcion)
+        Assert.Equal(prom.fecha_inicio, leida.fecha_inicio)
+    End Sub
 End Class
