@@ -259,4 +259,26 @@ Public Class FrmAdmPrefacturasTests
             FacturaExistenciaGuardarTests.CambiarParametro("USA CONTRATO CTA CTE", "0")
         End Try
     End Sub
+
+    ''' <summary>El menú abierto sobre la lista vacía no deja imprimir; con una prefactura elegida después, imprimir vuelve a estar.</summary>
+    <Fact>
+    Public Sub ImprimirVuelveDespuesDeAbrirElMenuConLaListaVacia()
+        Dim prod As producto = Nothing
+        Dim pre = PrefacturaGuardada(prod)
+        Using frm = FrmAdmPresupuestosTests.DelMenu("Prefacturas")
+            Dim lista = Pantalla.Control(Of DataGridView)(frm, "dgvPreFacturas"), filtros = Pantalla.Control(Of CheckBox)(frm, "chkActivarFiltros")
+            filtros.Checked = True
+            Pantalla.Control(Of DateTimePicker)(frm, "dtpHasta").Value = ClsMain.FechaHoy.AddYears(1)
+            Pantalla.Control(Of DateTimePicker)(frm, "dtpDesde").Value = ClsMain.FechaHoy.AddYears(1)
+            Pantalla.Clic(frm, "btnBuscar")
+            Assert.Equal(0, lista.Rows.Count)
+            lista.ContextMenuStrip.Show(lista, New Drawing.Point(20, 20))
+            lista.ContextMenuStrip.Close()
+            filtros.Checked = False
+            Pantalla.Clic(frm, "btnBuscar")
+            Dim antes = Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count
+            FrmAdmPresupuestosTests.DelMenuContextual(lista, pre.Prefactura.id, "btnImprimir")
+            Assert.True(Application.OpenForms.OfType(Of modReportes.FrmConsultaReports).Count > antes)
+        End Using
+    End Sub
 End Class
