@@ -157,6 +157,37 @@ Public Class GestionClienteTests
             Assert.Empty(Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click")))
         End Using
     End Sub
+
+    ''' <summary>Abierta para ubicar un recibo entre varios del mismo día, la gestión lo deja elegido: anular anula ése.</summary>
+    <Fact>
+    Public Sub UbicaElReciboEntreLosDelMismoDiaYAnulaEse()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "RECIBOS", .ApeyNom = "CLIENTE RECIBOS", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim recibos As New List(Of recibo)
+        For Each importe In {100D, 200D}
+            Dim cobro As New modTesoreria.ClsCobranzas With {.Cliente = cli}
+            cobro.Recibo = New recibo With {.cliente_id = cli.id, .sucursal_id = 1, .fechahora = ClsMain.FechaHoy, .conciliado = True, .usuario_id = 1}
+            cobro.Recibo.lst_Pago.Add(New pago With {.forma_pago_id = 1, .importe = importe})
+            cobro.IniciarTrn()
+            cobro.PersistirRecibo(ClsEnumerados.Instancia.Formas_Pago.Find(Function(f) f.id = 2).cuenta_id)
+            cobro.gettrn.Commit()
+            recibos.Add(cobro.Recibo)
+        Next
+
+        Using gestion As New FrmGestionCliente(cli, "RECIBOS", True, recibos(1))
+            gestion.Show()
+            Application.DoEvents()
+            Assert.Contains(Respuestas.Responder(Sub() Clic(gestion, "btnAnularRecibo_Click")), Function(m) m.Contains("Recibo Anulado"))
+        End Using
+        Dim anulados = recibos.Select(Function(r)
+                                          Dim leido As New recibo
+                                          leido.Fill(r.id, conn)
+                                          Return leido.anulado > 0
+                                      End Function)
+        Assert.Equal({False, True}, anulados)
+    End Sub
 End Class
 
 Public Class OrdenesBeneficioTests
