@@ -239,11 +239,11 @@ Public Class FacturaExistenciaLineasTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub ElPresupuestoConVehiculoGeneraLaOrdenAgilSupervisada()
+    ''' <summary>Con USA VEHICULO en 1, abre el presupuesto de un cliente nuevo con un trabajo de 900 cargado y lo pasa a la prueba.</summary>
+    Private Shared Sub PresupuestoConVehiculo(nombreCliente As String, prueba As Action(Of FrmFacturaExistencia, ClsFacturaVta, cliente))
         BaseDatos.AbrirSesion()
         Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim cli As New cliente With {.nombre = "VEHICULO", .ApeyNom = "CLIENTE CON VEHICULO", .iva = "CONSUMIDOR FINAL"}
+        Dim cli As New cliente With {.nombre = "VEHICULO", .ApeyNom = nombreCliente, .iva = "CONSUMIDOR FINAL"}
         cli.Insert(conn, Nothing)
         Dim s = NuevoServicio("SERVICE " & Now.Ticks, "TRABAJO", 900D)
         Dim antes = parametro.GetValor("USA VEHICULO", "0", "")
@@ -251,44 +251,38 @@ Public Class FacturaExistenciaLineasTests
         usa.valor = "1" : usa.Update(conn, Nothing)
         Try
             Dim frm = Abrir("PRESUPUESTO", cli)
-            Dim cls As ClsFacturaVta = Campo(frm, "Cls")
             CType(Campo(frm, "txtCodigoTrabajo"), TextBox).Text = CStr(s.id)
             Contestando(frm, "btnTrabajo_Click", "900")
-            Dim patente As TextBox = Campo(frm, "txtEquipoVehiculo")
-            Contestando(Sub() frm.GetType.GetMethod("txtEquipoVehiculo_KeyUp", Flags).Invoke(frm, {patente, New KeyEventArgs(Keys.Enter)}), "ab123cd")
-            Dim avisos = Contestando(frm, "btnGenerarOrdenAgil_Click", "SIN RAYONES")
-            Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
-            Assert.Equal("AB123CD", cls.Presupuesto.Vehiculo.getAdicional("chapa"))
-            Dim orden = TablaDB.ClsEntidadAbstract.FillListBy(Of orden)(conn, "cliente_id", cli.id).Single
-            Assert.True(orden.vehiculo_id > 0)
-            Assert.Equal("SUPERVISADA", orden.lst_OrdenLinea.Single.estado)
-            frm.Dispose()
+            prueba(frm, Campo(frm, "Cls"), cli)
         Finally
             usa.valor = antes : usa.Update(conn, Nothing)
         End Try
     End Sub
 
     <Fact>
+    Public Sub ElPresupuestoConVehiculoGeneraLaOrdenAgilSupervisada()
+        PresupuestoConVehiculo("CLIENTE CON VEHICULO",
+            Sub(frm, cls, cli)
+                Dim patente As TextBox = Campo(frm, "txtEquipoVehiculo")
+                Contestando(Sub() frm.GetType.GetMethod("txtEquipoVehiculo_KeyUp", Flags).Invoke(frm, {patente, New KeyEventArgs(Keys.Enter)}), "ab123cd")
+                Dim avisos = Contestando(frm, "btnGenerarOrdenAgil_Click", "SIN RAYONES")
+                Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+                Assert.Equal("AB123CD", cls.Presupuesto.Vehiculo.getAdicional("chapa"))
+                Dim orden = TablaDB.ClsEntidadAbstract.FillListBy(Of orden)(ClsVariablesSesion.Instancia.getConn, "cliente_id", cli.id).Single
+                Assert.True(orden.vehiculo_id > 0)
+                Assert.Equal("SUPERVISADA", orden.lst_OrdenLinea.Single.estado)
+                frm.Dispose()
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ElPresupuestoConVehiculoSinTipoDeReporteSeGuardaYLaPantallaTermina()
-        BaseDatos.AbrirSesion()
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim cli As New cliente With {.nombre = "VEHICULO", .ApeyNom = "CLIENTE SIN REPORTE", .iva = "CONSUMIDOR FINAL"}
-        cli.Insert(conn, Nothing)
-        Dim s = NuevoServicio("SERVICE " & Now.Ticks, "TRABAJO", 900D)
-        Dim antes = parametro.GetValor("USA VEHICULO", "0", "")
-        Dim usa = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(conn, "nombre", "USA VEHICULO", "sucursal_id", 0).Single
-        usa.valor = "1" : usa.Update(conn, Nothing)
-        Try
-            Dim frm = Abrir("PRESUPUESTO", cli)
-            Dim cls As ClsFacturaVta = Campo(frm, "Cls")
-            CType(Campo(frm, "txtCodigoTrabajo"), TextBox).Text = CStr(s.id)
-            Contestando(frm, "btnTrabajo_Click", "900")
-            ' El tipo de reporte no se elige: no se imprime, pero el guardado termina como siempre.
-            Dim avisos = Contestando(frm, "btnAceptar")
-            Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
-            Assert.Equal(DialogResult.OK, frm.DialogResult)
-        Finally
-            usa.valor = antes : usa.Update(conn, Nothing)
-        End Try
+        PresupuestoConVehiculo("CLIENTE SIN REPORTE",
+            Sub(frm, cls, cli)
+                ' El tipo de reporte no se elige: no se imprime, pero el guardado termina como siempre.
+                Dim avisos = Contestando(frm, "btnAceptar")
+                Assert.True(cls.Presupuesto.id > 0, String.Join(" | ", avisos))
+                Assert.Equal(DialogResult.OK, frm.DialogResult)
+            End Sub)
     End Sub
 End Class
