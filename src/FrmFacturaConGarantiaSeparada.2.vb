@@ -7,6 +7,13 @@ Imports modFunciones
 Partial Public Class FrmFacturaConGarantiaSeparada
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>Shows a payment dialog modally and disposes it once it is closed.</summary>
+    Private Shared Function MostrarYDescartar(frm As Form) As Windows.Forms.DialogResult
+        Using frm
+            Return frm.ShowDialog()
+        End Using
+    End Function
+
     ''' <summary>
     ''' Returns True when at least one payment needed its dialog, even if every dialog ended with
     ''' OK. Returns False when none did. With Option Compare Text, a combo showing "X" or "x" skips
@@ -66,9 +73,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                     f.MdiParent = Nothing
                     ' Cancelling returns at once, and the remaining payments in this and later
                     ' sections are not checked.
-                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
-                    f.Dispose()
-                    If resDialogo <> Windows.Forms.DialogResult.OK Then
+                    If MostrarYDescartar(f) <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 Next
@@ -112,9 +117,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                     End With
                 End If
                 f.MdiParent = Nothing
-                Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
-                f.Dispose()
-                If resDialogo <> Windows.Forms.DialogResult.OK Then
+                If MostrarYDescartar(f) <> Windows.Forms.DialogResult.OK Then
                     Return True
                 End If
             Next
@@ -158,9 +161,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                         End With
                     End If
                     f.MdiParent = Nothing
-                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
-                    f.Dispose()
-                    If resDialogo <> Windows.Forms.DialogResult.OK Then
+                    If MostrarYDescartar(f) <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 End If
@@ -204,9 +205,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                         End With
                     End If
                     f.MdiParent = Nothing
-                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
-                    f.Dispose()
-                    If resDialogo <> Windows.Forms.DialogResult.OK Then
+                    If MostrarYDescartar(f) <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 End If
@@ -252,9 +251,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                         End With
                     End If
                     f.MdiParent = Nothing
-                    Dim resDialogo As Windows.Forms.DialogResult = f.ShowDialog
-                    f.Dispose()
-                    If resDialogo <> Windows.Forms.DialogResult.OK Then
+                    If MostrarYDescartar(f) <> Windows.Forms.DialogResult.OK Then
                         Return True
                     End If
                 End If

@@ -14,6 +14,13 @@ Imports modProduccion
 Partial Public Class FrmFacturaExistencia
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>Shows a payment dialog modally and disposes it once it is closed.</summary>
+    Private Shared Function MostrarYDescartar(frm As Form) As Windows.Forms.DialogResult
+        Using frm
+            Return frm.ShowDialog()
+        End Using
+    End Function
+
     ''' <summary>
     ''' Returns True only when no payment needed a dialog, or when the check is skipped for the
     ''' voucher type. Returns False when a dialog is cancelled, or after dialogs were shown and
@@ -64,9 +71,7 @@ Partial Public Class FrmFacturaExistencia
                         ' A form that is an MDI child cannot be shown with ShowDialog, so it is
                         ' detached first.
                         pFrm.MdiParent = Nothing
-                        Dim pResultado As Windows.Forms.DialogResult = pFrm.ShowDialog()
-                        pFrm.Dispose()
-                        If pResultado = Windows.Forms.DialogResult.OK Then
+                        If MostrarYDescartar(pFrm) = Windows.Forms.DialogResult.OK Then
                             ' False keeps the column metadata and only refreshes the values shown
                             ' for the edited payment.
                             Me.bgsPagos.ResetBindings(False)
@@ -107,9 +112,7 @@ Partial Public Class FrmFacturaExistencia
                                 End With
                             End If
                             frm.MdiParent = Nothing
-                            Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
-                            frm.Dispose()
-                            If resultado = Windows.Forms.DialogResult.OK Then
+                            If MostrarYDescartar(frm) = Windows.Forms.DialogResult.OK Then
                                 Me.bgsPagos.ResetBindings(False)
                             Else
                                 Return False
@@ -148,9 +151,7 @@ Partial Public Class FrmFacturaExistencia
                                 End With
                             End If
                             frm.MdiParent = Nothing
-                            Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
-                            frm.Dispose()
-                            If resultado = Windows.Forms.DialogResult.OK Then
+                            If MostrarYDescartar(frm) = Windows.Forms.DialogResult.OK Then
                                 Me.bgsPagos.ResetBindings(False)
                             Else
                                 Return False
@@ -189,9 +190,7 @@ Partial Public Class FrmFacturaExistencia
                                 End With
                             End If
                             frm.MdiParent = Nothing
-                            Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
-                            frm.Dispose()
-                            If resultado = Windows.Forms.DialogResult.OK Then
+                            If MostrarYDescartar(frm) = Windows.Forms.DialogResult.OK Then
                                 Me.bgsPagos.ResetBindings(False)
                             Else
                                 Return False
@@ -229,9 +228,7 @@ Partial Public Class FrmFacturaExistencia
                             End With
                         End If
                         frm.MdiParent = Nothing
-                        Dim resultado As Windows.Forms.DialogResult = frm.ShowDialog()
-                        frm.Dispose()
-                        If resultado = Windows.Forms.DialogResult.OK Then
+                        If MostrarYDescartar(frm) = Windows.Forms.DialogResult.OK Then
                             Me.bgsPagos.ResetBindings(False)
                         Else
                             Return False
