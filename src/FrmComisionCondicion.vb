@@ -196,7 +196,7 @@ Public Class FrmComisionCondicion
             If Not Double.TryParse(txtLimiteSuperior.Text, limiteSuperior) OrElse limiteSuperior <= 0 Then
                 ErrorProvider1.SetError(txtLimiteSuperior, "Debe ingresar un valor No negativo")
                 e.Cancel = True
-            ElseIf CDbl(txtLimiteSuperior.Text) <= limiteInferior Then
+            ElseIf limiteSuperior <= limiteInferior Then
                 ErrorProvider1.SetError(txtLimiteSuperior, "El valor ingresado es incorrecto")
                 e.Cancel = True
             Else
