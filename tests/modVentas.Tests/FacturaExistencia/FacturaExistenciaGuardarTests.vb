@@ -34,7 +34,7 @@ Public Class FacturaExistenciaGuardarTests
     ''' <summary>La pantalla de factura oficial en el punto de venta dado, con el número que propone ARCA.</summary>
     Private Shared Function Abrir(pv As pto_vta, Optional cli As cliente = Nothing) As FrmFacturaExistencia
         Dim frm = FacturaExistenciaTests.BajoLaPrincipal(New FrmFacturaExistencia("FACTURA", True, True, cli, True, Nothing, "", False))
-        FacturaExistenciaTests.Respondiendo(Sub() frm.Show())
+        FacturaExistenciaTests.Mostrar(frm)
         Dim cbx As ComboBox = Campo(frm, "cbxPtoVta")
         cbx.SelectedItem = CType(cbx.DataSource, List(Of pto_vta)).Find(Function(x) x.id = pv.id)
         ' El estado puede venir de la consulta del punto anterior: se espera también el número que propone el elegido.
