@@ -114,11 +114,12 @@ Partial Public Class FrmFacturaExistencia
 #Region "Cliente y encabezado"
 
     Private Sub btnBuscarCliente_Click(sender As Object, e As EventArgs) Handles btnBuscarCliente.Click
-        Dim frm As Form = ClsPermisos.loadForm(New modEntidad.DlgCliente, False)
-        frm.MdiParent = Nothing
-        If frm.ShowDialog = DialogResult.OK AndAlso TypeOf frm.Tag Is cliente Then
-            AsignarCliente(CType(frm.Tag, cliente))
-        End If
+        Using frm As Form = ClsPermisos.loadForm(New modEntidad.DlgCliente, False)
+            frm.MdiParent = Nothing
+            If frm.ShowDialog = DialogResult.OK AndAlso TypeOf frm.Tag Is cliente Then
+                AsignarCliente(CType(frm.Tag, cliente))
+            End If
+        End Using
     End Sub
 
     Private Sub AsignarCliente(cli As cliente)
