@@ -16,7 +16,7 @@ Partial Public Class ClsFiscal
     End Function
 
     Private Shared Function EsEpson(f As fiscal) As Boolean
-        Return CStr(f.marca).ToUpper.StartsWith("EPSON")
+        Return f.marca.ToUpper.StartsWith("EPSON")
     End Function
 
     Private Shared Function ParametroSucursal(nombre As String, defecto As String) As String
@@ -98,7 +98,7 @@ Partial Public Class ClsFiscal
         Dim letra = UCase(f.tipo)
         Dim nc = UCase(f.tipo_factura) = "NOTA DE CREDITO"
         Dim nd = UCase(f.tipo_factura) = "NOTA DE DEBITO"
-        Dim inscripto = UCase(CStr(f.Cliente.iva)) = "RESPONSABLE INSCRIPTO"
+        Dim inscripto = UCase(f.Cliente.iva) = "RESPONSABLE INSCRIPTO"
         Dim nro As Integer
         If EsEpson(fis) Then
             Dim ep = ImpresoraEpson(f.Pto_vta)

@@ -6,7 +6,7 @@ Public Class ClsFiscalEPSONTICKET
     Private _impresora As FiscalPrinterLib.EPSON
 
     Public Sub New()
-        Me.New(ClsEnumerados.Instancia.lstPtoVtaSucursal.FirstOrDefault(Function(pv) pv.vEsFiscal AndAlso CStr(pv.PtoVtaFiscal.marca).ToUpper = "EPSON_TICKET"))
+        Me.New(ClsEnumerados.Instancia.lstPtoVtaSucursal.FirstOrDefault(Function(pv) pv.vEsFiscal AndAlso pv.PtoVtaFiscal.marca.ToUpper = "EPSON_TICKET"))
     End Sub
 
     Public Sub New(ptoVta As pto_vta)

@@ -21,7 +21,7 @@ Public Class AFIP_Fe_Param
     Public Shared Property Cuit As Long
         Get
             If _cuit = 0 Then
-                Dim digitos = New String(CStr(ClsVariablesSesion.Instancia.Empresa.cuit).Where(AddressOf Char.IsDigit).ToArray)
+                Dim digitos = New String(ClsVariablesSesion.Instancia.Empresa.cuit.Where(AddressOf Char.IsDigit).ToArray)
                 _cuit = If(digitos = "", 0, CLng(digitos))
             End If
             Return _cuit
@@ -136,10 +136,10 @@ Public Class ClsFiscalElectronica
     ''' amounts; its type gives the sign), customer document and date.</summary>
     Public Shared Function ArmarRequest(f As factura, ptoVta As Integer, cbteTipo As Integer, nro As Long) As FECAERequest
         Dim det As New FECAEDetRequest With {.CbteDesde = nro, .CbteHasta = nro, .CbteFch = f.fecha.ToString("yyyyMMdd"),
-                                            .ImpTotal = Math.Abs(Math.Round(CDec(f.v_TotalFactura), 2)), .ImpIVA = Math.Abs(Math.Round(CDec(f.v_TotalIva), 2))}
+                                            .ImpTotal = Math.Abs(Math.Round(f.v_TotalFactura, 2)), .ImpIVA = Math.Abs(Math.Round(f.v_TotalIva, 2))}
         det.ImpNeto = det.ImpTotal - det.ImpIVA
         If f.vencimiento > f.fecha Then det.FchVtoPago = f.vencimiento.ToString("yyyyMMdd")
-        Dim cuit = New String(CStr(f.Cliente.cuil).Where(AddressOf Char.IsDigit).ToArray)
+        Dim cuit = New String(f.Cliente.cuil.Where(AddressOf Char.IsDigit).ToArray)
         Dim dni = New String(CStr(f.Cliente.nro_documento).Where(AddressOf Char.IsDigit).ToArray)
         If cuit.Length = 11 Then
             det.DocTipo = 80 : det.DocNro = CLng(cuit)
