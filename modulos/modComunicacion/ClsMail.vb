@@ -10,7 +10,7 @@ Imports modEntities
 Public Class ClsMail
 
     Private Shared Function Param(nombre As String, defecto As String, descripcion As String) As String
-        Return CStr(parametro.GetValor(nombre, defecto, descripcion, ClsEnumerados.Acceso.Administrador, "MAIL")).Trim
+        Return parametro.GetValor(nombre, defecto, descripcion, ClsEnumerados.Acceso.Administrador, "MAIL").Trim
     End Function
 
     ''' <summary>Envía el mail; devuelve False y agrega el motivo a msjError si no se pudo.</summary>

@@ -15,7 +15,7 @@ Public Class ClsMensajeTexto
 
     Private Shared Function Enviar(nombreParametro As String, telefono As String, texto As String, ByRef msjError As String) As Boolean
         Try
-            Dim url As String = CStr(parametro.GetValor(nombreParametro, "", "Dirección de la pasarela de mensajes.", ClsEnumerados.Acceso.Administrador, "WEB")).Trim.TrimEnd("/"c)
+            Dim url As String = parametro.GetValor(nombreParametro, "", "Dirección de la pasarela de mensajes.", ClsEnumerados.Acceso.Administrador, "WEB").Trim.TrimEnd("/"c)
             If url = "" Then Throw New Exception($"Falta configurar el parámetro {nombreParametro}.")
             Using wc As New WebClient With {.Encoding = Encoding.UTF8}
                 wc.Headers(HttpRequestHeader.ContentType) = "application/json; charset=utf-8"
