@@ -159,7 +159,7 @@ Public Class FrmPago
     End Function
 
     Private Shared Function EsMonedaExtranjera(fp As forma_pago) As Boolean
-        Return fp IsNot Nothing AndAlso fp.tipo.ToUpper.Contains("EFECTIVO") AndAlso fp.moneda_id <> 1
+        Return fp IsNot Nothing AndAlso fp.tipo.ToUpper.Contains("EFECTIVO") AndAlso fp.moneda_id <> ClsEnumerados.tipoMonedaEnum.Pesos
     End Function
 
     Private Sub MostrarPaneles()

@@ -79,7 +79,7 @@ Partial Public Class ClsCobranzas
                 p.Insert(getConn, gettrn)
                 lstLd.Add(New libro_diario(p.Forma_pago.cuenta_id, p.importe, 0, .conciliado, .fechahora, pr.id, 0, p.Forma_pago.moneda_id, .sucursal_id, True, CStr(.nro_recibo)))
             Next
-            lstLd.Add(New libro_diario(cuentaCtaCteId, 0, .lst_Pago.Sum(Function(p) p.importe), .conciliado, .fechahora, pr.id, .cliente_id, 1, .sucursal_id, True, CStr(.nro_recibo)))
+            lstLd.Add(New libro_diario(cuentaCtaCteId, 0, .lst_Pago.Sum(Function(p) p.importe), .conciliado, .fechahora, pr.id, .cliente_id, ClsEnumerados.tipoMonedaEnum.Pesos, .sucursal_id, True, CStr(.nro_recibo)))
             libro_diario.AsientoContable(lstLd, getConn, gettrn)
         End With
     End Sub
@@ -346,7 +346,7 @@ Public Class FrmCobranzas
             .conciliado = conciliado
             .observaciones = txtObservacion.Text.Trim
             If facturaACobrar IsNot Nothing Then
-                .lst_ReciboLinea.Add(New recibo_linea With {.factura_id = facturaACobrar.id, .comprobante = facturaACobrar.nro_factura, .descripcion = facturaACobrar.v_PrefijoTipoNro, .importe = importe, .moneda_id = 1})
+                .lst_ReciboLinea.Add(New recibo_linea With {.factura_id = facturaACobrar.id, .comprobante = facturaACobrar.nro_factura, .descripcion = facturaACobrar.v_PrefijoTipoNro, .importe = importe, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos})
             End If
             .lst_Pago.Add(New pago With {.forma_pago_id = fp.id, .Forma_pago = fp, .importe = importe, .moneda_id = fp.moneda_id})
         End With
