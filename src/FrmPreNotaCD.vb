@@ -67,7 +67,7 @@ Public Class FrmPreNotaCD
 		If Me.cls.Prefactura.EstadoFila = "U" Then
 			' The stored number has the form "0003-00000042", and only the part after "-" is
 			' shown. With no "-", IndexOf gives -1 and the whole string is used.
-			Dim idx = CStr(Me.cls.Prefactura.nro_prefactura).IndexOf("-")
+			Dim idx = Me.cls.Prefactura.nro_prefactura.IndexOf("-")
 			Me.txtNroFact.Text = modFunciones.FuncUtiles.CerosAIzq(Me.cls.Prefactura.nro_prefactura.Substring(idx + 1), 8, "0", True)
 		Else
 			Me.txtNroFact.Text = modFunciones.FuncUtiles.CerosAIzq(Me.cls.Prefactura.ReturnLastNro(), 8, "0", True)
