@@ -290,7 +290,7 @@ Public Class ClsProducto
     ''' </summary>
     Public Sub ColumnasCalculos(ByRef grilla As DataGridView, ByRef r As DataRow, Prod As producto)
         For Each prod_calc In Prod.lstProductoCalculo
-            Dim vDescripcionCompletaColumna = CStr(prod_calc.Tipo_producto_calculo.vDescripcionCompletaColumna)
+            Dim vDescripcionCompletaColumna = prod_calc.Tipo_producto_calculo.vDescripcionCompletaColumna
             If Not table.Columns.Contains("vCalculo_" + vDescripcionCompletaColumna) Then
                 table.Columns.Add("vCalculo_" + vDescripcionCompletaColumna, GetType(String))
 
