@@ -131,7 +131,7 @@ Public Class FrmAdmPresupuestos
         If Cls.Cliente.id = 0 Then tsPresupuesto.Visible = False
 
         colBultos.Visible = False
-        DirectCast(dgvPresLineas.Columns(colCantidad.Index), DataGridViewColumn).DefaultCellStyle.Format = "N2"
+        dgvPresLineas.Columns(colCantidad.Index).DefaultCellStyle.Format = "N2"
 
         'Columna con el Bulto.-
         Dim vClaseXBulto As String = parametro.GetValor("PROPIEDAD BULTO", "m2 por CAJA,UNIDAD POR CAJA", "Indicar, separadas por coma, los nombres de las propiedades que permiten indicar la cantidad unitaria por cada bulto. Ej: m2 por CAJA,Metros por Rollo, etc.")
@@ -145,7 +145,7 @@ Public Class FrmAdmPresupuestos
 
         ' Under Option Compare Text this comparison ignores case, so "si" also keeps two decimals.
         If cfg_Configuracion.Param_PRODUCTO_CANTIDAD_CON_DECIMALES <> "SI" Then
-            DirectCast(dgvPresLineas.Columns(colCantidad.Index), DataGridViewColumn).DefaultCellStyle.Format = "N0"
+            dgvPresLineas.Columns(colCantidad.Index).DefaultCellStyle.Format = "N0"
         End If
     End Sub
 
