@@ -387,8 +387,7 @@ Public Class ClsDevengamientosPunitorios
 
     Private Function getListaServiciosPunitorios() As List(Of servicio)
         Dim lstServPunitorios As New List(Of servicio)
-        Dim lstServicios As List(Of servicio) = ClsEnumerados.Instancia.lstServicio.FindAll(Function(x) x.vAplicableA("CLIENTE") AndAlso x.vEsTipo("INTERES PUNITORIO")).ToList
-        Return lstServicios
+        Return ClsEnumerados.Instancia.lstServicio.FindAll(Function(x) x.vAplicableA("CLIENTE") AndAlso x.vEsTipo("INTERES PUNITORIO")).ToList
     End Function
 
     ''' <summary>
