@@ -593,10 +593,10 @@ Public Class ClsPedido
     Private Function AgregarPromocionesDesdeLaWeb(pedLin As pedido_linea, excluirPedLin As Boolean) As Boolean
         If Pedido Is Nothing OrElse Pedido.ClienteSucursal Is Nothing OrElse Pedido.ClienteSucursal.id <= 0 Then Return False
 
-        ' Qdated is the order's own list, so lines added to it below land in the order. lst is a
+        ' lineasPedido is the order's own list, so lines added to it below land in the order. lst is a
         ' copy, so adding pedLin to it does not.
-        Dim Qdated = Pedido.lst_Pedido_linea
-        Dim lst = New List(Of pedido_linea)(Qdated)
+        Dim lineasPedido = Pedido.lst_Pedido_linea
+        Dim lst = New List(Of pedido_linea)(lineasPedido)
 
         If Not lst.Contains(pedLin) AndAlso Not excluirPedLin Then lst.Add(pedLin)
 
@@ -686,7 +686,7 @@ Public Class ClsPedido
                     l = grupo(k)
                 Else
                     l = NuevaLineaDesde(grupoBase)
-                    Qdated.Add(l)
+                    lineasPedido.Add(l)
                 End If
                 AplicarFila(l, filas(k), promoManual)
                 ' Saved lines are marked U and unsaved ones N, except pedLin, whose state is left
@@ -708,7 +708,7 @@ Public Class ClsPedido
             For Each filaRegalo In filasGrupo.Where(Function(x) x.Cantidad <> 0 AndAlso (x.ProductoId = 0 OrElse x.EsRegalo))
                 Dim lineaRegalo = NuevaLineaDesde(grupoBase)
                 AplicarFila(lineaRegalo, filaRegalo, 0)
-                Qdated.Add(lineaRegalo)
+                lineasPedido.Add(lineaRegalo)
             Next
         Next
         For Each lp In lineasRegaloPromo
