@@ -230,7 +230,7 @@ Public Class FrmContratoServicioExcepcion
         'Solo querremos que esté en modificación si ya está contratado para ese día la cantidad y el servicio.
 
         Dim obs As String = ""
-        Dim costa As Integer = 0
+        Dim cantidadContratada As Integer = 0
         With Cls.Contrato
             ' The contract counts for this date only if one of its deliveries includes the chosen
             ' weekday.
@@ -238,14 +238,14 @@ Public Class FrmContratoServicioExcepcion
                 obs = "Para este día tiene contratado: " & Cls.Contrato.vServicios & ". "
 
                 If nudCantidad.Value > 0 Then
-                    Dim nsr = .lstContratoServicio.Find(Function(x) x.servicio_id = Me.cbxServicio.SelectedValue)
-                    If nsr IsNot Nothing Then
-                        costa = nsr.cantidad
+                    Dim contratoServicio = .lstContratoServicio.Find(Function(x) x.servicio_id = Me.cbxServicio.SelectedValue)
+                    If contratoServicio IsNot Nothing Then
+                        cantidadContratada = contratoServicio.cantidad
                     End If
                 Else
-                    Dim nsr = .lstContratoServicio.Find(Function(x) x.servicio_id = Me.cbxServicio.SelectedValue)
-                    If nsr IsNot Nothing Then
-                        costa = nsr.cantidad
+                    Dim contratoServicio = .lstContratoServicio.Find(Function(x) x.servicio_id = Me.cbxServicio.SelectedValue)
+                    If contratoServicio IsNot Nothing Then
+                        cantidadContratada = contratoServicio.cantidad
                     Else
                         obs &= "No existen cantidades contratadas a anular para: " & cbxServicio.Text & ". "
                         MessageBox.Show(obs, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -260,13 +260,13 @@ Public Class FrmContratoServicioExcepcion
             ' already has a contracted quantity above zero on that weekday; otherwise the form
             ' shows the notice and nothing is saved.
             If nudCantidad.Value > 0 Then
-                If costa > 0 Then
+                If cantidadContratada > 0 Then
                     obs &= "¿Desea cambiar la cantidad contratada a " & CStr(nudCantidad.Value) & "? "
                 Else
                     obs &= "¿Desea agregar " & CStr(nudCantidad.Value) & " " & cbxServicio.Text & "? "
                 End If
             Else
-                If costa > 0 Then
+                If cantidadContratada > 0 Then
                     obs &= "¿Desea cancelar el contrato de: " & cbxServicio.Text & "? "
                 Else
                     MessageBox.Show(obs, "Atención", MessageBoxButtons.OK, MessageBoxIcon.Information)
