@@ -247,7 +247,7 @@ Public Class FrmFacturarContratos
             If (MessageBox.Show(String.Format("¿Esta seguro que desea generar las {0} facturas?", cls.lstFactura.Count) & vbCrLf,
                            "Confirmar Venta", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = DialogResult.Yes) Then
 
-                Dim tdb0 As Boolean = False
+                Dim resultado As Boolean = False
                 ' All invoices share one transaction. A repeated number or any save error rolls
                 ' back the whole batch.
                 cls.IniciarTrn()
@@ -270,7 +270,7 @@ Public Class FrmFacturarContratos
                     Next
 
                     cls.gettrn.Commit()
-                    tdb0 = True
+                    resultado = True
 
                 Catch ex As Exception
                     cls.gettrn.Rollback()
@@ -279,7 +279,7 @@ Public Class FrmFacturarContratos
 
                 ' The batch is cleared only after a successful commit. On failure it stays so the
                 ' user can adjust and retry.
-                If (tdb0) Then
+                If (resultado) Then
                     cls.lstFactura = Nothing
                     ' El número propuesto pasa al siguiente de las facturas guardadas.
                     cls.Factura = Nothing
