@@ -397,9 +397,9 @@ Public Class ClsOrdenBeneficio
         Dim vNro = If(nroFactura, "").Trim
         ' Returns the text after the first "-", the whole string if there is none, and "" for
         ' Nothing. Example: 0003-00000125 gives 00000125.
-        Dim ixp As Integer = vNro.IndexOf("-")
-        If ixp > -1 Then
-            vNro = vNro.Substring(ixp + 1)
+        Dim idx As Integer = vNro.IndexOf("-")
+        If idx > -1 Then
+            vNro = vNro.Substring(idx + 1)
         End If
         Return vNro
     End Function
