@@ -441,7 +441,7 @@ Public Class ClConvenios
         Proc.Insert(getConn, gettrn) 'creo proceso
         Dim lstDiario As New List(Of libro_diario) 'Creo una nueva colección
         Dim nDiario As libro_diario
-        Dim pepe As Decimal
+        Dim importeRestante As Decimal
         Dim sffrmprog As New Form ' Form en donde se coloca la progressbar
         Dim pgr As New ProgressBar 'Progressbar
         Dim lblpgr As New Label 'label del progress bar
@@ -457,7 +457,7 @@ Public Class ClConvenios
             Application.DoEvents()
 
             'Suma de los cobros (libro_diario.haber) de cada convenio.cuota por socio
-            pepe = socio.Importe
+            importeRestante = socio.Importe
             Dim ldias As List(Of libro_diario) = libro_diario.FillListByCuotasCliente(ClsVariablesSesion.Instancia.getConn, socio.Entidad.id, Nothing, False, "", ClsEnumerados.Instancia.lst_Sucursal, Nothing, Nothing, Nothing, 0, False, True)
             ' Only instalments with a positive open amount count as debt: the rows of each instalment
             ' (account, voucher and instalment number), with what earlier lines of this file (a debt
@@ -474,7 +474,7 @@ Public Class ClConvenios
             If lstDeudaLD.Count > 0 Then  'Me fijo si el socio tiene deuda con su convenio antes de averiguar si tiene saldos negativos 
                 For Each ld As libro_diario In lstDeudaLD.OrderBy(Function(x) x.vencimiento)
                     ' Once the payment is used up, the remaining debts receive no line.
-                    If pepe > 0 Then
+                    If importeRestante > 0 Then
                         nDiario = New libro_diario
                         With nDiario
                             .proceso_id = Proc.id
@@ -484,12 +484,12 @@ Public Class ClConvenios
                             ' payment. For example, a payment of 150 against debts of 100 and 80
                             ' gives haber 100 and 50. A payment of 250 gives 100 and 80, and the
                             ' remaining 70 goes to credit balance.
-                            If pepe >= ld.v_Importe Then
+                            If importeRestante >= ld.v_Importe Then
                                 .haber = ld.v_Importe
-                                pepe = pepe - ld.v_Importe
+                                importeRestante = importeRestante - ld.v_Importe
                             Else
-                                .haber = pepe
-                                pepe = 0
+                                .haber = importeRestante
+                                importeRestante = 0
                             End If
                             .entidad_id = ld.entidad_id
                             .vencimiento = ld.vencimiento
@@ -504,12 +504,12 @@ Public Class ClConvenios
                     End If
                 Next
 
-                If pepe > 0 Then
-                    GeneraSaldoFavor(lstDiario, Proc, socio.Entidad, pepe, Vencimiento)
+                If importeRestante > 0 Then
+                    GeneraSaldoFavor(lstDiario, Proc, socio.Entidad, importeRestante, Vencimiento)
                 End If
             Else  'Una vez revisado que el socio no tiene una deuda previa genero el saldo a favor dle NBCH en la cuenta corriente del socio
                 ' With no debt, the whole amount becomes credit balance, including an amount of 0.
-                GeneraSaldoFavor(lstDiario, Proc, socio.Entidad, pepe, Vencimiento)
+                GeneraSaldoFavor(lstDiario, Proc, socio.Entidad, importeRestante, Vencimiento)
             End If
         Next
 
@@ -653,9 +653,9 @@ Public Class ClConvenios
     ''' unchanged.
     ''' </summary>
     Public Sub ActualizarConvenioSocio(socio As ConvenioSocio, tipoConvenio As String)
-        Dim elf As New List(Of Integer)
-        elf.Add(socio.Entidad.id)
-        Dim lstEntidad As List(Of entidad) = entidad.FillListByEntidadIds(elf, getConn)
+        Dim lstEntidadesId As New List(Of Integer)
+        lstEntidadesId.Add(socio.Entidad.id)
+        Dim lstEntidad As List(Of entidad) = entidad.FillListByEntidadIds(lstEntidadesId, getConn)
         If (lstEntidad.Any) Then ' Si se encontro la entidad buscada
             Dim entidadBuscada As entidad = lstEntidad.First
             socio.Entidad = entidadBuscada
