@@ -88,7 +88,7 @@ Public Class FrmAdmFacturasVtaMenuTests
         Dim dir = Guid.NewGuid.ToString("N").Substring(0, 10) & "@cliente.local"
         Dim m As New mail With {.entidad_id = fac.entidad_id, .mail = dir}
         m.Insert(ClsVariablesSesion.Instancia.getConn, Nothing)
-        Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
+        Dim carpeta = parametro.GetValor("MAIL CARPETA RECOGIDA", "", "")
         IO.Directory.CreateDirectory(carpeta)
         Dim mails = Function() IO.Directory.GetFiles(carpeta).Select(Function(x) IO.File.ReadAllText(x)).Where(Function(x) x.Contains(dir)).ToList
         ' Sin destino no se envía nada; con el mail del cliente que propone, sí.
