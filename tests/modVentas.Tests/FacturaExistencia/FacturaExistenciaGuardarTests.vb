@@ -118,7 +118,7 @@ Public Class FacturaExistenciaGuardarTests
                                             End Function)
         Assert.Equal(90D, Math.Round(cls.Factura.v_TotalFactura, 2))
         PagarEnEfectivo(frm)
-        Dim carpeta = CStr(parametro.GetValor("MAIL CARPETA RECOGIDA", "", ""))
+        Dim carpeta = parametro.GetValor("MAIL CARPETA RECOGIDA", "", "")
         IO.Directory.CreateDirectory(carpeta)
 
         Dim avisos = FacturaExistenciaTests.Respondiendo(Sub() FacturaExistenciaTests.Guardar(frm),
