@@ -34,8 +34,8 @@ Partial Public Class ClsFacturaVta
 
         ' Holds only current-account payments. Below it decides whether the warranty invoice takes
         ' just these or every payment.
-        Dim plusd As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo = "CTA CTE")
-        Dim minusd As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo <> "CTA CTE")
+        Dim lstPagoxCtacte As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo = "CTA CTE")
+        Dim lstPagoRestante As List(Of prefactura_pago) = Prefactura.lst_PrefacturaPago.FindAll(Function(x As prefactura_pago) x.FormaPago.tipo <> "CTA CTE")
 
         Me.FacturaDeGarantias.EstadoFila = "N"
         If Prefactura.tipo_factura <> "" Then Me.FacturaDeGarantias.tipo_factura = Prefactura.tipo_factura Else Me.FacturaDeGarantias.tipo_factura = "VENTA"
@@ -184,8 +184,8 @@ Partial Public Class ClsFacturaVta
         ' vTotalFacturaAFecha depends on the lines added above, so the lines must be built first.
         ' When current-account payments cover the warranty total, only they are copied. Otherwise
         ' every payment is.
-        If Not plusd Is Nothing AndAlso plusd.Sum(Function(x) x.ImportePesos) >= FacturaDeGarantias.vTotalFacturaAFecha Then 'DEBERIA VERIFICAR SOLO SI COINCIDEN EL PORCENTAJE DEL RECARGO CON DONDE SE DIVIDE TODO AL FINAL
-            lstPflg.AddRange(plusd) 'ORIGINAL (toma solo lo referido a la cta cte en caso de que la pfl sea toda cta cte, descarta los otros medios electronicos, proponer que para dividir se tomen todos los montos de pfl)
+        If Not lstPagoxCtacte Is Nothing AndAlso lstPagoxCtacte.Sum(Function(x) x.ImportePesos) >= FacturaDeGarantias.vTotalFacturaAFecha Then 'DEBERIA VERIFICAR SOLO SI COINCIDEN EL PORCENTAJE DEL RECARGO CON DONDE SE DIVIDE TODO AL FINAL
+            lstPflg.AddRange(lstPagoxCtacte) 'ORIGINAL (toma solo lo referido a la cta cte en caso de que la pfl sea toda cta cte, descarta los otros medios electronicos, proponer que para dividir se tomen todos los montos de pfl)
         Else
             lstPflg.AddRange(Prefactura.lst_PrefacturaPago)
         End If
