@@ -168,7 +168,7 @@ Partial Public Class ClsFacturaVta
         End With
     End Function
 #End Region
-#Region "Credito a favor APS-489"
+#Region "Credito a favor"
     ''' <summary>
     ''' Created on first read. Assigning Nothing makes the next read return a fresh, empty recibo.
     ''' </summary>
