@@ -337,11 +337,11 @@ Partial Public Class ClsFacturaVta
             For Each cont In lstContratos.Select(Function(t) t).ToList
                 ' A contract is skipped when an invoice in the period already belongs to its
                 ' client and links to the contract.
-                If FacturasExistentes.Find(Function(x) (CType(cont, contrato).cliente_id = x.entidad_id AndAlso
-                   x.Lst_factura_contrato.Any(Function(x2) CType(cont, contrato).id = x2.contrato_id))
+                If FacturasExistentes.Find(Function(x) (cont.cliente_id = x.entidad_id AndAlso
+                   x.Lst_factura_contrato.Any(Function(x2) cont.id = x2.contrato_id))
                    ) IsNot Nothing Then
                     'Quito el cont porque ya se fctro
-                    lstContratos.RemoveAll(Function(s) s.id = CType(cont, contrato).id)
+                    lstContratos.RemoveAll(Function(s) s.id = cont.id)
                 End If
             Next
         End If
