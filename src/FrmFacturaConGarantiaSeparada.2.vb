@@ -127,7 +127,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
                 ' Foreign cash is complete only when its notes add up to the amount. For example,
                 ' notes of 50 and 20 against an amount of 70 pass, and against 100 they open the
                 ' dialog. An empty note list sums to 0.
-                If CDec(Paux.v_lst_Billete.Sum(Function(x) x.denominacion)) <> Paux.importe Then
+                If Paux.v_lst_Billete.Sum(Function(x) x.denominacion) <> Paux.importe Then
                     result = True
                     Dim f As Form = modPermisos.ClsPermisos.loadForm(New FrmPago(modEntities.ClsVariablesSesion.Instancia, Paux, False, cliente:=fact.Cliente), False)
                     Dim fPago As FrmPago
