@@ -60,7 +60,6 @@ Partial Public Class FrmFacturaExistencia
                 Dim pvta As pto_vta = CType(cbxPtoVta.SelectedItem, pto_vta)
                 If chkObservaciones.Visible Then chkObservaciones.Checked = pvta.vObservaciones
 
-                '#94094.1103870941 14/11/24 - AGREGO LA DETECCIÓN DEL PTO VTA (*)
                 Dim esComprobanteConFE As Boolean
                 ' This must match the condition in ValidarPtoVtaArcaAsync, or the two paths
                 ' disagree on which points of sale use Arca.
@@ -157,7 +156,6 @@ Partial Public Class FrmFacturaExistencia
 
     End Function
 
-    '#88491.1072468818----Mejoras en pantalla de ventas-----
     Private Async Sub ContinuarEsperaArcaEnSegundoPlano(tareaArca As System.Threading.Tasks.Task(Of ResultadoArca), pvta As pto_vta, miConsulta As Integer, Optional mostrarUltimoNumero As Boolean = False)
         Dim resultado As ResultadoArca = Await tareaArca
         ' A late answer is still applied, but only if no newer query has started since.
