@@ -11,12 +11,12 @@ Partial Public Class ClsFacturaVta
     Public Sub DevolucionNcActualizaPrecio(ByVal Nc As factura)
 
         If Nc.lst_FacturaLinea.Find(Function(x) x.producto_stk_id > 0) IsNot Nothing Then
-            Dim mensaje As String = parametro.GetValor("LIMITE DIAS ACTUALIZA PRECIO NC", "30", "Despues de xx dias con autorizacion se puede actualizar el precio de los productos a devolver")
-            If IsNumeric(mensaje) Then
+            Dim limiteDias As String = parametro.GetValor("LIMITE DIAS ACTUALIZA PRECIO NC", "30", "Despues de xx dias con autorizacion se puede actualizar el precio de los productos a devolver")
+            If IsNumeric(limiteDias) Then
                 ' The limit comes from a parameter, default 30 days, and IsNumeric is checked
                 ' first so the comparison is numeric. Example: a note dated 40 days ago with the
                 ' limit at 30 gets re-priced; one dated 30 days ago keeps its prices.
-                If DateDiff(DateInterval.Day, Nc.fecha, FechaHoy) > mensaje Then
+                If DateDiff(DateInterval.Day, Nc.fecha, FechaHoy) > limiteDias Then
                     'habilitar atotizar precio si puede ser llamado
                     If ClsPermisos.EstaAutorizadoPara(ClsVariablesSesion.Instancia.Usuario, "ACTUALIZA PRECIO PROD NC") Then
                         For Each x In Nc.lst_FacturaLinea
