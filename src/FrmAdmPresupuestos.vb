@@ -432,8 +432,8 @@ Public Class FrmAdmPresupuestos
     Private Sub btnCargarFactura_Click(sender As Object, e As EventArgs) Handles btnCargarFactura.Click, CargarFacturaPruebaToolStripMenuItem.Click
         ' The second constructor argument is True for btnCargarFactura and False for
         ' CargarFacturaPruebaToolStripMenuItem.
-        Dim test As Boolean = sender.Equals(btnCargarFactura)
-        Dim FacturadorNuevo As Form = loadMForm(New FrmFacturaExistencia(Cls.Presupuesto.Clone, test, "FACTURA", Nothing))
+        Dim conciliado As Boolean = sender.Equals(btnCargarFactura)
+        Dim FacturadorNuevo As Form = loadMForm(New FrmFacturaExistencia(Cls.Presupuesto.Clone, conciliado, "FACTURA", Nothing))
         FacturadorNuevo.MdiParent = Nothing
         If FacturadorNuevo.ShowDialog = DialogResult.OK Then
             btnBuscarPresup_Click(Nothing, Nothing, Nothing)
