@@ -9,7 +9,6 @@ Partial Public Class ClsFacturaVta : Inherits ClsMain
 
     ''' <summary>
     ''' Actualiza los pagos a crédito vencidos. Dejar provisoriamente solo lo pagado.
-    ''' #3280
     ''' </summary>
     ''' <param name="dejarCtaCte"></param>
     Sub ActualizarPagosCredito(dejarCtaCte As Boolean, Optional LimpiarPagos As Boolean = True)
@@ -156,7 +155,6 @@ Partial Public Class ClsFacturaVta : Inherits ClsMain
     
     ''' <summary>
     ''' Persistimos el cambio de producto para los que tengan uno anterior.
-    ''' #3186
     ''' </summary>
     ''' <param name="lstFL"></param>
     ''' <param name="lstPSnuevos"></param>
