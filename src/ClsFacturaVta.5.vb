@@ -32,7 +32,7 @@ Partial Public Class ClsFacturaVta
 
             'Default
             Dim FacturarConStockNegativo = If(parametro.GetValor("FACTURAR CON STOCK NEGATIVO", "SI", "SI: para facturar con stock negativo, NO: para facturar solamente los productos para los cuales hay productos en stock", ClsEnumerados.Acceso.CONFIGURACION, "").Equals("SI"), True, False)
-            Dim poseeImpuestoInterno As Boolean = False
+            Dim tieneLineasAFacturar As Boolean = False
             lstFactura = New List(Of factura)
             ' Orders are invoiced sorted by zone and then delivery order, so invoices are created
             ' and numbered along the delivery route.
@@ -41,13 +41,13 @@ Partial Public Class ClsFacturaVta
 
                 ' This flag decides whether the order gets an invoice. By default it is true when
                 ' any order line is not yet linked to an invoice line.
-                poseeImpuestoInterno = oPedido.lst_Pedido_linea.Find(Function(x) x.factura_linea_id = 0) IsNot Nothing
+                tieneLineasAFacturar = oPedido.lst_Pedido_linea.Find(Function(x) x.factura_linea_id = 0) IsNot Nothing
                 If Not FacturarConStockNegativo Then
                     ' When negative stock is not allowed, the flag is replaced by whether any
                     ' pending line passes VerificarTipoLineaDePedido.
-                    poseeImpuestoInterno = oPedido.v_lstPedidoLineaPendiente.Exists(Function(x) VerificarTipoLineaDePedido(x, DepositoId))
+                    tieneLineasAFacturar = oPedido.v_lstPedidoLineaPendiente.Exists(Function(x) VerificarTipoLineaDePedido(x, DepositoId))
                 End If
-                If poseeImpuestoInterno Then
+                If tieneLineasAFacturar Then
                     'Creo nueva Factura
                     Factura = New factura()
                     Factura.conciliado = PtoVtaDeFacturacion.conciliado
@@ -270,7 +270,7 @@ Partial Public Class ClsFacturaVta
                     ClsVentaContable.VentaContable(Factura, oMoneda, ClsVariablesSesion.Instancia, Nothing)
                     ControlarPtoVentaFiscalFacturaElectronica(Factura)
 
-                ElseIf Not poseeImpuestoInterno AndAlso Not FacturarConStockNegativo Then
+                ElseIf Not tieneLineasAFacturar AndAlso Not FacturarConStockNegativo Then
                     ' The notice is only built when negative stock is not allowed. Otherwise an
                     ' order with nothing pending is skipped silently.
                     msjAvisoFacturacion &= $"El Pedido Nro. {oPedido.nro} no se facturó ya que sus Productos no poseen stock." & vbNewLine
