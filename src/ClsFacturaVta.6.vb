@@ -340,8 +340,7 @@ Partial Public Class ClsFacturaVta
             ' kept. Extra sheets take consecutive numbers after the main one: 00000126,
             ' 00000127.
             Dim ultimoNroFactura As Integer = Microsoft.VisualBasic.Right(Factura.nro_factura, 8)
-            Dim nuevoNro = Microsoft.VisualBasic.Strings.Left(Factura.nro_factura, 5) + CerosAIzq(ultimoNroFactura + i, 8, "0")
-            Dim NroFacturaExtra As String = nuevoNro
+            Dim NroFacturaExtra As String = Microsoft.VisualBasic.Strings.Left(Factura.nro_factura, 5) + CerosAIzq(ultimoNroFactura + i, 8, "0")
 
             Dim proceso = New proceso("FACTURA VENTA TRANSPORTE", NroFacturaExtra, nuevafact.fecha, "")
             proceso.fechahora = FechaHora
