@@ -173,7 +173,7 @@ Partial Public Class ClsFacturaVta
                 dom = GenerarOrdenEntrega()
 
                 Dim fechaEntrega As Date = CType(Factura.getAdicional("fecha_envio_seleccionada"), Date)
-                Dim franjaHoraria As String = CType(Factura.getAdicional("franja_horaria"), String)
+                Dim franjaHoraria As String = Factura.getAdicional("franja_horaria")
                 Dim primerIndice = franjaHoraria.IndexOf("-")
                 Dim horaDesdeCadena = franjaHoraria.Substring(0, primerIndice).Substring(0, 2)
                 Dim segundoIndice = franjaHoraria.IndexOf("-")
