@@ -185,8 +185,8 @@ Partial Public Class ClsFacturaVta
                 dom.fecha_entrega = New Date(fechaEntrega.Year, fechaEntrega.Month, fechaEntrega.Day, CInt(horaDesdeCadena), 0, 0)
 
                 ' Same date, with the hour read after the dash as the end of the range.
-                Dim horaDesde As New Date(fechaEntrega.Year, fechaEntrega.Month, fechaEntrega.Day, CInt(horaHastaCadena), 0, 0)
-                dom.vHoraHastaAdic = horaDesde
+                Dim horaHasta As New Date(fechaEntrega.Year, fechaEntrega.Month, fechaEntrega.Day, CInt(horaHastaCadena), 0, 0)
+                dom.vHoraHastaAdic = horaHasta
                 dom.cliente_sucursal_id = Factura.vIdClienteSucEntregaAdic
 
                 dom.Update(getConn, gettrn)
