@@ -244,23 +244,23 @@ Partial Public Class ClsFacturaVta
     Private Function calcularImporteAjuste() As Decimal
         Dim importeBonificado As Decimal
         Dim importeRegular As Decimal
-        Dim carteraServicios As New modFiscal.ClsFiscal
-        carteraServicios.setFactura = Factura
+        Dim oFiscal As New modFiscal.ClsFiscal
+        oFiscal.setFactura = Factura
 
-        For Each linea In carteraServicios.lstLineasFactura
+        For Each linea In oFiscal.lstLineasFactura
             ' A line is discounted when v_PrecioBonificado > 0. Each line amount is rounded to the
             ' fiscal decimals before it is summed.
             If linea.v_PrecioBonificado > 0 Then
-                importeBonificado += Math.Round(linea.cantidad * linea.ImporteNeto, carteraServicios.cantDecimales)
+                importeBonificado += Math.Round(linea.cantidad * linea.ImporteNeto, oFiscal.cantDecimales)
 
             Else
-                importeRegular += Math.Round(linea.cantidad * linea.ImporteNeto, carteraServicios.cantDecimales)
+                importeRegular += Math.Round(linea.cantidad * linea.ImporteNeto, oFiscal.cantDecimales)
 
             End If
         Next
 
         ' The sumptuary net total counts on the discounted side.
-        If Factura.v_TotalSuntuarioNeto <> 0 Then importeBonificado += Math.Round(_Factura.v_TotalSuntuarioNeto, carteraServicios.cantDecimales)
+        If Factura.v_TotalSuntuarioNeto <> 0 Then importeBonificado += Math.Round(_Factura.v_TotalSuntuarioNeto, oFiscal.cantDecimales)
 
         Dim incremento As String = parametro.GetValor("INCREMENTO AJUSTE", "0,01", "Incremento que se agrega para el ajuste en la factura de cero pesos", ClsEnumerados.Acceso.Administrador, "SISTEMA")
         ' IsNumeric and CDec use the current culture, so the default "0,01" is numeric only where
