@@ -407,7 +407,7 @@ Partial Public Class ClsFacturaVta
         With Factura
 
             ' Only lines not marked "D" that have a product or stock product id are checked.
-            For Each FacturaLinea As factura_linea In .lst_FacturaLinea.FindAll(Function(x) CStr(x.EstadoFila) <> "D" AndAlso (x.producto_id <> 0 OrElse x.producto_stk_id <> 0))
+            For Each FacturaLinea As factura_linea In .lst_FacturaLinea.FindAll(Function(x) x.EstadoFila <> "D" AndAlso (x.producto_id <> 0 OrElse x.producto_stk_id <> 0))
                 With FacturaLinea
                     ' The rubro needs an account, and that account needs both receivable and
                     ' income accounts set. Both must exist in Cuentas. The first failing line
