@@ -82,8 +82,8 @@ Partial Public Class ClsFacturaVta
         ElseIf Not Prefactura Is Nothing AndAlso Prefactura.id <> 0 Then
             ' For a pre-invoice, the first non-deleted line with an origin invoice line decides
             ' which invoice's routes, and below which taxes, are used.
-            If Prefactura.lst_PrefacturaLinea.Exists(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.vFacturaLineaOrigen.id > 0) Then
-                With Prefactura.lst_PrefacturaLinea.Find(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.vFacturaLineaOrigen.id > 0).vFacturaLineaOrigen.Factura
+            If Prefactura.lst_PrefacturaLinea.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.vFacturaLineaOrigen.id > 0) Then
+                With Prefactura.lst_PrefacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.vFacturaLineaOrigen.id > 0).vFacturaLineaOrigen.Factura
                     If .vTieneHRC AndAlso .lstHojaRutaComprobante.Count > 0 Then
                         If .lstHojaRutaComprobante.Exists(Function(c) c.nota_credito_id = 0) Then
                             .lstHojaRutaComprobante.Find(Function(c) c.nota_credito_id = 0).nota_credito_id = NotaCred.id
@@ -273,8 +273,8 @@ sigue:
                         lstProdCantOrdenRes.Add(oProdCant)
                     End If
                 ElseIf Not Prefactura Is Nothing AndAlso Prefactura.id <> 0 Then
-                    If Prefactura.lst_PrefacturaLinea.Exists(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.vFacturaLineaOrigen.id > 0) Then
-                        With Prefactura.lst_PrefacturaLinea.Find(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.vFacturaLineaOrigen.id > 0).vFacturaLineaOrigen
+                    If Prefactura.lst_PrefacturaLinea.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.vFacturaLineaOrigen.id > 0) Then
+                        With Prefactura.lst_PrefacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.vFacturaLineaOrigen.id > 0).vFacturaLineaOrigen
                             If .lst_OrdenEntregaLinea.Count > 0 AndAlso _
                             .lst_OrdenEntregaLinea.FindAll(Function(x) x.Remito_linea.remito_id = linNuevo.remito_id).Count > 0 AndAlso _
                             linNuevo.deposito_id > 0 Then
@@ -305,8 +305,8 @@ sigue:
                 NotaCred.lst_FacturaImpuesto.Add(factImp)
             Next
         ElseIf Not Prefactura Is Nothing AndAlso Prefactura.id <> 0 Then
-            If Prefactura.lst_PrefacturaLinea.Exists(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.vFacturaLineaOrigen.id > 0) Then
-                For Each factImp As factura_impuesto In Prefactura.lst_PrefacturaLinea.Find(Function(x) CStr(x.EstadoFila) <> "D" AndAlso x.vFacturaLineaOrigen.id > 0).vFacturaLineaOrigen.Factura.lst_FacturaImpuesto
+            If Prefactura.lst_PrefacturaLinea.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.vFacturaLineaOrigen.id > 0) Then
+                For Each factImp As factura_impuesto In Prefactura.lst_PrefacturaLinea.Find(Function(x) x.EstadoFila <> "D" AndAlso x.vFacturaLineaOrigen.id > 0).vFacturaLineaOrigen.Factura.lst_FacturaImpuesto
                     NotaCred.lst_FacturaImpuesto.Add(factImp)
                 Next
             End If
