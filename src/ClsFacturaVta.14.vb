@@ -266,7 +266,7 @@ Partial Public Class ClsFacturaVta
             ' The question is asked only when this note must be an electronic credit document, a
             ' linked invoice exists, and that invoice's voucher code is a credit-invoice type.
             If modEntities.afip_tablas.HacerFacturaCreditoElectronica(Me.Factura, codComprobante) AndAlso Me.FacturaDeNota.id > 0 AndAlso
-               CBool(modEntities.afip_tablas.TipoCbteEsFacturaCredito(Me.FacturaDeNota.vFECodigoComprobanteAdic)) Then
+               modEntities.afip_tablas.TipoCbteEsFacturaCredito(Me.FacturaDeNota.vFECodigoComprobanteAdic) Then
                 Dim resp As System.Windows.Forms.DialogResult = System.Windows.Forms.MessageBox.Show(String.Format("¿La factura asociada {0} fue rechazada en AFIP?", Me.FacturaDeNota.v_PrefijoTipoNro), "Atención",
                                                                                                     System.Windows.Forms.MessageBoxButtons.YesNoCancel, System.Windows.Forms.MessageBoxIcon.None,
                                                                                                     System.Windows.Forms.MessageBoxDefaultButton.Button3)
