@@ -244,9 +244,7 @@ Partial Public Class ClsFacturaVta
 
             ' Each quote adds its notes and vehicle on separate lines. With two quotes this gives
             ' "obs1, veh1, obs2, veh2", one per line, appended to the existing observation.
-            Dim c As String = String.Join(vbCrLf, lstPresupuesto.Select(Function(p) p.observaciones & vbCrLf & p.vVehiculo))
-
-            .observacion += c
+            .observacion += String.Join(vbCrLf, lstPresupuesto.Select(Function(p) p.observaciones & vbCrLf & p.vVehiculo))
 
         End With
 
