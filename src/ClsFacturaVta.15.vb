@@ -107,67 +107,67 @@ Partial Public Class ClsFacturaVta
                 DistribuirPromocionEnLineas(Factura.lst_FacturaLinea)
             End If
 
-            For Each dsg As factura_linea In Factura.lst_FacturaLinea
+            For Each fl As factura_linea In Factura.lst_FacturaLinea
 
 
                 ' A serialized unit determines the line's product and brand.
-                If dsg.producto_stk_id > 0 Then
-                    dsg.producto_id = dsg.Producto_stk.producto_id
-                    dsg.Producto.MarKa = CType(dsg.Producto_stk, producto).MarKa
+                If fl.producto_stk_id > 0 Then
+                    fl.producto_id = fl.Producto_stk.producto_id
+                    fl.Producto.MarKa = CType(fl.Producto_stk, producto).MarKa
                 End If
 
-                dsg.factura_id = Factura.id
+                fl.factura_id = Factura.id
                 ' Lines without a currency default to currency 1, which is also always included in
                 ' accounting below.
-                If dsg.moneda_id = 0 Then
-                    dsg.moneda_id = 1
+                If fl.moneda_id = 0 Then
+                    fl.moneda_id = 1
                 End If
 
                 ' Cost priority is serialized unit, then product, then job price (cost or sale
                 ' price per parameter), otherwise 0.
-                If dsg.producto_stk_id > 0 Then
-                    dsg.costo = dsg.Producto_stk.vCostoBruto
-                ElseIf dsg.producto_id > 0 Then
-                    dsg.costo = dsg.Producto.vCostoBruto
-                ElseIf dsg.trabajo_precio_id > 0 Then
+                If fl.producto_stk_id > 0 Then
+                    fl.costo = fl.Producto_stk.vCostoBruto
+                ElseIf fl.producto_id > 0 Then
+                    fl.costo = fl.Producto.vCostoBruto
+                ElseIf fl.trabajo_precio_id > 0 Then
                     If Param_USA_COSTOS_TRABAJOS Then
-                        dsg.costo = dsg.TrabajoPrecio.costo
+                        fl.costo = fl.TrabajoPrecio.costo
                     Else
-                        dsg.costo = dsg.TrabajoPrecio.precio_vta
+                        fl.costo = fl.TrabajoPrecio.precio_vta
                     End If
                 Else
-                    dsg.costo = 0
+                    fl.costo = 0
                 End If
 
-                ' The line is inserted before the stock work so that dsg.id can be stored in
+                ' The line is inserted before the stock work so that fl.id can be stored in
                 ' v_factura_linea_id.
-                dsg.Insert(getConn, gettrn)
-                If dsg.producto_stk_id > 0 Then
+                fl.Insert(getConn, gettrn)
+                If fl.producto_stk_id > 0 Then
                     ' A serialized unit must be in stock, unless it comes from a delivery line.
                     ' Delivery lines are marked sold but get no egress movement here.
-                    If dsg.Producto_stk.isStock OrElse dsg.vRemitoLineaIdAdic > 0 Then
-                        dsg.Producto_stk.vendido = True
-                        dsg.Producto_stk.Update(getConn, gettrn)
+                    If fl.Producto_stk.isStock OrElse fl.vRemitoLineaIdAdic > 0 Then
+                        fl.Producto_stk.vendido = True
+                        fl.Producto_stk.Update(getConn, gettrn)
 
-                        If dsg.vRemitoLineaIdAdic = 0 Then
-                            Dim dse As New movimiento
-                            dse.fechahora = FechaHora
-                            dse.movimiento_estado_id = movimiento_estado.getIdEstado("VENTA", "EGRESO")
-                            dse.producto_stk_id = dsg.Producto_stk.id
+                        If fl.vRemitoLineaIdAdic = 0 Then
+                            Dim mov As New movimiento
+                            mov.fechahora = FechaHora
+                            mov.movimiento_estado_id = movimiento_estado.getIdEstado("VENTA", "EGRESO")
+                            mov.producto_stk_id = fl.Producto_stk.id
                             ' The egress is recorded in the depot of the unit's last movement.
-                            dse.deposito_id = dsg.Producto_stk.vUltimoMovimiento.deposito_id
-                            dse.usuario_id = CType(ClsVariablesSesion.Instancia.Usuario, entidad).id
-                            dse.factura_id = Factura.id
-                            dse.propio = True
-                            dse.Insert(getConn, gettrn)
+                            mov.deposito_id = fl.Producto_stk.vUltimoMovimiento.deposito_id
+                            mov.usuario_id = CType(ClsVariablesSesion.Instancia.Usuario, entidad).id
+                            mov.factura_id = Factura.id
+                            mov.propio = True
+                            mov.Insert(getConn, gettrn)
 
                             If haceOrdenEntrega Then
-                                dse = New movimiento
-                                dse.fechahora = FechaHora
-                                dse.movimiento_estado_id = movimiento_estado.getIdEstado("RESERVADO", "INGRESO")
-                                dse.producto_stk_id = dsg.Producto_stk.id
-                                dse.deposito_id = CType(parametro.GetValor("DEPOSITO RESERVADOS", "51", "Identificador del depósito donde se colocan los productos de stock reservados por una orden de entrega", ClsVariablesSesion.Instancia.Sucursal.id), Integer)
-                                If Not ClsEnumerados.Instancia.lst_DepositoSucursal.Exists(Function(dep) dep.id = dse.deposito_id) Then
+                                mov = New movimiento
+                                mov.fechahora = FechaHora
+                                mov.movimiento_estado_id = movimiento_estado.getIdEstado("RESERVADO", "INGRESO")
+                                mov.producto_stk_id = fl.Producto_stk.id
+                                mov.deposito_id = CType(parametro.GetValor("DEPOSITO RESERVADOS", "51", "Identificador del depósito donde se colocan los productos de stock reservados por una orden de entrega", ClsVariablesSesion.Instancia.Sucursal.id), Integer)
+                                If Not ClsEnumerados.Instancia.lst_DepositoSucursal.Exists(Function(dep) dep.id = mov.deposito_id) Then
                                     ' In console mode only a message is written and the
                                     ' reservation movement is still inserted.
                                     If mensajesPorConsola Then
@@ -176,41 +176,41 @@ Partial Public Class ClsFacturaVta
                                         Throw New Exception("No es correcto el parámetro DEPOSITO RESERVADOS de la Sucursal." & vbCrLf & "Debe estar correcto este parámetro para poder hacer las entregas de productos posteriores.")
                                     End If
                                 End If
-                                dse.usuario_id = CType(ClsVariablesSesion.Instancia.Usuario, entidad).id
-                                dse.factura_id = Factura.id
-                                dse.propio = True
-                                dse.Insert(getConn, gettrn)
-                                dse.IncrementarSegundos(getConn, gettrn)
+                                mov.usuario_id = CType(ClsVariablesSesion.Instancia.Usuario, entidad).id
+                                mov.factura_id = Factura.id
+                                mov.propio = True
+                                mov.Insert(getConn, gettrn)
+                                mov.IncrementarSegundos(getConn, gettrn)
                             End If
                         End If
                     Else
                         If mensajesPorConsola Then
-                            Console.WriteLine("No se encuentra stock del producto " & CType(dsg.Producto_stk, producto).vCodDesc & vbCrLf)
+                            Console.WriteLine("No se encuentra stock del producto " & CType(fl.Producto_stk, producto).vCodDesc & vbCrLf)
                         Else
-                            Throw New Exception("No se encuentra stock del producto " & CType(dsg.Producto_stk, producto).vCodDesc)
+                            Throw New Exception("No se encuentra stock del producto " & CType(fl.Producto_stk, producto).vCodDesc)
                         End If
                     End If
 
                     ' Units from delivery lines are left out of the e-commerce stock sync.
-                    If dsg.vRemitoLineaIdAdic = 0 Then
-                        ltsProdStk.Add(dsg.Producto_stk)
+                    If fl.vRemitoLineaIdAdic = 0 Then
+                        ltsProdStk.Add(fl.Producto_stk)
                     End If
 
-                ElseIf dsg.producto_id > 0 And Not dsg.Producto.es_producto_stk And dsg.deposito_id > 0 Then
-                    Dim pc As producto_cantidad = dsg.ProductoCantidad.Clone
-                    pc.cantidad = dsg.cantidad
-                    pc.npVencimientoLote = dsg.vVencimientoLote
-                    pc.npNroLote = dsg.vAdicNroLote
-                    pc.npProductoLoteId = dsg.ProductoCantidad.npProductoLoteId
+                ElseIf fl.producto_id > 0 And Not fl.Producto.es_producto_stk And fl.deposito_id > 0 Then
+                    Dim pc As producto_cantidad = fl.ProductoCantidad.Clone
+                    pc.cantidad = fl.cantidad
+                    pc.npVencimientoLote = fl.vVencimientoLote
+                    pc.npNroLote = fl.vAdicNroLote
+                    pc.npProductoLoteId = fl.ProductoCantidad.npProductoLoteId
 
                     ' The depot is overridden only for work-order lines without a prefactura,
                     ' which use the order's depot, and for prefactura lines, which use the
                     ' reserved depot. The parameter read here defaults to "0" and throws when
                     ' unset, unlike the "51" default used for delivery orders.
-                    If dsg.orden_id > 0 AndAlso Prefactura.id = 0 Then
+                    If fl.orden_id > 0 AndAlso Prefactura.id = 0 Then
                         Dim servi As New ClsServicios
                         pc.deposito_id = servi.DepositoOrden.id
-                    ElseIf Prefactura.id > 0 AndAlso dsg.prefactura_linea_id > 0 Then
+                    ElseIf Prefactura.id > 0 AndAlso fl.prefactura_linea_id > 0 Then
                         Dim depReservado As String = parametro.GetValor("DEPOSITO RESERVADOS", "0", "Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.", ClsVariablesSesion.Instancia.Sucursal.id, ClsEnumerados.Acceso.Solo_Lectura, "VENTA")
                         If depReservado = 0 Then
                             Throw New Exception("No está configurado el parámetro 'DEPOSITO RESERVADOS' para esta sucursal.")
@@ -218,42 +218,42 @@ Partial Public Class ClsFacturaVta
                         pc.deposito_id = depReservado
                     End If
 
-                    If Prefactura.id > 0 AndAlso dsg.prefactura_linea_id > 0 Then
-                        pc.v_prefactura_linea_id = dsg.prefactura_linea_id
+                    If Prefactura.id > 0 AndAlso fl.prefactura_linea_id > 0 Then
+                        pc.v_prefactura_linea_id = fl.prefactura_linea_id
                         pc.v_prefactura_linea_nueva = False
                     End If
 
-                    If dsg.orden_id > 0 Then
-                        pc.v_orden_linea_id = dsg.Orden.lst_OrdenProducto_stk.Find(Function(os As orden_producto_stk) os.producto_stk_id = 0 AndAlso os.producto_id = dsg.producto_id).id
+                    If fl.orden_id > 0 Then
+                        pc.v_orden_linea_id = fl.Orden.lst_OrdenProducto_stk.Find(Function(os As orden_producto_stk) os.producto_stk_id = 0 AndAlso os.producto_id = fl.producto_id).id
                         pc.v_orden_linea_nueva = False
                     End If
 
-                    pc.v_factura_linea_id = dsg.id
+                    pc.v_factura_linea_id = fl.id
                     ' Lines are flagged as new only when the invoice row itself is new.
                     If Factura.EstadoFila = "N" Then pc.v_factura_linea_nueva = True
 
                     ' Lines coming from a delivery note already moved stock, so they are skipped.
-                    If (dsg.vRemitoLineaIdAdic = 0) Then
+                    If (fl.vRemitoLineaIdAdic = 0) Then
                         ' The stock check runs only for lines with no order or prefactura, and
                         ' only when negative stock is not allowed. One single producto_cantidad
                         ' row must cover the quantity: with 3 units in one depot and 4 in another,
                         ' selling 5 still throws.
-                        If dsg.orden_id = 0 AndAlso dsg.prefactura_linea_id = 0 AndAlso Not Param_FACTURAR_CON_STOCK_NEGATIVO Then
-                            Dim idsProducto As New List(Of Integer) From {dsg.producto_id}
-                            If producto_cantidad.FillListByProductoIds(idsProducto, getConn, dsg.cantidad).Where(Function(pcf)
-                                                                                                                     Return pcf.cantidad >= dsg.cantidad
+                        If fl.orden_id = 0 AndAlso fl.prefactura_linea_id = 0 AndAlso Not Param_FACTURAR_CON_STOCK_NEGATIVO Then
+                            Dim idsProducto As New List(Of Integer) From {fl.producto_id}
+                            If producto_cantidad.FillListByProductoIds(idsProducto, getConn, fl.cantidad).Where(Function(pcf)
+                                                                                                                     Return pcf.cantidad >= fl.cantidad
                                                                                                                  End Function).ToList.Any Then
                                 lstpc.Add(pc)
                             Else
-                                Throw New Exception("No se encuentra stock del producto " & dsg.Producto.vCodDesc & " ID: " & dsg.producto_id & ", es posible que se haya movido del deposito el producto seleccionado.")
+                                Throw New Exception("No se encuentra stock del producto " & fl.Producto.vCodDesc & " ID: " & fl.producto_id & ", es posible que se haya movido del deposito el producto seleccionado.")
                             End If
                         Else
                             lstpc.Add(pc)
                         End If
                     End If
 
-                ElseIf dsg.trabajo_precio_id > 0 OrElse dsg.orden_id > 0 Then
-                ElseIf dsg.promocion_linea_id > 0 Then
+                ElseIf fl.trabajo_precio_id > 0 OrElse fl.orden_id > 0 Then
+                ElseIf fl.promocion_linea_id > 0 Then
 
                 End If
 
