@@ -8,10 +8,10 @@ Partial Public Class ClsFacturaVta
 
     Private Sub tratarMovimientosPrefactura()
 
-        Dim dss = parametro.GetValor("DEPOSITO RESERVADOS", "0", "Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.",
+        Dim depositoReservados = parametro.GetValor("DEPOSITO RESERVADOS", "0", "Identificador del depósito donde se colocan los productos de stock reservados por una prefactura.",
                                   ClsVariablesSesion.Instancia.Sucursal.id, ClsEnumerados.Acceso.Interno, "VENTA")
         ' Stop before any stock changes when the branch has no reservation warehouse configured.
-        If dss = 0 Then
+        If depositoReservados = 0 Then
             Throw New Exception("No está configurado el parámetro 'DEPOSITO RESERVADOS' para esta sucursal.")
         End If
 
@@ -64,7 +64,7 @@ Partial Public Class ClsFacturaVta
                     Dim m As New movimiento With {.fechahora = FechaHora,
                                                   .movimiento_estado_id = movimiento_estado.getIdEstado("EGRESO", "EGRESO"),
                                                   .producto_stk_id = pLin.Producto_stk.id,
-                                                  .deposito_id = dss,
+                                                  .deposito_id = depositoReservados,
                                                   .usuario_id = ClsVariablesSesion.Instancia.Usuario.id,
                                                   .prefactura_id = Prefactura.id,
                                                   .propio = True}
@@ -88,7 +88,7 @@ Partial Public Class ClsFacturaVta
                 ' warehouse for the entry call.
                 pcSal.Add(New producto_cantidad With {.producto_id = pc.producto_id,
                                                       .cantidad = pc.cantidad,
-                                                      .deposito_id = dss})
+                                                      .deposito_id = depositoReservados})
             Next
             ' As with serialized items, the exit from the reservation warehouse runs before the
             ' entry.
