@@ -73,8 +73,7 @@ Partial Public Class ClsFacturaVta
             row("vPorcComision") = porc
             row("vValorComision") = String.Format("{0:C2}", getValorComision(l, oCom))
             table.Rows.Add(row)
-            Dim pb = pbBarra
-            pb.Value += 1
+            pbBarra.Value += 1
             '''' cargando text de barra proceso
             lblTitulo.Text = "Cargando: " & pbBarra.Value & " de " & pbBarra.Maximum
             ' The loop runs on the UI thread. DoEvents lets the progress window repaint and update
