@@ -183,7 +183,7 @@ Partial Public Class ClsFacturaVta
 							ElseIf .servicio_id > 0 AndAlso .Servicio.iva > 0 Then
 								.iva = .Servicio.iva
 							ElseIf .Cheque_Movimiento.cheque_id <= 0 Then
-								Dim ivaNro As Decimal = CType(cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO, Decimal)
+								Dim ivaNro As Decimal = cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO
 								If .Producto.id > 0 Then
 									.iva = .Producto.ObtenerIVA(.Producto.lstProductoCalculo.FindAll(Function(x) x.empresa_id = ClsVariablesSesion.Instancia.Empresa.id), True, 0, Date.MinValue, 0, 0)
 								ElseIf IsNumeric(ivaNro) Then
