@@ -255,20 +255,20 @@ Partial Public Class ClsFacturaVta
 			' prefactura counterpart has an id, or a retencion_id or entidad_id for withholdings
 			' and vouchers, above 0.
 			For Each _PrefacturaPago In Prefactura.lst_PrefacturaPago
-				Dim _PagoFavoritoLoad As New modEntities.pago
-				_PagoFavoritoLoad.importe = _PrefacturaPago.importe
-				_PagoFavoritoLoad.forma_pago_id = _PrefacturaPago.forma_pago_id
-				_PagoFavoritoLoad.deposito = _PrefacturaPago.deposito
-				_PagoFavoritoLoad.recargo = _PrefacturaPago.recargo
-				_PagoFavoritoLoad.anulado = _PrefacturaPago.anulado
-				_PagoFavoritoLoad.vuelto = _PrefacturaPago.vuelto
-				_PagoFavoritoLoad.Factura = Factura
-				_PagoFavoritoLoad.recargo = _PrefacturaPago.recargo
+				Dim _PagoNuevo As New modEntities.pago
+				_PagoNuevo.importe = _PrefacturaPago.importe
+				_PagoNuevo.forma_pago_id = _PrefacturaPago.forma_pago_id
+				_PagoNuevo.deposito = _PrefacturaPago.deposito
+				_PagoNuevo.recargo = _PrefacturaPago.recargo
+				_PagoNuevo.anulado = _PrefacturaPago.anulado
+				_PagoNuevo.vuelto = _PrefacturaPago.vuelto
+				_PagoNuevo.Factura = Factura
+				_PagoNuevo.recargo = _PrefacturaPago.recargo
 				' Added before its sub-payments are filled. It is the same instance, so the later
 				' fills show in the list.
-				.lst_Pago.Add(_PagoFavoritoLoad)
+				.lst_Pago.Add(_PagoNuevo)
 				If _PrefacturaPago.PrePagoTarjeta.id > 0 Then
-					With _PagoFavoritoLoad.PagoTarjeta
+					With _PagoNuevo.PagoTarjeta
 						.cuotas = _PrefacturaPago.PrePagoTarjeta.cuotas
 						.cupon = _PrefacturaPago.PrePagoTarjeta.cupon
 						.lote = _PrefacturaPago.PrePagoTarjeta.lote
@@ -284,11 +284,11 @@ Partial Public Class ClsFacturaVta
 						.tarjeta_banco_id = _PrefacturaPago.PrePagoTarjeta.tarjeta_banco_id
 						.tarjeta_promocion_id = _PrefacturaPago.PrePagoTarjeta.tarjeta_promocion_id
 						.adicionales = _PrefacturaPago.PrePagoTarjeta.adicionales
-						.Pago = _PagoFavoritoLoad
+						.Pago = _PagoNuevo
 					End With
 				End If
 				If _PrefacturaPago.PreCheque.id > 0 Then
-					With _PagoFavoritoLoad.ChequeMovimiento.Cheque
+					With _PagoNuevo.ChequeMovimiento.Cheque
 						.importe = _PrefacturaPago.PreCheque.importe
 						.banco = _PrefacturaPago.PreCheque.banco
 						.fecha_emision = _PrefacturaPago.PreCheque.fecha_emision
@@ -298,40 +298,40 @@ Partial Public Class ClsFacturaVta
 					End With
 				End If
 				If _PrefacturaPago.PrepagoCtacte.id > 0 Then
-					With _PagoFavoritoLoad.PagoCtaCte
+					With _PagoNuevo.PagoCtaCte
 						.cuotas = _PrefacturaPago.PrepagoCtacte.cuotas
 						.vencimiento = _PrefacturaPago.PrepagoCtacte.vencimiento
 						' pago_id takes the prefactura payment's id, not the new pago's.
 						.pago_id = _PrefacturaPago.id
-						.Pago = _PagoFavoritoLoad
+						.Pago = _PagoNuevo
 					End With
 				End If
 				If _PrefacturaPago.PrepagoCuenta.id > 0 Then
-					With _PagoFavoritoLoad.PagoCuenta
+					With _PagoNuevo.PagoCuenta
 						.banco_sucursal_cuenta_id = _PrefacturaPago.PrepagoCuenta.banco_sucursal_cuenta_id
 						.fechahora = _PrefacturaPago.PrepagoCuenta.fechahora
 						.nro_referencia = _PrefacturaPago.PrepagoCuenta.nro_referencia
 						.pago_id = _PrefacturaPago.id
-						.Pago = _PagoFavoritoLoad
+						.Pago = _PagoNuevo
 					End With
 				End If
 				If _PrefacturaPago.PrepagoRetencion.retencion_id > 0 Then
-					With _PagoFavoritoLoad.PagoRetencion
+					With _PagoNuevo.PagoRetencion
 						.fecha = _PrefacturaPago.PrepagoRetencion.fecha
 						.importe_neto = _PrefacturaPago.PrepagoRetencion.importe_neto
 						.importe_retenido = _PrefacturaPago.PrepagoRetencion.importe_retenido
 						.nro_retencion = _PrefacturaPago.PrepagoRetencion.nro_retencion
 						.retencion_id = _PrefacturaPago.PrepagoRetencion.retencion_id
 						.pago_id = _PrefacturaPago.id
-						.Pago = _PagoFavoritoLoad
+						.Pago = _PagoNuevo
 					End With
 				End If
 				If _PrefacturaPago.PrepagoVale.entidad_id > 0 Then
-					With _PagoFavoritoLoad.PagoVale
+					With _PagoNuevo.PagoVale
 						.cuotas = _PrefacturaPago.PrepagoVale.cuotas
 						.entidad_id = _PrefacturaPago.PrepagoVale.entidad_id
 						.pago_id = _PrefacturaPago.id
-						.Pago = _PagoFavoritoLoad
+						.Pago = _PagoNuevo
 						For Each _PrepagoValeLinea In _PrefacturaPago.PrepagoVale.lstPrepagoValeLinea
 							Dim nPagoValeLinea As New pago_vale_linea
 							nPagoValeLinea.cobrado = _PrepagoValeLinea.cobrado
@@ -341,8 +341,8 @@ Partial Public Class ClsFacturaVta
 							nPagoValeLinea.vencimiento = _PrepagoValeLinea.vencimiento
 							nPagoValeLinea.pago_vale_id = _PrefacturaPago.PrepagoVale.id
 							With nPagoValeLinea
-								_PagoFavoritoLoad.PagoVale.lstPagoValeLinea.Add(nPagoValeLinea)
-								.Pago_vale = _PagoFavoritoLoad.PagoVale
+								_PagoNuevo.PagoVale.lstPagoValeLinea.Add(nPagoValeLinea)
+								.Pago_vale = _PagoNuevo.PagoVale
 							End With
 						Next
 					End With
