@@ -154,7 +154,7 @@ Partial Public Class ClsVentaAgilProdCant
             ' away from zero. For example, 100.005 becomes 100.01.
             Return Math.Round(Factura.v_TotalFactura, 2, MidpointRounding.AwayFromZero) = Math.Round(Factura.vTotalPagos, 2, MidpointRounding.AwayFromZero)
         Else ' Venta
-            '#4052 No tenemos en cuenta el interes del proveedor que se suma en este caso
+            'No tenemos en cuenta el interes del proveedor que se suma en este caso
             Return Math.Round(Factura.v_TotalFactura - Factura.vTotalInteresesFactura, 2, MidpointRounding.AwayFromZero) <= Math.Round(Factura.vTotalPagos, 2, MidpointRounding.AwayFromZero)
         End If
     End Function
