@@ -178,7 +178,7 @@ Partial Public Class ClsVentaAgilProdCant
                 End If
 
 
-                '6426 LOGIC GUARDANDO EN DEPOSITO EN LA NC, CREO UN CRED_DEB , ASI PREVENGO INTRODUCIR INFO NUEVA A LA FACTURA PARA EVITAR DESCALCES CON TOTALES. 
+                'LOGIC GUARDANDO EN DEPOSITO EN LA NC, CREO UN CRED_DEB , ASI PREVENGO INTRODUCIR INFO NUEVA A LA FACTURA PARA EVITAR DESCALCES CON TOTALES. 
                 'CHEQUEO ESTAR EN NC Y HACER EL CREDDEB 
                 If lin.producto_id > 0 And lin.v_deposito_id > 0 Then
 
@@ -186,7 +186,7 @@ Partial Public Class ClsVentaAgilProdCant
                         'NC X DEVOL MERCADERIA VUELVE A DEPO
                         'SI CREE TRABAJO PRECIO UPD STOCK
 
-                        '4201 SI ES NOTA DE CREDITO, ENTONCES GENERAR STOCK
+                        'SI ES NOTA DE CREDITO, ENTONCES GENERAR STOCK
 
                         If .tipo_factura = "NOTA DE CREDITO" Then
 
@@ -296,7 +296,7 @@ Partial Public Class ClsVentaAgilProdCant
             .lst_Pago = Nothing
 
 
-            '6354 HACER EL PROCESO SOLO REFERENCIA PARA VER LA CACHETADA TOTAL Y EL NRO DE FACTURA.
+            'HACER EL PROCESO SOLO REFERENCIA PARA VER LA CACHETADA TOTAL Y EL NRO DE FACTURA.
             'LUEGO REALMENTE CREAR LO QUE SE DEBA CREAR, EN ESE PROCESO NO DEBERIA ESTAR NADA.
 
             If modificaFacturaExistente Then
@@ -324,13 +324,13 @@ Partial Public Class ClsVentaAgilProdCant
 
             For Each mx In lstM
 
-                '6349 no esta bien en moneda extranjera
+                'no esta bien en moneda extranjera
                 ClsVentaContable.VentaContable(Factura, mx, ClsVariablesSesion.Instancia, Nothing)
 
             Next
 
 
-            '3836 - FACTURA EN CAI
+            'FACTURA EN CAI
             If Not modificaFacturaExistente Then
 
                 ' Fiscal or electronic sending happens last, and only for new conciliado invoices.
@@ -365,7 +365,7 @@ Partial Public Class ClsVentaAgilProdCant
         'Actualizo cabecera
         If fgarantia IsNot Nothing AndAlso fgarantia.id <> 0 Then
 
-            '6426 ACTULIZAR LA FACTURA ORIGEN DE LA GARANTIA Y QUE ENVIE LA ACTUALIZADA A CTA CTE
+            'ACTULIZAR LA FACTURA ORIGEN DE LA GARANTIA Y QUE ENVIE LA ACTUALIZADA A CTA CTE
             Dim lstPago_fg = New List(Of pago)
             If fgarantia.vIdFacturaGarantiaAdic = 0 Then
 
@@ -375,7 +375,7 @@ Partial Public Class ClsVentaAgilProdCant
 
 
                 If lstp IsNot Nothing Then
-                    '4142 SI EL TOTAL FUE CTA CTE Y EL TOTAL DE ESE CTA CTE
+                    'SI EL TOTAL FUE CTA CTE Y EL TOTAL DE ESE CTA CTE
                     'ES == AL TOTAL REAL DE LOS PRODUCTOS DE GARANTIA RECHAZADOS HASTA EL DIA DE LA FECHA.
                     '> O < , NO PASO NADA, SOLO ACTUALIZO LA CUOTA 
                     If lstp.Sum(Function(x) x.ImportePesos) >= fgarantia.vTotalFacturaAFecha Then
@@ -434,7 +434,6 @@ Partial Public Class ClsVentaAgilProdCant
                         ' copied payments.
                         fgarantia.vencimiento = fgarantia.vPrimerPagoCtaCte.vencimiento
 
-                        '4079
                         Dim v = New ClsVentaAgilProdCant()
                         v.Factura = fgarantia
 
