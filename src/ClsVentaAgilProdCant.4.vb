@@ -224,7 +224,7 @@ Partial Public Class ClsVentaAgilProdCant
             linea.setAdicional(factura_linea.vNombreAdicPorcInteres, Math.Round(PorcentajeInteresTotal, 4, MidpointRounding.AwayFromZero))
             linea.setAdicional(factura_linea.vNombreAdicImporteFinanciado, Math.Round(importeMonetizadoLinea, 4, MidpointRounding.AwayFromZero))
             linea.interes = intLinealPeso
-            sumaInt += linea.interes 'se resuleve el issue del acumulado
+            sumaInt += linea.interes
         Next
 
     End Sub
