@@ -125,8 +125,7 @@ Partial Public Class ClsVentaAgilProdCant
                     ' interest. With any other value, interest and interest percentage are set to
                     ' zero.
                     If "1" = parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", modEntities.ClsEnumerados.Acceso.Instancia, "CONTABLE, VENTA") Then
-                        Dim interesOr As Decimal = linea.interes / cantLinea * linea.cantidad
-                        linea.interes = interesOr
+                        linea.interes = linea.interes / cantLinea * linea.cantidad
                     Else
                         linea.interes = 0D
                         linea.setAdicional(factura_linea.vNombreAdicPorcInteres, 0D)
@@ -285,8 +284,7 @@ Partial Public Class ClsVentaAgilProdCant
     Public Function ActualizarAdicionales(Optional ByVal fl As factura_linea = Nothing, Optional ByVal cantAnt As Decimal = 0)
 
         If fl IsNot Nothing Then
-            Dim porBonific = fl.bonificacion / cantAnt * fl.cantidad
-            fl.bonificacion = porBonific
+            fl.bonificacion = fl.bonificacion / cantAnt * fl.cantidad
             fl.setAdicional(factura_linea.vNombreAdicPorcPromocion, 0D)
 
             Dim porcIncremento = fl.vAdicImporteFinanciado / cantAnt * fl.cantidad
@@ -296,8 +294,7 @@ Partial Public Class ClsVentaAgilProdCant
             'El cliente PIDIO que los intereses anteriores al 18/01/2021 NO se actualicen para las NC que tengan pago CTA CTE.
             'SE CONTROLA PARAMETRO 
             If "1" = parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", modEntities.ClsEnumerados.Acceso.Instancia, "CONTABLE, VENTA") Then
-                Dim interesOr As Decimal = fl.interes / cantAnt * fl.cantidad
-                fl.interes = interesOr
+                fl.interes = fl.interes / cantAnt * fl.cantidad
             Else
                 fl.interes = 0D
                 fl.setAdicional(factura_linea.vNombreAdicPorcInteres, 0D)
@@ -356,8 +353,7 @@ Partial Public Class ClsVentaAgilProdCant
                         'El cliente PIDIO que los intereses anteriores al 18/01/2021 NO se actualicen para las NC que tengan pago CTA CTE.
                         'SE CONTROLA PARAMETRO 
                         If "1" = parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", modEntities.ClsEnumerados.Acceso.Instancia, "CONTABLE, VENTA") Then
-                            Dim interesOr As Decimal = linea.interes / cantAnt * linea.cantidad
-                            linea.interes = interesOr
+                            linea.interes = linea.interes / cantAnt * linea.cantidad
                         Else
                             linea.interes = 0D
                             linea.setAdicional(factura_linea.vNombreAdicPorcInteres, 0D)
