@@ -161,11 +161,11 @@ Partial Public Class FrmContratoServicio
 
         Private Sub RefrescarModalidad()
             clbDias.Items.Clear()
-            For Each fuentePubli In ClsEnumerados.Instancia.lstDiasSemana
+            For Each dia In ClsEnumerados.Instancia.lstDiasSemana
                 ' A day stays offered only while no delivery row's modalidad contains it. Rows
                 ' marked "D" are not checked.
-                If Not Cls.Contrato.lstContratoEntrega.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.modalidad.Contains(fuentePubli)) Then
-                    clbDias.Items.Add(fuentePubli)
+                If Not Cls.Contrato.lstContratoEntrega.Exists(Function(x) x.EstadoFila <> "D" AndAlso x.modalidad.Contains(dia)) Then
+                    clbDias.Items.Add(dia)
                 End If
             Next
         End Sub
