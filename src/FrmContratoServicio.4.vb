@@ -43,11 +43,11 @@ Partial Public Class FrmContratoServicio
         ' This is the titular: its relation is fixed to "TITULAR" and cannot be changed while
         ' editing.
         If Not ent.id <> Cls.Cliente.entidad_id Then
-            Dim TOn As New List(Of String)
-            With TOn
+            Dim lst As New List(Of String)
+            With lst
                 .Add("TITULAR")
             End With
-            cbxTipoRelacion.DataSource = TOn
+            cbxTipoRelacion.DataSource = lst
             cbxTipoRelacion.Enabled = False
         End If
         btnBuscarEntidad.Enabled = False
@@ -81,11 +81,11 @@ Partial Public Class FrmContratoServicio
         If CType(Cls.Cliente, entidad).id <> 0 AndAlso Cls.Contrato.id = 0 Then
             lblApeYNomEntidad.Tag = Cls.Cliente
             lblApeYNomEntidad.Text = Cls.Cliente.ApeyNom
-            Dim TOn As New List(Of String)
-            With TOn
+            Dim lst As New List(Of String)
+            With lst
                 .Add("TITULAR")
             End With
-            cbxTipoRelacion.DataSource = TOn
+            cbxTipoRelacion.DataSource = lst
             cbxTipoRelacion.Enabled = False
             btnCancelarEntidad.Enabled = False
             btnBuscarEntidad.Enabled = False
