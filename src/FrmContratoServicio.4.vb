@@ -278,8 +278,7 @@ Partial Public Class FrmContratoServicio
                                                                       contratoServicio.importe, "D", 0, True, False)
             ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
             If frm.ShowDialog() = DialogResult.OK Then
-                Dim imp = frm.Tag
-                contratoServicio.importe = imp
+                contratoServicio.importe = frm.Tag
                 bgsServicios.ResetBindings(False)
                 Total()
             End If
