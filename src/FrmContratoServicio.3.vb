@@ -436,9 +436,7 @@ Partial Public Class FrmContratoServicio
 
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-            Dim observ As String = CType(frm.Tag, String)
-
-            contSerProd.observacion = observ
+            contSerProd.observacion = CType(frm.Tag, String)
 
             ' The edited object is the same instance held in the list, so a reset is enough to
             ' redraw it.
@@ -457,9 +455,7 @@ Partial Public Class FrmContratoServicio
 
         If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
-            Dim cod As String = CType(frm.Tag, String)
-
-            contSerProd.codigo = cod
+            contSerProd.codigo = CType(frm.Tag, String)
 
             bgsProductos.ResetBindings(False)
 
