@@ -171,8 +171,7 @@ Partial Public Class FrmNotaCD
                                 Dim ClsFiscal As New modFiscal.ClsFiscal
 
                                 If ClsFiscal.ControlarSiTieneFiscal(Cls.Factura.Pto_vta.PtoVtaFiscal) Then
-                                    Dim NroFctFiscal As String = ClsFiscal.FacturaFiscal(Cls.Factura)
-                                    Cls.Factura.nro_factura = NroFctFiscal
+                                    Cls.Factura.nro_factura = ClsFiscal.FacturaFiscal(Cls.Factura)
                                     Cls.Factura.Update(Cls.getConn, Cls.gettrn)
 
                                     ' A service error after the number was written still throws,
