@@ -337,7 +337,7 @@ Partial Public Class ClsFacturaVta
                                                     .Servicio = elServicio
                                                     .servicio_id = .Servicio.id
                                                     .iva = .Servicio.iva
-                                                    .moneda_id = 1
+                                                    .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                                                     .precio = elServicio.importe
                                                     .Factura = Factura
                                                     .cantidad = Decimal.One

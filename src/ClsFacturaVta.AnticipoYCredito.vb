@@ -147,7 +147,7 @@ Partial Public Class ClsFacturaVta
                 .lst_Pago.Clear()
                 Dim Pago As New modEntities.pago
                 With Pago
-                    .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo = "EFECTIVO" And x.moneda_id = 1)
+                    .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo = "EFECTIVO" And x.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos)
                     .forma_pago_id = .Forma_pago.id
                     .importe = Anticipo.precio
                     If .importe > 0 Then .importe *= -1
@@ -252,7 +252,7 @@ Partial Public Class ClsFacturaVta
                             ReciboCreditoFavor.lst_Pago.Add(pg)
                             Dim PagoEfectivo As modEntities.pago
                             PagoEfectivo = pg.Clone
-                            PagoEfectivo.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.aplicable.ToUpper.Contains("CLIENTE") And x.moneda_id = 1)
+                            PagoEfectivo.Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.aplicable.ToUpper.Contains("CLIENTE") And x.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos)
                             PagoEfectivo.forma_pago_id = PagoEfectivo.Forma_pago.id
                             ' The first applied amount creates a single cash line and adds it to
                             ' the invoice. Later amounts add to that same instance, so the invoice
@@ -276,7 +276,7 @@ Partial Public Class ClsFacturaVta
                     Dim nLinRecCF As New recibo_linea
                     nLinRecCF.Recibo = ReciboCreditoFavor
                     nLinRecCF.descripcion = "Crédito a Favor " & Factura.v_PrefijoTipoNro
-                    nLinRecCF.moneda_id = 1
+                    nLinRecCF.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     ReciboCreditoFavor.lst_ReciboLinea.Add(nLinRecCF)
                 End If
             End If

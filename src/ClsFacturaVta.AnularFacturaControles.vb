@@ -90,7 +90,7 @@ Partial Public Class ClsFacturaVta : Inherits ClsMain
                     Throw New Exception("No se encontró el servicio para la cuenta " & cuenta_aj_fact_cero)
                 End If
                 op_aj.servicio_id = op_aj.Servicio.id
-                op_aj.moneda_id = 1
+                op_aj.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 ' A single line of 0.01 at 21 IVA, quantity 1, on the zero-invoice adjustment
                 ' service gives the voided invoice a line and an amount to carry.
                 op_aj.precio = 0.01

@@ -147,7 +147,7 @@ Partial Public Class ClsFacturaVta
 					.orden_id = _FacturaLineaNP.orden_id
 					.precio = _FacturaLineaNP.precio 'ignorar impuestos y recalcularlos	
 					' The currency is always 1, whatever the prefactura had.
-					.moneda_id = 1
+					.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
 					.cantidad = _FacturaLineaNP.cantidad
 					.descripcion = _FacturaLineaNP.descripcion
 					.bonificacion = _FacturaLineaNP.bonificacion

@@ -59,7 +59,7 @@ Partial Public Class ClsFacturaVta
 
                 With _flin
                     .EstadoFila = "N"
-                    .moneda_id = 1
+                    .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     .servicio_id = _plin.servicio_id
                     .trabajo_precio_id = _plin.trabajo_precio_id
                     .contrato_id = _plin.contrato_id

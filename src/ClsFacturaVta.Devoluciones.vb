@@ -132,7 +132,7 @@ Partial Public Class ClsFacturaVta
                     ' gives a price of -150.
                     factLin.precio = itm.vSubTotal * -1
                     ' valor no visible o más bien No aplica en la grilla para las fornituras, pero puede servir para cargar a la fact, el J#
-                    factLin.moneda_id = 1
+                    factLin.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     factLin.Factura = Factura
                     lstFactLinea.Add(factLin)
                 End If

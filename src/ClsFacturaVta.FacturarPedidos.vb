@@ -134,7 +134,7 @@ Partial Public Class ClsFacturaVta
                         fl.promocion_linea_id = det.promocion_linea_id
                         fl.iva = det.iva
                         fl.precio = det.precio
-                        fl.moneda_id = 1
+                        fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                         fl.producto_id = det.producto_id
                         fl.Producto = det.Producto
                         fl.cod_bar = det.v_ProdCodigo

@@ -92,7 +92,7 @@ Partial Public Class ClsFacturaVta
             pGLinea.promocion_linea_id = pflg.promocion_linea_id
             pGLinea.orden_id = pflg.orden_id
             pGLinea.precio = pflg.precio
-            pGLinea.moneda_id = 1
+            pGLinea.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
             pGLinea.cantidad = pflg.cantidad
             pGLinea.descripcion = pflg.descripcion
             pGLinea.bonificacion = pflg.bonificacion
@@ -383,7 +383,7 @@ Continuar:
             fl.promocion_linea_id = pfl.promocion_linea_id
             fl.orden_id = pfl.orden_id
             fl.precio = pfl.precio
-            fl.moneda_id = 1
+            fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
             fl.cantidad = pfl.cantidad
             fl.descripcion = pfl.descripcion
             fl.bonificacion = pfl.bonificacion

@@ -97,7 +97,7 @@ Partial Public Class ClsFacturaVta
                     End If
 
                 End If
-                .moneda_id = 1
+                .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
 
                 .setAdicional("lista_precio_id", prodLote.Producto.listaPrecioId)
 
@@ -261,7 +261,7 @@ Partial Public Class ClsFacturaVta
                     fd.orden_id = fDet.orden_id
 
                     fd.precio = fDet.precio
-                    fd.moneda_id = 1
+                    fd.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     fd.cantidad = fDet.cantidad
                     fd.descripcion = fDet.descripcion
                     fd.bonificacion = fDet.bonificacion

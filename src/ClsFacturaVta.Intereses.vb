@@ -139,7 +139,7 @@ Partial Public Class ClsFacturaVta
                     flInteres.servicio_id = pagoTarConRecargo.PagoTarjeta.Tarjeta_Cobro.servicio_id
                     flInteres.descripcion = pagoTarConRecargo.PagoTarjeta.Tarjeta_Cobro.Servicio.descripcion
                     flInteres.iva = Sucess.iva()
-                    flInteres.moneda_id = 1 'ID moneda PESO
+                    flInteres.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos 'ID moneda PESO
                     Dim nroOrder = 0
                     If Factura.lst_FacturaLinea.Any = True Then
                         nroOrder = Factura.lst_FacturaLinea.Max(Function(x) x.vOrdenAdic) + 1

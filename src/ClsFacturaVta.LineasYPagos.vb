@@ -35,7 +35,7 @@ Partial Public Class ClsFacturaVta
         'ACA SE SUPONE QUE LE DOY NUEVOS VALORES A UNA LINEA EN LA FACTURA
         Dim l As New modEntities.factura_linea
         With l
-            .moneda_id = 1
+            .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
             .cod_bar = cod
             .cantidad = cant
             .descripcion = descrip
@@ -188,7 +188,7 @@ Partial Public Class ClsFacturaVta
                     Dim l As New modEntities.factura_linea
                     l.presupuesto_linea_id = opl.id
                     l.PresupuestoLinea = opl
-                    l.moneda_id = 1
+                    l.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     l.cod_bar = opl.v_Codigo
                     l.cantidad = opl.cantidad
                     l.descripcion = opl.descripcion
@@ -206,7 +206,7 @@ Partial Public Class ClsFacturaVta
 
                 Dim fp As modEntities.forma_pago = op.Forma_pago
                 ' A quote without a payment method falls back to the cash method in currency 1.
-                If fp.id = 0 Then fp = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.moneda_id = 1)
+                If fp.id = 0 Then fp = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos)
 
                 If fp IsNot Nothing AndAlso fp.id > 0 Then
                     ' Quotes that share a payment method merge into one payment, which sums their

@@ -77,7 +77,7 @@ Partial Public Class ClsFacturaVta
                     fl.servicio_id = ServicioSenia.id
                     fl.precio = serv_senia.importe
                     fl.iva = serv_senia.iva
-                    fl.moneda_id = 1
+                    fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     ' Adds one deposit line per order at quantity 1. For example, 2 orders with a
                     ' 5000 deposit give two 5000 lines.
                     CrearLinea("", serv_senia.descripcion, serv_senia.importe, 0, 0, 0, 0, o.id, concil, 0, 1, 0, 0, serv_senia.id, 0, 0, 0)
@@ -109,7 +109,7 @@ Partial Public Class ClsFacturaVta
             Next
             .observacion = IIf(cargarSenia, "Seña en concepto de: ", "") & String.Join(" / ", lstOrden.Select(Function(x) $"O.T. Nro: {x.nro_orden}"))
             If cargarSenia Then
-                Dim fp_contado As forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo = "EFECTIVO" AndAlso x.moneda_id = 1 AndAlso x.vContado)
+                Dim fp_contado As forma_pago = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo = "EFECTIVO" AndAlso x.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos AndAlso x.vContado)
 
                 If Not fp_contado Is Nothing Then
                     ' Deposit amount times the order count matches the one line per order, so 5000
@@ -157,7 +157,7 @@ Partial Public Class ClsFacturaVta
                     Dim fp_obj = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.id = fp.forma_pago_id)
                     If fp_obj Is Nothing Then
                         ' Method 0 or an unknown id falls back to cash in currency 1.
-                        fp_obj = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.moneda_id = 1)
+                        fp_obj = ClsEnumerados.Instancia.Formas_Pago.Find(Function(x) x.tipo.ToUpper = "EFECTIVO" And x.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos)
                     End If
                     Dim subtot As Decimal = Math.Round(fp.subtotal, 2)
                     AgregarPagoAFactura(fp_obj, subtot)

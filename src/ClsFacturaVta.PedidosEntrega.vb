@@ -145,7 +145,7 @@ Partial Public Class ClsFacturaVta
                             FacturaLinea.promocion_linea_id = pl.promocion_linea_id
                             FacturaLinea.iva = pl.iva
                             FacturaLinea.precio = pl.precio
-                            FacturaLinea.moneda_id = 1
+                            FacturaLinea.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                             FacturaLinea.adicionales = pl.adicionales
                             FacturaLinea.factura_id = Factura.id
                             FacturaLinea.Insert(getConn, gettrn)
@@ -265,7 +265,7 @@ Partial Public Class ClsFacturaVta
         If Factura.Cliente.Saldo < 0 Then
             Pago = New pago
             With Pago
-                .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Where(Function(fp) fp.tipo = "CTA CTE" And fp.moneda_id = 1).First
+                .Forma_pago = ClsEnumerados.Instancia.Formas_Pago.Where(Function(fp) fp.tipo = "CTA CTE" And fp.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos).First
                 .forma_pago_id = .Forma_pago.id
                 .Factura = Factura
                 .factura_id = Factura.id
@@ -357,7 +357,7 @@ Partial Public Class ClsFacturaVta
             With facturLinea
                 .cantidad = 0
                 .factura_id = nuevafact.id
-                .moneda_id = 1
+                .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 .descripcion = "Factura principal nro.: " + Factura.nro_factura + " - Hoja nº : " + (i + 1).ToString + " de " + cantidadDeFacturasExtra.ToString
                 .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id
                 .cod_bar = Factura.id

@@ -120,7 +120,7 @@ Partial Public Class ClsFacturaVta
                 ' Lines without a currency default to currency 1, which is also always included in
                 ' accounting below.
                 If fl.moneda_id = 0 Then
-                    fl.moneda_id = 1
+                    fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 End If
 
                 ' Cost priority is serialized unit, then product, then job price (cost or sale

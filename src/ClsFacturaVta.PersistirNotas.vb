@@ -87,7 +87,7 @@ Partial Public Class ClsFacturaVta
             For Each obj As factura_linea In .lst_FacturaLinea
                 obj.factura_id = .id
 
-                obj.moneda_id = 1
+                obj.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 obj.Insert(getConn, gettrn)
 
                 If .tipo_factura = "NOTA DE CREDITO" Then

@@ -66,7 +66,7 @@ Partial Public Class ClsFacturaVta
 
                     .precio = PreFacturaLinea.precio
                     ' Every line is set to currency 1, whatever the pre-invoice line held.
-                    .moneda_id = 1
+                    .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     .cantidad = PreFacturaLinea.cantidad
                     .descripcion = PreFacturaLinea.descripcion
                     .bonificacion = PreFacturaLinea.bonificacion

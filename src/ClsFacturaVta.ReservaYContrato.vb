@@ -47,7 +47,7 @@ Partial Public Class ClsFacturaVta
                 Dim fl As New factura_linea
                 With fl
                     .EstadoFila = "N"
-                    .moneda_id = 1
+                    .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     .servicio_id = rl.servicio_id
                     .Servicio = rl.Servicio
                     .np_id_reserva_linea = rl.id
@@ -287,7 +287,7 @@ Partial Public Class ClsFacturaVta
                     .producto_id = pl.producto_id
                     .Producto = pl.Producto
                     .cantidad = pl.cantidad
-                    .moneda_id = 1
+                    .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     .bonificacion = pl.descuento
                     .promocion_linea_id = pl.promocion_linea_id
                     .precio = pl.precio

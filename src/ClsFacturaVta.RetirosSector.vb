@@ -139,7 +139,7 @@ Partial Public Class ClsFacturaVta
                         .descripcion = pe.Producto.descripcion
                         .precio = pe.Producto.vPrecioVta
                         .cod_bar = pe.Producto.v_CodigoBarra
-                        .moneda_id = 1
+                        .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
 
                         ' VAT is only set on reconciled invoices.
                         If Factura.conciliado Then

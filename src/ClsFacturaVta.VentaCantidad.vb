@@ -72,7 +72,7 @@ Partial Public Class ClsFacturaVta
                     fl.factura_id = .id
                     ' Currency 0 becomes 1, the same id always added to the accounting currencies
                     ' below.
-                    If fl.moneda_id = 0 Then fl.moneda_id = 1
+                    If fl.moneda_id = 0 Then fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     fl.Insert(getConn, gettrn)
                 Next
 

@@ -922,7 +922,7 @@ Partial Public Class ClsFacturaVta
             ' Under Option Compare Text the tipo comparison ignores case, but Contains("CLIENTE")
             ' on aplicable is still a case-sensitive match. Only forms with moneda_id 1 are
             ' considered.
-            For Each forma_pago As modEntities.forma_pago In modEntities.ClsEnumerados.Instancia.Formas_Pago.Where(Function(fp) fp.tipo = "ANTICIPO" And fp.moneda_id = 1 And fp.aplicable.Contains("CLIENTE")).ToList
+            For Each forma_pago As modEntities.forma_pago In modEntities.ClsEnumerados.Instancia.Formas_Pago.Where(Function(fp) fp.tipo = "ANTICIPO" And fp.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos And fp.aplicable.Contains("CLIENTE")).ToList
                 ' This is the balance of this form's account for the invoice customer. The
                 ' conciliado value is passed through exactly as received, including Nothing.
                 Dim saldoCliente = modEntities.libro_diario.getSaldoAFecha(getConn, forma_pago.cuenta_id, Nothing, False, Factura.Cliente.id, conciliado, lstEmpresaId, Nothing)

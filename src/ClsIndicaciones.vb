@@ -619,7 +619,7 @@ Public Class ClsIndicaciones
                         .descripcion = pe.Producto.descripcion
                         .precio = pe.Producto.vPrecioVta
                         .cod_bar = pe.Producto.v_CodigoBarra
-                        .moneda_id = 1
+                        .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                         ' IVA is set only on reconciled invoices.
                         If _FacturaVta.Factura.conciliado Then
                             Dim val_IVA As String = cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO

@@ -172,7 +172,7 @@ Public Class ClsNotaCreditoDebito
                 With linea
                     .factura_id = Me.Factura.id
                     ' Every line is saved in currency 1.
-                    .moneda_id = 1
+                    .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     .Insert(Me.getConn, Me.gettrn)
 
                     If .Cheque_Movimiento.Cheque.id > 0 Then

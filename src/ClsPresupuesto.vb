@@ -353,7 +353,7 @@ Public Class ClsPresupuesto
             For Each l In .lstPresupuestoLinea
 
                 l.presupuesto_id = .id
-                If l.moneda_id = 0 Then l.moneda_id = 1
+                If l.moneda_id = 0 Then l.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 ' Lines marked D that were never saved (id 0) are skipped and nothing is written
                 ' for them.
                 If l.EstadoFila = "D" Then
@@ -899,7 +899,7 @@ Public Class ClsPresupuesto
 
                 .producto_id = p.id
                 .Producto = p
-                .moneda_id = 1 '--> Siempre se carga en Pesos y ya se convierte luego
+                .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos '--> Siempre se carga en Pesos y ya se convierte luego
                 .precio = p.vPrecioVta
 
             End If

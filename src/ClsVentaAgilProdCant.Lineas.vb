@@ -38,7 +38,7 @@ Partial Public Class ClsVentaAgilProdCant
             facturaLinea = New factura_linea
             With facturaLinea
 
-                .moneda_id = 1
+                .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 If prodCant.producto_id > 0 Then
                     .cantidad = prodCant.v_CantidadSeleccionada
                     .cod_bar = prodCant.Producto.cod_bar

@@ -1303,7 +1303,7 @@ Public Class ClsVentaContable
         modEntities.ClsVariablesSesion.Instancia = VariableSesion
         Dim Pagos As New List(Of pago)
         Dim pag As pago
-        For Each f In modEntities.ClsEnumerados.Instancia.Formas_Pago.Where(Function(fp) fp.tipo = "ANTICIPO" And fp.moneda_id = 1 And fp.aplicable.Contains("CLIENTE")).ToList()
+        For Each f In modEntities.ClsEnumerados.Instancia.Formas_Pago.Where(Function(fp) fp.tipo = "ANTICIPO" And fp.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos And fp.aplicable.Contains("CLIENTE")).ToList()
             ' Consultar el saldo del cliente en el ejercicio abierto
             Dim pend As Decimal
             pend = modEntities.libro_diario.getSaldoAFecha(modEntities.ClsVariablesSesion.Instancia.getConn, f.cuenta_id, Nothing, True, Cliente.id, conciliado, modEntities.ClsVariablesSesion.Instancia.Empresa.Sucursales.Select(Function(x) x.id).ToList(), Nothing)

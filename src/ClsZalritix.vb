@@ -354,7 +354,7 @@ Public Class ClsZalritix
 
                 flin.descripcion = li.productName
                 flin.EstadoFila = estados_fila.Insertado
-                flin.moneda_id = 1
+                flin.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 flin.precio = li.productPrice
 
                 ' Obtengo el producto por ID
@@ -469,7 +469,7 @@ Public Class ClsZalritix
                     fServ.descripcion = ServEnvio.descripcion
                     fServ.EstadoFila = estados_fila.Insertado
                     fServ.iva = ServEnvio.iva
-                    fServ.moneda_id = 1
+                    fServ.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                     fServ.servicio_id = ServEnvio.id
                     fServ.Servicio = ServEnvio
                     fServ.costo = 0
@@ -734,7 +734,7 @@ Public Class ClsZalritix
 
                         .descripcion = Promo.descripcion
                         .EstadoFila = estados_fila.Insertado
-                        .moneda_id = 1
+                        .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                         .promocion_linea_id = Promo.id
                         .Promocion_linea = Promo
                         ' If the discount's IVA exceeds the IVA of the largest group and

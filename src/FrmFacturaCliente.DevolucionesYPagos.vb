@@ -215,7 +215,7 @@ Partial Public Class FrmFacturaCliente
         Next
         'Controlamos que el importe total de monedas extranjeras coincida con paguemos
         For Each pag As pago In Cls.Factura.lst_Pago.Where(Function(pagX) pagX.Forma_pago.tipo.ToLower.Contains("efectivo") And
-                                                              pagX.Forma_pago.moneda_id <> 1)
+                                                              pagX.Forma_pago.moneda_id <> ClsEnumerados.tipoMonedaEnum.Pesos)
             ' Cash in a currency other than moneda_id 1 must be backed by bills adding up to the
             ' amount. Example: importe 150 with bills of 100 and 50 passes, while a single 100
             ' reopens the dialog.

@@ -170,7 +170,7 @@ Partial Public Class FrmFacturaCliente
                                                               1D, Nothing, False, False, Nothing, listaPrecioId, False, False, "", False)
         If frm.ShowDialog = DialogResult.OK Then
             For Each pe As npProductoExistencia In CType(frm.Tag, List(Of npProductoExistencia))
-                Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1,
+                Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos,
                                                   .Producto = pe.Producto, .producto_id = pe.Producto.id,
                                                   .descripcion = pe.Producto.descripcion, .cod_bar = pe.Producto.cod_bar,
                                                   .deposito_id = pe.deposito_id, .cantidad = If(pe.cantidad > 0, pe.cantidad, 1)}
@@ -210,7 +210,7 @@ Partial Public Class FrmFacturaCliente
         Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
         ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
-        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                           .Servicio = serv, .servicio_id = serv.id, .descripcion = serv.descripcion,
                                           .precio = CDec(frmImporte.Tag), .iva = If(Cls.Factura.conciliado, serv.iva, 0)}
         Cls.Factura.lst_FacturaLinea.Add(fl)
@@ -229,7 +229,7 @@ Partial Public Class FrmFacturaCliente
         If frm.ShowDialog = DialogResult.OK Then
             Dim pl As promocion_linea = frm.Tag
             Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
-            Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+            Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                                                     .Promocion_linea = pl, .promocion_linea_id = pl.id,
                                                                     .iva = Cls.IvaPromocionGeneral(),
                                                                     .descripcion = pl.descripcion, .bonificacion = importe})

@@ -54,7 +54,7 @@ Partial Public Class FrmFacturaClienteCantidad
                 fl.cantidad = Linea.cantidad
                 fl.descripcion = Linea.descripcion
                 fl.cod_bar = Linea.cod_bar
-                fl.moneda_id = 1
+                fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 ' IVA is only computed when the invoice is conciliado. Otherwise every line
                 ' carries zero IVA.
                 If conciliado Then
@@ -100,7 +100,7 @@ Partial Public Class FrmFacturaClienteCantidad
                 fl.descripcion = Linea.descripcion
                 fl.bonificacion = Linea.bonificacion
                 fl.cod_bar = Linea.cod_bar
-                fl.moneda_id = 1
+                fl.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 ' When conciliado, the pro-forma's own IVA is kept. Otherwise the line gets zero
                 ' IVA.
                 If conciliado Then
@@ -438,7 +438,7 @@ Partial Public Class FrmFacturaClienteCantidad
                                                               Nothing, listaPrecioId, False, False, "", False)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         For Each pe As npProductoExistencia In CType(frm.Tag, List(Of npProductoExistencia))
-            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1,
+            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos,
                                               .Producto = pe.Producto, .producto_id = pe.Producto.id, .deposito_id = pe.deposito_id,
                                               .descripcion = pe.Producto.descripcion, .cod_bar = pe.Producto.cod_bar,
                                               .cantidad = If(pe.cantidad > 0, pe.cantidad, 1)}
@@ -462,7 +462,7 @@ Partial Public Class FrmFacturaClienteCantidad
         Dim serv As servicio = frm.Tag
         Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
-        Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+        Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                                                 .Servicio = serv, .servicio_id = serv.id, .descripcion = serv.descripcion,
                                                                 .precio = CDec(frmImporte.Tag), .iva = If(Cls.Factura.conciliado, serv.iva, 0)})
         txtDescripcion.Text = ""
@@ -587,7 +587,7 @@ Partial Public Class FrmFacturaClienteCantidad
         Dim pl As promocion_linea = ElegirPromocion(Nothing)
         If pl Is Nothing Then Exit Sub
         ' Una línea de promoción por el total, repartida entre las líneas en proporción a su importe.
-        Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+        Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id, .descripcion = pl.descripcion,
                                                                 .iva = Cls.IvaPromocionGeneral(),
                                                                 .bonificacion = ImportePromocion(pl, Cls.Factura.v_TotalFactura, 1)})

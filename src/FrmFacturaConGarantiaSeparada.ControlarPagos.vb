@@ -123,7 +123,7 @@ Partial Public Class FrmFacturaConGarantiaSeparada
             Next
 
             'Aquì controlo el monto de los billetes en comprobantes blue
-            For Each Paux In fact.lst_Pago.Where(Function(pag) pag.Forma_pago.tipo.ToLower.Contains("efectivo") And pag.Forma_pago.moneda_id <> 1)
+            For Each Paux In fact.lst_Pago.Where(Function(pag) pag.Forma_pago.tipo.ToLower.Contains("efectivo") And pag.Forma_pago.moneda_id <> ClsEnumerados.tipoMonedaEnum.Pesos)
                 ' Foreign cash is complete only when its notes add up to the amount. For example,
                 ' notes of 50 and 20 against an amount of 70 pass, and against 100 they open the
                 ' dialog. An empty note list sums to 0.

@@ -124,7 +124,7 @@ Partial Public Class FrmFacturaExistencia
                 ' Only foreign-currency cash is checked (moneda_id not 1). The note denominations
                 ' must add up to the amount. For example, an amount of 150 with notes of 100 and
                 ' 20 sums to 120, so the dialog reopens.
-                For Each pag As pago In Cls.Factura.lst_Pago.Where(Function(Paux) Paux.Forma_pago.tipo.ToLower.Contains("efectivo") And Paux.Forma_pago.moneda_id <> 1)
+                For Each pag As pago In Cls.Factura.lst_Pago.Where(Function(Paux) Paux.Forma_pago.tipo.ToLower.Contains("efectivo") And Paux.Forma_pago.moneda_id <> ClsEnumerados.tipoMonedaEnum.Pesos)
                     With pag
                         If .v_lst_Billete.Sum(Function(x) x.denominacion) <> .importe Then
                             pHuboPagoCompleto = True

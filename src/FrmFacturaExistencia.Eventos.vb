@@ -350,7 +350,7 @@ Partial Public Class FrmFacturaExistencia
                                                      1D, Nothing, False, False, Nothing, listaPrecioId, False, False, "", False)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         For Each pe As npProductoExistencia In CType(frm.Tag, List(Of npProductoExistencia))
-            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1,
+            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos,
                                               .Producto = pe.Producto, .producto_id = pe.Producto.id,
                                               .descripcion = pe.Producto.descripcion, .cod_bar = pe.Producto.cod_bar,
                                               .deposito_id = pe.deposito_id, .cantidad = If(pe.cantidad > 0, pe.cantidad, 1)}
@@ -403,7 +403,7 @@ Partial Public Class FrmFacturaExistencia
         Dim frmImporte As New FrmIngresar("Importe de: " & serv.descripcion, "Importe", serv.importe, "D"c, 0, True, False)
         ClsEstilo.AplicarEstilo(frmImporte, ClsVariablesSesion.Instancia)
         If frmImporte.ShowDialog <> DialogResult.OK Then Exit Sub
-        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+        Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                           .Servicio = serv, .servicio_id = serv.id, .descripcion = serv.descripcion,
                                           .precio = CDec(frmImporte.Tag), .iva = If(Cls.Factura.conciliado, serv.iva, 0)}
         Cls.Factura.lst_FacturaLinea.Add(fl)
@@ -452,7 +452,7 @@ Partial Public Class FrmFacturaExistencia
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         For Each rl In remito_linea.FillListByRemito(CType(frm.Tag, remito).id, ClsVariablesSesion.Instancia.getConn).Where(Function(x) x.v_CantidadPendienteFacturaLinea > 0)
-            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .Producto = rl.Producto, .producto_id = rl.producto_id,
+            Dim fl As New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .Producto = rl.Producto, .producto_id = rl.producto_id,
                                               .descripcion = rl.Producto.descripcion, .cod_bar = rl.Producto.cod_bar, .deposito_id = rl.deposito_id,
                                               .cantidad = rl.v_CantidadPendienteFacturaLinea, .precio = rl.precio}
             fl.vRemitoLineaIdAdic = rl.id
@@ -596,7 +596,7 @@ Partial Public Class FrmFacturaExistencia
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         Dim pl As promocion_linea = frm.Tag
         Dim importe As Decimal = If(pl.tipo.ToUpper = "PORCENTAJE", Math.Round(pl.descuento * Cls.Factura.v_TotalFactura / 100, 2), pl.descuento)
-        Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+        Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                                                 .Promocion_linea = pl, .promocion_linea_id = pl.id,
                                                                 .descripcion = pl.descripcion, .bonificacion = importe,
                                                                 .iva = If(Cls.Factura.conciliado, cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO, 0), .vTipoIvaAdic = "G"})
@@ -868,7 +868,7 @@ Partial Public Class FrmFacturaExistencia
         If frm.ShowDialog <> DialogResult.OK Then Exit Sub
         For Each linea In CType(frm.Tag, List(Of factura_linea))
             If linea.Factura.conciliado <> Cls.Factura.conciliado AndAlso Not Cls.Factura.v_isPreFactura Then Cls.Factura.lst_Pago.Add(Cls.NotaCreditoDeAnticipo(linea)) : Continue For
-            Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = 1, .cantidad = 1,
+            Cls.Factura.lst_FacturaLinea.Add(New factura_linea With {.EstadoFila = "N", .Factura = Cls.Factura, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .cantidad = 1,
                                                                     .Servicio = Cls.ServicioSenia, .servicio_id = Cls.ServicioSenia.id,
                                                                     .descripcion = linea.descripcion, .precio = -Math.Abs(linea.precio), .iva = If(Cls.Factura.conciliado, linea.iva, 0)})
         Next

@@ -370,7 +370,7 @@ Partial Public Class FrmFacturaExistencia
             Return False
         End If
         If MessageBox.Show("Falta pagar " & FormatCurrency(dif) & ". ¿Lo deja en cuenta corriente?", "Pagos", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then Return False
-        Dim fpCtaCte = ClsEnumerados.Instancia.Formas_Pago.FirstOrDefault(Function(fp) fp.tipo = "CTA CTE" AndAlso fp.moneda_id = 1)
+        Dim fpCtaCte = ClsEnumerados.Instancia.Formas_Pago.FirstOrDefault(Function(fp) fp.tipo = "CTA CTE" AndAlso fp.moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos)
         If fpCtaCte Is Nothing Then
             MessageBox.Show("Falta pagar " & FormatCurrency(dif) & " y no hay forma de pago de cuenta corriente.", "Pagos", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return False

@@ -250,7 +250,7 @@ Partial Public Class FrmNotaCD
     Private Sub btnServicioFactura_Click(sender As Object, e As EventArgs) Handles btnServicioFactura.Click
         ' A new line for the concept: btnIndicarServicio_Click adds it to the note when called
         ' without a sender.
-        Cls.FacturaLinea = New factura_linea With {.cantidad = 1, .moneda_id = 1, .Factura = Cls.Factura}
+        Cls.FacturaLinea = New factura_linea With {.cantidad = 1, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .Factura = Cls.Factura}
         btnIndicarServicio_Click(Nothing, e)
     End Sub
 
@@ -428,7 +428,7 @@ Partial Public Class FrmNotaCD
         ClsEstilo.AplicarEstilo(frm, ClsVariablesSesion.Instancia)
         If frm.ShowDialog = DialogResult.OK Then
             Dim c As cheque = frm.Tag
-            Dim fl As New factura_linea With {.cantidad = 1, .moneda_id = 1, .Factura = Cls.Factura, .servicio_id = serv.id, .Servicio = serv,
+            Dim fl As New factura_linea With {.cantidad = 1, .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos, .Factura = Cls.Factura, .servicio_id = serv.id, .Servicio = serv,
                                               .descripcion = $"{serv.descripcion} Nro. {c.nro_cheque} {c.banco}", .precio = c.importe}
             fl.Cheque_Movimiento.Cheque = c
             Cls.AdecuarImporteLinea(fl)

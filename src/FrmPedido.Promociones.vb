@@ -32,7 +32,7 @@ Partial Public Class FrmPedido
             With Cls.PedidoLinea
                 .Pedido = Cls.Pedido
                 .cantidad = 1
-                .moneda_id = 1
+                .moneda_id = ClsEnumerados.tipoMonedaEnum.Pesos
                 .promocion_linea_id = Cls.PromocionLinea.id
                 .Promocion_linea = Cls.PromocionLinea
                 .descripcion = .Promocion_linea.descripcion
