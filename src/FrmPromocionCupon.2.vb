@@ -774,7 +774,10 @@ Public Class FrmPromocionCupon
 
     Private Sub txtPromDescripción_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtPromDescripción.Validating
         erpError.SetError(sender, Nothing)
-        If txtPromDescripción.Enabled AndAlso String.IsNullOrWhiteSpace(txtPromDescripción.Text) Then erpError.SetError(sender, "Indique el dato")
+        If txtPromDescripción.Enabled AndAlso String.IsNullOrWhiteSpace(txtPromDescripción.Text) Then
+            erpError.SetError(sender, "Indique el dato")
+            e.Cancel = True
+        End If
     End Sub
 
     Private Sub txtDecimales_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtDescuento.KeyPress, txtTope.KeyPress
