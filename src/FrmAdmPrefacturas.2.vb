@@ -189,7 +189,7 @@ Public Class FrmAdmPrefacturas
 		Next
 
 		For Each row As DataGridViewRow In dgvPreFacturas.Rows
-			If DirectCast(row.DataBoundItem, factura).id = unaFactura.id Then
+			If DirectCast(row.DataBoundItem, prefactura).factura_id = unaFactura.id Then
 				row.Selected = True
 				Me.dgvPreFacturas.CurrentCell = row.Cells(Me.colFacNro.Index)
 				Exit For
