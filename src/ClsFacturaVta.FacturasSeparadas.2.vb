@@ -537,11 +537,12 @@ Partial Public Class ClsFacturaVta : Inherits modEntities.ClsMain
             ' case-insensitive. The ToUpper.Contains filters are ordinal string methods, so
             ' they need the ToUpper.
             If preFpago.FormaPago.tipo = "CTA CTE" Then
-                ' The current-account payment on the product invoice is whatever the warranty
-                ' invoice did not take. For example, a pre-invoice total of 5000 with a
-                ' warranty total of 1200 gives 3800, before any surcharge is removed. Other
-                ' payment types keep their own importe, less the part the warranty invoice took.
-                vImporte = Prefactura.v_Total - FacturaDeGarantias.vTotalFacturaAFecha
+                ' The current-account payment on the product invoice is whatever neither the
+                ' warranty invoice nor the other payments took. For example, a pre-invoice total
+                ' of 5000 with a warranty total of 1200 and no other payment gives 3800, before any
+                ' surcharge is removed. Other payment types keep their own importe, less the part
+                ' the warranty invoice took.
+                vImporte = Prefactura.v_Total - FacturaDeGarantias.vTotalFacturaAFecha - lstPagoRestante.Sum(Function(x) x.importe - If(dicImporteUsadoG.ContainsKey(x), dicImporteUsadoG(x), 0D))
             ElseIf dicImporteUsadoG.ContainsKey(preFpago) AndAlso dicImporteUsadoG(preFpago) <> 0 Then
                 vImporte -= dicImporteUsadoG(preFpago)
                 If vImporte = 0 Then Continue For

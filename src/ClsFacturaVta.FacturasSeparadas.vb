@@ -467,13 +467,13 @@ Continuar:
         Next
 
         ' Every payment is copied here. Non-account payments keep their importe, less the part
-        ' the warranty invoice took. A current-account payment takes what the warranty invoice
-        ' didn't: a total of 5000 with 1200 on warranty gives 3800, and with recargo 10 that
-        ' gives 3800 / 1.1 ≈ 3454.55.
+        ' the warranty invoice took. A current-account payment takes what neither the warranty
+        ' invoice nor those payments took: a total of 5000 with 1200 on warranty and no other
+        ' payment gives 3800, and with recargo 10 that gives 3800 / 1.1 ≈ 3454.55.
         For Each pflp As prefactura_pago In Prefactura.lst_PrefacturaPago
             Dim importe As Decimal = pflp.importe
             If pflp.FormaPago.tipo = "CTA CTE" Then
-                importe = Prefactura.v_Total - FacturaDeGarantias.vTotalFacturaAFecha
+                importe = Prefactura.v_Total - FacturaDeGarantias.vTotalFacturaAFecha - lstPagoRestante.Sum(Function(x) x.importe - If(importeUsadoG.ContainsKey(x), importeUsadoG(x), 0D))
             ElseIf importeUsadoG.ContainsKey(pflp) AndAlso importeUsadoG(pflp) <> 0 Then
                 importe -= importeUsadoG(pflp)
                 If importe = 0 Then Continue For

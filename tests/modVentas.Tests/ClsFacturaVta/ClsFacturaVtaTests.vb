@@ -152,4 +152,32 @@ Public Class ClsFacturaVtaTests
         Assert.Equal(cls.Factura.id, prefacturada.factura_id)
         Assert.Single(cls.Factura.lst_FacturaLinea)
     End Sub
+
+    <Fact>
+    Public Sub LaPrefacturaConGarantiaSeparadaPagaUnaVezLaFacturaDeProductos()
+        Dim prod As producto = Nothing
+        Dim venta = NuevaVenta(prod)
+        ' Una garantía de 100 además de los productos (242): 200 en efectivo y el resto (142) en cuenta corriente.
+        venta.lst_FacturaLinea.Add(New factura_linea With {.servicio_id = 15000, .descripcion = "GARANTIA", .cantidad = 1D, .precio = 100D, .iva = 21D})
+        venta.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 200D}, New pago With {.forma_pago_id = 2, .importe = 142D}}
+        Dim pre As New ClsFacturaVta With {.Factura = venta}
+        With pre.Prefactura
+            .entidad_id = venta.entidad_id
+            .sucursal_id = 1
+            .usuario_id = 1
+            .fecha = ClsMain.FechaHoy
+            .tipo_factura = "VENTA"
+        End With
+        pre.IniciarTrn()
+        pre.PersistirPrefactura()
+        pre.gettrn.Commit()
+
+        Dim cls As New ClsFacturaVta
+        cls.Prefactura.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        Dim pv = ClsEnumerados.Instancia.lstPtoVtaSucursal.First(Function(p) p.id = 1)
+        Assert.True(cls.CargarFacturasSeparadasFromPrefactura(pv, "1", pv, "2"))
+        ' La garantía la paga la cuenta corriente; la de productos, el efectivo y lo que queda de la cuenta corriente.
+        Assert.Equal(100D, cls.FacturaDeGarantias.lst_Pago.Sum(Function(p) p.importe))
+        Assert.Equal({200D, 42D}, cls.FacturaDeProductos.lst_Pago.OrderByDescending(Function(p) p.importe).Select(Function(p) p.importe))
+    End Sub
 End Class
