@@ -281,9 +281,10 @@ Public Class ClConvenios
 
         ' Intento parsear tanto invariante como cultural
         Dim result As Decimal
-        ' The current culture is tried first and wins whenever it parses. The invariant culture is
-        ' only a fallback. A text that neither culture can parse gives 0.
-        If Decimal.TryParse(s, NumberStyles.Any, CultureInfo.CurrentCulture, result) Then
+        ' A text with a dot and no comma skips the current culture, so the dot is read as the
+        ' decimal point. Otherwise the current culture is tried first and wins whenever it parses.
+        ' The invariant culture is only a fallback. A text that neither culture can parse gives 0.
+        If (s.Contains(",") OrElse Not s.Contains(".")) AndAlso Decimal.TryParse(s, NumberStyles.Any, CultureInfo.CurrentCulture, result) Then
             Return result
         End If
 

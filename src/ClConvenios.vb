@@ -278,10 +278,11 @@ Public Class ClConvenios
         If String.IsNullOrEmpty(str) Then Return 0D
 
         Dim Numero As Decimal
-        ' The invariant culture is tried only when the current culture rejects the text. Text that
-        ' is valid in both cultures is therefore read the current culture's way, with its
-        ' thousands and decimal separators. Text that neither culture accepts yields 0.
-        If Decimal.TryParse(str, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.CurrentCulture, Numero) Then
+        ' A text with a dot and no comma skips the current culture, so the dot is read as the
+        ' decimal point and not as a thousands separator. Any other text is read the current
+        ' culture's way, and the invariant culture is tried only when the current culture rejects
+        ' it. Text that neither culture accepts yields 0.
+        If (str.Contains(",") OrElse Not str.Contains(".")) AndAlso Decimal.TryParse(str, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.CurrentCulture, Numero) Then
             Return Numero
         End If
         If Decimal.TryParse(str, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Numero) Then

@@ -156,4 +156,21 @@ Public Class ConveniosTests
         End Using
         IO.File.Delete(archivo)
     End Sub
+    ''' <summary>La planilla del débito directo con el importe escrito como texto con punto decimal, leída en una máquina con coma decimal.</summary>
+    <Fact>
+    Public Sub ElImporteEnTextoDelDebitoDirectoSeLeeConSuPuntoDecimal()
+        Dim socio = Asociado(800D, "3110001211000012345678")
+        Dim hoja As New DataTable
+        For Each c In {"NUM_DNI", "CUIT_DNI", "CBU", "MOTIVO_RE", "IMP_COMP", "IMP_RECH"} : hoja.Columns.Add(c) : Next
+        hoja.Rows.Add(CStr(socio.nro_documento), "", "3110001211000012345678", "", "1234.56", "")
+        Dim cls As New ClConvenios
+        Dim cultura = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-AR")
+        Try
+            GetType(ClConvenios).GetMethod("ImportarArchivoNBCH_DD", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cls, {hoja, "DD.XLSX"})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
+        Assert.Equal(1234.56D, Assert.Single(cls.lstArchivoRespBco).Importe)
+    End Sub
 End Class
