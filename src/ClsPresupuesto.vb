@@ -677,6 +677,7 @@ Public Class ClsPresupuesto
         If lstPresLn.Find(Function(x) x.producto_id > 0) Is Nothing Then Return True '--> Las líneas que tienen servicios/trabajos no necesitan armar la relación de productos con stock
 
         For Each pln As presupuesto_linea In lstPresLn
+            If pln.producto_id = 0 Then Continue For
 
             ' All stocked lines are assigned together in this block. Continue For then skips the
             ' deposit quantity check below for them.
