@@ -217,6 +217,8 @@ Public Class ClsDevengamientosPunitorios
                                     ' transaction for the update.
                                     Dim CliCtaCteInhabilitada As Boolean = ControlarCtaCte(ld.Entidad.Cliente, lstFP, lstSerPunitorios)
                                     If CliCtaCteInhabilitada Then lstEntCtaCteInhabilitada.Add(ld.Entidad)
+                                Else
+                                    gettrn.Rollback()
                                 End If
 
                             Else

@@ -229,6 +229,8 @@ Public Class ClsDevengamientosPunitorios
                                     If ControlarCtaCte(LD.Entidad.Cliente, lstFormaPagoCta, lstServiciosPunitorios) Then
                                         lstLDEntidadesUnicas.Add(LD.Entidad)
                                     End If
+                                Else
+                                    gettrn.Rollback()
                                 End If
                             Else
                                 FNC.PersistirNotaCredDeb(Nothing, "")

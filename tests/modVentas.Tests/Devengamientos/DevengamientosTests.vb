@@ -59,6 +59,32 @@ Public Class DevengamientosTests
         Assert.DoesNotContain(cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy, True, yaDevengados), Function(x) x.entidad_id = deudor.id)
     End Sub
 
+    ''' <summary>La corrida programada, que controla las notas recientes: al cliente que ya tiene la suya no se le emite otra
+    ''' y su transacción no queda abierta en la sesión.</summary>
+    <Fact>
+    Public Sub ElClienteConNotaRecienteNoDejaLaTransaccionAbierta()
+        Dim deudor = DeudorVencido(2000D, True)
+        Dim hoy = ClsMain.FechaHoy
+        Dim cls As New ClsDevengamientosPunitorios
+        cls.lstLibroDiario = cls.BuscarDevengamientosPunitorios(hoy.AddDays(-1), 0D, hoy).FindAll(Function(x) x.entidad_id = deudor.id)
+        Dim concepto = ClsEnumerados.Instancia.lstServicio.Find(Function(x) x.id = 4001)
+        Dim ptoVta = ClsEnumerados.Instancia.lstPtoVtaSucursal.Find(Function(x) x.id = 4000)
+        cls.GenerarNDebitoDevengamiento(hoy, concepto, ptoVta, True)
+        ' Una nota de hace menos de 25 días no deja emitir otra.
+        Dim limite = cfg_Configuracion.Param_DIAS_LIMITE_DEVENGAMIENTO_PUNITORIOS
+        Dim param = TablaDB.ClsEntidadAbstract.FillListBy(Of parametro)(Nothing, "nombre", "DIAS LIMITE DEVENGAMIENTO PUNITORIOS", "sucursal_id", 0).Single
+        param.valor = "25"
+        param.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        Try
+            cls.GenerarNDebitoDevengamiento(hoy, concepto, ptoVta, True, False, True)
+            Assert.Null(ClsVariablesSesion.Instancia.getTrnActiva())
+        Finally
+            param.valor = CStr(limite)
+            param.Update(ClsVariablesSesion.Instancia.getConn, Nothing)
+        End Try
+        NotaDeDebito(deudor)
+    End Sub
+
     ''' <summary>Desde el menú: la grilla muestra al deudor con su teléfono y su cuenta, y Confirmar le emite la nota de débito
     ''' por el interés del concepto (3 % de 2.000); la del deudor siguiente lleva el número siguiente de notas de débito del punto de venta.</summary>
     <Fact>
