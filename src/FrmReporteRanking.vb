@@ -106,6 +106,8 @@ Public Class FrmReporteRanking
 
             Catch ex As Exception
                 FuncUtiles.CerrarBarraDeProgreso(progressForm)
+                MessageBox.Show(ex.GetBaseException().Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
 
             ' consulta is untyped, so count() is resolved at run time, and any nonzero count

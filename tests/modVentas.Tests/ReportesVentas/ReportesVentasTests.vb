@@ -43,6 +43,10 @@ Public Class ReportesVentasTests
             Assert.Equal(1, CInt(fila.Cells(Ctl(frm, "colCantFact").Index).Value))
             Assert.Equal({"CLIENTE RANKING", usu.ApeyNom}, {fila.Cells(Ctl(frm, "colCliente").Index).Value, fila.Cells(Ctl(frm, "colVendedor").Index).Value})
             Assert.Equal({1, 0}, {CInt(fila.Cells(Ctl(frm, "colMasDe").Index).Value), CInt(fila.Cells(Ctl(frm, "colMenosDe").Index).Value)})
+            ' Un importe que no es número se informa como error.
+            CType(frm.Controls.Find("txtImporte", True).First, TextBox).Text = "cien"
+            msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
+            Assert.EndsWith(" Error", Assert.Single(msjs))
         End Using
     End Sub
 
