@@ -460,11 +460,11 @@ Public Class FrmGestionCliente
                 End Select
             End If
 
-            ' A remito is included when vTieneLineasSinFacturar is true, and then every line in
-            ' its lst_RemitoLinea is summed.
+            ' A remito is included when vTieneLineasSinFacturar is true, and then only its lines
+            ' still to invoice (not voided, with no invoice line) are summed.
             saldoRemito = listRemitosCliente.Sum(
                 Function(x)
-                    Return x.lst_RemitoLinea.Sum(
+                    Return x.lst_RemitoLinea.Where(Function(l) Not l.vEstaAnulada AndAlso l.factura_linea_id = 0).Sum(
                         Function(l)
                             If UsarSinIva Then
                                 Return l.precio * l.cantidad

@@ -82,6 +82,30 @@ Public Class GestionClienteTests
         End Using
     End Sub
 
+    ''' <summary>El saldo de remitos suma sólo las líneas del remito que faltan facturar.</summary>
+    <Fact>
+    Public Sub ElSaldoDeRemitosNoSumaLasLineasYaFacturadas()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli As New cliente With {.nombre = "REMITO", .ApeyNom = "CLIENTE REMITO", .iva = "CONSUMIDOR FINAL"}
+        cli.Insert(conn, Nothing)
+        Dim rto As New remito With {.entidad_id = cli.entidad_id, .sucursal_id = ClsVariablesSesion.Instancia.Sucursal.id, .fecha = ClsMain.FechaHoy}
+        rto.Insert(conn, Nothing)
+        Call New remito_linea With {.remito_id = rto.id, .cantidad = 2D, .precio = 100D, .factura_linea_id = 1}.Insert(conn, Nothing)
+        Call New remito_linea With {.remito_id = rto.id, .cantidad = 1D, .precio = 50D}.Insert(conn, Nothing)
+        FacturaExistenciaGuardarTests.CambiarParametro("USA REMITO CLIENTE DIRECTO", "1")
+        FacturaExistenciaGuardarTests.CambiarParametro("TIPO PRECIO EN REMITO", "1")
+        Try
+            Using gestion As New FrmGestionCliente(cli, "", True, Nothing)
+                gestion.Show()
+                Assert.Equal(50D.ToString("C2"), CType(Ctl(gestion, "lblRemitoValor"), Label).Text)
+            End Using
+        Finally
+            FacturaExistenciaGuardarTests.CambiarParametro("USA REMITO CLIENTE DIRECTO", "0")
+            FacturaExistenciaGuardarTests.CambiarParametro("TIPO PRECIO EN REMITO", "")
+        End Try
+    End Sub
+
     ''' <summary>Modificar los datos del cliente desde su gestión: sin apellido no se guarda; con los datos, se guardan y la gestión sigue con el cliente guardado.</summary>
     <Fact>
     Public Sub ModificaLosDatosDelClienteDesdeSuGestion()
