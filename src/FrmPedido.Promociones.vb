@@ -55,12 +55,6 @@ Partial Public Class FrmPedido
                 If ivas IsNot Nothing AndAlso ivas.Any Then
                     .iva = ivas.First().iva
                     .vTipoIvaAdic = ivas.First().vTipoIvaAdic
-                    If .v_iva_bonificacion > (ivas.First().montoIva) AndAlso ivas.Count > 1 Then
-                        Dim dif = ivas.First().montoBruto - 0.1
-                        .bonificacion = dif
-                        Cls.Pedido.lst_Pedido_linea.Add(.Clone())
-                        .iva = ivas(1).iva
-                    End If
                 End If
                 ' Fallback when no line has a positive subtotal.
                 If .iva = 0 Then .iva = cfg_Configuracion.Param_IVA_VENTA_POR_DEFECTO
@@ -78,6 +72,16 @@ Partial Public Class FrmPedido
                     ' Skipped when that subtotal is zero, so there is no division by zero.
                     ' Example: 50 off 400 stores 12.5.
                     If Convert.ToBoolean(subtotal) Then .setAdicional("porcentaje_promocion", Cls.PromocionLinea.descuento * 100 / Cls.Pedido.lst_Pedido_linea.FindAll(Function(x) x.EstadoFila <> "D").Select(Function(x) x.v_SubTotal).Sum())
+                End If
+                ' A discount whose VAT exceeds that of the largest group is split: that group takes its
+                ' gross minus 0.10 and the rest goes at the second group's rate.
+                If ivas.Count > 1 AndAlso .v_iva_bonificacion > (ivas.First().montoIva) Then
+                    Dim dif = ivas.First().montoBruto - 0.1
+                    Dim resto = .bonificacion - dif
+                    .bonificacion = dif
+                    Cls.Pedido.lst_Pedido_linea.Add(.Clone())
+                    .bonificacion = resto
+                    .iva = ivas(1).iva
                 End If
 
             End With

@@ -378,6 +378,33 @@ Public Class PedidosPantallaTests
         Assert.True(promo.vOrdenAdic > lineas.Where(Function(l) l IsNot promo).Max(Function(l) l.vOrdenAdic))
     End Sub
 
+    ''' <summary>Un descuento cuyo IVA supera el del grupo de IVA mayor se reparte: ese grupo toma su bruto menos 0,10 y el resto va a la alícuota del segundo.</summary>
+    <Fact>
+    Public Sub LaPromocionQueSuperaElIvaDelGrupoMayorSeRepartePorAlicuota()
+        Dim cs As cliente_sucursal = Nothing
+        Dim cls = PedidosTests.PedidoGuardado(cs)
+        cls.Pedido.lst_Pedido_linea(1).iva = 10.5D
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO IVA " & cls.Pedido.id
+        Dim prom As New promocion With {.descripcion = desc, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "TRESCIENTOS", .tipo = "IMPORTE", .descuento = 300D}
+        lin.Insert(conn, Nothing)
+        Using frm As New FrmPedido(cls.Pedido)
+            frm.Show()
+            Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").SelectAll()
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "mnuPromocion_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
+                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                 End Sub)
+            Pantalla.ConDialogos(Sub() Guardar(frm), Sub(d) d.Close())
+        End Using
+        Dim promos = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id).Where(Function(l) l.promocion_linea_id = lin.id).OrderBy(Function(l) l.iva).ToList
+        Assert.Equal({10.5D, 21D}, promos.Select(Function(l) l.iva))
+        Assert.Equal({58.1D, 241.9D}, promos.Select(Function(l) l.bonificacion))
+    End Sub
+
     <Fact>
     Public Sub ElPedidoSinClienteOSinLineasNoSeGuarda()
         Dim cs As cliente_sucursal = Nothing
