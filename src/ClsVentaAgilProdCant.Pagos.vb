@@ -336,8 +336,11 @@ Partial Public Class ClsVentaAgilProdCant
 
                     For Each linea In lstlineasCompletas
                         indexLinea += 1
-                        If cantAnt = 0 Then
-                            cantAnt = FacturaDeNC.lst_FacturaLinea.Find(Function(x) x.v_CantidadRemanente).v_CantidadRemanente
+                        ' Without a previous quantity, each line takes the remaining quantity of
+                        ' the sale line it returns.
+                        Dim cantLinea As Decimal = cantAnt
+                        If cantLinea = 0 Then
+                            cantLinea = linea.CredDeb.Factura_linea.v_CantidadRemanente
                         End If
                         linea.setAdicional(factura_linea.vNombreAdicPorcPromocion, 0D)
                         Dim subtotalLinea As Decimal = linea.v_Subtotal
@@ -353,7 +356,7 @@ Partial Public Class ClsVentaAgilProdCant
                         'El cliente PIDIO que los intereses anteriores al 18/01/2021 NO se actualicen para las NC que tengan pago CTA CTE.
                         'SE CONTROLA PARAMETRO 
                         If "1" = parametro.GetValor("NC DEVUELVE INTERESES CTA CTE", "1", "", modEntities.ClsEnumerados.Acceso.Instancia, "CONTABLE, VENTA") Then
-                            linea.interes = linea.interes / cantAnt * linea.cantidad
+                            linea.interes = linea.interes / cantLinea * linea.cantidad
                         Else
                             linea.interes = 0D
                             linea.setAdicional(factura_linea.vNombreAdicPorcInteres, 0D)
