@@ -312,8 +312,9 @@ Public Class ClsNotaCreditoDebito
         Dim ld As New modEntities.libro_diario
         Dim listLd As New List(Of modEntities.libro_diario)
         Dim total As Decimal = 0
-        ' For currency 1 every payment is included, not only those in that currency.
-        For Each pag In (From x In Factura.lst_Pago Where x.Forma_pago.moneda_id = M.id Or M.id = 1).ToList
+        ' Every payment is included, whatever its currency, as every line and tax is, so that the
+        ' entry balances.
+        For Each pag In Factura.lst_Pago
             ' The payment amount is converted from pesos into M and posted as debit.
             ld = New modEntities.libro_diario(0, M.CotizarDePeso(pag.ImportePesos), 0, Factura.conciliado, FechaHoy, Factura.proceso_id, Factura.entidad_id, M.id, True, "")
             With ld

@@ -318,9 +318,9 @@ Public Class ClsNotaCreditoDebito
         'cred_deb_tipo.id = 1 >> Es cuando se hace Nota de Crédito o Débito desde la Facturación.
         With Me.Factura
             Dim eqMon As moneda = M
-            ' Currency 1 takes every payment whatever its currency; any other currency takes only
-            ' its own payments.
-            Dim pagos As List(Of pago) = .lst_Pago.Where(Function(pag) pag.Forma_pago.moneda_id = eqMon.id Or eqMon.id = 1).ToList
+            ' Each currency's entry takes every payment, whatever its currency, as it takes every
+            ' line and tax, so that the entry balances.
+            Dim pagos As List(Of pago) = .lst_Pago.ToList
 
             Dim lc As New libro_diario
             Dim lcCol As New List(Of libro_diario)
