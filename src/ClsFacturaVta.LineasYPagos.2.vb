@@ -35,7 +35,7 @@ Partial Public Class ClsFacturaVta
                     ' rate.
                     .iva = .Producto.ObtenerIVA(.Producto.lstProductoCalculo.FindAll(Function(x) x.empresa_id = modEntities.ClsVariablesSesion.Instancia.Empresa.id), True, 0, Date.MinValue, 0, 0)
                 ElseIf .Producto_stk.producto_id > 0 Then
-                    .iva = .Producto.ObtenerIVA(.Producto.lstProductoCalculo.FindAll(Function(x) x.empresa_id = modEntities.ClsVariablesSesion.Instancia.Empresa.id), True, 0, Date.MinValue, 0, 0)
+                    .iva = .Producto_stk.ObtenerIVA(.Producto_stk.lstProductoCalculo.FindAll(Function(x) x.empresa_id = modEntities.ClsVariablesSesion.Instancia.Empresa.id), True, 0, Date.MinValue, 0, 0)
                 Else 'precio libre, servicio, prod nuevo sin precio
                     .iva = ivaDefault
                 End If

@@ -239,6 +239,28 @@ Public Class FacturaClienteTests
     End Sub
 
     <Fact>
+    Public Sub LaUnidadConSerieDeUnaOrdenTomaElIvaDeSuProducto()
+        BaseDatos.AbrirSesion()
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim cli = Cliente()
+        Dim p As New producto With {.cod_bar = "OT" & _azar.Next(1000000, 9999999), .descripcion = "UNIDAD CON SERIE", .precio_vta = 80D, .rubro_id = 1001, .es_producto_stk = True}
+        p.Insert(conn, Nothing)
+        Call New producto_calculo With {.producto_id = p.id, .tipo_producto_calculo_id = 36000, .importe = 10.5D, .moneda_id = 1, .empresa_id = ClsVariablesSesion.Instancia.Empresa.id}.Insert(conn, Nothing)
+        Dim stk As New producto_stk With {.producto_id = p.id, .cod_bar = "SERIE" & _azar.Next(1000000, 9999999), .deposito_id = 1}
+        stk.Insert(conn, Nothing)
+        Dim o As New orden With {.cliente_id = cli.id, .nro_orden = _azar.Next(100000, 999999), .sucursal_id = 1}
+        o.Insert(conn, Nothing)
+        ' La línea de la orden lleva la unidad, sin el producto.
+        Call New orden_producto_stk With {.orden_id = o.id, .producto_stk_id = stk.id, .descripcion = p.descripcion, .cantidad = 1, .precio_pactado = 80D, .deposito_id = 1, .tipo = "TALLER"}.Insert(conn, Nothing)
+
+        Dim frm As New FrmFacturaCliente(New List(Of orden) From {o}, True)
+        Mostrar(frm)
+        Dim fl = Assert.Single(CType(Campo(frm, "Cls"), ClsFacturaVta).Factura.lst_FacturaLinea)
+        Assert.Equal(stk.id, fl.producto_stk_id)
+        Assert.Equal(10.5D, fl.iva)
+    End Sub
+
+    <Fact>
     Public Sub ElConceptoBuscadoSeAgregaConSuImporteYSeQuitaConCantidadCero()
         BaseDatos.AbrirSesion()
         Dim desc = "FLETE " & _azar.Next(1000000, 9999999)
