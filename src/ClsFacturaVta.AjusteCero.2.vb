@@ -55,6 +55,7 @@ Partial Public Class ClsFacturaVta
                         End If
                     End With
                     .Insert(getConn, gettrn)
+                    If .Cheque_Movimiento.cheque_id > 0 Then PersistirMovimientoDeCheque(fl)
                 End With
             Next
             For Each p As pago In Factura.lst_Pago
@@ -78,7 +79,7 @@ Partial Public Class ClsFacturaVta
     End Sub
 
     ''' <summary>
-    ''' fl must already be inserted, and its cheque movement's ledger entry must already have an id.
+    ''' fl must already be inserted; the movement takes its ledger entry's id, 0 while it has none.
     ''' </summary>
     Private Sub PersistirMovimientoDeCheque(ByVal fl As factura_linea)
         With fl.Cheque_Movimiento

@@ -95,6 +95,7 @@ Partial Public Class ClsFacturaVta
                 ChequeMovimiento = Nothing
 
                 linea.Insert(getConn, gettrn)
+                If linea.Cheque_Movimiento.cheque_id > 0 Then PersistirMovimientoDeCheque(linea)
             Next
 
             For Each p As pago In Factura.lst_Pago
