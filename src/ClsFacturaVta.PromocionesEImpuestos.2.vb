@@ -106,7 +106,7 @@ Partial Public Class ClsFacturaVta
                 Dim coeficiente As Decimal = 0
                 If lpromo.vAdicProductoIDPromocion > 0 Then
                     'Pregunto si la promo depende de un PRODUCTO ID. (Mercado Libre)
-                    Dim subtotalPromoProd As Decimal = lstFLNoPromo.FindAll(Function(x) Not x.vEsLineaPromocion AndAlso x.promocion_linea_id = lpromo.id).Sum(Function(x) x.v_Subtotal)
+                    Dim subtotalPromoProd As Decimal = lstFLNoPromo.FindAll(Function(x) Not x.vEsLineaPromocion AndAlso x.producto_id = lpromo.vAdicProductoIDPromocion).Sum(Function(x) x.v_Subtotal)
                     ' When the denominator is zero the coefficient stays 0, so the line gets
                     ' nothing and no division happens.
                     If subtotalPromoProd <> 0 Then coeficiente = l.v_Subtotal / subtotalPromoProd
