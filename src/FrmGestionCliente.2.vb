@@ -378,7 +378,7 @@ Public Class FrmGestionCliente
             End If
             ' The total covers the lines still to invoice (not voided, with no invoice line) of each
             ' kept delivery note. For example, unbilled lines of 3 × 10 and 2 × 5 give 40.
-            RemitoBalance = lstRemitosRef.Sum(Function(x) x.lst_RemitoLinea.Where(Function(l) Not l.vEstaAnulada AndAlso l.factura_linea_id = 0).Sum(Function(l) If(vl_precio, l.precio, l.Producto.vPrecioVta) * l.cantidad))
+            RemitoBalance = lstRemitosRef.Sum(Function(x) x.vLineasSinFacturar.Sum(Function(l) If(vl_precio, l.precio, l.Producto.vPrecioVta) * l.cantidad))
         End If
 
         ' In multicolour mode the account label shows both balances added together with no

@@ -464,7 +464,7 @@ Public Class FrmGestionCliente
             ' still to invoice (not voided, with no invoice line) are summed.
             saldoRemito = listRemitosCliente.Sum(
                 Function(x)
-                    Return x.lst_RemitoLinea.Where(Function(l) Not l.vEstaAnulada AndAlso l.factura_linea_id = 0).Sum(
+                    Return x.vLineasSinFacturar.Sum(
                         Function(l)
                             If UsarSinIva Then
                                 Return l.precio * l.cantidad

@@ -17,9 +17,16 @@ Partial Public Class remito
     Public Property sucursal_id As Integer
     Public Property proveedor_id As Integer
 
+    ''' <summary>Las líneas que quedan por facturar: no anuladas y sin línea de factura.</summary>
+    Public ReadOnly Property vLineasSinFacturar As List(Of remito_linea)
+        Get
+            Return lst_RemitoLinea.FindAll(Function(l) Not l.vEstaAnulada AndAlso l.factura_linea_id = 0)
+        End Get
+    End Property
+
     Public ReadOnly Property vTieneLineasSinFacturar As Boolean
         Get
-            Return lst_RemitoLinea.Exists(Function(l) Not l.vEstaAnulada AndAlso l.factura_linea_id = 0)
+            Return vLineasSinFacturar.Any
         End Get
     End Property
 End Class
