@@ -125,20 +125,7 @@ Public Class ClsFacturaVtaTests
         ' Pagada con un vale del cliente: su comprobante pasa a la factura.
         venta.lst_Pago.Single.PagoVale.entidad_id = venta.entidad_id
         venta.lst_Pago.Single.PagoVale.lstPagoValeLinea.Add(New pago_vale_linea With {.cuota = 1, .importe = 242D, .nro_comprobante = 77})
-        Dim pre As New ClsFacturaVta With {.Factura = venta}
-        With pre.Prefactura
-            .entidad_id = venta.entidad_id
-            .sucursal_id = 1
-            .usuario_id = 1
-            .fecha = ClsMain.FechaHoy
-            .tipo_factura = "VENTA"
-        End With
-        pre.IniciarTrn()
-        pre.PersistirPrefactura()
-        pre.gettrn.Commit()
-
-        Dim cls As New ClsFacturaVta
-        cls.Prefactura.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        Dim cls = PrefacturaGuardada(venta)
         Assert.True(cls.CargarFacturaFromPrefactura(True))
         Assert.Equal(77, cls.Factura.lst_Pago.Single.PagoVale.lstPagoValeLinea.Single.nro_comprobante)
         cls.Factura.pto_vta_id = 1
@@ -148,7 +135,7 @@ Public Class ClsFacturaVtaTests
         cls.gettrn.Commit()
 
         Dim prefacturada As New prefactura
-        prefacturada.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
+        prefacturada.FillByprefactura(cls.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
         Assert.Equal(cls.Factura.id, prefacturada.factura_id)
         Assert.Single(cls.Factura.lst_FacturaLinea)
     End Sub
@@ -160,6 +147,16 @@ Public Class ClsFacturaVtaTests
         ' Una garantía de 100 además de los productos (242): 200 en efectivo y el resto (142) en cuenta corriente.
         venta.lst_FacturaLinea.Add(New factura_linea With {.servicio_id = 15000, .descripcion = "GARANTIA", .cantidad = 1D, .precio = 100D, .iva = 21D})
         venta.lst_Pago = New List(Of pago) From {New pago With {.forma_pago_id = 1, .importe = 200D}, New pago With {.forma_pago_id = 2, .importe = 142D}}
+        Dim cls = PrefacturaGuardada(venta)
+        Dim pv = ClsEnumerados.Instancia.lstPtoVtaSucursal.First(Function(p) p.id = 1)
+        Assert.True(cls.CargarFacturasSeparadasFromPrefactura(pv, "1", pv, "2"))
+        ' La garantía la paga la cuenta corriente; la de productos, el efectivo y lo que queda de la cuenta corriente.
+        Assert.Equal(100D, cls.FacturaDeGarantias.lst_Pago.Sum(Function(p) p.importe))
+        Assert.Equal({200D, 42D}, cls.FacturaDeProductos.lst_Pago.OrderByDescending(Function(p) p.importe).Select(Function(p) p.importe))
+    End Sub
+
+    ''' <summary>Guarda la venta como prefactura y devuelve una ClsFacturaVta con esa prefactura leída de la base.</summary>
+    Private Shared Function PrefacturaGuardada(venta As factura) As ClsFacturaVta
         Dim pre As New ClsFacturaVta With {.Factura = venta}
         With pre.Prefactura
             .entidad_id = venta.entidad_id
@@ -174,10 +171,6 @@ Public Class ClsFacturaVtaTests
 
         Dim cls As New ClsFacturaVta
         cls.Prefactura.FillByprefactura(pre.Prefactura.id, ClsVariablesSesion.Instancia.getConn)
-        Dim pv = ClsEnumerados.Instancia.lstPtoVtaSucursal.First(Function(p) p.id = 1)
-        Assert.True(cls.CargarFacturasSeparadasFromPrefactura(pv, "1", pv, "2"))
-        ' La garantía la paga la cuenta corriente; la de productos, el efectivo y lo que queda de la cuenta corriente.
-        Assert.Equal(100D, cls.FacturaDeGarantias.lst_Pago.Sum(Function(p) p.importe))
-        Assert.Equal({200D, 42D}, cls.FacturaDeProductos.lst_Pago.OrderByDescending(Function(p) p.importe).Select(Function(p) p.importe))
-    End Sub
+        Return cls
+    End Function
 End Class

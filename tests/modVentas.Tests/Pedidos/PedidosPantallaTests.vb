@@ -36,6 +36,27 @@ Public Class PedidosPantallaTests
         frm.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.F10)})
     End Sub
 
+    ''' <summary>Da de alta una promoción de una línea, la aplica desde el menú a todas las líneas del pedido y lo guarda; devuelve la línea de la promoción.</summary>
+    Private Shared Function PromocionAplicadaYGuardada(cls As ClsPedido, tipo As String, descuento As Decimal) As promocion_linea
+        Dim conn = ClsVariablesSesion.Instancia.getConn
+        Dim desc = "PROMO PEDIDO " & cls.Pedido.id
+        Dim prom As New promocion With {.descripcion = desc, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
+        prom.Insert(conn, Nothing)
+        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = tipo, .tipo = tipo, .descuento = descuento}
+        lin.Insert(conn, Nothing)
+        Using frm As New FrmPedido(cls.Pedido)
+            frm.Show()
+            Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").SelectAll()
+            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "mnuPromocion_Click"),
+                                 Sub(d)
+                                     If TypeOf d Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
+                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
+                                 End Sub)
+            Pantalla.ConDialogos(Sub() Guardar(frm), Sub(d) d.Close())
+        End Using
+        Return lin
+    End Function
+
     <Fact>
     Public Sub EliminarLaUltimaLineaDelPedidoLaQuitaYActualizaLosTotales()
         Dim cs As cliente_sucursal = Nothing
@@ -355,22 +376,7 @@ Public Class PedidosPantallaTests
     Public Sub LaPromocionDelPedidoBonificaElPorcentajeDeLasLineasElegidas()
         Dim cs As cliente_sucursal = Nothing
         Dim cls = PedidosTests.PedidoGuardado(cs)
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim desc = "PROMO PEDIDO " & cls.Pedido.id
-        Dim prom As New promocion With {.descripcion = desc, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
-        prom.Insert(conn, Nothing)
-        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "DIEZ POR CIENTO", .tipo = "PORCENTAJE", .descuento = 10D}
-        lin.Insert(conn, Nothing)
-        Using frm As New FrmPedido(cls.Pedido)
-            frm.Show()
-            Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").SelectAll()
-            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "mnuPromocion_Click"),
-                                 Sub(d)
-                                     If TypeOf d Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
-                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
-                                 End Sub)
-            Pantalla.ConDialogos(Sub() frm.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, New KeyEventArgs(Keys.F10)}), Sub(d) d.Close())
-        End Using
+        Dim lin = PromocionAplicadaYGuardada(cls, "PORCENTAJE", 10D)
         Dim lineas = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id)
         Dim promo = lineas.Single(Function(l) l.promocion_linea_id = lin.id)
         Assert.Equal(36.3D, promo.bonificacion)
@@ -384,22 +390,7 @@ Public Class PedidosPantallaTests
         Dim cs As cliente_sucursal = Nothing
         Dim cls = PedidosTests.PedidoGuardado(cs)
         cls.Pedido.lst_Pedido_linea(1).iva = 10.5D
-        Dim conn = ClsVariablesSesion.Instancia.getConn
-        Dim desc = "PROMO IVA " & cls.Pedido.id
-        Dim prom As New promocion With {.descripcion = desc, .tipo = "DESCUENTO", .fecha_inicio = ClsMain.FechaHoy.AddDays(-1), .fecha_fin = ClsMain.FechaHoy.AddDays(30)}
-        prom.Insert(conn, Nothing)
-        Dim lin As New promocion_linea With {.promocion_id = prom.id, .descripcion = "TRESCIENTOS", .tipo = "IMPORTE", .descuento = 300D}
-        lin.Insert(conn, Nothing)
-        Using frm As New FrmPedido(cls.Pedido)
-            frm.Show()
-            Pantalla.Control(Of DataGridView)(frm, "dgvLnPedidos").SelectAll()
-            Pantalla.ConDialogos(Sub() Pantalla.Clic(frm, "mnuPromocion_Click"),
-                                 Sub(d)
-                                     If TypeOf d Is modStock.DlgPromocion Then Pantalla.Campo(Of TextBox)(d, "txtBuscar").Text = desc
-                                     Pantalla.Campo(Of Button)(d, "btnAceptar").PerformClick()
-                                 End Sub)
-            Pantalla.ConDialogos(Sub() Guardar(frm), Sub(d) d.Close())
-        End Using
+        Dim lin = PromocionAplicadaYGuardada(cls, "IMPORTE", 300D)
         Dim promos = TablaDB.ClsEntidadAbstract.FillListBy(Of pedido_linea)(Nothing, "pedido_id", cls.Pedido.id).Where(Function(l) l.promocion_linea_id = lin.id).OrderBy(Function(l) l.iva).ToList
         Assert.Equal({10.5D, 21D}, promos.Select(Function(l) l.iva))
         Assert.Equal({58.1D, 241.9D}, promos.Select(Function(l) l.bonificacion))
@@ -409,15 +400,14 @@ Public Class PedidosPantallaTests
     Public Sub ElPedidoSinClienteOSinLineasNoSeGuarda()
         Dim cs As cliente_sucursal = Nothing
         PedidosTests.PedidoGuardado(cs)
-        Dim guardar = Sub(f As FrmPedido) f.GetType.GetMethod("FrmPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f, New KeyEventArgs(Keys.F10)})
         Using sinCliente As New FrmPedido(New cliente, False)
             sinCliente.Show()
-            guardar(sinCliente)
+            Guardar(sinCliente)
             Assert.Equal("Elija el cliente del pedido.", Pantalla.Campo(Of ErrorProvider)(sinCliente, "erpError").GetError(Pantalla.Control(Of TextBox)(sinCliente, "txtClienteAyN")))
         End Using
         Using sinLineas As New FrmPedido(cs.Cliente, False)
             sinLineas.Show()
-            guardar(sinLineas)
+            Guardar(sinLineas)
             Assert.Equal("El pedido no tiene líneas.", Pantalla.Campo(Of ErrorProvider)(sinLineas, "errPedidoLinea").GetError(Pantalla.Control(Of TextBox)(sinLineas, "txtCodigoProducto")))
             Assert.False(sinLineas.IsDisposed)
         End Using
