@@ -50,6 +50,7 @@ Public Class FrmRetencionesMostrar
             desde = Cls.FirstDay(ClsMain.FechaHoy.AddMonths(-2))
             hasta = Cls.LastDay(ClsMain.FechaHoy.AddMonths(1))
         Else
+            If desde > dtpHasta.Value Then dtpHasta.Value = hasta
             dtpDesde.Value = desde
             dtpHasta.Value = hasta
         End If
@@ -66,6 +67,8 @@ Public Class FrmRetencionesMostrar
     ''' row whose id matches. If no row matches, nothing stays selected.
     ''' </summary>
     Public Sub UbicarPagoRetencion(ByVal unPagoRetencion As pago_retencion)
+        ' The end date moves first when the payment is later, since the start date cannot pass it.
+        If unPagoRetencion.fecha > dtpHasta.Value Then dtpHasta.Value = unPagoRetencion.fecha
         dtpDesde.Value = unPagoRetencion.fecha
         dtpHasta.Value = unPagoRetencion.fecha
         cbxSucursales.SelectedValue = 0

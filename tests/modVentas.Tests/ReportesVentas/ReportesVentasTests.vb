@@ -258,6 +258,11 @@ Public Class RetencionesTests
             frm.UbicarPagoRetencion(pr)
             Clic(frm, "btnMarcar")
             Assert.Equal("", marcado())
+            ' Un pago con fecha posterior al hasta de la búsqueda también se ubica.
+            Dim posterior As New pago_retencion With {.factura_id = fac.id, .fecha = ClsMain.FechaHoy.AddDays(10), .importe_neto = 30D, .nro_retencion = fac.nro_factura}
+            posterior.Insert(conn, Nothing)
+            frm.UbicarPagoRetencion(posterior)
+            Assert.Equal(posterior.id, CType(grilla.Rows.Cast(Of DataGridViewRow).Single(Function(r) r.Selected).DataBoundItem, pago_retencion).id)
         End Using
     End Sub
 End Class
