@@ -27,7 +27,7 @@ Partial Public Class ClsFacturaVta
     ''' Genera el Asiento Contable y envía la Factura Fiscal o Electrónica.
     ''' </summary>
     ''' <param name="hacerOrdenDeEntrega">Si debe generar la Orden de Entrega y reservar el stock.</param>
-    ''' <param name="mensajesPorConsola">Si los errores se muestran por consola en vez de lanzarse.</param>
+    ''' <param name="mensajesPorConsola">Si los errores se muestran también por consola antes de lanzarse.</param>
     Public Sub PersistirFacturaVentaCantidad(ByVal hacerOrdenDeEntrega As Boolean, ByVal mensajesPorConsola As Boolean)
         Try
             Dim _factura = Factura
@@ -245,9 +245,8 @@ Partial Public Class ClsFacturaVta
             ' Only the message is carried on; the original exception type and stack are not.
             If mensajesPorConsola Then
                 Console.WriteLine(ex.Message)
-            Else
-                Throw New Exception(ex.Message)
             End If
+            Throw New Exception(ex.Message)
         End Try
     End Sub
 

@@ -217,13 +217,12 @@ Partial Public Class ClsFacturaVta
             End If
 
         Catch ex As Exception
-            ' In console mode the error is only printed and the method returns normally. Otherwise
-            ' it is rethrown with the message alone, losing type and stack trace.
+            ' In console mode the error is also printed. It is rethrown with the message alone,
+            ' losing type and stack trace.
             If mensajesPorConsola Then
                 Console.WriteLine(ex.Message)
-            Else
-                Throw New Exception(ex.Message)
             End If
+            Throw New Exception(ex.Message)
         End Try
     End Sub
 
