@@ -77,6 +77,13 @@ Partial Public Class ClsFacturaVta
                                 Else
                                     res = True
                                 End If
+                            Else
+                                Dim stk = getStockPSAgrupado(rl.producto_id, rl.deposito_id).FindAll(Function(x) Not BlackList.Exists(Function(b) b.producto_stk_id = x.id))
+                                If stk.Count < rl.cantidad Then
+                                    res = True
+                                Else
+                                    DialogBlackList.AddRange(stk.Take(CInt(rl.cantidad)).Select(Function(ps) New modEntities.npProductoExistencia(ps, 1)))
+                                End If
                             End If
                         End If
 
@@ -122,6 +129,7 @@ Partial Public Class ClsFacturaVta
                                     fac_l.cantidad = rl.cantidad
                                 Else
                                     fac_l.producto_id = ex.producto_id
+                                    fac_l.Producto_stk = ex.ProductoStk
                                     fac_l.Producto.listaPrecioId = Prefactura.Cliente.lista_precio_id
                                     fac_l.cantidad = ex.cantidad
                                     If ex.cantidad = 0 Then

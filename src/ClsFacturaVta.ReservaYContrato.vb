@@ -63,8 +63,8 @@ Partial Public Class ClsFacturaVta
                         ' With negative stock allowed, the reserved quantity is spread over the
                         ' grouped stock rows, the last one taking what is left, without checking
                         ' the total, so the dialog is never shown. Products marked
-                        ' es_producto_stk queue nothing in either branch, so the loop below adds
-                        ' no invoice line for them.
+                        ' es_producto_stk queue one serialized unit per reserved unit, or ask for
+                        ' them in the dialog when the branch has too few.
                         If cfg_Configuracion.Param_FACTURAR_CON_STOCK_NEGATIVO AndAlso Not rl.Producto.es_producto_stk Then
                             Dim lstPC As List(Of producto_cantidad) = getStockPCAgrupado(rl.producto_id, rl.deposito_id)
 
@@ -92,6 +92,13 @@ Partial Public Class ClsFacturaVta
                                         restante -= pc.cantidad
                                         lstPExistencia.Add(New npProductoExistencia(pc))
                                     Next
+                                End If
+                            Else
+                                Dim lstPS As List(Of producto_stk) = getStockPSAgrupado(rl.producto_id, rl.deposito_id).FindAll(Function(x) Not blacklist.Exists(Function(b) b.producto_stk_id = x.id))
+                                If lstPS.Count < rl.cantidad Then
+                                    verExistencia = True
+                                Else
+                                    lstPExistencia.AddRange(lstPS.Take(CInt(rl.cantidad)).Select(Function(ps) New npProductoExistencia(ps, 1)))
                                 End If
                             End If
                         End If
@@ -141,6 +148,7 @@ Partial Public Class ClsFacturaVta
                                         .cantidad = rl.cantidad
                                     Else
                                         .producto_id = pe.producto_id
+                                        .Producto_stk = pe.ProductoStk
 
                                         'Este campo hay que traerlo porque cambia el precio cuando se incrementa el % de ganancia
                                         .Producto.listaPrecioId = Prefactura.Cliente.lista_precio_id
