@@ -377,6 +377,7 @@ Public Class FrmAdmPrefacturas
 			btnFacturarAOtroCliente.Enabled = btnCargarFactura.Enabled
 			btnFacturarPruebaAOtroCliente.Enabled = btnCargarFacturaPrueba.Enabled
 			btnImprimir.Visible = cfg_Configuracion.Param_IMPRIME_COMPROBANTE_PREFACTURA
+			btnImprimir.Enabled = True
 			If btnPfDistBelvitix.Visible Then
 				btnPfDistBelvitix.Enabled = True
 				btnPfImprimirRemito.Enabled = Not PrefacturaSeleccionada.v_estaAnulada
