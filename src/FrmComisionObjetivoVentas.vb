@@ -167,8 +167,9 @@ Public Class FrmComisionObjetivoVentas
     End Sub
 
     Private Sub txtObjVenta_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtObjVenta.Validating
-        ' AndAlso keeps CDec from running on empty text, which is allowed and saves as 0.
-        If txtObjVenta.Text.Length > 0 AndAlso CDec(txtObjVenta.Text) < 0 Then
+        ' Empty text is allowed and saves as 0; text that is not a number (a lone "-") is
+        ' refused before CDec runs.
+        If txtObjVenta.Text.Length > 0 AndAlso (Not IsNumeric(txtObjVenta.Text) OrElse CDec(txtObjVenta.Text) < 0) Then
             Me.ErrorProvider1.SetError(txtObjVenta, "Debe ingresar un valor No negativo")
             e.Cancel = True
         Else

@@ -1,7 +1,7 @@
 Imports modEntities
 Imports Xunit
 
-''' <summary>Los objetivos de ventas desde FrmComisionObjetivoVentas: el alta con su tipo y su objetivo, que muestra la grilla, y el objetivo negativo que no se guarda.</summary>
+''' <summary>Los objetivos de ventas desde FrmComisionObjetivoVentas: el alta con su tipo y su objetivo, que muestra la grilla, y el objetivo negativo o que no es número, que no se guarda.</summary>
 Public Class ObjetivoVentasTests
     <Fact>
     Public Sub ElObjetivoSeGuardaYSeMuestraAlElegirlo()
@@ -13,9 +13,12 @@ Public Class ObjetivoVentasTests
         Pulsar(frm, "btnNuevo")
         Control(Of TextBox)(frm, "txtNombre").Text = nombre
         Control(Of ComboBox)(frm, "cbxTipo").SelectedItem = "IMPORTE"
-        Control(Of TextBox)(frm, "txtObjVenta").Text = "-5"
-        ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
-        Assert.Equal(antes, ClsEnumerados.Instancia.lstCondicion.Count)
+        ' Un objetivo negativo, o un "-" solo, no se guarda.
+        For Each objetivo In {"-5", "-"}
+            Control(Of TextBox)(frm, "txtObjVenta").Text = objetivo
+            ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
+            Assert.Equal(antes, ClsEnumerados.Instancia.lstCondicion.Count)
+        Next
 
         Control(Of TextBox)(frm, "txtObjVenta").Text = "50000"
         ConDialogos(Sub() Pulsar(frm, "btnGuardar"), Nothing)
