@@ -84,11 +84,14 @@ Partial Public Class ClsFacturaVta
 
                 If Not IsNothing(cat) Then
                     IdsclientesCat.Add(cat)
+                ElseIf c.id = 0 Then
+                    IdsclientesCat.Add(c)
                 End If
             Next
 
-            ' Only categories also found in the global category list count, so if none of the
-            ' requested ids exist there, every invoice is dropped.
+            ' Only categories also found in the global category list count, plus the SIN
+            ' CATEGORIA entry (id 0), which matches clients with no category. If none of the
+            ' requested ids is among them, every invoice is dropped.
             lstEntidad = (From e In lstEntidad
                           Where e.Cliente IsNot Nothing AndAlso IdsclientesCat.Exists(Function(m) m.id = e.Cliente.cliente_categoria_id)).ToList()
 

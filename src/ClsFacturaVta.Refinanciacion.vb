@@ -100,9 +100,10 @@ Partial Public Class ClsFacturaVta
                     lstClienteCatComplete.Add(clientecategoria)
                 End If
             Next
-            ' Keeps only entities with at least one requested category, then keeps only invoices
-            ' whose entity survived.
-            lstEntidades = lstEntidades.Where(Function(e) e.Cliente.ClienteCatB.Intersect(lstClienteCatComplete.ToList()).Any()).ToList()
+            ' Keeps only entities with at least one requested category, or with none when the
+            ' SIN CATEGORIA entry (id 0) is requested, then keeps only invoices whose entity
+            ' survived.
+            lstEntidades = lstEntidades.Where(Function(e) e.Cliente.ClienteCatB.Intersect(lstClienteCatComplete.ToList()).Any() OrElse (lstClienteCat.Exists(Function(c) c.id = 0) AndAlso Not e.Cliente.ClienteCatB.Any())).ToList()
             lstFacturas = lstFacturas.Where(Function(f) lstEntidades.Any(Function(e) e.id = f.entidad_id)).ToList()
         End If
 

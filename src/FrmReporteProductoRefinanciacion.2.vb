@@ -143,11 +143,13 @@ Public Class FrmReporteProductoRefinanciacion
                 lstCategoria = New List(Of cliente_categoria)
                 For Each itm In cbxRadCategoria.CheckedItems
                     Dim categoria As cliente_categoria = ClsEnumerados.Instancia.lstClienteCategoria.OrderBy(Function(x) x.vNombreCompleto).ToList.Find(Function(u) u.id = itm.Value)
-                    ' The "SIN CATEGORIA" entry is not in
-                    ' ClsEnumerados.Instancia.lstClienteCategoria. So checking only that entry
-                    ' passes Validaciones, yet it may leave lstCategoria empty.
+                    ' The "SIN CATEGORIA" entry (id 0) is not in
+                    ' ClsEnumerados.Instancia.lstClienteCategoria, so it goes as it is, and the
+                    ' query keeps the clients with no category.
                     If categoria IsNot Nothing AndAlso categoria.id > 0 Then
                         lstCategoria.Add(categoria)
+                    ElseIf itm.Value = 0 Then
+                        lstCategoria.Add(itm.DataBoundItem)
                     End If
                 Next
 

@@ -143,10 +143,12 @@ Public Class FrmReporteProductoRefinanciacion
                 For Each cItem In cbxRadCategoria.CheckedItems
                     Dim cat As cliente_categoria = ClsEnumerados.Instancia.lstClienteCategoria.OrderBy(Function(x) x.vNombreCompleto).ToList.Find(Function(u) u.id = cItem.Value)
                     ' Items are looked up again in lstClienteCategoria and only ids above zero are
-                    ' kept. So the SIN CATEGORIA entry built in Load adds nothing here, and
-                    ' lstCategoria may be empty even though Validaciones saw a checked item.
+                    ' taken from there. The SIN CATEGORIA entry built in Load (id 0) goes as it is,
+                    ' so that the query keeps the clients with no category.
                     If cat IsNot Nothing AndAlso cat.id > 0 Then
                         lstCategoria.Add(cat)
+                    ElseIf cItem.Value = 0 Then
+                        lstCategoria.Add(cItem.DataBoundItem)
                     End If
                 Next
 

@@ -104,8 +104,8 @@ Public Class ReporteComisionesTests
         Using frm As New FrmReporteProductoRefinanciacion
             frm.Show()
             Marcar(frm, "cbxRadVendedores", usu.id)
-            ' Se consulta con una categoría y luego, en la misma pantalla, sólo con la otra.
-            For Each c In {cat, otra}
+            ' Se consulta con una categoría y luego, en la misma pantalla, sólo con la otra y sólo con SIN CATEGORIA (id 0).
+            For Each c In {cat, otra, New cliente_categoria}
                 CType(frm.Controls.Find("cbxRadCategoria", True).First, RadCheckedDropDownList).Items.OfType(Of RadCheckedListDataItem).ToList.ForEach(Sub(i) i.Checked = (CInt(i.Value) = c.id))
                 Dim msjs = Respuestas.Responder(Sub() CType(Ctl(frm, "btnConsultar"), Object).PerformClick())
                 Dim grilla = CType(Ctl(frm, "dgvFacturas"), DataGridView)
